@@ -1,0 +1,50 @@
+Partial Public Class DeepMainElegant
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents RBTM_ALL_Italian_UNI As Elegant.Ui.Button
+    Friend WithEvents RBTM_ALL_BS_Steel As Elegant.Ui.Button
+    Friend WithEvents RBTM_ALL_Other As Elegant.Ui.Button
+    Friend WithEvents PopupMenu21 As Elegant.Ui.PopupMenu
+    Friend WithEvents RBTM_CONC_E207 As Elegant.Ui.Button
+    Friend WithEvents RBTM_CONC_ACI2008 As Elegant.Ui.Button
+    Friend WithEvents RBTM_CONC_EC2_1993 As Elegant.Ui.Button
+    Friend WithEvents RBTM_CONC_ACI2002 As Elegant.Ui.Button
+    Friend WithEvents listMeasurementUnits As Elegant.Ui.ComboBox
+    Friend WithEvents listLanguages As Elegant.Ui.ComboBox
+    Friend WithEvents PopupMenu22 As Elegant.Ui.PopupMenu
+    Friend WithEvents RBTM_Surface_Reset As Elegant.Ui.Button
+    Friend WithEvents RBTM_Surface_LeftLevel As Elegant.Ui.Button
+    Friend WithEvents RBTM_Surface_RightLevel As Elegant.Ui.Button
+    Friend WithEvents RBTM_Surface_Table As Elegant.Ui.Button
+    Friend WithEvents RBTM_Surface_LeftBench As Elegant.Ui.Button
+    Friend WithEvents RBTM_Surface_LeftSlope As Elegant.Ui.Button
+    Friend WithEvents RBTM_Surface_RightBench As Elegant.Ui.Button
+    Friend WithEvents RBTM_Surface_RightSlope As Elegant.Ui.Button
+    Friend WithEvents RBTM_ALLother_EC3_1993 As Elegant.Ui.Button
+    Friend WithEvents RBTM_ALLother_LRFD2nd As Elegant.Ui.Button
+    Friend WithEvents RBTM_ALLother_LRFD2000 As Elegant.Ui.Button
+    Friend WithEvents RBTM_ALLother_AASHTO_ASD As Elegant.Ui.Button
+    Friend WithEvents RBTM_ALLother_AASHTO_ULT00 As Elegant.Ui.Button
+    Friend WithEvents Separator12 As Elegant.Ui.Separator
+    Friend WithEvents CHK_UseWall As System.Windows.Forms.CheckedListBox
+    Friend WithEvents PopupMenu23 As Elegant.Ui.PopupMenu
+    Friend WithEvents RTB_Base As Elegant.Ui.Button
+    Friend WithEvents RTB_AutoItalian As Elegant.Ui.Button
+    Friend WithEvents RTB_AutoCanadian As Elegant.Ui.Button
+    Friend WithEvents RTB_AutoToRock As Elegant.Ui.Button
+    Friend WithEvents RTB_AutoToEL As Elegant.Ui.Button
+    Friend WithEvents LAB_L2 As Elegant.Ui.Label
+    Friend WithEvents LAB_L5 As Elegant.Ui.Label
+    Friend WithEvents RibbonGroupPanel46 As Elegant.Ui.RibbonGroup
+    Friend WithEvents RBTN_Results_Cost As Elegant.Ui.ToggleButton
+    Friend WithEvents RBTN_Results_Time As Elegant.Ui.ToggleButton
+    Friend WithEvents RBTN_Results_Tables As Elegant.Ui.ToggleButton
+    Friend WithEvents PopupMenu24 As Elegant.Ui.PopupMenu
+    Friend WithEvents RBTM_STR_Standard_0 As Elegant.Ui.Button
+    Friend WithEvents RBTM_STR_Standard_1 As Elegant.Ui.Button
+    Friend WithEvents RBTM_STR_Standard_2 As Elegant.Ui.Button
+    Friend WithEvents Panel7 As Elegant.Ui.Panel
+    Friend WithEvents LAB_W_R As Elegant.Ui.Label
+    Friend WithEvents LAB_W_C As Elegant.Ui.Label
+    Friend WithEvents LAB_W_L As Elegant.Ui.Label
+End Class

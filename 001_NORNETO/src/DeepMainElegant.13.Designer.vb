@@ -1,0 +1,53 @@
+Partial Class DeepMainElegant
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Separator17 As Elegant.Ui.Separator
+    Friend WithEvents Separator18 As Elegant.Ui.Separator
+    Friend WithEvents Separator19 As Elegant.Ui.Separator
+    Friend WithEvents RBTM_EQ_Rigid As Elegant.Ui.Button
+    Friend WithEvents RibbonGroup4 As Elegant.Ui.RibbonGroup
+    Friend WithEvents SPLT_LoadComb As Elegant.Ui.SplitButton
+    Friend WithEvents PANEL_LoadComb As Elegant.Ui.Panel
+    Friend WithEvents CHK_UseLC As Elegant.Ui.CheckBox
+    Friend WithEvents CBX_LoadCombs As Elegant.Ui.ComboBox
+    Friend WithEvents Label3 As Elegant.Ui.Label
+    Friend WithEvents PopupMenu31 As Elegant.Ui.PopupMenu
+    Friend WithEvents BTN_ShowLoadCombinations As Elegant.Ui.Button
+    Friend WithEvents Separator23 As Elegant.Ui.Separator
+    Friend WithEvents BTN_GenerateLCpermutations As Elegant.Ui.Button
+    Friend WithEvents Separator24 As Elegant.Ui.Separator
+    Friend WithEvents BTN_GenerateAllDS As Elegant.Ui.Button
+    Friend WithEvents DROP_STR_CODES As Elegant.Ui.DropDown
+    Friend WithEvents PopupMenu32 As Elegant.Ui.PopupMenu
+    Friend WithEvents BTN_STRC_US_ALLOW As Elegant.Ui.Button
+    Friend WithEvents BTN_STRC_US_LRFD As Elegant.Ui.Button
+    Friend WithEvents BTN_STRC_EUR As Elegant.Ui.Button
+    Friend WithEvents Separator25 As Elegant.Ui.Separator
+    Friend WithEvents Separator26 As Elegant.Ui.Separator
+    Friend WithEvents BTN_CodeAdvanced As Elegant.Ui.Button
+    Friend WithEvents RibbonTabPage14 As Elegant.Ui.RibbonTabPage
+    Friend WithEvents TOG_BoringSide As Elegant.Ui.ToggleButton
+    Friend WithEvents RibbonGroup5 As Elegant.Ui.RibbonGroup
+    Friend WithEvents CHK_Use_Custom_FS_TBGEO As Elegant.Ui.CheckBox
+    Friend WithEvents TXT_Tieback_FS_Geo As Elegant.Ui.TextBox
+    Friend WithEvents TOG_ShowMcap As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_ShowVcap As Elegant.Ui.ToggleButton
+    Friend WithEvents Separator27 As Elegant.Ui.Separator
+    Friend WithEvents TOG_ConsiderServiceConc As Elegant.Ui.ToggleButton
+    Friend WithEvents RBTN_Results_Axial As Elegant.Ui.ToggleButton
+    Friend WithEvents BTN_RecalculateKaKp As Elegant.Ui.Button
+    Friend WithEvents RBTN_Results_iHYD As Elegant.Ui.ToggleButton
+    Friend WithEvents BTN_STRC_ITA As Elegant.Ui.Button
+    Friend WithEvents Separator28 As Elegant.Ui.Separator
+    Friend WithEvents TOG_CodesShowIndividual As Elegant.Ui.ToggleButton
+    Friend WithEvents Separator29 As Elegant.Ui.Separator
+    Friend WithEvents TOG_DisplayRatiosAsDiagrams As Elegant.Ui.ToggleButton
+    Friend WithEvents RBTM_ALL_NTC_2008 As Elegant.Ui.Button
+    Friend WithEvents Separator30 As Elegant.Ui.Separator
+    Friend WithEvents Separator31 As Elegant.Ui.Separator
+    Friend WithEvents RBTM_CONC_NTC2008 As Elegant.Ui.Button
+    Friend WithEvents Separator32 As Elegant.Ui.Separator
+    Public WithEvents autosaveTimer As System.Windows.Forms.Timer
+    Friend WithEvents RBTM_EQ_PAR_Auto As Elegant.Ui.Button
+    Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
+End Class

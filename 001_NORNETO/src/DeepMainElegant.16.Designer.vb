@@ -1,0 +1,53 @@
+Partial Class DeepMainElegant
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents RBTM_SCODE_UseMulti As Elegant.Ui.Button
+    Friend WithEvents Separator21 As Elegant.Ui.Separator
+    Friend WithEvents BTN_CurrentSoilCodeSettings As Elegant.Ui.Button
+    Friend WithEvents PopupMenu29 As Elegant.Ui.PopupMenu
+    Friend WithEvents BTN_SCODES_GEN_EUR07 As Elegant.Ui.Button
+    Friend WithEvents Separator22 As Elegant.Ui.Separator
+    Friend WithEvents BTN_SCODES_GEN_DM08 As Elegant.Ui.Button
+    Friend WithEvents btnAddUniformAreaLoad As Elegant.Ui.ToggleButton
+    Friend WithEvents RibbonGroup21 As Elegant.Ui.RibbonGroup
+    Friend WithEvents PopupMenu39 As Elegant.Ui.PopupMenu
+    Friend WithEvents BTN_NailsIncludeShear As Elegant.Ui.Button
+    Friend WithEvents BTN_NailsIgnoreShear As Elegant.Ui.Button
+    Friend WithEvents Separator46 As Elegant.Ui.Separator
+    Friend WithEvents BTN_SoilNails_External As Elegant.Ui.Button
+    Friend WithEvents BTN_SoilNails_Internal As Elegant.Ui.Button
+    Friend WithEvents BTN_TableSoilNails As Elegant.Ui.SplitButton
+    Friend WithEvents Separator47 As Elegant.Ui.Separator
+    Friend WithEvents BTN_RepositionNails As Elegant.Ui.Button
+    Friend WithEvents btnAddNail As Elegant.Ui.ToggleButton
+    Friend WithEvents btnAddNailGroup As Elegant.Ui.ToggleButton
+    Friend WithEvents Separator48 As Elegant.Ui.Separator
+    Friend WithEvents BTN_NailsActivate As Elegant.Ui.Button
+    Friend WithEvents BTN_NailsDeactivate As Elegant.Ui.Button
+    Friend WithEvents Separator49 As Elegant.Ui.Separator
+    Friend WithEvents BTN_NailsErase As Elegant.Ui.Button
+    Friend WithEvents RibbonGroup22 As Elegant.Ui.RibbonGroup
+    Friend WithEvents BTN_ImportDXF As Elegant.Ui.SplitButton
+    Friend WithEvents BTN_CPT As Elegant.Ui.SplitButton
+    Friend WithEvents PopupMenu40 As Elegant.Ui.PopupMenu
+    Friend WithEvents BTN_ImportGeologismiki As Elegant.Ui.Button
+    Friend WithEvents BTN_ExtractCPTtoBorings As Elegant.Ui.Button
+    Friend WithEvents Button4 As Elegant.Ui.Button
+    Friend WithEvents Separator50 As Elegant.Ui.Separator
+    Friend WithEvents RibbonGroup23 As Elegant.Ui.RibbonGroup
+    Friend WithEvents DropSave As Elegant.Ui.DropDown
+    Friend WithEvents PopupMenu41 As Elegant.Ui.PopupMenu
+    Friend WithEvents DropOpen As Elegant.Ui.DropDown
+    Friend WithEvents PopupMenu42 As Elegant.Ui.PopupMenu
+    Friend WithEvents BTN_Save2 As Elegant.Ui.Button
+    Friend WithEvents BTN_Open2 As Elegant.Ui.Button
+    Friend WithEvents SPL_AdvancedNLoptions As Elegant.Ui.SplitButton
+    Friend WithEvents PopupMenu43 As Elegant.Ui.PopupMenu
+    Friend WithEvents TOG_AdjustKoWithFR As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_UseActualKaKPinParatie As Elegant.Ui.ToggleButton
+    Friend WithEvents Separator51 As Elegant.Ui.Separator
+    Friend WithEvents TOG_AllowSlaveTension As Elegant.Ui.ToggleButton
+    Friend WithEvents Ribbon_SlopeCalculate As Elegant.Ui.RibbonGroup
+    Friend WithEvents BTN_SlopeCalculate As Elegant.Ui.Button
+    Friend WithEvents Separator52 As Elegant.Ui.Separator
+End Class

@@ -1,0 +1,49 @@
+Partial Class DeepMainElegant
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btnWater As Elegant.Ui.SplitButton
+    Friend WithEvents PopupMenu44 As Elegant.Ui.PopupMenu
+    Friend WithEvents TOG_DrawGWT As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_DrawPorePressureLine As Elegant.Ui.ToggleButton
+    Friend WithEvents Separator53 As Elegant.Ui.Separator
+    Friend WithEvents RBTN_Water_DefineUserPress As Elegant.Ui.Button
+    Friend WithEvents Separator54 As Elegant.Ui.Separator
+    Friend WithEvents TOG_UseWaterLiner As Elegant.Ui.ToggleButton
+    Friend WithEvents BTN_IntegrityCheck As Elegant.Ui.Button
+    Friend WithEvents Separator55 As Elegant.Ui.Separator
+    Friend WithEvents TOG_FR_OnClays1 As Elegant.Ui.ToggleButton
+    Friend WithEvents Separator56 As Elegant.Ui.Separator
+    Friend WithEvents TOG_FR_OnClays2 As Elegant.Ui.ToggleButton
+    Friend WithEvents DROP_CF_Table As Elegant.Ui.DropDown
+    Friend WithEvents PopupMenu4 As Elegant.Ui.PopupMenu
+    Friend WithEvents TOG_CF_TAB_0 As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_CF_TAB_1 As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_CF_TAB_2 As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_CF_TAB_3 As Elegant.Ui.ToggleButton
+    Friend WithEvents Separator57 As Elegant.Ui.Separator
+    Friend WithEvents TOG_CustomResultAxisPos As Elegant.Ui.ToggleButton
+    Friend WithEvents NUM_ResultAxesZ As Elegant.Ui.NumericUpDown
+    Friend WithEvents Ribbon_Scracth As Elegant.Ui.RibbonGroup
+    Friend WithEvents BTN_OpenScratch As Elegant.Ui.Button
+    Friend WithEvents Separator58 As Elegant.Ui.Separator
+    Friend WithEvents BTN_SCODES_GEN_XP94 As Elegant.Ui.Button
+    Friend WithEvents Separator59 As Elegant.Ui.Separator
+    Friend WithEvents BTN_SCODES_GEN_GR As Elegant.Ui.Button
+    Friend WithEvents Separator60 As Elegant.Ui.Separator
+    Friend WithEvents BTN_SCODES_GEN_DIN As Elegant.Ui.ToggleButton
+    Friend WithEvents Separator61 As Elegant.Ui.Separator
+    Friend WithEvents BTN_SCODES_GEN_AASHTO2010 As Elegant.Ui.Button
+    Friend WithEvents Separator62 As Elegant.Ui.Separator
+    Friend WithEvents BTN_STRC_US_AASHTO As Elegant.Ui.Button
+    Friend WithEvents Separator_SlopeType As Elegant.Ui.Separator
+    Friend WithEvents TOG_SLOPE_CHAR_0 As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_SLOPE_CHAR_1 As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_SLOPE_CHAR_2 As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_SLOPE_CHAR_3 As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_SLOPE_CHAR_4 As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_SLOPE_CHAR_5 As Elegant.Ui.ToggleButton
+    Friend WithEvents Panel6 As Panel
+    Friend WithEvents btnMoveUp As Elegant.Ui.Button
+    Friend WithEvents btnMoveDown As Elegant.Ui.Button
+    Friend WithEvents buttonAddBlankDS As Elegant.Ui.Button
+End Class

@@ -1,0 +1,55 @@
+Partial Class DeepMainElegant
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents BTN_VisitPellavia As Elegant.Ui.Button
+    Friend WithEvents TXT_ThetaLoads As Elegant.Ui.TextBox
+    Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader3 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader4 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents RBTM_SCODE_ITA5 As Elegant.Ui.Button
+    Friend WithEvents RibbonGroup24 As Elegant.Ui.RibbonGroup
+    Friend WithEvents SPLT_Trench As Elegant.Ui.SplitButton
+    Friend WithEvents BTN_AnalyzeTrench As Elegant.Ui.Button
+    Friend WithEvents PopupMenu45 As Elegant.Ui.PopupMenu
+    Friend WithEvents BTN_TrenchResults As Elegant.Ui.Button
+    Friend WithEvents BTN_Trench_TableResults As Elegant.Ui.Button
+    Friend WithEvents BTN_SaveAsVersion2011_1 As Elegant.Ui.Button
+    Friend WithEvents SPLT_SoilReinforcement As Elegant.Ui.SplitButton
+    Friend WithEvents PopupMenu46 As Elegant.Ui.PopupMenu
+    Friend WithEvents BTN_SteelStrips As Elegant.Ui.Button
+    Friend WithEvents BTN_Geogrids As Elegant.Ui.Button
+    Friend WithEvents BTN_Geotextiles As Elegant.Ui.Button
+    Friend WithEvents RibbonTabPageMSE As Elegant.Ui.RibbonTabPage
+    Friend WithEvents RibbonGroup25 As Elegant.Ui.RibbonGroup
+    Friend WithEvents SplitButton1 As Elegant.Ui.SplitButton
+    Friend WithEvents TOG_Draw_SoilReinforcement As Elegant.Ui.ToggleButton
+    Friend WithEvents TOG_DrawSoilReinforcementGroup As Elegant.Ui.ToggleButton
+    Friend WithEvents btnDrawSoilNailFace As Elegant.Ui.ToggleButton
+    Friend WithEvents PopupMenu47 As Elegant.Ui.PopupMenu
+    Friend WithEvents BTN_SoilR_PositionOnSurface As Elegant.Ui.Button
+    Friend WithEvents BTN_SoilR_EraseAll As Elegant.Ui.Button
+    Friend WithEvents RibbonGroupMSE As Elegant.Ui.RibbonGroup
+    Friend WithEvents Tog_AddMSE As Elegant.Ui.ToggleButton
+    Friend WithEvents SPLT_MSE_Options As Elegant.Ui.SplitButton
+    Friend WithEvents PopupMenu48 As Elegant.Ui.PopupMenu
+    Friend WithEvents BTN_EraseMSEwalls As Elegant.Ui.Button
+    Friend WithEvents BTN_Tutorials As Elegant.Ui.Button
+    Friend WithEvents GRB_BatchOptions As Elegant.Ui.RibbonGroup
+    Friend WithEvents BTN_PerformBatchTesting As Elegant.Ui.Button
+    Friend WithEvents BTN_CompareBatchFiles As Elegant.Ui.Button
+    Friend WithEvents BTN_ThrustOptions As Elegant.Ui.Button
+    Friend WithEvents Separator63 As Elegant.Ui.Separator
+    Friend WithEvents Separator64 As Elegant.Ui.Separator
+    Friend WithEvents btnToolExcavate2 As Elegant.Ui.ToggleButton
+    Friend WithEvents btnToolBackfill2 As Elegant.Ui.ToggleButton
+    Friend WithEvents Separator45 As Elegant.Ui.Separator
+    Friend WithEvents DRP_ThrustMode As Elegant.Ui.DropDown
+    Friend WithEvents PopupMenu49 As Elegant.Ui.PopupMenu
+    Friend WithEvents BTN_ThrustAuto As Elegant.Ui.Button
+    Friend WithEvents BTN_Thrust_Man0 As Elegant.Ui.Button
+    Friend WithEvents BTN_Thrust_Man1 As Elegant.Ui.Button
+    Friend WithEvents SPLT_Materials As Elegant.Ui.SplitButton
+    Friend WithEvents PopupMenu50 As Elegant.Ui.PopupMenu
+    Friend WithEvents btnMaterialConcrete As Elegant.Ui.Button
+    Friend WithEvents btnReinforcementSteel As Elegant.Ui.Button
+End Class

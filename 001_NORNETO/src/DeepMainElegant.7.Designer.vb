@@ -1,0 +1,52 @@
+Partial Class DeepMainElegant
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Tool_Spring As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Tool_Surcharge As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Tool_PointLoad As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Tool_AddWallSurcharge As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Tool_AddWallLineLoad As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Tool_DrawLine As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Tool_Footing As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Tool_AddBldg As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Tool_Excavate As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Tool_Backfill As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Tool_AutoDesign As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SplitContainerLeft As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainerUpperLeft As System.Windows.Forms.SplitContainer
+    Friend WithEvents TREE_ALL As System.Windows.Forms.TreeView
+    Friend WithEvents SplitContainerCenter As System.Windows.Forms.SplitContainer
+    Friend WithEvents TabControlDesignSection As System.Windows.Forms.TabControl
+    Friend WithEvents ApplicationMenu1 As Elegant.Ui.ApplicationMenu
+    Friend WithEvents ButtonNew As Elegant.Ui.Button
+    Friend WithEvents ButtonOpen As Elegant.Ui.Button
+    Friend WithEvents ButtonSave As Elegant.Ui.Button
+    Friend WithEvents ButtonImport As Elegant.Ui.Button
+    Friend WithEvents ButtonPrint As Elegant.Ui.Button
+    Friend WithEvents Panel4 As Elegant.Ui.Panel
+    Friend WithEvents ButtonGroup1 As Elegant.Ui.ButtonGroup
+    Friend WithEvents TabControl4 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage15 As System.Windows.Forms.TabPage
+    Friend WithEvents TXT_Anal_PRG As System.Windows.Forms.TextBox
+    Friend WithEvents TabPage16 As System.Windows.Forms.TabPage
+    Friend WithEvents TXT_CalgMSG As System.Windows.Forms.TextBox
+    Friend WithEvents RBTN_Show_CF As Elegant.Ui.ToggleButton
+    Friend WithEvents RBTN_Show_Dim As Elegant.Ui.ToggleButton
+    Friend WithEvents RBTN_Show_Assumptions As Elegant.Ui.ToggleButton
+    Friend WithEvents RBTN_ShowXY As Elegant.Ui.ToggleButton
+    Friend WithEvents btnAxesOn2 As Elegant.Ui.ToggleButton
+    Friend WithEvents RBTN_Snap As Elegant.Ui.ToggleButton
+    Friend WithEvents RBTN_ZoomIn As Elegant.Ui.Button
+    Friend WithEvents RBTN_ZoomOut As Elegant.Ui.Button
+    Friend WithEvents RBTN_ZoomAll As Elegant.Ui.Button
+    Friend WithEvents ButtonGroup2 As Elegant.Ui.ButtonGroup
+    Friend WithEvents btnCalcSelected As Elegant.Ui.Button
+    Friend WithEvents btnCalcAll As Elegant.Ui.Button
+    Friend WithEvents LabelCalculate As Elegant.Ui.Label
+    Friend WithEvents CNTM_Tab As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents CNTM_Right As ContextMenuStrip
+    Friend WithEvents CNTM_R_Add As ToolStripMenuItem
+    Friend WithEvents CNTM_R_Del As ToolStripMenuItem
+    Friend WithEvents CNTM_R_Act As ToolStripMenuItem
+End Class

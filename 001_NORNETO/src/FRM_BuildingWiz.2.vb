@@ -1,0 +1,4 @@
+Partial Public Class FRM_BuildingWiz
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,258 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class FRM_LineLoads_Man
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FRM_LineLoads_Man))
+        Me.GroupBox2 = New System.Windows.Forms.GroupBox
+        Me.DGR = New System.Windows.Forms.DataGridView
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox
+        Me.LST_ST = New System.Windows.Forms.ListBox
+        Me.BTNOk = New System.Windows.Forms.Button
+        Me.BTN_Add_SurS = New System.Windows.Forms.Button
+        Me.BTN_Add_SurW = New System.Windows.Forms.Button
+        Me.BTN_ApplySameMag = New System.Windows.Forms.Button
+        Me.BTN_Delete = New System.Windows.Forms.Button
+        Me.FormFrameSkinner1 = New Elegant.Ui.FormFrameSkinner()
+        Me.COL_Wall = New System.Windows.Forms.DataGridViewComboBoxColumn
+        Me.Col1 = New System.Windows.Forms.DataGridViewCheckBoxColumn
+        Me.Col2 = New System.Windows.Forms.DataGridViewCheckBoxColumn
+        Me.Col3 = New System.Windows.Forms.DataGridViewCheckBoxColumn
+        Me.Col4 = New System.Windows.Forms.DataGridViewTextBoxColumn
+        Me.Col5 = New System.Windows.Forms.DataGridViewTextBoxColumn
+        Me.Col8 = New System.Windows.Forms.DataGridViewTextBoxColumn
+        Me.Col9 = New System.Windows.Forms.DataGridViewTextBoxColumn
+        Me.COL_Permanent = New System.Windows.Forms.DataGridViewCheckBoxColumn
+        Me.GroupBox2.SuspendLayout()
+        CType(Me.DGR, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.GroupBox1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'GroupBox2
+        '
+        Me.GroupBox2.Controls.Add(Me.DGR)
+        Me.GroupBox2.ForeColor = System.Drawing.Color.FromArgb(CType(CType(21, Byte), Integer), CType(CType(66, Byte), Integer), CType(CType(139, Byte), Integer))
+        Me.GroupBox2.Location = New System.Drawing.Point(109, -2)
+        Me.GroupBox2.Name = "GroupBox2"
+        Me.GroupBox2.Size = New System.Drawing.Size(606, 348)
+        Me.GroupBox2.TabIndex = 4
+        Me.GroupBox2.TabStop = False
+        Me.GroupBox2.Text = "Enter or Modify Surcharge Data"
+        '
+        'DGR
+        '
+        Me.DGR.AllowUserToAddRows = False
+        Me.DGR.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.DGR.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.COL_Wall, Me.Col1, Me.Col2, Me.Col3, Me.Col4, Me.Col5, Me.Col8, Me.Col9, Me.COL_Permanent})
+        Me.DGR.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.DGR.Location = New System.Drawing.Point(3, 16)
+        Me.DGR.Name = "DGR"
+        Me.DGR.Size = New System.Drawing.Size(600, 329)
+        Me.DGR.TabIndex = 0
+        '
+        'GroupBox1
+        '
+        Me.GroupBox1.Controls.Add(Me.LST_ST)
+        Me.GroupBox1.ForeColor = System.Drawing.Color.FromArgb(CType(CType(21, Byte), Integer), CType(CType(66, Byte), Integer), CType(CType(139, Byte), Integer))
+        Me.GroupBox1.Location = New System.Drawing.Point(2, -3)
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.Size = New System.Drawing.Size(103, 349)
+        Me.GroupBox1.TabIndex = 3
+        Me.GroupBox1.TabStop = False
+        Me.GroupBox1.Text = "Stages"
+        '
+        'LST_ST
+        '
+        Me.LST_ST.FormattingEnabled = True
+        Me.LST_ST.HorizontalScrollbar = True
+        Me.LST_ST.Location = New System.Drawing.Point(2, 13)
+        Me.LST_ST.Name = "LST_ST"
+        Me.LST_ST.Size = New System.Drawing.Size(99, 329)
+        Me.LST_ST.TabIndex = 9
+        '
+        'BTNOk
+        '
+        Me.BTNOk.BackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
+        Me.BTNOk.Location = New System.Drawing.Point(656, 348)
+        Me.BTNOk.Name = "BTNOk"
+        Me.BTNOk.Size = New System.Drawing.Size(56, 33)
+        Me.BTNOk.TabIndex = 9
+        Me.BTNOk.Text = "OK"
+        Me.BTNOk.UseVisualStyleBackColor = False
+        '
+        'BTN_Add_SurS
+        '
+        Me.BTN_Add_SurS.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(128, Byte), Integer))
+        Me.BTN_Add_SurS.Location = New System.Drawing.Point(94, 348)
+        Me.BTN_Add_SurS.Name = "BTN_Add_SurS"
+        Me.BTN_Add_SurS.Size = New System.Drawing.Size(96, 35)
+        Me.BTN_Add_SurS.TabIndex = 12
+        Me.BTN_Add_SurS.Text = "Add surface line load"
+        Me.BTN_Add_SurS.UseVisualStyleBackColor = False
+        '
+        'BTN_Add_SurW
+        '
+        Me.BTN_Add_SurW.BackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
+        Me.BTN_Add_SurW.Location = New System.Drawing.Point(4, 348)
+        Me.BTN_Add_SurW.Name = "BTN_Add_SurW"
+        Me.BTN_Add_SurW.Size = New System.Drawing.Size(84, 35)
+        Me.BTN_Add_SurW.TabIndex = 11
+        Me.BTN_Add_SurW.Text = "Add wall line load"
+        Me.BTN_Add_SurW.UseVisualStyleBackColor = False
+        '
+        'BTN_ApplySameMag
+        '
+        Me.BTN_ApplySameMag.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
+        Me.BTN_ApplySameMag.Location = New System.Drawing.Point(298, 348)
+        Me.BTN_ApplySameMag.Name = "BTN_ApplySameMag"
+        Me.BTN_ApplySameMag.Size = New System.Drawing.Size(153, 34)
+        Me.BTN_ApplySameMag.TabIndex = 13
+        Me.BTN_ApplySameMag.Text = "Apply same surcharge magnitudes for all stages"
+        Me.BTN_ApplySameMag.UseVisualStyleBackColor = False
+        '
+        'BTN_Delete
+        '
+        Me.BTN_Delete.BackColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
+        Me.BTN_Delete.Location = New System.Drawing.Point(196, 348)
+        Me.BTN_Delete.Name = "BTN_Delete"
+        Me.BTN_Delete.Size = New System.Drawing.Size(96, 35)
+        Me.BTN_Delete.TabIndex = 14
+        Me.BTN_Delete.Text = "Delete Selected Line Load"
+        Me.BTN_Delete.UseVisualStyleBackColor = False
+        '
+        'FormFrameSkinner1
+        '
+        Me.FormFrameSkinner1.Form = Me
+        '
+        'COL_Wall
+        '
+        Me.COL_Wall.HeaderText = "Applied at Wall"
+        Me.COL_Wall.Name = "COL_Wall"
+        Me.COL_Wall.ToolTipText = "Select the wall where the load is applied"
+        '
+        'Col1
+        '
+        Me.Col1.FalseValue = "0"
+        Me.Col1.HeaderText = "Is Active"
+        Me.Col1.IndeterminateValue = "-1"
+        Me.Col1.Name = "Col1"
+        Me.Col1.TrueValue = "1"
+        Me.Col1.Width = 50
+        '
+        'Col2
+        '
+        Me.Col2.FalseValue = "0"
+        Me.Col2.HeaderText = "Is at Wall"
+        Me.Col2.IndeterminateValue = "-1"
+        Me.Col2.Name = "Col2"
+        Me.Col2.TrueValue = "1"
+        Me.Col2.Width = 50
+        '
+        'Col3
+        '
+        Me.Col3.FalseValue = "0"
+        Me.Col3.HeaderText = "Is at Surface"
+        Me.Col3.IndeterminateValue = "-1"
+        Me.Col3.Name = "Col3"
+        Me.Col3.TrueValue = "1"
+        Me.Col3.Width = 50
+        '
+        'Col4
+        '
+        Me.Col4.HeaderText = "X"
+        Me.Col4.Name = "Col4"
+        Me.Col4.Resizable = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.Col4.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable
+        Me.Col4.Width = 50
+        '
+        'Col5
+        '
+        Me.Col5.HeaderText = "Z"
+        Me.Col5.Name = "Col5"
+        Me.Col5.Resizable = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.Col5.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable
+        Me.Col5.Width = 50
+        '
+        'Col8
+        '
+        Me.Col8.HeaderText = "Px"
+        Me.Col8.Name = "Col8"
+        Me.Col8.Width = 50
+        '
+        'Col9
+        '
+        Me.Col9.HeaderText = "Pz"
+        Me.Col9.Name = "Col9"
+        Me.Col9.Width = 50
+        '
+        'COL_Permanent
+        '
+        Me.COL_Permanent.FalseValue = "0"
+        Me.COL_Permanent.HeaderText = "Load is permanent"
+        Me.COL_Permanent.IndeterminateValue = "-1"
+        Me.COL_Permanent.Name = "COL_Permanent"
+        Me.COL_Permanent.ToolTipText = "Check to use as a permanent load, not checked load is treated as temporary"
+        Me.COL_Permanent.TrueValue = "1"
+        '
+        'FRM_LineLoads_Man
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(213, Byte), Integer), CType(CType(228, Byte), Integer), CType(CType(242, Byte), Integer))
+        Me.ClientSize = New System.Drawing.Size(717, 388)
+        Me.Controls.Add(Me.BTN_Delete)
+        Me.Controls.Add(Me.BTN_ApplySameMag)
+        Me.Controls.Add(Me.BTN_Add_SurS)
+        Me.Controls.Add(Me.BTN_Add_SurW)
+        Me.Controls.Add(Me.BTNOk)
+        Me.Controls.Add(Me.GroupBox2)
+        Me.Controls.Add(Me.GroupBox1)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "FRM_LineLoads_Man"
+        Me.ShowInTaskbar = False
+        Me.Text = "Line Load Manual Data Entry"
+        Me.GroupBox2.ResumeLayout(False)
+        CType(Me.DGR, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.GroupBox1.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents DGR As System.Windows.Forms.DataGridView
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents LST_ST As System.Windows.Forms.ListBox
+    Friend WithEvents BTNOk As System.Windows.Forms.Button
+    Friend WithEvents BTN_Add_SurS As System.Windows.Forms.Button
+    Friend WithEvents BTN_Add_SurW As System.Windows.Forms.Button
+    Friend WithEvents BTN_ApplySameMag As System.Windows.Forms.Button
+    Friend WithEvents BTN_Delete As System.Windows.Forms.Button
+    Friend WithEvents FormFrameSkinner1 As Elegant.Ui.FormFrameSkinner
+    Friend WithEvents COL_Wall As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents Col1 As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents Col2 As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents Col3 As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents Col4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Col5 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Col8 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Col9 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents COL_Permanent As System.Windows.Forms.DataGridViewCheckBoxColumn
+End Class

@@ -1,0 +1,4 @@
+Partial Class FRM_Slabs
+    Inherits System.Windows.Forms.Form
+
+End Class

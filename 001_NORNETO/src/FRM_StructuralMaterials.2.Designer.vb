@@ -1,0 +1,60 @@
+Partial Class FRM_StructuralMaterials
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabCon As TabControl
+    Friend WithEvents Tab_Steel As TabPage
+    Friend WithEvents BTN_AddSteel As Button
+    Friend WithEvents Label9 As Label
+    Friend WithEvents BTN_ImportSteel As Button
+    Friend WithEvents CBX_SteelStandard As ComboBox
+    Friend WithEvents Label8 As Label
+    Friend WithEvents CBX_SteelMat As ComboBox
+    Friend WithEvents DGR_SteelM As DataGridView
+    Friend WithEvents S_TH1 As DataGridViewTextBoxColumn
+    Friend WithEvents S_FY1 As DataGridViewTextBoxColumn
+    Friend WithEvents S_FU1 As DataGridViewTextBoxColumn
+    Friend WithEvents S_Fa1 As DataGridViewTextBoxColumn
+    Friend WithEvents DGR_Steel As DataGridView
+    Friend WithEvents COL_Name As DataGridViewTextBoxColumn
+    Friend WithEvents COL_Fy As DataGridViewTextBoxColumn
+    Friend WithEvents COL_Esteel As DataGridViewTextBoxColumn
+    Friend WithEvents COL_Gsteel As DataGridViewTextBoxColumn
+    Friend WithEvents LST_STL As ListBox
+    Friend WithEvents LAB_FC8 As Label
+    Friend WithEvents TXT_S_Name As TextBox
+    Friend WithEvents TXT_S_E As TextBox
+    Friend WithEvents Label21 As Label
+    Friend WithEvents Label23 As Label
+    Friend WithEvents Label22 As Label
+    Friend WithEvents TXT_S_Fu As TextBox
+    Friend WithEvents TXT_S_fy As TextBox
+    Friend WithEvents LAB_FC3 As Label
+    Friend WithEvents PictureBox4 As PictureBox
+    Friend WithEvents Label24 As Label
+    Friend WithEvents LAB_FC4 As Label
+    Friend WithEvents LAB_G2 As Label
+    Friend WithEvents TXT_S_g As TextBox
+    Friend WithEvents Label19 As Label
+    Friend WithEvents Tab_Concrete As TabPage
+    Friend WithEvents BTN_Add_Conc As Button
+    Friend WithEvents Label6 As Label
+    Friend WithEvents BTN_Import_Conc As Button
+    Friend WithEvents CBX_ConcStandard As ComboBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents CBX_Conc As ComboBox
+    Friend WithEvents PictureBox1 As PictureBox
+    Friend WithEvents DGR_Conc As DataGridView
+    Friend WithEvents COL_CName As DataGridViewTextBoxColumn
+    Friend WithEvents Col_CFc As DataGridViewTextBoxColumn
+    Friend WithEvents COL_Cg As DataGridViewTextBoxColumn
+    Friend WithEvents Col_PeldeRo DataGridViewTextBoxColumn
+    Friend WithEvents COL_Cfctp As DataGridViewTextBoxColumn
+    Friend WithEvents LST_CONC As ListBox
+    Friend WithEvents Label13 As Label
+    Friend WithEvents Label11 As Label
+    Friend WithEvents TXT_C_E As TextBox
+    Friend WithEvents Label15 As Label
+    Friend WithEvents TXT_Fc As TextBox
+    Friend WithEvents Label12 As Label
+    Friend WithEvents TXT_C_Ft As TextBox
+End Class

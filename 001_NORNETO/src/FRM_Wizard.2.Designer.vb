@@ -1,0 +1,55 @@
+Partial Class FRM_Wizard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents RB_DiaphragmWall As Elegant.Ui.RadioButton
+    Friend WithEvents RB_TangentPile As Elegant.Ui.RadioButton
+    Friend WithEvents RB_SecantPile As Elegant.Ui.RadioButton
+    Friend WithEvents RB_Custom As Elegant.Ui.RadioButton
+    Friend WithEvents RB_RT_Wall As Elegant.Ui.RadioButton
+    Friend WithEvents RB_SPTCWall As Elegant.Ui.RadioButton
+    Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
+    Friend WithEvents BTN_Edit_RT_Wall As Elegant.Ui.Button
+    Friend WithEvents Label59 As Elegant.Ui.Label
+    Friend WithEvents Label43 As Elegant.Ui.Label
+    Friend WithEvents FormFrameSkinner1 As Elegant.Ui.FormFrameSkinner
+    Friend WithEvents Label38 As Elegant.Ui.Label
+    Friend WithEvents Label20 As Elegant.Ui.Label
+    Friend WithEvents Label8 As Elegant.Ui.Label
+    Friend WithEvents Label6 As Elegant.Ui.Label
+    Friend WithEvents TXT_Dwall As Elegant.Ui.TextBox
+    Friend WithEvents LAB_L6 As Elegant.Ui.Label
+    Friend WithEvents LAB_L7 As Elegant.Ui.Label
+    Friend WithEvents LAB_L15 As Elegant.Ui.Label
+    Friend WithEvents Label37 As Elegant.Ui.Label
+    Friend WithEvents TXT_Sact As Elegant.Ui.TextBox
+    Friend WithEvents TXT_Spas As Elegant.Ui.TextBox
+    Friend WithEvents TXT_Swall As Elegant.Ui.TextBox
+    Friend WithEvents Label21 As Elegant.Ui.Label
+    Friend WithEvents RB_Spring As Elegant.Ui.RadioButton
+    Friend WithEvents RB_Fixed As Elegant.Ui.RadioButton
+    Friend WithEvents RB_Slab As Elegant.Ui.RadioButton
+    Friend WithEvents RB_Raker As Elegant.Ui.RadioButton
+    Friend WithEvents RB_Strut As Elegant.Ui.RadioButton
+    Friend WithEvents RB_Tieback As Elegant.Ui.RadioButton
+    Friend WithEvents Label28 As Elegant.Ui.Label
+    Friend WithEvents TXT_AngleB As Elegant.Ui.TextBox
+    Friend WithEvents TXT_Angle As Elegant.Ui.TextBox
+    Friend WithEvents TXT_S As Elegant.Ui.TextBox
+    Friend WithEvents Label10 As Elegant.Ui.Label
+    Friend WithEvents CHK_RakersToSamePoint As Elegant.Ui.CheckBox
+    Friend WithEvents TXT_Lfix As Elegant.Ui.TextBox
+    Friend WithEvents LAB_Lxif As Elegant.Ui.Label
+    Friend WithEvents TXT_Lb As Elegant.Ui.TextBox
+    Friend WithEvents LAB_Setback As Elegant.Ui.Label
+    Friend WithEvents Label5 As Elegant.Ui.Label
+    Friend WithEvents LAB_SP1 As Elegant.Ui.Label
+    Friend WithEvents TXT_K As Elegant.Ui.TextBox
+    Friend WithEvents TXT_TBdesign As Elegant.Ui.TextBox
+    Friend WithEvents CHK_TB_EST As Elegant.Ui.CheckBox
+    Friend WithEvents CHK_NewSupportSections As Elegant.Ui.CheckBox
+    Friend WithEvents CHK_IncludePrestressTiebacks As Elegant.Ui.CheckBox
+    Friend WithEvents CHK_TBModelAsWires As Elegant.Ui.CheckBox
+    Friend WithEvents TXT_TBprestress As Elegant.Ui.TextBox
+    Friend WithEvents Label9 As Elegant.Ui.Label
+    Friend WithEvents RB_SUP_EL2 As Elegant.Ui.RadioButton
+End Class

@@ -1,0 +1,52 @@
+Partial Class FRM_Wizard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents RB_SUP_EL1 As Elegant.Ui.RadioButton
+    Friend WithEvents Label12 As Elegant.Ui.Label
+    Friend WithEvents EFG_SUP1 As System.Windows.Forms.GroupBox
+    Friend WithEvents CHK_EquallySpace As Elegant.Ui.CheckBox
+    Friend WithEvents TXT_Nsupports As Elegant.Ui.TextBox
+    Friend WithEvents TXT_CantD As Elegant.Ui.TextBox
+    Friend WithEvents Label13 As Elegant.Ui.Label
+    Friend WithEvents CHK_IncludeZeroLevel As Elegant.Ui.CheckBox
+    Friend WithEvents LAB_L5 As Elegant.Ui.Label
+    Friend WithEvents TXT_D1 As Elegant.Ui.TextBox
+    Friend WithEvents Label16 As Elegant.Ui.Label
+    Friend WithEvents LAB_L8 As Elegant.Ui.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents TXT_h As Elegant.Ui.TextBox
+    Friend WithEvents Label18 As Elegant.Ui.Label
+    Friend WithEvents LAB_L9 As Elegant.Ui.Label
+    Friend WithEvents TXT_h2 As Elegant.Ui.TextBox
+    Friend WithEvents Label22 As Elegant.Ui.Label
+    Friend WithEvents Label24 As Elegant.Ui.Label
+    Friend WithEvents LAB_L10 As Elegant.Ui.Label
+    Friend WithEvents EFG_SUP2 As System.Windows.Forms.GroupBox
+    Friend WithEvents TXT_h2B As Elegant.Ui.TextBox
+    Friend WithEvents CHK_Springs As Elegant.Ui.CheckBox
+    Friend WithEvents RB_Q_twoStep As Elegant.Ui.RadioButton
+    Friend WithEvents RB_Q_doNotUse As Elegant.Ui.RadioButton
+    Friend WithEvents RB_Q_triangular As Elegant.Ui.RadioButton
+    Friend WithEvents TXT_q2 As Elegant.Ui.TextBox
+    Friend WithEvents TXT_q1 As Elegant.Ui.TextBox
+    Friend WithEvents TXT_Qtriang As Elegant.Ui.TextBox
+    Friend WithEvents TXT_LQ1 As Elegant.Ui.TextBox
+    Friend WithEvents TXT_LQ_Triang As Elegant.Ui.TextBox
+    Friend WithEvents TXT_LQ2 As Elegant.Ui.TextBox
+    Friend WithEvents EfgGroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents RB_STR_LRFD As Elegant.Ui.RadioButton
+    Friend WithEvents RB_STR_ASD As Elegant.Ui.RadioButton
+    Friend WithEvents RB_STR_Eurocode_2007 As Elegant.Ui.RadioButton
+    Friend WithEvents RB_STR_KeepCurrentSettings As Elegant.Ui.RadioButton
+    Friend WithEvents EfgGroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents RB_Code_OneCase As Elegant.Ui.RadioButton
+    Friend WithEvents RB_Code_AllinOne As Elegant.Ui.RadioButton
+    Friend WithEvents RB_Code_ALLinDS As Elegant.Ui.RadioButton
+    Friend WithEvents RB_Code_No As Elegant.Ui.RadioButton
+    Friend WithEvents CHK_LinkDesignSection As Elegant.Ui.CheckBox
+    Friend WithEvents CHK_CreateBaseCase As Elegant.Ui.CheckBox
+    Friend WithEvents CBX_SoilCodeCase As System.Windows.Forms.ComboBox
+    Friend WithEvents CBX_SoilCode As System.Windows.Forms.ComboBox
+    Friend WithEvents BTN_Next As Elegant.Ui.Button
+    Friend WithEvents BTN_Previous As Elegant.Ui.Button
+End Class
