@@ -11,7 +11,7 @@ Imports NORNETO.ModBridgeRock
 Imports System.Windows.Forms.TreeView
 Imports NORNETO.MOD_DesignSections
 Imports NORNETO.MODwater
-Imports NORNETO.MODsoil
+Imports NORNETO.MODsoils
 Imports DevExpress.XtraRichEdit.Model
 Imports NORNETO.MOD_Deep_Excavation
 Imports NORNETO.MOD_CumberlandF9

@@ -141,7 +141,7 @@ Partial Public Class DeepMainElegant
     End Sub
 
 
-    Private Sub RibbonDrop_SCODE_DoubleClick(sender As Object, e As EventArgs) Handles RibbonDrop_SCODE.DoubleClick
+    Private Sub RibbonDrop_SCODE_DoubleClick(sender As Object, e As EventArgs) Handles RibbonDrop_SCODE.DoubleClick, LABEL_SOILCODE.DoubleClick
 
         ' Declared outside the Try so the GUI update below still gets the stage when building the
         ' options form throws. Unlike the other option handlers, this one uses nDesignSection
@@ -181,7 +181,7 @@ Partial Public Class DeepMainElegant
         refreshViews()
         Invalidate()
     End Sub
-    Private Sub TOG_SlaveTension_CheckedChanged(sender As Object, e As EventArgs) Handles TOG_AllowSlaveTension.Click
+    Private Sub TOG_SlaveTension_CheckedChanged(sender As Object, e As EventArgs) Handles TOG_AllowSlaveTension.Click, TOG_AllowSlaveTension.PressedChanged
 
         Dim ds As Integer
         Try
@@ -237,7 +237,7 @@ Partial Public Class DeepMainElegant
 
         End Try
     End Sub
-    Private Sub ToolStripMenuItem1_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem1.Click
         ' The entry must be removed before the page is disposed. After Dispose, SelectedTab
         ' returns a different page, and that page's entry would be removed instead.
         tabFormHash.Remove(TabControlDesignSection.SelectedTab)

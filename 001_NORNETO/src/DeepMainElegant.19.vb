@@ -200,7 +200,7 @@ Partial Public Class DeepMainElegant
 
 #Region "ELEMENTS NOT YET TESTED"
 
-    Private Sub RibbonButton6_PressedChanged(sender As Object, e As EventArgs) Handles RibbonButton6.PressedChanged
+    Private Sub RibbonButton6_PressedChanged(sender As Object, e As EventArgs) Handles RibbonButton6.PressedChanged, RibbonButton6.Click
         ' Forcing Pressed back to False means this button never stays pressed.
         RibbonButton6.Pressed = False
     End Sub
@@ -321,7 +321,7 @@ Partial Public Class DeepMainElegant
     End Sub
 
 
-    Private Sub CHK_Toe_AutoDesign_Clicked(sender As Object, e As EventArgs) Handles CHK_Toe_AutoDesign.Click
+    Private Sub CHK_Toe_AutoDesign_Clicked(sender As Object, e As EventArgs) Handles CHK_Toe_AutoDesign.Click, CHK_Toe_AutoDesign.Validated
         Dim pid As Integer
         pid = ModMain.nDesignSection
         pid = MOD_DesignSections.GetMyDSparent(ModMain.DesignSections, pid)

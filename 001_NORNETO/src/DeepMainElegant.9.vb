@@ -276,6 +276,8 @@ Partial Public Class DeepMainElegant
             CBX_LoadCombs.Text = "None"
         End Try
         CHK_UseSoilBond.Checked = DS.UseSoilBonds
+        CHK_Optimize_Supports.Checked = DS.Auto_Redesign_Supports
+        CHK_Optimize_Wall.Checked = DS.Auto_Redesign_Wall
         'Design option for auto-tryout
         s1 = RTB_Base.Text
         ' Methods 0 to 3 pick their own caption. Any other value shows RTB_Base's text.

@@ -36,6 +36,7 @@ Partial Public Class DeepMainElegant
         Elegant.Ui.RibbonLicenser.LicenseKey = "YOUR-ELEGANT-UI-LICENSE-KEY"
         Application.EnableVisualStyles()
         InitializeComponent()
+        MyMainForm = Me
 
         ApplicationMenu1.RightPaneControl = recentDocumentControl
 
@@ -353,7 +354,7 @@ Partial Public Class DeepMainElegant
         End If
 
         Try
-            defaultTemplate = New ReportTemplate
+            FRM_Reports.defaultTemplate = New ReportTemplate
         Catch ex As Exception
         End Try
 

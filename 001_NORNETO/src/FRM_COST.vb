@@ -183,8 +183,8 @@ Partial Public Class FRM_COST
         ' Without a Case Else, a type value outside these cases leaves both radio buttons as they
         ' were. The same holds for every Select Case in this class.
         Select Case C.C_WALL.SP_Type
-            Case Control.PILES_TYPE.BY_DRIVING : Me.RB_DrivePiles.Checked = True
-            Case Control.PILES_TYPE.BY_Excavation : Me.RB_DrillPiles.Checked = True
+            Case MOD_COST.PILES_TYPE.BY_DRIVING : Me.RB_DrivePiles.Checked = True
+            Case MOD_COST.PILES_TYPE.BY_Excavation : Me.RB_DrillPiles.Checked = True
         End Select
         ' Index 0 holds the driven-pile cost and index 1 the drilled-pile cost.
         Me.TXT_DrivePiles.Text = C.C_WALL.SP_INST(0)
@@ -195,8 +195,8 @@ Partial Public Class FRM_COST
         Me.TXT_SP_ST_D.Text = C.C_WALL.SP_ST_D
 
         Select Case C.C_WALL.SHP_Type
-            Case Control.OCCURE_TYPE.BY_INSTALL : Me.RB_SheetDrive.Checked = True
-            Case Control.OCCURE_TYPE.BY_EXCAVATION : Me.RB_SheetExtract.Checked = True
+            Case MOD_COST.OCCURE_TYPE.BY_INSTALL : Me.RB_SheetDrive.Checked = True
+            Case MOD_COST.OCCURE_TYPE.BY_EXCAVATION : Me.RB_SheetExtract.Checked = True
         End Select
         ' For sheet piles index 0 is driving and index 1 is salvage, for both install and
         ' material.
@@ -244,14 +244,14 @@ Partial Public Class FRM_COST
         Me.CHK_M_tb_obstruct.Checked = C.C_TB.Use_M_Obstruct
         Me.TXT_TB_ST_D.Text = C.C_TB.ST_D
         Select Case C.C_TB.S_Type
-            Case Control.GEO_TYPE_EX.SOFT : Me.RB_TB_Soil_Soft.Checked = True
-            Case Control.GEO_TYPE_EX.MEDIUM : Me.RB_TB_Soil_Med.Checked = True
-            Case Control.GEO_TYPE_EX.HARD : Me.RB_TB_Soil_Hard.Checked = True
+            Case MOD_COST.GEO_TYPE_EX.SOFT : Me.RB_TB_Soil_Soft.Checked = True
+            Case MOD_COST.GEO_TYPE_EX.MEDIUM : Me.RB_TB_Soil_Med.Checked = True
+            Case MOD_COST.GEO_TYPE_EX.HARD : Me.RB_TB_Soil_Hard.Checked = True
         End Select
         Select Case C.C_TB.R_Type
-            Case Control.GEO_TYPE_EX.SOFT : Me.RB_TB_Rock_Soft.Checked = True
-            Case Control.GEO_TYPE_EX.MEDIUM : Me.RB_TB_Rock_Med.Checked = True
-            Case Control.GEO_TYPE_EX.HARD : Me.RB_TB_Rock_Hard.Checked = True
+            Case MOD_COST.GEO_TYPE_EX.SOFT : Me.RB_TB_Rock_Soft.Checked = True
+            Case MOD_COST.GEO_TYPE_EX.MEDIUM : Me.RB_TB_Rock_Med.Checked = True
+            Case MOD_COST.GEO_TYPE_EX.HARD : Me.RB_TB_Rock_Hard.Checked = True
         End Select
 
 

@@ -185,7 +185,7 @@ Partial Public Class FRM_QuickWall
         End Try
     End Sub
 
-    Sub UpdateMyWallForm(ByVal W1 As Wall, ByRef WallSecN As Integer, ByRef RT_wallSecN As Integer, ByRef Windex As Integer)
+    Friend Sub UpdateMyWallForm(ByVal W1 As Wall, ByRef WallSecN As Integer, ByRef RT_wallSecN As Integer, ByRef Windex As Integer)
         Dim Msg As String
 
         Dim QSact = W1.Sact

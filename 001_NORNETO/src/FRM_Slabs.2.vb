@@ -254,7 +254,7 @@ Partial Public Class FRM_Slabs
     ''' Unit system 1 works on S directly; higher systems work on a copy made by CopySlab. For other
     ''' values the three results stay 0.
     ''' </summary>
-    Private Sub Calc_SlabCapacities(ByVal S As Slab, ByVal n As Integer)
+    Private Sub Calc_SlabCapacities(ByRef S As Slab, ByVal n As Integer)
         Dim smax As Double, sall As Double, mmax As Double
 
         If DesignSections(nSectionCur).MyInfo.UnitSystem = 1 Then

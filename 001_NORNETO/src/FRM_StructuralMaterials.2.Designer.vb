@@ -47,7 +47,7 @@ Partial Class FRM_StructuralMaterials
     Friend WithEvents COL_CName As DataGridViewTextBoxColumn
     Friend WithEvents Col_CFc As DataGridViewTextBoxColumn
     Friend WithEvents COL_Cg As DataGridViewTextBoxColumn
-    Friend WithEvents Col_PeldeRo DataGridViewTextBoxColumn
+    Friend WithEvents Col_CE As DataGridViewTextBoxColumn
     Friend WithEvents COL_Cfctp As DataGridViewTextBoxColumn
     Friend WithEvents LST_CONC As ListBox
     Friend WithEvents Label13 As Label

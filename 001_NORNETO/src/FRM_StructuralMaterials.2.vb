@@ -522,8 +522,8 @@ Partial Public Class FRM_StructuralMaterials
         Try
             DGR_SteelM.Rows(i).HeaderCell.Value = i.ToString
             DGR_SteelM.Item(0, i).Value = M.TH(i)
-            DGR_SteelM.Item(1, i).Value = M.Fut(i)
-            DGR_SteelM.Item(2, i).Value = M.Ft(i)
+            DGR_SteelM.Item(1, i).Value = M.Ft(i)
+            DGR_SteelM.Item(2, i).Value = M.Fut(i)
             If M.Fta(i) <= 0 Then
                 DGR_SteelM.Item(3, i).Value = "N/A"
             Else

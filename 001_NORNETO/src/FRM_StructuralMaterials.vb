@@ -6,7 +6,6 @@ Partial Public Class FRM_StructuralMaterials
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents Col_PeldeRo System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents BTNNew As Elegant.Ui.Button
     Friend WithEvents FormFrameSkinner1 As Elegant.Ui.FormFrameSkinner
     ''' <summary>

@@ -107,7 +107,7 @@ Partial Public Class FRM_Wizard
                         RB_Metric4.Enabled = False
                     End If
 
-                Case 3
+                Case 5
                     RB_Metric3.Checked = True
                     If DesignSections.GetUpperBound(0) > 0 Then
                         RB_English.Enabled = False
@@ -127,7 +127,7 @@ Partial Public Class FRM_Wizard
                     End If
 
 
-                Case 5
+                Case 3
                     If DesignSections.GetUpperBound(0) > 0 Then
                         RB_English.Enabled = False
                         RB_Metric.Enabled = False

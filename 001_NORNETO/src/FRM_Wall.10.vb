@@ -518,7 +518,7 @@ Partial Public Class FRM_Wall
     End Sub
 
 
-    Private Sub CHK_FillConc_CheckedChanged(sender As Object, e As EventArgs) Handles CHK_FillConc.Click, CHK_FillConc.CheckedChanged
+    Private Sub CHK_FillConc_CheckedChanged(sender As Object, e As EventArgs) Handles CHK_FillConc.Click, CHK_FillConc.CheckedChanged, CHK_FillConc.Validated
         Dim IW As Integer
 
         ' Cover applies only to pipes, so the option is hidden for other piles.

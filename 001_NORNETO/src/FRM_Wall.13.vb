@@ -172,7 +172,7 @@ Partial Public Class FRM_Wall
             ' & operator formats a Double with the current culture.
             Tag1 = "PP" & OD1 & "X" & TP1
         Else
-            Dim DimFactor = DetermineUnitConvertor(UnitConvert(MyU.UnitSystem - 1), UnitConvert(enuUnitSystem.SI))
+            Dim DimFactor = DetermineUnitConvertor(UnitConvert(MyU.UnitSystem - 1), UnitConvert(enuUnitSystem.SI - 1))
             D *= DimFactor.Dx * 10
             U *= DimFactor.Dx * 10
             'round to 1 decimal

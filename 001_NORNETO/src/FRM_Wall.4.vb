@@ -234,11 +234,11 @@ Partial Public Class FRM_Wall
             ' Slabs and section lengths come from the wall selected in LST. W1.Diaphragm must
             ' already hold at least k + 1 slabs. The form's material choices then replace the
             ' copied ones.
-            k = MyW1.Item(nR).Diaphragm.GetUpperBound(0)
+            k = MyW1(nR).Diaphragm.GetUpperBound(0)
             ReDim Preserve W1.Lslabsection(k)
             For i = 0 To k
-                W1.Lslabsection(i) = MyW1.Item(nR).Lslabsection(i)
-                CopySlab(MyW1.Item(nR).Diaphragm(i), W1.Diaphragm(i))
+                W1.Lslabsection(i) = MyW1(nR).Lslabsection(i)
+                CopySlab(MyW1(nR).Diaphragm(i), W1.Diaphragm(i))
                 W1.Diaphragm(i).ConcMatIndex = CBX_ConcMat.SelectedIndex
                 W1.Diaphragm(i).RebarMatIndex = CBX_RebarMat.SelectedIndex
                 W1.Diaphragm(i).Fy = RebarSteel(W1.Diaphragm(i).RebarMatIndex).Ft(0)
@@ -416,7 +416,7 @@ Partial Public Class FRM_Wall
             Next
             ' The last segment ends at the lower of its own Ztop and the tip of the wall selected
             ' in LST.
-            W1.UserBeams(W1.UserBeams.GetUpperBound(0)).Zbot = Math.Min(W1.UserBeams(W1.UserBeams.GetUpperBound(0)).Ztop, MyW1.Item(nR).Top - MyW1.Item(nR).L)
+            W1.UserBeams(W1.UserBeams.GetUpperBound(0)).Zbot = Math.Min(W1.UserBeams(W1.UserBeams.GetUpperBound(0)).Ztop, MyW1(nR).Top - MyW1(nR).L)
             ' The first segment is raised to at least the wall top, so the segments cover the top
             ' of the wall.
             W1.UserBeams(0).Ztop = Math.Max(W1.UserBeams(0).Ztop, W1.Top)

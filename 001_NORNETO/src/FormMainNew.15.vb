@@ -617,7 +617,7 @@ clear_done:
 
         Return ncommand
     End Function
-    Public Function Gen_AllAct_Click(sender As Object, e As EventArgs) As Int32 Handles Gen_AllAct.Click
+    Public Function Gen_AllAct_Click(sender As Object, e As EventArgs) As Int32 Handles Gen_AllAct.Click, Gen_AllDeact.Click
         Dim ncommand As Int32
         Dim ndstypeCONTRACTOR As Int32 = GetMyDSparent(DesignSections, nSectionCur)
         Try

@@ -607,8 +607,8 @@ Module MOD_BasalFS
   ''' reference curves for FS 1.1, 1.4 and 2.0.
   ''' </summary>
   Sub Draw_Clough(ByRef g As Graphics, ByVal MyXo As Integer, ByVal MyYo As Integer, ByRef mywidth As Integer, ByRef myheight As Integer, ByRef ST() As Stage,
-                    ByRef MyI As ProjectInformation, ByRef DrawDXP As Boolean, ByRef GR1 As GraphSetting, ByRef DrawMyAxes As Boolean, ByRef myBackCol As Color,
-                    ByRef MyInfo As ProjectInformation, MyFontTitle As Font, MyFont As Font)
+                    ByRef MyI As ProjectInformation, ByRef DrawDXP As Boolean, Optional ByRef GR1 As GraphSetting = Nothing, Optional ByRef DrawMyAxes As Boolean = True, Optional ByRef myBackCol As Color = Nothing,
+                    Optional ByRef MyInfo As ProjectInformation = Nothing, Optional MyFontTitle As Font = Nothing, Optional MyFont As Font = Nothing)
 
     ' This subroutine draws
     ' predicted displacements vs system stiffness

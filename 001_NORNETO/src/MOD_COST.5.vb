@@ -902,4 +902,68 @@ Partial Module MOD_COST
 
     End Sub
 
+    ''' <summary>
+    ''' Writes the cost table that GeneneralCost_From_String (above) and Open_Default_GeneralCost
+    ''' read back by position: 37 lines of five DIVS-separated fields and a tail up to CrLf, the
+    ''' values of C in the same fields the readers take them from. The first line holds the
+    ''' currency (C.CUR) and UnitSystem. Fields the readers drop (the row names, the units, the
+    ''' tail) are copied from the "~"-separated default table at FileLocation, line by line; when
+    ''' it cannot be read they are left empty. The text is appended to Result.
+    ''' </summary>
+    Public Sub Default_GeneralCost_To_String(ByRef C As COST, ByVal FileLocation As String, ByRef Result As String, ByRef UnitSystem As Integer, ByRef DIVS As String)
+        Dim T(36, 5) As String
+        Dim i As Integer, k As Integer
+        Try
+            Dim Lines() As String = System.IO.File.ReadAllLines(FileLocation)
+            For i = 0 To Math.Min(36, Lines.GetUpperBound(0))
+                Dim F() As String = Lines(i).Split("~"c)
+                For k = 0 To Math.Min(4, F.GetUpperBound(0))
+                    ' A field must not hold DIVS, or every later field would shift when read back.
+                    T(i, k) = F(k).Replace(DIVS, " ")
+                Next
+                ' The tail is the rest of the line, so extra fields stay together in it.
+                If F.GetUpperBound(0) >= 5 Then T(i, 5) = String.Join("~", F, 5, F.GetUpperBound(0) - 4)
+            Next
+        Catch ex As Exception
+        End Try
+
+        Result = Result & C.CUR.DES & DIVS & C.CUR.CONV & DIVS & T(0, 2) & DIVS & UnitSystem & DIVS & T(0, 4) & DIVS & T(0, 5) & vbCrLf
+        Result = Result & T(1, 0) & DIVS & T(1, 1) & DIVS & C.C_WALL.SP_INST(0) & DIVS & C.C_WALL.SP_ST_D & DIVS & T(1, 4) & DIVS & T(1, 5) & vbCrLf
+        Result = Result & T(2, 0) & DIVS & T(2, 1) & DIVS & C.C_WALL.SP_INST(1) & DIVS & T(2, 3) & DIVS & T(2, 4) & DIVS & T(2, 5) & vbCrLf
+        Result = Result & T(3, 0) & DIVS & C.C_WALL.SHP_MAT(0) & DIVS & C.C_WALL.SHP_INST(0) & DIVS & C.C_WALL.SHP_ST_D & DIVS & T(3, 4) & DIVS & T(3, 5) & vbCrLf
+        Result = Result & T(4, 0) & DIVS & C.C_WALL.SHP_MAT(1) & DIVS & C.C_WALL.SHP_INST(1) & DIVS & T(4, 3) & DIVS & T(4, 4) & DIVS & T(4, 5) & vbCrLf
+        Result = Result & T(5, 0) & DIVS & T(5, 1) & DIVS & C.C_WALL.SCP_INST(0) & DIVS & C.C_WALL.SCP_ST_D & DIVS & T(5, 4) & DIVS & T(5, 5) & vbCrLf
+        Result = Result & T(6, 0) & DIVS & T(6, 1) & DIVS & C.C_WALL.SCP_INST(1) & DIVS & T(6, 3) & DIVS & T(6, 4) & DIVS & T(6, 5) & vbCrLf
+        Result = Result & T(7, 0) & DIVS & T(7, 1) & DIVS & C.C_WALL.SW_Trench_SOIL & DIVS & C.C_WALL.SW_ST_D & DIVS & T(7, 4) & DIVS & T(7, 5) & vbCrLf
+        Result = Result & T(8, 0) & DIVS & T(8, 1) & DIVS & C.C_WALL.SW_Trench_ROCK & DIVS & T(8, 3) & DIVS & T(8, 4) & DIVS & T(8, 5) & vbCrLf
+        Result = Result & T(9, 0) & DIVS & C.C_TB.grout_MAT & DIVS & C.C_TB.grout_INST & DIVS & T(9, 3) & DIVS & T(9, 4) & DIVS & T(9, 5) & vbCrLf
+        Result = Result & T(10, 0) & DIVS & T(10, 1) & DIVS & C.C_TB.RC(1) & DIVS & C.C_TB.ST_D & DIVS & T(10, 4) & DIVS & T(10, 5) & vbCrLf
+        Result = Result & T(11, 0) & DIVS & T(11, 1) & DIVS & C.C_TB.RC(0) & DIVS & T(11, 3) & DIVS & T(11, 4) & DIVS & T(11, 5) & vbCrLf
+        Result = Result & T(12, 0) & DIVS & T(12, 1) & DIVS & C.C_TB.RC(2) & DIVS & T(12, 3) & DIVS & T(12, 4) & DIVS & T(12, 5) & vbCrLf
+        Result = Result & T(13, 0) & DIVS & T(13, 1) & DIVS & C.C_TB.SC(0) & DIVS & C.C_TB.ST_D & DIVS & T(13, 4) & DIVS & T(13, 5) & vbCrLf
+        Result = Result & T(14, 0) & DIVS & T(14, 1) & DIVS & C.C_TB.SC(1) & DIVS & T(14, 3) & DIVS & T(14, 4) & DIVS & T(14, 5) & vbCrLf
+        Result = Result & T(15, 0) & DIVS & T(15, 1) & DIVS & C.C_TB.SC(2) & DIVS & T(15, 3) & DIVS & T(15, 4) & DIVS & T(15, 5) & vbCrLf
+        Result = Result & T(16, 0) & DIVS & C.C_TB.Strand_MAT(0) & DIVS & T(16, 2) & DIVS & T(16, 3) & DIVS & T(16, 4) & DIVS & T(16, 5) & vbCrLf
+        Result = Result & T(17, 0) & DIVS & C.C_TB.Strand_MAT(1) & DIVS & T(17, 2) & DIVS & T(17, 3) & DIVS & T(17, 4) & DIVS & T(17, 5) & vbCrLf
+        Result = Result & T(18, 0) & DIVS & C.C_TB.Strand_MAT(2) & DIVS & T(18, 2) & DIVS & T(18, 3) & DIVS & T(18, 4) & DIVS & T(18, 5) & vbCrLf
+        Result = Result & T(19, 0) & DIVS & C.C_TB.Strand_MAT(3) & DIVS & T(19, 2) & DIVS & T(19, 3) & DIVS & T(19, 4) & DIVS & T(19, 5) & vbCrLf
+        Result = Result & T(20, 0) & DIVS & C.C_STR.Steel_C_36 & DIVS & C.C_STR.INST & DIVS & T(20, 3) & DIVS & T(20, 4) & DIVS & T(20, 5) & vbCrLf
+        Result = Result & T(21, 0) & DIVS & C.C_STR.Steel_C_50 & DIVS & C.C_STR.INST & DIVS & T(21, 3) & DIVS & T(21, 4) & DIVS & T(21, 5) & vbCrLf
+        Result = Result & T(22, 0) & DIVS & C.C_SLB.C_MAT & DIVS & C.C_SLB.C_INST & DIVS & T(22, 3) & DIVS & T(22, 4) & DIVS & T(22, 5) & vbCrLf
+        Result = Result & T(23, 0) & DIVS & C.C_SLB.R_MAT & DIVS & C.C_SLB.R_INST & DIVS & T(23, 3) & DIVS & T(23, 4) & DIVS & T(23, 5) & vbCrLf
+        Result = Result & T(24, 0) & DIVS & T(24, 1) & DIVS & T(24, 2) & DIVS & T(24, 3) & DIVS & T(24, 4) & DIVS & T(24, 5) & vbCrLf
+        Result = Result & T(25, 0) & DIVS & C.C_WALE.Cost_MAT_36 & DIVS & C.C_WALE.INST & DIVS & T(25, 3) & DIVS & T(25, 4) & DIVS & T(25, 5) & vbCrLf
+        Result = Result & T(26, 0) & DIVS & C.C_WALE.Cost_MAT_50 & DIVS & T(26, 2) & DIVS & T(26, 3) & DIVS & T(26, 4) & DIVS & T(26, 5) & vbCrLf
+        Result = Result & T(27, 0) & DIVS & C.C_EXC.B_M & DIVS & C.C_EXC.B_L & DIVS & T(27, 3) & DIVS & T(27, 4) & DIVS & T(27, 5) & vbCrLf
+        Result = Result & T(28, 0) & DIVS & C.C_EXC.C_M & DIVS & C.C_EXC.C_L & DIVS & T(28, 3) & DIVS & T(28, 4) & DIVS & T(28, 5) & vbCrLf
+        Result = Result & T(29, 0) & DIVS & T(29, 1) & DIVS & C.C_EXC.S_L & DIVS & C.C_EXC.ST_D & DIVS & T(29, 4) & DIVS & T(29, 5) & vbCrLf
+        Result = Result & T(30, 0) & DIVS & T(30, 1) & DIVS & C.C_EXC.R_L & DIVS & C.C_EXC.ST_D & DIVS & T(30, 4) & DIVS & T(30, 5) & vbCrLf
+        Result = Result & T(31, 0) & DIVS & T(31, 1) & DIVS & C.C_EXC.H_E & DIVS & C.C_EXC.ST_D & DIVS & T(31, 4) & DIVS & T(31, 5) & vbCrLf
+        Result = Result & T(32, 0) & DIVS & C.C_WTR.Wells_MAT & DIVS & C.C_WTR.Wells_INST & DIVS & C.C_WTR.Wells_ST_D & DIVS & T(32, 4) & DIVS & T(32, 5) & vbCrLf
+        Result = Result & T(33, 0) & DIVS & T(33, 1) & DIVS & C.C_WTR.Pumps_INST & DIVS & T(33, 3) & DIVS & T(33, 4) & DIVS & T(33, 5) & vbCrLf
+        Result = Result & T(34, 0) & DIVS & C.C_WALL.SP_Lagging_M & DIVS & C.C_WALL.SP_Lagging_I & DIVS & T(34, 3) & DIVS & T(34, 4) & DIVS & T(34, 5) & vbCrLf
+        Result = Result & T(35, 0) & DIVS & C.C_WALL.SW_Tremie_MAT & DIVS & C.C_WALL.SW_Tremie_INST & DIVS & T(35, 3) & DIVS & T(35, 4) & DIVS & T(35, 5) & vbCrLf
+        Result = Result & T(36, 0) & DIVS & T(36, 1) & DIVS & C.C_TB.Header & DIVS & T(36, 3) & DIVS & T(36, 4) & DIVS & T(36, 5) & vbCrLf
+    End Sub
+
 End Module

@@ -12,7 +12,7 @@ Partial Module MOD_DesignSections
     ''' </summary>
     Public Sub CreateSummaryTableAllDesignSectionsExtendedViewOneDS(ByRef DS As DesignSection, ByRef S(,) As String, ByRef OptionIncludeWallElementsB As Boolean, ByRef iW As Integer)
         Dim ST, iST, jj, dj, c, a, ej As Integer
-        Dim PeldeRo Double
+        Dim CE As Double
         Dim cHold, hj As String
         Dim i As Integer
         Dim b As Double

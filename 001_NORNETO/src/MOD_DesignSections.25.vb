@@ -521,7 +521,7 @@ SkipThis:
         Return iReturn
 
     End Function
-    Sub GenerateSurfaceLines(ByRef DS As DesignSection, ByRef Angle As Double)
+    Sub GenerateSurfaceLines(ByRef DS As DesignSection, Optional ByRef Angle As Double = 0.0)
         ' Errors are ignored, and the section keeps whatever was generated before the error.
         On Error Resume Next
         Call New SurfaceLine().GenerateFromDSAndBorings(Borings(DS.BoringIndex), DS, 0, Angle, True)

@@ -1496,13 +1496,13 @@ Partial Module MOD_DesignSections
                 temp2 = InputText.IndexOf(vbFormFeed, temp1)
                 ipaper = temp2 - 1
                 Stext = InputText.Substring(temp1, ipaper - temp1)
-                defaultTemplate.readXMLString(Stext)
+                FRM_Reports.defaultTemplate.readXMLString(Stext)
             Catch ex As Exception
             End Try
             n = temp2 + 2
         Else
             Try
-                defaultTemplate.defaultTemplate()
+                FRM_Reports.defaultTemplate.defaultTemplate()
             Catch ex As Exception
 
             End Try

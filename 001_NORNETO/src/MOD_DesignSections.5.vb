@@ -878,7 +878,7 @@ Partial Module MOD_DesignSections
             AA = AA & vbFormFeed & vbCrLf
 
             Try
-                NM = defaultTemplate.writeXMLString()
+                NM = FRM_Reports.defaultTemplate.writeXMLString()
             Catch ex As Exception
                 NM = "No REPORT template to be saved"
             End Try

@@ -273,6 +273,45 @@ Partial Module MOD_DesignSections
 
         Return Sz_Total
     End Function
+    ''' <summary>
+    ''' Vertical surcharge stress at (x, z), as above, for the groundwater grid (MODwater.13.vb):
+    ''' xWall is passed where the form above takes y and dblXi where it takes v. The permanent part
+    ''' (buildings, footings and the permanent line and strip loads) is added to
+    ''' aTreatAreaAsLineLoadIfPossible, which the caller clears for every point. With
+    ''' IgnoreRigidFootingsForSoilStresses the footings are left out.
+    ''' </summary>
+    Public Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef Buildings() As Building, ByRef Footings() As Footing, ByRef LineLoads() As LineLoad, ByRef Surcharges() As Surcharge, ByRef x As Double, ByRef xWall As Double, ByRef z As Double, ByRef dblXi As Double, ByRef ST As Stage, ByRef myWall As Wall, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode, ByRef aTreatAreaAsLineLoadIfPossible As Double, ByVal IgnoreRigidFootingsForSoilStresses As Boolean) As Double
+        Dim sz_Buildings As Double = 0
+        Dim sz_Footings As Double = 0
+        Dim sz_LineLoad As Double = 0
+        Dim sz_Surcharge As Double = 0
+        Dim MyLV As Double = tempUserCode.S(0).F_LV
+        Dim MyLH As Double = tempUserCode.S(0).F_LP
+        Try
+            sz_Buildings = Calculate_SZ_BuildingFootings_AtPoint(MyN, Buildings, x, xWall, z, dblXi, ST, myWall, DS, tempUserCode)
+        Catch ex As Exception
+            sz_Buildings = 0
+        End Try
+        If Not IgnoreRigidFootingsForSoilStresses Then
+            Try
+                sz_Footings = Calculate_SZ_Footings_AtPoint(MyN, Footings, x, xWall, z, dblXi, ST, myWall, DS)
+            Catch ex As Exception
+                sz_Footings = 0
+            End Try
+        End If
+        aTreatAreaAsLineLoadIfPossible += sz_Buildings + sz_Footings
+        Try
+            sz_LineLoad = ModMain.Calculate_SZ_LineLoads_AtPoint(MyN, LineLoads, x, xWall, z, dblXi, ST, myWall, DS, MyLH, MyLV, aTreatAreaAsLineLoadIfPossible)
+        Catch ex As Exception
+            sz_LineLoad = 0
+        End Try
+        Try
+            sz_Surcharge = ModMain.Calculate_SZ_StripLoads_AtPoint(MyN, Surcharges, x, xWall, z, dblXi, ST, myWall, DS, MyLH, MyLV, aTreatAreaAsLineLoadIfPossible, False)
+        Catch ex As Exception
+            sz_Surcharge = 0
+        End Try
+        Return sz_Buildings + sz_Footings + sz_LineLoad + sz_Surcharge
+    End Function
 
     Public Function Calculate_SX3D_AtPoint(ByRef MyN As Integer, ByRef BL() As Building, ByRef FT() As Footing, ByRef LL() As LineLoad, ByRef SUR() As Surcharge, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As Stage, ByRef MyW As Wall, ByRef DS As DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As General_SoilCode, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean) As Double
         Dim Sx_Total As Double

@@ -192,7 +192,7 @@ Partial Module MOD_DesignSections
             ElseIf ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y < ST.SurfaceR(0).Y Then
                 MyDS = DriveRes.Resist
             Else
-                MyDS = DrivingSide(MyN, MyWL, ST, DS.Stages(MyN), DS.Water(Windex), Borings(DS.BoringIndex), DS.ProjectInfo.UnitSystem, Soils, SoilCodes(0), DS, Windex)
+                MyDS = DrivingSide(MyN, MyWL, ST, DS.Stages(MyN), DS.Water(Windex), Borings(DS.BoringIndex), DS.ProjectInfo.UnitSystem, Soils, SoilCodes(0), DS, Windex, DS.UseCustomLineMode)
             End If
 
             If DS.UserDrivingSide Then
@@ -223,7 +223,7 @@ Partial Module MOD_DesignSections
             ' prefixes added later never build up across redraws.
             KpKaOk = Determine_KpKaWallNotes(MyN, ST, MyWL, SL, CRITICAL_FSoverturing, MyB, _
                                      KpSurWHnote, KaKp_tNoteSPRINGS_WH, KpSurCHnote, KaKp_tNoteSPRINGS_CH, DS, GWT, _
-                                     CheckKpFailNote, CheckKaFailNote, , MyDS, STcode, Windex)
+                                     CheckKpFailNote, CheckKaFailNote, DS.UseCustomLineMode, MyDS, STcode, Windex)
 
 
             Ystart = Yo + Math.Abs(MyG.Ymax - MyG.Ymin) * MyScaleY

@@ -754,7 +754,7 @@ Module MOD_Helical
             If MyVER >= 8.149 Then
                 Dim k As Integer
                 Dim ToStringHelical As String
-                If UseDifferentPlates = False Then
+                If UseDifferentPlates = True Then
                     For k = 0 To MyPlates.GetUpperBound(0)
                         ToStringHelical = MyPlates(k).ToString(D, MyVER)
                         ToString += ToStringHelical
@@ -835,7 +835,8 @@ Module MOD_Helical
             nST = StringToTieback(e1, nST, MyTB, D, MyVER)
             If MyVER >= 8.149 Then
                 If UseDifferentPlates = True Then
-                    For k = 0 To Nhelix
+                    ReDim Preserve MyPlates(Nhelix - 1)
+                    For k = 0 To Nhelix - 1
                         MyPlates(k) = New Helical_Plate
                         MyPlates(k).FromString(e1, nST, D, MyVER)
                     Next

@@ -1,6 +1,6 @@
 Imports NORNETO.ModMain
 Imports NORNETO.MOD_UTILITY
-Imports NORNETO.MOD_Soils
+Imports NORNETO.MODsoils
 Imports NORNETO.MOD_RET_MAIN
 Imports NORNETO.MOD_MSG
 Imports NORNETO.MOD_TEE

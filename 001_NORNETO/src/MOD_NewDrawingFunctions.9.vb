@@ -35,7 +35,7 @@ Partial Module MOD_NewDrawingFunctions
         Public IsSelected As Boolean
 
 
-        Public Sub New(MyDesignSection As Integer, MyType As Integer, MyIndex As Integer, MyStageNo As Integer)
+        Public Sub New(MyDesignSection As Integer, Optional MyType As Integer = 0, Optional MyIndex As Integer = 0, Optional MyStageNo As Integer = 0)
 
             DS_Index = MyDesignSection
             Type = MyType

@@ -154,13 +154,13 @@ Partial Module MOD_PARATIE
         ' uses one; in any other case DR_driving keeps its default of 0. For the right wall, the
         ' record passed as STR is DS.Stages(MyN), while ST is still passed as the main stage.
         If Windex = 0 Then
-            DR_driving = DrivingSide(MyN:=MyN, MyW:=MyWtemp, ST:=ST, STR:=ST, GWTY:=MyGWTY, MyB:=MyB, _
-                unitSystem:=MyI.UnitSystem, Soils:=MySoils, MyUserCode:=tempUserCode, _
-                MyDS:=DS, wIndex:=Windex, UseCustomLineMode:=UseCustomLineMode)
+            DR_driving = DrivingSide(MyN:=MyN, MyW:=MyWtemp, myST:=ST, MySTF:=ST, GWT:=MyGWTY, MyB:=MyB, _
+                MyU:=MyI.UnitSystem, MySoils:=MySoils, tempUserCode:=tempUserCode, _
+                DS:=DS, Windex:=Windex, UseCustomLineMode:=UseCustomLineMode)
         ElseIf Windex = 1 And DS.UseRightWall = True Then
-            DR_driving = DrivingSide(MyN:=MyN, MyW:=MyWtemp, ST:=ST, STR:=DS.Stages(MyN), GWTY:=MyGWTY, MyB:=MyB, _
-                unitSystem:=MyI.UnitSystem, Soils:=MySoils, MyUserCode:=tempUserCode, _
-                MyDS:=DS, wIndex:=Windex, UseCustomLineMode:=UseCustomLineMode)
+            DR_driving = DrivingSide(MyN:=MyN, MyW:=MyWtemp, myST:=ST, MySTF:=DS.Stages(MyN), GWT:=MyGWTY, MyB:=MyB, _
+                MyU:=MyI.UnitSystem, MySoils:=MySoils, tempUserCode:=tempUserCode, _
+                DS:=DS, Windex:=Windex, UseCustomLineMode:=UseCustomLineMode)
         End If
 
 
@@ -571,8 +571,8 @@ Partial Module MOD_PARATIE
             WallTopActive = DS.StagesR(MyN).WallTopActive
             WallBottomActive = DS.StagesR(MyN).WallBottomActive
         End If
-        Dim El_active_start As Double = Find_iAtEL(MyW:=DS.MyWall(Windex), EL:=WallTopActive)
-        Dim El_active_end As Double = Find_iAtEL(MyW:=DS.MyWall(Windex), EL:=WallBottomActive)
+        Dim El_active_start As Double = Find_iAtEL(MyW:=DS.MyWall(Windex), ELtemp:=WallTopActive)
+        Dim El_active_end As Double = Find_iAtEL(MyW:=DS.MyWall(Windex), ELtemp:=WallBottomActive)
         ''''''''''''''''''''''''''''''
         'surface at the wall both sides use elevation of deepest water surface on both sides
         '''''''''''''''''''

@@ -23,8 +23,8 @@ Partial Module MOD_PARATIE
         Dim k1 As Integer = 0
         Dim H1water As Double
         Select Case MyU
-            Case 1 : convFactor = 1 / ConvC
-            Case Is >= 2 : convFactor = 1 / ConvC
+            Case 1 : convFactor = 1 / GeneralInfo.ConvC
+            Case Is >= 2 : convFactor = 1 / GeneralInfo.ConvC
         End Select
         Dim Xp_asfunctColor = 0.95
         Dim Xp_asfunctColor2 = 5.0

@@ -90,7 +90,7 @@ Partial Module MOD_PARATIE
         Dim ExtR1(,), ExtR2(,), ExtR3(,), ExtR4(,) As Double
 
         Dim MySoil_Left(), MySoil_Right() As Integer
-        Dim MAT_1, MAT_2, MAT_3, MAT_4 As String
+        Dim MAT_1(), MAT_2(), MAT_3(), MAT_4() As String
         Dim SSTR1 As String
         Dim MySR As String = "L" 'prefix for soils commands
 

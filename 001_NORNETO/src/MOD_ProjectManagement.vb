@@ -253,6 +253,7 @@ Partial Module MOD_ProjectManagement
         Dim n As Integer
         Dim nc, k, Xf, Yf, XL, ic, xanc, yanc As Integer
         Dim strX, strY As String
+        Dim dh1, dh2 As Double
 
         n = ST.GetUpperBound(0)
         Dim myFont As New Font("Arial", 8, FontStyle.Regular)

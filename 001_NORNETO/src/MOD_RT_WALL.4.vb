@@ -232,7 +232,7 @@ Partial Module MOD_RT_WALL
                                DR_Side,
                                FZdown_LL, FZup_LL, Mdr_LP, Mres_LP,
                                FxDR_LP, FXres_LP, FZdown_LP, FZup_LP)
-        Catch ex As Exception
+        Catch
 
         End Try
         i = i
@@ -248,7 +248,7 @@ Partial Module MOD_RT_WALL
                                        x0, y0,
                                        Mres_FL, Mdr_FL, FXres_FL, FxDR_FL,
                                        FZdown_FL, FZup_FL, SFU)
-        Catch ex As Exception
+        Catch
         End Try
 
         Try
@@ -256,7 +256,7 @@ Partial Module MOD_RT_WALL
                                            x0, y0,
                                            Mres_FL, Mdr_FL, FXres_FL, FxDR_FL,
                                            FZdown_FL, FZup_FL, SFU)
-        Catch ex As Exception
+        Catch
 
         End Try
         i = i
@@ -270,7 +270,7 @@ Partial Module MOD_RT_WALL
                                                  DR_Side,
                                                  MyU, CC,
                                                  ST.UseWallAxial)
-            Catch ex As Exception
+            Catch
 
             End Try
         End If
@@ -618,7 +618,7 @@ Partial Module MOD_RT_WALL
                 End If
             Next
 
-        Catch ex As Exception
+        Catch
 
         End Try
 
@@ -642,7 +642,7 @@ Partial Module MOD_RT_WALL
             ' ToeFSrot = MresTotal / Mdr. With Mdr = 0 the Double division gives Infinity, or NaN
             ' when both are 0, instead of throwing, so the catch does not set 0 for that case.
             ST.ToeFSrot = ToeFSrot
-        Catch ex As Exception
+        Catch
             ST.ToeFSrot = 0
         End Try
 
@@ -657,7 +657,7 @@ Partial Module MOD_RT_WALL
                                                 FXdr - FXres,
                                                 FnrdrWiBouyancy, DR_Side, Windex, MyU, GWT,
                                                 RvEQudl, UseCustomLineMode)
-        Catch ex As Exception
+        Catch
             ' If the support reaction call fails, nothing is added to the horizontal resistance
             ' below.
             RvEQudl = 0
@@ -679,7 +679,7 @@ Partial Module MOD_RT_WALL
             DS_Fs = (BaseShear + FXres) / FXdr
 
             ST.ToeFSpas = DS_Fs
-        Catch ex As Exception
+        Catch
             ST.ToeFSpas = -1
         End Try
 
@@ -703,7 +703,7 @@ Partial Module MOD_RT_WALL
             Else
                 ST.HasFailed = False
             End If
-        Catch ex As Exception
+        Catch
 
         End Try
         MyScratch.WriteMSG("    ")
@@ -858,7 +858,7 @@ Partial Module MOD_RT_WALL
             MyScratch.WriteMSG("    ** Bearing capacity safety factor: FSbear_FU = Qu / qmax = " & Math.Round(FSbearU, 3))
             MyScratch.WriteMSG("    ")
 
-        Catch ex As Exception
+        Catch
             FSbearU = 0.0#
         End Try
 
@@ -898,7 +898,7 @@ Partial Module MOD_RT_WALL
             R.MyResults.Qu(MyN) = F_heel
             R.MyResults.FSbear(MyN) = FSbear
 
-        Catch ex As Exception
+        Catch
             FSbear = 0.0#
         End Try
 
@@ -931,7 +931,7 @@ Partial Module MOD_RT_WALL
                 R.Vheel(MyN) = Vheel
             End If
 
-        Catch ex As Exception
+        Catch
 
         End Try
 
@@ -948,7 +948,7 @@ Partial Module MOD_RT_WALL
                 R.Mtoe(MyN) = Mtoe
                 R.Vtoe(MyN) = Vtoe
             End If
-        Catch ex As Exception
+        Catch
 
         End Try
 
@@ -985,7 +985,7 @@ Partial Module MOD_RT_WALL
             tempTB = Math.Max(FXdr - tempX, 0)
             R.tBase(MyN) = tempTB
 
-        Catch ex As Exception
+        Catch
 
         End Try
 

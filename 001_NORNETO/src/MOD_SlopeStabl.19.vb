@@ -182,7 +182,7 @@ Partial Module MOD_SlopeStabl
                                     ' Force on one trapezoidal piece: (start + end intensity) *
                                     ' length / 2. Example: 10 and 10.5 over 0.2 give 2.05.
                                     Mrx = (DZ + qav) * DX2 / 2.0
-                                    IsOK = Mod_Math.Find_Centroid_TrapezoidVals(Xav, Zav, X2, Zbase, DZ, qav, Xc, ZS)
+                                    IsOK = Mod_Math.Find_Centroid_TrapezoidVals(Xav, Zav, X2, DZ, Zbase, qav, Xc, ZS)
                                     If IsOK = True Then
                                         If Xc >= SF.Slices(j).Xs1 And Xc <= SF.Slices(JJ).Xs2 Then
                                             DX3 = SLP.Y - ZS
@@ -207,7 +207,7 @@ Partial Module MOD_SlopeStabl
                                     Zbase = CDbl(Zav = DZstep)
                                     DX2 = Math.Sqrt(DX ^ 2 + (Zbase - Zav) ^ 2)
                                     Mrx = (DZ + qav) * DX2 / 2.0
-                                    IsOK = Mod_Math.Find_Centroid_TrapezoidVals(Xav, Zav, X2, Zbase, DZ, qav, Xc, ZS)
+                                    IsOK = Mod_Math.Find_Centroid_TrapezoidVals(Xav, Zav, X2, DZ, Zbase, qav, Xc, ZS)
                                     If Xc >= SF.Slices(0).Xs1 And Xc <= SF.Slices(JJ).Xs2 Then
                                         Ysup = ModMain.Y_SurfaceGeneral(MyN, Xc, DS)
                                         IsZero = Y_SlidingSurfaceBase(SF, Xc, Zslide)
@@ -234,7 +234,7 @@ Partial Module MOD_SlopeStabl
                                 DX2 = Math.Abs(DZstep)
                                 For j = 0 To steps
                                     Mrx = (DZ + qav) * DX2 / 2.0
-                                    IsOK = Mod_Math.Find_Centroid_TrapezoidVals(Xav, Zav, X2, Zbase, DZ, qav, Xc, ZS)
+                                    IsOK = Mod_Math.Find_Centroid_TrapezoidVals(Xav, Zav, X2, DZ, Zbase, qav, Xc, ZS)
                                     If Xc >= SF.Slices(0).Xs1 And Xc <= SF.Slices(JJ).Xs2 Then
                                         Ysup = ModMain.Y_SurfaceGeneral(MyN, Xc, DS)
                                         IsZero = Y_SlidingSurfaceBase(SF, Xc, Zslide)

@@ -450,6 +450,7 @@ SkipDraw:
             S2.MexternalLOADS = S1.MexternalLOADS
             S2.MexternalEQK = S1.MexternalEQK
             S2.MexternalWalls = S1.MexternalWalls
+            S2.FXresistWalls = S1.FXresistWalls
             S2.MexternalSupports = S1.MexternalSupports
             S2.MexternalVerticalEndsDR = S1.MexternalVerticalEndsDR
             S2.MexternalVerticalEndsRES = S1.MexternalVerticalEndsRES

@@ -104,7 +104,7 @@ Partial Module MOD_SlopeStabl
         ''' unfavorable or favorable factor. Last comes the optional division by StandardFactor. The
         ''' trace is appended to EchoString.
         ''' </summary>
-        Public Function LoadFactorSlope_LineLoad(ByRef MyN1 As Integer, ByRef MyL As LineLoad, ByRef MyIndex As Integer, ByRef DS As DesignSection, ByRef SoilCode_Use As Boolean, ByRef tempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef Xcheck As Double, ByRef Zcheck As Double) As Double
+        Public Function LoadFactorSlope_LineLoad(ByRef MyN1 As Integer, ByRef MyL As LineLoad, ByRef MyIndex As Integer, ByRef DS As DesignSection, ByRef SoilCode_Use As Boolean, ByRef tempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer, Optional ByRef UseStandardFactorB As Boolean = False, Optional ByRef StandardFactor As Double = 1.0, Optional ByRef Xcheck As Double = 0.0, Optional ByRef Zcheck As Double = 0.0) As Double
             Dim MyEchoString As String
             Dim k As Integer
             Dim Zexc As Double
@@ -278,7 +278,7 @@ Line9302:
         ''' OptionIgnoreParatieCommentsB is set, no trace text is written, but the factor is chosen
         ''' the same way.
         ''' </summary>
-        Public Function LoadFactorSlope_StripSurcharge(ByRef MyN1 As Integer, ByRef MyL As Surcharge, ByRef MyIndex As Integer, ByRef UseSoilCode As Boolean, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef Xcheck As Double, ByRef Zcheck As Double) As Double
+        Public Function LoadFactorSlope_StripSurcharge(ByRef MyN1 As Integer, ByRef MyL As Surcharge, ByRef MyIndex As Integer, ByRef UseSoilCode As Boolean, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer, Optional ByRef UseStandardFactorB As Boolean = False, Optional ByRef StandardFactor As Double = 1.0, Optional ByRef Xcheck As Double = 0.0, Optional ByRef Zcheck As Double = 0.0) As Double
             Dim MyEchoString As String
             Dim k As Integer
             Dim LoadFactor As Double = 1.0
@@ -419,7 +419,7 @@ Line9302:
         ''' <summary>
         ''' Footings always take the permanent-load soil factors, whatever the load's nature.
         ''' </summary>
-        Public Function LoadFactorSlope_Footing(ByRef MyN1 As Integer, ByRef MyL As Footing, ByRef MyIndex As Integer, ByRef DS As DesignSection, ByRef UseSoilCode As Boolean, ByRef tempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef Xcheck As Double, ByRef Zcheck As Double) As Double
+        Public Function LoadFactorSlope_Footing(ByRef MyN1 As Integer, ByRef MyL As Footing, ByRef MyIndex As Integer, ByRef DS As DesignSection, ByRef UseSoilCode As Boolean, ByRef tempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer, Optional ByRef UseStandardFactorB As Boolean = False, Optional ByRef StandardFactor As Double = 1.0, Optional ByRef Xcheck As Double = 0.0, Optional ByRef Zcheck As Double = 0.0) As Double
             Dim MyEchoString As String
             Dim k As Integer
             Dim LoadFactor As Double = 1.0

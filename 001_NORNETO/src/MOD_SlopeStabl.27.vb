@@ -301,7 +301,7 @@ Partial Module MOD_SlopeStabl
         ''' FsupY and 86.6 to FsupX. All values accumulate, so the caller must reset them before a
         ''' new analysis. The components are added even when the moment is skipped.
         ''' </summary>
-        Public Sub Force_GenerateMomentsForcesToSlices(ByRef F As Double, ByRef X1 As Double, ByRef Z1 As Double, ByRef AngleRad As Double, ByRef DRside As Integer, ByRef GenerateMomentOnSliceB As Boolean)
+        Public Sub Force_GenerateMomentsForcesToSlices(ByRef F As Double, ByRef X1 As Double, ByRef Z1 As Double, ByRef AngleRad As Double, ByRef DRside As Integer, Optional ByRef GenerateMomentOnSliceB As Boolean = True)
             FsupY += F * Math.Sin(AngleRad)
             FsupX += F * Math.Cos(AngleRad)
             If GenerateMomentOnSliceB = False Then Exit Sub

@@ -16,7 +16,7 @@ Partial Module MOD_SlopeStabl
 		''' loads are clipped to the band between the slip line (ys) and the top line (yt). q1Z and
 		''' q2Z are overwritten with the clipped end intensities.
 		''' </summary>
-		Function Qy_StripLoad(ByRef MyN As Integer, ByRef SUR As ModMain.Surcharge, ByRef xs1 As Double, ByRef ys1 As Double, ByRef xs2 As Double, ByRef ys2 As Double, ByRef yt1 As Double, ByRef yt2 As Double, ByRef ST As ModMain.Stage, ByRef MyW As ModMain.Wall, ByRef q1Z As Double, ByRef q2Z As Double, ByRef LF As Double) As Double
+		Function Qy_StripLoad(ByRef MyN As Integer, ByRef SUR As ModMain.Surcharge, ByRef xs1 As Double, ByRef ys1 As Double, ByRef xs2 As Double, ByRef ys2 As Double, ByRef yt1 As Double, ByRef yt2 As Double, ByRef ST As ModMain.Stage, ByRef MyW As ModMain.Wall, Optional ByRef q1Z As Double = 0.0, Optional ByRef q2Z As Double = 0.0, Optional ByRef LF As Double = 1.0) As Double
 			Dim Qy As Double
 			Dim M As Double
 			Dim Y1 As Double
@@ -413,7 +413,7 @@ LoadFound:
 									yB = Y_Surface(MyN, xA1, ST, MyW)
 									qM = Math.Sqrt(dys ^ 2 + (yB - zb) ^ 2)
 									qY1 = (q3x + yA2) * qM / 2
-									Intersection = Find_Centroid_TrapezoidVals(xB, zb, xA1, yB, q3x, yA2, xG, Gly)
+									Intersection = Find_Centroid_TrapezoidVals(xB, zb, xA1, q3x, yB, yA2, xG, Gly)
 									If Intersection Then
 										' Only pieces whose centroid lies within the slip surface
 										' x-range contribute.
@@ -440,7 +440,7 @@ LoadFound:
 									yB = (zb = dzs)
 									qM = Math.Sqrt(dys ^ 2 + (yB - zb) ^ 2)
 									qY1 = (q3x + yA2) * qM / 2
-									Intersection = Find_Centroid_TrapezoidVals(xB, zb, xA1, yB, q3x, yA2, xG, Gly)
+									Intersection = Find_Centroid_TrapezoidVals(xB, zb, xA1, q3x, yB, yA2, xG, Gly)
 									If (xG >= SF.xs(0) And xG <= SF.xs(node)) Then
 										yG = Y_Surface(MyN, xG, ST, MyW)
 										Dim intersectiony2 As Boolean
@@ -465,7 +465,7 @@ LoadFound:
 								qM = Math.Abs(dzs)
 								For i = 0 To n
 									qY1 = (q3x + yA2) * qM / 2
-									Intersection = Find_Centroid_TrapezoidVals(xB, zb, xA1, yB, q3x, yA2, xG, Gly)
+									Intersection = Find_Centroid_TrapezoidVals(xB, zb, xA1, q3x, yB, yA2, xG, Gly)
 									If (xG >= SF.xs(0) And xG <= SF.xs(node)) Then
 										yG = Y_Surface(MyN, xG, ST, MyW)
 										Dim intersectiony2 As Boolean

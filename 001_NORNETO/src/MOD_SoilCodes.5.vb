@@ -4,7 +4,7 @@ Partial Module MOD_SoilCodes
     ''' reallocated here, so anything it held before is lost. Both language branches must write the
     ''' same rows in the same order.
     ''' </summary>
-    Public Sub GenerateSoilCodeCaseTableVertical(ByRef s(,) As String, ByRef SC As SoilCodeCase, IncludeHeaderB As Boolean, CodeNameS As String, ByRef IncludeNailsB As Boolean, ByRef ShowNailSkinB As Boolean, ByRef ShowNailSkinTestB As Boolean)
+    Public Sub GenerateSoilCodeCaseTableVertical(ByRef s(,) As String, ByRef SC As SoilCodeCase, IncludeHeaderB As Boolean, CodeNameS As String, Optional ByRef IncludeNailsB As Boolean = False, Optional ByRef ShowNailSkinB As Boolean = False, Optional ByRef ShowNailSkinTestB As Boolean = False)
 
         ' s(0,)=PROPERTY NAME
         ' s(1,)=PROPERTY VALUE

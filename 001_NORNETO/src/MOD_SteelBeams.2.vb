@@ -50,7 +50,7 @@ Partial Module MOD_SteelBeams
         faULT = Math.Abs(P / MyS.A)
         If MyB.StressCheck < 1.0# Then
             ' Ce uses Kx*Lx in feet times 12 over rX in inches.
-            Dim PeldeRo Double = (12.0# * Math.PI ^ 2 * MyS.E) / (23.0# * ((MyB.Kx * MyB.Lx * 12.0#) / (MyS.rX)) ^ 2)
+            Dim Ce As Double = (12.0# * Math.PI ^ 2 * MyS.E) / (23.0# * ((MyB.Kx * MyB.Lx * 12.0#) / (MyS.rX)) ^ 2)
             ' Sxx/12 converts kip-in to kip-ft. The (1 - fa/Ce)/CmX factor reduces capacity as
             ' axial stress nears Ce.
             fbALL = (1.0# - MyB.StressCheck) * MyB.Fbx * MyS.Sxx / 12.0# * (1.0# - faULT / Ce) / MyB.CmX

@@ -266,7 +266,7 @@ SkipStage:
         End Sub
         Public Sub DividePipeWallShearCapIfRequired(ByRef W As Wall)
             If W.Beam.IsPipe And W.PipesIncludeConcreteCap Then
-                Dim PeldeRo Double = PipeA(W.Beam.D, W.Beam.tP, 8)
+                Dim CE As Double = PipeA(W.Beam.D, W.Beam.tP, 8)
                 Dim TS As Double = W.Beam.A
                 ' The areas are compared after rounding to 8 decimals so that tiny floating
                 ' differences do not cause a division by a factor of nearly 1.

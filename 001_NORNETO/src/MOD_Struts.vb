@@ -109,7 +109,7 @@ Module MOD_Struts
         Dim L_PLT As Double
         Dim L_DEF As Double
         Dim CL As Double = MyI.ConvLD
-        Dim PeldeRo Double = MyI.ConvE
+        Dim CE As Double = MyI.ConvE
         Dim CAE As Double = MyI.ConvAE
 
 
@@ -163,7 +163,7 @@ Module MOD_Struts
         Dim L_PLC As Double
         Dim L_PLT As Double
         Dim CL As Double = MyI.ConvLD
-        Dim PeldeRo Double = MyI.ConvE
+        Dim CE As Double = MyI.ConvE
         Dim CAE As Double = MyI.ConvAE
         'GET MATERIAL INFO
 

@@ -14,12 +14,12 @@ Module MOD_WaleBeams
     ''' </summary>
     Public Sub WriteWalebeamResultsTable(ByRef MyW As WaleBeam, ByRef Ds As DesignSection, ByRef e As String, ByRef MyVER As Double, ByRef D As String, ByRef Name As String, ByRef wls As WaleSection)
         Dim a As Integer, Temp As Integer
-        Dim V As String = UnitF
-        Dim M As String = UnitM
-        Dim L As String = UnitD
-        Dim S As String = UnitS
-        Dim FL As String = UnitF & "/" & UnitL
-        Dim LL As String = UnitL
+        Dim V As String = GeneralInfo.UnitF
+        Dim M As String = GeneralInfo.UnitM
+        Dim L As String = GeneralInfo.UnitD
+        Dim S As String = GeneralInfo.UnitS
+        Dim FL As String = GeneralInfo.UnitF & "/" & GeneralInfo.UnitL
+        Dim LL As String = GeneralInfo.UnitL
 
         e = e & "* Walebeam " & MyW.Name & vbCrLf
         Try
@@ -2879,9 +2879,9 @@ L0:
             Dim N As Integer = IsActive.GetUpperBound(0)
 
             Dim a As Integer, b As Integer
-            Dim F As String = UnitF
-            Dim M As String = UnitM
-            Dim L As String = UnitL
+            Dim F As String = GeneralInfo.UnitF
+            Dim M As String = GeneralInfo.UnitM
+            Dim L As String = GeneralInfo.UnitL
             Select Case WLS(Index).Type
                 Case 0
                     ReDim S(12, N + 1)
@@ -2903,19 +2903,19 @@ L0:
                         b = a + 1
                         S(0, b) = "Stage: " & a
                         If IsActive(a) = True Then
-                            S(1, b) = Math.Round(P(a), RoundF)
-                            S(2, b) = Math.Round((Mxx(a)), RoundM)
-                            S(3, b) = Math.Round((MxLLsup(a)), RoundM)
-                            S(4, b) = Math.Round((Myy(a)), RoundM)
-                            S(5, b) = Math.Round((MyLLsup(a)), RoundM)
+                            S(1, b) = Math.Round(P(a), GeneralInfo.RoundF)
+                            S(2, b) = Math.Round((Mxx(a)), GeneralInfo.RoundM)
+                            S(3, b) = Math.Round((MxLLsup(a)), GeneralInfo.RoundM)
+                            S(4, b) = Math.Round((Myy(a)), GeneralInfo.RoundM)
+                            S(5, b) = Math.Round((MyLLsup(a)), GeneralInfo.RoundM)
                             S(6, b) = Math.Round((Vxx(a)), 3)
                             S(7, b) = Math.Round((Vyy(a)), 3)
                             S(8, b) = Math.Round((LunbracedY), 3)
                             S(9, b) = Math.Round((StressCheck(a)), 3)
 
-                            S(10, b) = Math.Round((PULT(a)), RoundM)
-                            S(11, b) = Math.Round((MxULT(a)), RoundM)
-                            S(12, b) = Math.Round((MyULT(a)), RoundM)
+                            S(10, b) = Math.Round((PULT(a)), GeneralInfo.RoundM)
+                            S(11, b) = Math.Round((MxULT(a)), GeneralInfo.RoundM)
+                            S(12, b) = Math.Round((MyULT(a)), GeneralInfo.RoundM)
                         Else
                             S(1, b) = "N/A"
                             S(2, b) = "N/A"
@@ -2958,24 +2958,24 @@ L0:
                         b = a + 1
                         S(0, b) = "Stage: " & a
                         If IsActive(a) = True Then
-                            S(1, b) = Math.Round((P(a)), RoundF)
-                            S(2, b) = Math.Round((Mxx(a)), RoundM)
-                            S(3, b) = Math.Round((MxLLsup(a)), RoundM)
-                            S(4, b) = Math.Round((Myy(a)), RoundM)
-                            S(5, b) = Math.Round((MyLLsup(a)), RoundM)
+                            S(1, b) = Math.Round((P(a)), GeneralInfo.RoundF)
+                            S(2, b) = Math.Round((Mxx(a)), GeneralInfo.RoundM)
+                            S(3, b) = Math.Round((MxLLsup(a)), GeneralInfo.RoundM)
+                            S(4, b) = Math.Round((Myy(a)), GeneralInfo.RoundM)
+                            S(5, b) = Math.Round((MyLLsup(a)), GeneralInfo.RoundM)
                             S(6, b) = Math.Round((Vxx(a)), 3)
                             S(7, b) = Math.Round((Vyy(a)), 3)
                             S(8, b) = Math.Round((LunbracedY), 3)
                             S(9, b) = Math.Round((StressCheck(a)), 3)
                             S(10, b) = Math.Round((StressCheckV(a)), 3)
-                            S(11, b) = Math.Round((SLCHECK(0, a).Pcap), RoundF)
-                            S(12, b) = Math.Round((SLCHECK(1, a).Pcap), RoundF)
-                            S(13, b) = Math.Round((SLCHECK(0, a).McapXbot), RoundM)
-                            S(14, b) = Math.Round((SLCHECK(1, a).McapXbot), RoundM)
-                            S(15, b) = Math.Round((SLCHECK(0, a).McapXtop), RoundM)
-                            S(16, b) = Math.Round((SLCHECK(1, a).McapXtop), RoundM)
-                            S(17, b) = Math.Round((SLCHECK(0, a).VcapX), RoundF)
-                            S(18, b) = Math.Round((SLCHECK(1, a).VcapX), RoundF)
+                            S(11, b) = Math.Round((SLCHECK(0, a).Pcap), GeneralInfo.RoundF)
+                            S(12, b) = Math.Round((SLCHECK(1, a).Pcap), GeneralInfo.RoundF)
+                            S(13, b) = Math.Round((SLCHECK(0, a).McapXbot), GeneralInfo.RoundM)
+                            S(14, b) = Math.Round((SLCHECK(1, a).McapXbot), GeneralInfo.RoundM)
+                            S(15, b) = Math.Round((SLCHECK(0, a).McapXtop), GeneralInfo.RoundM)
+                            S(16, b) = Math.Round((SLCHECK(1, a).McapXtop), GeneralInfo.RoundM)
+                            S(17, b) = Math.Round((SLCHECK(0, a).VcapX), GeneralInfo.RoundF)
+                            S(18, b) = Math.Round((SLCHECK(1, a).VcapX), GeneralInfo.RoundF)
                             S(19, b) = Math.Round((MyFS(a)), 3)
                             S(20, b) = Math.Round((MyFS(a)), 3)
 
@@ -3046,9 +3046,9 @@ L0:
                 FN = W1(0).IsActive.GetUpperBound(0)
             End If
 
-            Dim TempF As String = " (" & UnitF & ")"
-            Dim TempM As String = " (" & UnitM & ")"
-            Dim TempL As String = " (" & UnitL & ")"
+            Dim TempF As String = " (" & GeneralInfo.UnitF & ")"
+            Dim TempM As String = " (" & GeneralInfo.UnitM & ")"
+            Dim TempL As String = " (" & GeneralInfo.UnitL & ")"
             ReDim S(18, Wall + 1)
             ' LangNumber 1 selects Italian headers.
             If LangNumber = 1 Then
@@ -3136,12 +3136,12 @@ L0:
                     S(12, iT) = Math.Round(W1(Temp).StressCheckMmax, 3)
                     S(13, iT) = Math.Round(W1(Temp).StressCheckVmax, 3)
 
-                    S(14, iT) = Math.Round(W1(Temp).MxxMax, RoundM)
-                    S(15, iT) = Math.Round(W1(Temp).MyyMax, RoundM)
+                    S(14, iT) = Math.Round(W1(Temp).MxxMax, GeneralInfo.RoundM)
+                    S(15, iT) = Math.Round(W1(Temp).MyyMax, GeneralInfo.RoundM)
 
-                    S(16, iT) = Math.Round(W1(Temp).Pmax, RoundM)
-                    S(17, iT) = Math.Round(W1(Temp).VxxMax, RoundM)
-                    S(18, iT) = Math.Round(W1(Temp).VyyMax, RoundM)
+                    S(16, iT) = Math.Round(W1(Temp).Pmax, GeneralInfo.RoundM)
+                    S(17, iT) = Math.Round(W1(Temp).VxxMax, GeneralInfo.RoundM)
+                    S(18, iT) = Math.Round(W1(Temp).VyyMax, GeneralInfo.RoundM)
 
 
                 Else

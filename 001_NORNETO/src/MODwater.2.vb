@@ -6,7 +6,7 @@ Imports NORNETO.ConstitutiveModels
 Imports NORNETO.ModMain
 Imports NORNETO.MODgeneral
 Imports NORNETO.MODprojectInfo
-Imports NORNETO.MODsoil
+Imports NORNETO.MODsoils
 Imports NORNETO.MODwall
 Imports NORNETO.MODanchor
 Imports NORNETO.MODestimate

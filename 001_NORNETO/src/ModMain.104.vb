@@ -1,4 +1,4 @@
-Module ModMain
+Partial Module ModMain
 
     ''' <summary>
     ''' Fills the soil bands of boring MyBindex that lie between the excavation bottom MyI.Bottom

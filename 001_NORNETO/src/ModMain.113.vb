@@ -424,7 +424,7 @@ Partial Module ModMain
             If .ReverseY Then
                 ' if Max momnent Positive find max positive 
                 Dim myT As String
-                Dim MyMindex As Integer, MyMaxindex As Integer
+                Dim MyMinindex As Integer, MyMaxindex As Integer
                 Dim MyMinValue As Double, MyMaxValue As Double
                 If Show_MinMax Then
                     MyMaxValue = 0

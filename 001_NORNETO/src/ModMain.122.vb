@@ -52,9 +52,9 @@ Partial Module ModMain
                 ' The radio buttons map to unit systems 1 to 6. If none is checked, wh1 keeps the
                 ' current system and nothing is converted.
                 If FRM.RB_Metric.Checked = True Then wh1 = 2
-                If FRM.RB_Metric3.Checked = True Then wh1 = 3
+                If FRM.RB_Metric1.Checked = True Then wh1 = 3
                 If FRM.RB_Metric2.Checked = True Then wh1 = 4
-                If FRM.RB_Metric1.Checked = True Then wh1 = 5
+                If FRM.RB_Metric3.Checked = True Then wh1 = 5
                 If FRM.RB_Metric4.Checked = True Then wh1 = 6
                 ' ModifyUnitsNew takes zero-based systems, so metric (2) to English (1) is passed
                 ' as 1 to 0.

@@ -77,15 +77,15 @@ Partial Module ModMain
                         For iFASE = 0 To hEn
                             ' Only a name of exactly one space counts as blank. It is replaced in
                             ' the model itself, so this refresh also renames the stage in DS.
-                            If DS(iSTP).Stages.Item(iFASE).Name = " " Then
+                            If DS(iSTP).Stages(iFASE).Name = " " Then
                                 If LangNumber = 1 Then
-                                    DS(iSTP).Stages.Item(iFASE).Name = "Fase " & iFASE
+                                    DS(iSTP).Stages(iFASE).Name = "Fase " & iFASE
                                 Else
-                                    DS(iSTP).Stages.Item(iFASE).Name = "Stage " & iFASE
+                                    DS(iSTP).Stages(iFASE).Name = "Stage " & iFASE
                                 End If
                             End If
 
-                            T = CStr(iFASE) & ": " & DS(iSTP).Stages.Item(iFASE).Name
+                            T = CStr(iFASE) & ": " & DS(iSTP).Stages(iFASE).Name
                             TR.Nodes(j).Nodes(iSTP).Nodes(0).Nodes.Add(T)
                             TR.Nodes(j).Nodes(iSTP).Nodes(0).Nodes(iFASE).ImageIndex = 30
                             TR.Nodes(j).Nodes(iSTP).Nodes(0).Nodes(iFASE).SelectedImageIndex = 30

@@ -338,17 +338,17 @@ Partial Module ModMain
         'Toe results for this stage
         Public ReqToe As Double
         Public ToeFS As Double 'need by decisiom making
-        Public ToeFSrot As Double
+        Public Property ToeFSrot As Double
         Public ToeFSrot_Mdr As Double
         Public ToeFSrot_Mres As Double
-        Public ToeFSpas As Double
+        Public Property ToeFSpas As Double
         Public ToeFSpas_Fdr As Double
         Public ToeFSpas_Fres As Double
-        Public ToeFSembed As Double
-        Public ToeFS_Mob As Double 'need by decisiom making
+        Public Property ToeFSembed As Double
+        Public Property ToeFS_Mob As Double 'need by decisiom making
         Public ToeFSmob_Fdr As Double
         Public ToeFSmob_Fres As Double
-        Public FS_Active As Double 'need by decisiom making
+        Public Property FS_Active As Double 'need by decisiom making
         Public FS_Active_TRUE As Double 'need by decisiom making
         Public FS_Active_Theory As Double 'need by decisiom making
         '_______________________________________________________________________________________

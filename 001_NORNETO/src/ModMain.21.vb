@@ -17,7 +17,7 @@ Imports NORNETO.MODtables
 
 Imports NORNETO.MOD_DesignSections
 Imports NORNETO.MODstages
-Imports NORNETO.MOD_Soils
+Imports NORNETO.MODsoils
 Imports NORNETO.MOD_FiniteElements
 Imports NORNETO.mod_findSections
 Imports NORNETO.MODcompBar

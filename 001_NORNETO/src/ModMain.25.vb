@@ -1,6 +1,4 @@
-Module ModMain
-    Public IsCalculated As Boolean
-    Public EnableWallFrictionAdjust As Boolean
+Partial Module ModMain
 
     Public Function ResultAxesDisplayed(ByRef DS As MOD_DesignSections.DesignSection, ByRef MyN As Integer, ByRef DrawRes() As Boolean) As Boolean
         Dim Result As Boolean = False

@@ -220,26 +220,26 @@ Partial Module ModMain
                 ' on nodes 0, 5, 10 and j on nodes 2, 7, 12.
                 For i = 0 To MyWW.Nd Step 5
                     Y = Yo + (MyG.Ymax - MyWW.EL(i)) * ScaleY
-                    If MyWW.SpLI(i).IsActive.Item(MyN) Then
+                    If MyWW.SpLI(i).IsActive(MyN) Then
                         g.DrawLine(BeddingPen, X2 - 1, Y, X2 + 1, Y)
                         ' The friction angle is stored in radians and shown in degrees with one
                         ' decimal.
-                        g.DrawString("i, c= " & Math.Round(MyWW.SpLI(i).c.Item(MyN), myQuote) & U & ", fr= " & Math.Round(MyWW.SpLI(i).Fr.Item(MyN) * 180 / Math.PI, 1) & " deg", SettingsFont, FillBrush1, X0, Y - 4)
+                        g.DrawString("i, c= " & Math.Round(MyWW.SpLI(i).c(MyN), myQuote) & U & ", fr= " & Math.Round(MyWW.SpLI(i).Fr(MyN) * 180 / Math.PI, 1) & " deg", SettingsFont, FillBrush1, X0, Y - 4)
                     End If
-                    If (MyWW.SpRI(i).IsActive.Item(MyN)) Then
+                    If (MyWW.SpRI(i).IsActive(MyN)) Then
                         g.DrawLine(BeddingPen, X3 - 1, Y, X3 + 1, Y)
-                        g.DrawString("i, c= " & Math.Round(MyWW.SpRI(i).c.Item(MyN), myQuote) & U & ", fr= " & Math.Round(MyWW.SpRI(i).Fr.Item(MyN) * 180 / Math.PI, 1) & " deg", SettingsFont, FillBrush1, X3, Y - 4)
+                        g.DrawString("i, c= " & Math.Round(MyWW.SpRI(i).c(MyN), myQuote) & U & ", fr= " & Math.Round(MyWW.SpRI(i).Fr(MyN) * 180 / Math.PI, 1) & " deg", SettingsFont, FillBrush1, X3, Y - 4)
                     End If
                 Next
                 For i = 2 To MyWW.Nd Step 5
                     Y = Yo + (MyG.Ymax - MyWW.EL(i)) * ScaleY
-                    If MyWW.SpLI(i).IsActive.Item(MyN) Then
+                    If MyWW.SpLI(i).IsActive(MyN) Then
                         g.DrawLine(BeddingPen, X2 - 1, Y, X2 + 1, Y)
-                        g.DrawString("j, c= " & Math.Round(MyWW.SpLJ(i).c.Item(MyN), myQuote) & U & ", fr= " & Math.Round(MyWW.SpLJ(i).Fr.Item(MyN) * 180 / Math.PI, 1) & " deg", SettingsFont, FillBrush1, X0, Y - 4)
+                        g.DrawString("j, c= " & Math.Round(MyWW.SpLJ(i).c(MyN), myQuote) & U & ", fr= " & Math.Round(MyWW.SpLJ(i).Fr(MyN) * 180 / Math.PI, 1) & " deg", SettingsFont, FillBrush1, X0, Y - 4)
                     End If
-                    If (MyWW.SpRI(i).IsActive.Item(MyN)) Then
+                    If (MyWW.SpRI(i).IsActive(MyN)) Then
                         g.DrawLine(BeddingPen, X3 - 1, Y, X3 + 1, Y)
-                        g.DrawString("j, c= " & Math.Round(MyWW.SpRJ(i).c.Item(MyN), myQuote) & U & ", fr= " & Math.Round(MyWW.SpRJ(i).Fr.Item(MyN) * 180 / Math.PI, 1) & " deg", SettingsFont, FillBrush1, X3, Y - 4)
+                        g.DrawString("j, c= " & Math.Round(MyWW.SpRJ(i).c(MyN), myQuote) & U & ", fr= " & Math.Round(MyWW.SpRJ(i).Fr(MyN) * 180 / Math.PI, 1) & " deg", SettingsFont, FillBrush1, X3, Y - 4)
                     End If
                 Next
             Catch ex As Exception
@@ -326,8 +326,8 @@ Partial Module ModMain
                 n = i * 2
                 ' The left spring reactions are negated and the right ones are not, while both
                 ' calls share the same positive scale.
-                Y(n, 0) = -MyWW.SpLI(i).R.Item(MyN)
-                Y(n + 1, 0) = -MyWW.SpLJ(i).R.Item(MyN)
+                Y(n, 0) = -MyWW.SpLI(i).R(MyN)
+                Y(n + 1, 0) = -MyWW.SpLJ(i).R(MyN)
                 Z(n) = MyWW.EL(i)
                 Z(n + 1) = MyWW.EL(i)
             Next
@@ -337,8 +337,8 @@ Partial Module ModMain
             ' identical.
             For i = 0 To MyWW.M.GetUpperBound(0)
                 n = i * 2
-                Y(n, 0) = MyWW.SpRI(i).R.Item(MyN)
-                Y(n + 1, 0) = MyWW.SpRJ(i).R.Item(MyN)
+                Y(n, 0) = MyWW.SpRI(i).R(MyN)
+                Y(n + 1, 0) = MyWW.SpRJ(i).R(MyN)
             Next
             Draw_NewSinglePointGraph(g, 0, Y, Z, 1, MyG, DrawResultsSettings(0), SCLDraw, MyWW.X, Xo, Yo, Show_MinMax, U, 2, FillBrush1, True, MyGS, myQuote, MyFont)
 

@@ -249,7 +249,7 @@ Partial Module ModMain
         P.Top += DZ
         P.Bottom += DZ
     End Sub
-    Public Sub Move_GraphSetting(ByRef G As DEEP.MODgraphs.GraphSetting, DX As Double, DZ As Double)
+    Public Sub Move_GraphSetting(ByRef G As MODgraphs.GraphSetting, DX As Double, DZ As Double)
         G.Xmax += DX
         G.Xmin += DX
         G.Ymax += DZ

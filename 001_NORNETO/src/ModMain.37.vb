@@ -59,7 +59,7 @@ Partial Module ModMain
 #Region "MathConverions"
 
     Public Function TEXT_ToCoordinates(ByRef S As String, ByRef X As Double, ByRef Z As Double, ByRef Y As Double, _
-                                       ByRef SPACEchar As String, ByVal is3D As Boolean, ByRef UseCommaB As Boolean) As Boolean
+                                       ByRef SPACEchar As String, ByVal is3D As Boolean, Optional ByRef UseCommaB As Boolean = True) As Boolean
         Dim Nspace1 As Integer
         Dim Nspace2 As Integer
         Dim StrLength As Integer

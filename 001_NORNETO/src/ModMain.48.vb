@@ -428,8 +428,8 @@ ReStart:
                     ' The trial range is depth × factor × tan(45° - φ/2), the Rankine wedge width,
                     ' with φ in radians. Example: depth 10, φ = 30° (tan 30° ≈ 0.577) and factors
                     ' 0.75/1.25 give 4.33 to 7.22.
-                    W_Min = (myW.EL(I_stem) - myW.EL(I)) * Y1_pi * Tan(Pi / 4.0# - myW.SpRJ(I).Fr(MyN) / 2)
-                    W_Max = (myW.EL(I_stem) - myW.EL(I)) * Y1_ps * Tan(Pi / 4.0# - myW.SpRJ(I).Fr(MyN) / 2)
+                    W_Min = (myW.EL(I_stem) - myW.EL(I)) * Y1_pi * Math.Tan(Pi / 4.0# - myW.SpRJ(I).Fr(MyN) / 2)
+                    W_Max = (myW.EL(I_stem) - myW.EL(I)) * Y1_ps * Math.Tan(Pi / 4.0# - myW.SpRJ(I).Fr(MyN) / 2)
 
                     ' From ten nodes below the discontinuity on, optimization narrows the search
                     ' to ±10% of the depth around the crest W1 found at the previous node. W1
@@ -514,8 +514,8 @@ ReStart:
                     WA(I) = 0.0# : E = 0.0#   'INITIALIZE
 
                     dx = Min(0.25, 0.02 * (myW.EL(I_stem) - myW.EL(I)))  'INCREMENTAL SLOPE BREAK
-                    W_Min = (myW.EL(I_stem) - myW.EL(I)) * Y1_pi * Tan(Pi / 4.0# - myW.SpLJ(I).Fr(MyN) / 2)
-                    W_Max = (myW.EL(I_stem) - myW.EL(I)) * Y1_ps * Tan(Pi / 4.0# - myW.SpLJ(I).Fr(MyN) / 2)
+                    W_Min = (myW.EL(I_stem) - myW.EL(I)) * Y1_pi * Math.Tan(Pi / 4.0# - myW.SpLJ(I).Fr(MyN) / 2)
+                    W_Max = (myW.EL(I_stem) - myW.EL(I)) * Y1_ps * Math.Tan(Pi / 4.0# - myW.SpLJ(I).Fr(MyN) / 2)
 
                     'At tp of wall toe of wall is reversed for depth
                     If I > 5 Then

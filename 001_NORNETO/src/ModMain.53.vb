@@ -8,7 +8,7 @@ Imports NORNETO.MOD_Drive_Pressures
 Imports NORNETO.MOD_Resisting_Pressures
 Imports NORNETO.MOD_Cantilever_Solution
 Imports NORNETO.MOD_FEM_Solution
-Imports NORNETO.MOD_Soils
+Imports NORNETO.MODsoils
 Imports NORNETO.MOD_OneD_Consolidate
 Imports NORNETO.MOD_Load_Distribution
 Imports NORNETO.MOD_Text

@@ -5,7 +5,6 @@ Imports correlationControl
 Imports NORNETO.MODwater
 
 Partial Module ModMain
-    Public Footings() As Footing
     ''================ delete Line Load of a Stage===========================================
     Public Sub Del_Stage_LineLoads(ByRef L() As LineLoad, ByVal MyN As Integer, ByVal nST As Integer)
         Dim I As Integer

@@ -126,7 +126,7 @@ Partial Module ModMain
             End If
 
             TempIteration = "SP" & iSP & "_" & MyN
-            tempModel.GenerateFiles_OneSupportOneStage(MyC.Index, MyS, MySTRS(MyS.Index), iSP, MyN, Steel, MyI, TempFilesFolder,
+            tempModel.Optimize_OneSupportOneStage(MyC.Index, MyS, MySTRS(MyS.Index), iSP, MyN, Steel, MyI, TempFilesFolder,
                                                    tempFileName, TempIteration, PassToAllowableB, False, MyBM)
         Else
             'update variables for code AISC, DIN, or EuroCodes

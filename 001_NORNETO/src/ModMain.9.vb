@@ -4,7 +4,7 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports DEEPEX
 
-Module ModMain
+Partial Module ModMain
     ''' <summary>
     ''' Copies one stage's analysis settings from ST1 into ST2. Plain values are always copied,
     ''' while design codes, custom pressures and custom slope surfaces are copied only when their

@@ -22,6 +22,62 @@ Partial Module ModMain
         End If
     End Sub
 
+    ''' <summary>
+    ''' Converts every design section from unit system OldIndex to NewIndex (zero-based indexes of
+    ''' UnitConvert, i.e. UnitSystem - 1): plan limits, stages of both walls, walls, supports,
+    ''' strip surcharges, line loads and water levels, each with its ModifyUnits_ routine, then sets
+    ''' the unit texts and factors of ProjectInfo and MyInfo for the new system. A part that is
+    ''' missing in a section is skipped.
+    ''' </summary>
+    Public Sub ModifyUnitsNew(ByVal OldIndex As Integer, ByVal NewIndex As Integer, ByRef U() As UnitConversion, ByVal DoRound As Boolean, ByRef DS() As MOD_DesignSections.DesignSection)
+        If OldIndex = NewIndex Then Exit Sub
+        Dim UC As UnitConversion = DetermineUnitConvertor(U(OldIndex), U(NewIndex))
+        Dim NewSystem As Integer = NewIndex + 1
+        Dim i, j As Integer
+        For i = 0 To DS.GetUpperBound(0)
+            ModifyUnits_ProjectInfo(DS(i).ProjectInfo, UC, DoRound)
+            Try
+                ModifyUnits_Stage(DS(i).Stages, UC, DoRound)
+            Catch ex As Exception
+            End Try
+            Try
+                If DS(i).UseRightWall Then ModifyUnits_Stage(DS(i).StagesR, UC, DoRound)
+            Catch ex As Exception
+            End Try
+            Try
+                ModifyUnits_Wall(DS(i).MyWall, UC, DoRound, DS(i))
+            Catch ex As Exception
+            End Try
+            Try
+                For j = 0 To DS(i).Supports.GetUpperBound(0)
+                    ModifyUnits_Supports(DS(i).Supports(j), UC, DoRound, DS(i))
+                Next
+            Catch ex As Exception
+            End Try
+            Try
+                For j = 0 To DS(i).Surcharges.GetUpperBound(0)
+                    ModifyUnits_Surcharges(DS(i).Surcharges(j), UC, DoRound, DS(i))
+                Next
+            Catch ex As Exception
+            End Try
+            Try
+                For j = 0 To DS(i).LineLoads.GetUpperBound(0)
+                    ModifyUnits_LineLoads(DS(i).LineLoads(j), UC, DoRound, DS(i))
+                Next
+            Catch ex As Exception
+            End Try
+            Try
+                For j = 0 To DS(i).Water.GetUpperBound(0)
+                    ModifyUnits_GroundWater(DS(i).Water(j), UC, DoRound, DS(i))
+                Next
+            Catch ex As Exception
+            End Try
+            ' Unit texts, factors and digits of the new system; the converted limits stay.
+            MODprojectInfo.ResetProjectInfo(DS(i).ProjectInfo, NewSystem)
+            DS(i).MyInfo = DS(i).ProjectInfo
+        Next
+    End Sub
+
 
     Public Function PrintWallData(ByVal MyWL As Wall, ByVal MyXo As Integer, ByVal MyYo As Integer, ByRef ev As System.Drawing.Printing.PrintPageEventArgs, ByRef MyInfo As MODprojectInfo.ProjectInformation, ByRef DS As MOD_DesignSections.DesignSection, ByVal MyFontTitle As Font, ByVal MyFontCells As Font) As Integer
         Dim I As Integer

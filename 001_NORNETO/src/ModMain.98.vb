@@ -266,7 +266,7 @@ Partial Module ModMain
                         Try
                             ' Each cell is read inside its own Try so that a missing node or stage
                             ' prints "N/C" in that cell alone. The rest of the row still fills.
-                            Var = CStr(Round(MyWW.SpLI.Item(i).R(MyN) + MyWW.WpresL(i, MyN), 3))
+                            Var = CStr(Round(MyWW.SpLI(i).R(MyN) + MyWW.WpresL(i, MyN), 3))
                         Catch ex As Exception
                             Dim ExVP As Exception = ex
                             Var = "N/C"
@@ -274,7 +274,7 @@ Partial Module ModMain
                         mstring(j1, j) = Var
                         j1 = j1 + 1
                         Try
-                            mstring(j1, j) = CStr(Round(MyWW.SpRI.Item(i).R(MyN) + MyWW.WpresR(i, MyN), 3))
+                            mstring(j1, j) = CStr(Round(MyWW.SpRI(i).R(MyN) + MyWW.WpresR(i, MyN), 3))
                         Catch ex As Exception
                             Dim ExVP As Exception = ex
                             mstring(j1, j) = "N/C"
@@ -282,7 +282,7 @@ Partial Module ModMain
                         j1 = j1 + 1
                     Case 1
                         Try
-                            Var = CStr(Round(MyWW.SpLI.Item(i).R(MyN), 3))
+                            Var = CStr(Round(MyWW.SpLI(i).R(MyN), 3))
                         Catch ex As Exception
                             Dim ExVP As Exception = ex
                             Var = "N/C"
@@ -290,7 +290,7 @@ Partial Module ModMain
                         mstring(j1, j) = Var
                         j1 = j1 + 1
                         Try
-                            mstring(j1, j) = CStr(Round(MyWW.SpRI.Item(i).R(MyN), 3))
+                            mstring(j1, j) = CStr(Round(MyWW.SpRI(i).R(MyN), 3))
                         Catch ex As Exception
                             Dim ExVP As Exception = ex
                             mstring(j1, j) = "N/C"

@@ -133,7 +133,7 @@ Partial Module Reports
 
                 ' The wall is looked up through DesignSections(dsIndex).MyWallIndex(wlIndex). Both
                 ' that index and the wall name from WallSections are printed.
-                If isPhysicalObject Then rb.addLine(0, lstr(105) & DesignSections(dsIndex).MyWallIndex(wlIndex) & ": " & WallSections(DesignSections(dsIndex).MyWallIndex(wlIndex)).Name, SECTION_TEXT_FONT)
+                If isPhysicalObject Then rb.addLine(0, lstr(105) & DesignSections(dsIndex).MyWallIndex(wlIndex) & ": " & ModMain.WallSections(DesignSections(dsIndex).MyWallIndex(wlIndex)).Name, SECTION_TEXT_FONT)
                 '-------------------------------------------------Work Sheet--------------------------------------
 
                 '--------------------------Row #5-----------------------section data text

@@ -19,7 +19,7 @@ Partial Module Reports
         ''' plus the right wall when UseRightWall is set. Returns Nothing when nothing applies or on
         ''' any exception.
         ''' </summary>
-        Public Shared Function wallSections(ByVal dsIndex As Integer, ByVal sections As Boolean) As XtraReport
+        Public Shared Function wallSections(Optional ByVal dsIndex As Integer = 0, Optional ByVal sections As Boolean = True) As XtraReport
             Try
 
                 Dim reportBuilder As New XtraReportBuilder

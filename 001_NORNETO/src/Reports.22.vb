@@ -62,14 +62,14 @@ Partial Module Reports
                         ", Lfix= " + CStr(Math.Round(ds.SoilNails(i).Lfix, 3)) + unit_
                         reportBuilder.addLines(0, nailCaption, SECTION_TEXT_FONT)
                         '-------------------------- Type of Tieback ----------------------------
-                        reportBuilder.addLines(0, lstr(&HC29S) + CStr(ds.SoilNails(i).TiebackIndex) + lstr(&HC2AS) + Tiebacks(ds.SoilNails(i).TiebackIndex).Name, SECTION_TEXT_FONT)
-                        reportBuilder.addLines(0, lstr(&HC2BS) + CStr(Tiebacks(ds.SoilNails(i).TiebackIndex).Dfix) + " " + ds.ProjectInfo.UnitD, SECTION_TEXT_FONT)
+                        reportBuilder.addLines(0, lstr(&HC29S) + CStr(ds.SoilNails(i).TiebackIndex) + lstr(&HC2AS) + ModMain.Tiebacks(ds.SoilNails(i).TiebackIndex).Name, SECTION_TEXT_FONT)
+                        reportBuilder.addLines(0, lstr(&HC2BS) + CStr(ModMain.Tiebacks(ds.SoilNails(i).TiebackIndex).Dfix) + " " + ds.ProjectInfo.UnitD, SECTION_TEXT_FONT)
                         '-------------------------- Strands ------------------------------
-                        reportBuilder.addLines(0, lstr(&HC2CS) + CStr(Tiebacks(ds.SoilNails(i).TiebackIndex).Nstrands) + lstr(&HC2DS), SECTION_TEXT_FONT)
-                        nailCaption = lstr(&HC2ES) + CStr(Math.Round(Tiebacks(ds.SoilNails(i).TiebackIndex).Dstrand, ds.ProjectInfo.RoundDX)) + " " + ds.ProjectInfo.UnitD
+                        reportBuilder.addLines(0, lstr(&HC2CS) + CStr(ModMain.Tiebacks(ds.SoilNails(i).TiebackIndex).Nstrands) + lstr(&HC2DS), SECTION_TEXT_FONT)
+                        nailCaption = lstr(&HC2ES) + CStr(Math.Round(ModMain.Tiebacks(ds.SoilNails(i).TiebackIndex).Dstrand, ds.ProjectInfo.RoundDX)) + " " + ds.ProjectInfo.UnitD
                         ' The internal diameter is printed only when it is positive.
-                        If Tiebacks(ds.SoilNails(i).TiebackIndex).Dinternal > 0.0# Then
-                            nailCaption = nailCaption + lstr(&HC2FS) + CStr(Math.Round(Tiebacks(ds.SoilNails(i).TiebackIndex).Dinternal, ds.ProjectInfo.RoundDX)) + " " + ds.ProjectInfo.UnitD
+                        If ModMain.Tiebacks(ds.SoilNails(i).TiebackIndex).Dinternal > 0.0# Then
+                            nailCaption = nailCaption + lstr(&HC2FS) + CStr(Math.Round(ModMain.Tiebacks(ds.SoilNails(i).TiebackIndex).Dinternal, ds.ProjectInfo.RoundDX)) + " " + ds.ProjectInfo.UnitD
                         End If
                         reportBuilder.addLines(0, nailCaption, SECTION_TEXT_FONT)
                         '-------------------------- Soil nail table ------------------------------

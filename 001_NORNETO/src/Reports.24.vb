@@ -342,7 +342,7 @@ Partial Module Reports
             Try
                 ' This is the last index of Struts, not of active struts only. Every strut is
                 ' listed.
-                Dim lastActiveIndex = Struts.GetUpperBound(0)
+                Dim lastActiveIndex = ModMain.Struts.GetUpperBound(0)
 
                 With report.addLine(SECTION_TITLE_LEFT, 600, ReportContent.getBlock("Struts", "title"), SECTION_TITLE_FONT)
                     .Borders = BorderSide.Bottom
@@ -419,49 +419,49 @@ Partial Module Reports
                 dataStruts(17, 1) = "(" & GeneralInfo.UnitFy & ")"
 
                 For j As Integer = 0 To lastActiveIndex
-                    If Struts(j).IsBeam Or Struts(j).IsCustom Then
+                    If ModMain.Struts(j).IsBeam Or ModMain.Struts(j).IsCustom Then
 
-                        dataStruts(0, j + 2) = Struts(j).Name
-                        dataStruts(1, j + 2) = Struts(j).Section
+                        dataStruts(0, j + 2) = ModMain.Struts(j).Name
+                        dataStruts(1, j + 2) = ModMain.Struts(j).Section
                         ' Math.Round uses round-half-to-even by default. Round(12.5, 0) gives 12,
                         ' not 13, and Round(2.125, 2) gives 2.12.
-                        dataStruts(2, j + 2) = Math.Round(Struts(j).W, 1).ToString
-                        dataStruts(3, j + 2) = Math.Round(Struts(j).A, 2).ToString
-                        dataStruts(4, j + 2) = Math.Round(Struts(j).D, 1).ToString
-                        dataStruts(5, j + 2) = Math.Round(Struts(j).tw, 3).ToString
-                        dataStruts(6, j + 2) = Math.Round(Struts(j).bf, 3).ToString
-                        dataStruts(7, j + 2) = Math.Round(Struts(j).tf, 3).ToString
-                        dataStruts(8, j + 2) = Math.Round(Struts(j).k, 3).ToString
-                        dataStruts(9, j + 2) = Math.Round(Struts(j).Ixx, 0).ToString
-                        dataStruts(10, j + 2) = Math.Round(Struts(j).Sxx, 1).ToString
-                        dataStruts(11, j + 2) = Math.Round(Struts(j).rX, 2).ToString
-                        dataStruts(12, j + 2) = Math.Round(Struts(j).Iyy, 0).ToString
-                        dataStruts(13, j + 2) = Math.Round(Struts(j).Syy, 1).ToString
-                        dataStruts(14, j + 2) = Math.Round(Struts(j).rY, 2).ToString
-                        dataStruts(15, j + 2) = Math.Round(Struts(j).rT, 2).ToString
-                        dataStruts(16, j + 2) = Math.Round(Struts(j).Cw, 1).ToString
-                        dataStruts(17, j + 2) = Math.Round(Struts(j).Fy, 1).ToString
+                        dataStruts(2, j + 2) = Math.Round(ModMain.Struts(j).W, 1).ToString
+                        dataStruts(3, j + 2) = Math.Round(ModMain.Struts(j).A, 2).ToString
+                        dataStruts(4, j + 2) = Math.Round(ModMain.Struts(j).D, 1).ToString
+                        dataStruts(5, j + 2) = Math.Round(ModMain.Struts(j).tw, 3).ToString
+                        dataStruts(6, j + 2) = Math.Round(ModMain.Struts(j).bf, 3).ToString
+                        dataStruts(7, j + 2) = Math.Round(ModMain.Struts(j).tf, 3).ToString
+                        dataStruts(8, j + 2) = Math.Round(ModMain.Struts(j).k, 3).ToString
+                        dataStruts(9, j + 2) = Math.Round(ModMain.Struts(j).Ixx, 0).ToString
+                        dataStruts(10, j + 2) = Math.Round(ModMain.Struts(j).Sxx, 1).ToString
+                        dataStruts(11, j + 2) = Math.Round(ModMain.Struts(j).rX, 2).ToString
+                        dataStruts(12, j + 2) = Math.Round(ModMain.Struts(j).Iyy, 0).ToString
+                        dataStruts(13, j + 2) = Math.Round(ModMain.Struts(j).Syy, 1).ToString
+                        dataStruts(14, j + 2) = Math.Round(ModMain.Struts(j).rY, 2).ToString
+                        dataStruts(15, j + 2) = Math.Round(ModMain.Struts(j).rT, 2).ToString
+                        dataStruts(16, j + 2) = Math.Round(ModMain.Struts(j).Cw, 1).ToString
+                        dataStruts(17, j + 2) = Math.Round(ModMain.Struts(j).Fy, 1).ToString
 
-                    ElseIf Struts(j).IsPipe Then
+                    ElseIf ModMain.Struts(j).IsPipe Then
 
-                        dataStruts(0, j + 2) = Struts(j).Name
-                        dataStruts(1, j + 2) = Struts(j).Section
-                        dataStruts(2, j + 2) = Math.Round(Struts(j).W, 1).ToString
-                        dataStruts(3, j + 2) = Math.Round(Struts(j).A, 2).ToString
-                        dataStruts(4, j + 2) = Math.Round(Struts(j).D, 1).ToString
-                        dataStruts(5, j + 2) = Math.Round(Struts(j).tP, 3).ToString
+                        dataStruts(0, j + 2) = ModMain.Struts(j).Name
+                        dataStruts(1, j + 2) = ModMain.Struts(j).Section
+                        dataStruts(2, j + 2) = Math.Round(ModMain.Struts(j).W, 1).ToString
+                        dataStruts(3, j + 2) = Math.Round(ModMain.Struts(j).A, 2).ToString
+                        dataStruts(4, j + 2) = Math.Round(ModMain.Struts(j).D, 1).ToString
+                        dataStruts(5, j + 2) = Math.Round(ModMain.Struts(j).tP, 3).ToString
                         dataStruts(6, j + 2) = ""
                         dataStruts(7, j + 2) = ""
                         dataStruts(8, j + 2) = ""
-                        dataStruts(9, j + 2) = Math.Round(Struts(j).Ixx, 0).ToString
-                        dataStruts(10, j + 2) = Math.Round(Struts(j).Sxx, 1).ToString
-                        dataStruts(11, j + 2) = Math.Round(Struts(j).rX, 2).ToString
-                        dataStruts(12, j + 2) = Math.Round(Struts(j).Iyy, 0).ToString
-                        dataStruts(13, j + 2) = Math.Round(Struts(j).Syy, 1).ToString
-                        dataStruts(14, j + 2) = Math.Round(Struts(j).rY, 2).ToString
-                        dataStruts(15, j + 2) = Math.Round(Struts(j).rT, 2).ToString
+                        dataStruts(9, j + 2) = Math.Round(ModMain.Struts(j).Ixx, 0).ToString
+                        dataStruts(10, j + 2) = Math.Round(ModMain.Struts(j).Sxx, 1).ToString
+                        dataStruts(11, j + 2) = Math.Round(ModMain.Struts(j).rX, 2).ToString
+                        dataStruts(12, j + 2) = Math.Round(ModMain.Struts(j).Iyy, 0).ToString
+                        dataStruts(13, j + 2) = Math.Round(ModMain.Struts(j).Syy, 1).ToString
+                        dataStruts(14, j + 2) = Math.Round(ModMain.Struts(j).rY, 2).ToString
+                        dataStruts(15, j + 2) = Math.Round(ModMain.Struts(j).rT, 2).ToString
                         dataStruts(16, j + 2) = ""
-                        dataStruts(17, j + 2) = Math.Round(Struts(j).Fy, 1).ToString
+                        dataStruts(17, j + 2) = Math.Round(ModMain.Struts(j).Fy, 1).ToString
 
                     Else
                         ' Only columns 2 to 17 are blanked here. Name and Section are not assigned

@@ -103,7 +103,7 @@ Partial Module Reports
                 Dim z As Single = CSng(pageWidth()) / CSng(w)
                 For i = 0 To columnWidths.GetUpperBound(0)
                     ' Floor keeps the scaled total from exceeding the page width.
-                    columnWidths(i) = Floor(columnWidths(i) * z)
+                    columnWidths(i) = Math.Floor(columnWidths(i) * z)
                 Next
             End If
             Dim rep As New XtraReports.UI.XtraReport

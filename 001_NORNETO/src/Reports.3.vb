@@ -51,7 +51,7 @@ Partial Module Reports
     ''' <param name="pageBreakBefore">Inserts a page break before</param>
     ''' <param name="pageBreakAfter">Inserts a page break after</param>
     ''' <returns>Successful</returns>
-    Public Function insertReport(ByRef report As XtraReport, ByRef subReportSource As XtraReport, ByVal y As Integer, ByVal pageBreakBefore As Boolean, ByVal pageBreakAfter As Boolean) As Boolean
+    Public Function insertReport(ByRef report As XtraReport, ByRef subReportSource As XtraReport, ByVal y As Integer, Optional ByVal pageBreakBefore As Boolean = False, Optional ByVal pageBreakAfter As Boolean = False) As Boolean
         'Double check if detail section is there
         Dim db As DetailBand = report.Bands.GetBandByType(GetType(DetailBand))
         ' A report without a detail band gets one, so the sub-report always has a band to sit in.

@@ -59,7 +59,7 @@ Partial Module Reports
 
                     Case ReportTemplate.SectionsCollection.sectionToIndex.summary
                         Dim res3 As DevExpress.XtraReports.UI.XtraReport
-                        res3 = SubReport.summaryPage(templ, 0, True, , OptionIncludeWallElementsB)
+                        res3 = SubReport.summaryPage(templ, 0, True, False, OptionIncludeWallElementsB)
                         insertReport(res2, res3, sby)
                         sby += 32
 

@@ -199,7 +199,7 @@ Partial Module Reports
         End Function
 
 
-        Public Overloads Shared Function coverPage(ByVal dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Public Overloads Shared Function coverPage(Optional ByVal dsIndex As Integer = -1) As DevExpress.XtraReports.UI.XtraReport
             Dim rb As New Reports.XtraReportBuilder
             Const sv As String = "Cover"
             Try

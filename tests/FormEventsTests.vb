@@ -1,0 +1,148 @@
+Public Class FormEventsTests
+
+    ' Raises a protected Control event method (OnValidating, OnValidated, OnClick) the way the
+    ' focus change or the mouse does.
+    Private Shared Sub Raise(ByVal C As Control, ByVal Method As String, ByVal e As EventArgs)
+        GetType(Control).GetMethod(Method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, New Object() {e})
+    End Sub
+
+    ' Runs a WinForms scenario on an STA thread (dialogs run modally inside their constructors).
+    Private Shared Sub RunSta(ByVal Body As Action)
+        Dim Failure As Exception = Nothing
+        Dim T As New System.Threading.Thread(
+            Sub()
+                Try
+                    Body()
+                Catch ex As Exception
+                    Failure = ex
+                End Try
+            End Sub)
+        T.SetApartmentState(System.Threading.ApartmentState.STA)
+        T.Start()
+        Assert.True(T.Join(120000), "the dialog did not close")
+        If Failure IsNot Nothing Then Throw New Exception("form test failed", Failure)
+    End Sub
+
+    ' A new US-unit project as CreateNewProject sets it up: default wall, one boring, one stage,
+    ' materials and rebars; the wall is also wall section 0 (what FRM_Wall edits).
+    Private Shared Sub NewProject()
+        Dim DS As DesignSection
+        Dim Unit As Integer = 1
+        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
+        MODprojectInfo.ResetProjectInfo(DS.MyInfo, Unit)
+        MODprojectInfo.ResetProjectInfo(DS.ProjectInfo, Unit)
+        MODprojectInfo.GeneralInfo = DS.MyInfo
+        ModMain.SetDefaultGlobal(DS.GlobalXY, DS.MyInfo)
+        DS.Name = "Base model"
+        MOD_Materials.SetDefaultMaterials(Unit)
+        MODsoils.ResetSoils(MODprojectInfo.GeneralInfo)
+        ModBorings.ResetBorings()
+        MOD_Concrete.SetUpUSrebars(MODprojectInfo.GeneralInfo.UnitSystem)
+        MOD_Concrete.SetUpDesignCodes()
+        ReDim DS.MyWall(0)
+        ReDim DS.RT_Wal(0)
+        ReDim DS.Surfaces(0)
+        ReDim DS.Surfaces(0).Px(0)
+        ReDim DS.Surfaces(0).Pz(0)
+        ReDim DS.DEEP_RED(0)
+        MOD_Concrete.SetDefaultConcreteCodes()
+        ModMain.SetUpDefaultWall(DS.MyWall(0), MODprojectInfo.GeneralInfo, 0)
+        ModBorings.DetermineSurface(DS.Surfaces(0), True, DS.MyWall(0), DS.GlobalXY, DS.MyInfo, ModBorings.Borings)
+        ModBorings.DetermineLayers(DS.Surfaces, True, DS.MyWall(0), DS.GlobalXY, DS.MyInfo, ModBorings.Borings)
+        ModMain.SetUpDefaultStages(DS.Stages, DS.Nstages, DS)
+        ReDim DS.Water(0)
+        MODwater.ResetWater(DS.Water, DS, MODprojectInfo.GeneralInfo)
+        DS.BoringIndex = 1
+        ReDim ModMain.DesignSections(0)
+        ModMain.DesignSections(0) = DS
+        ModMain.nDesignSection = 0
+        ModMain.IsCalculated = False
+        ReDim ModMain.WallSections(0)
+        ModMain.CopyWall(DS.MyWall(0), ModMain.WallSections(0), 0, True, False, False, False, False, ModMain.DesignSections(0), False, 0, False, False, False, 0, False)
+    End Sub
+
+    ' FRM_Wall (opened on wall section 0 as the main window does): a negative setback Lb is
+    ' refused (Validating cancels and the error mark shows); a valid one clears the mark and,
+    ' after OK, is in the wall section the dialog returns. GetWall does not read this box, so
+    ' only the Validated handler can have stored it.
+    <Fact>
+    Public Sub Wall_NegativeRefused_ValidStoredInReturnedWall()
+        RunSta(
+            Sub()
+                NewProject()
+                Dim Refused As Boolean = False, RefusedMark As String = "", ClearedMark As String = Nothing
+                Dim AcceptedCancel As Boolean = True
+                Dim Ticks As Integer = 0
+                Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler Tm.Tick,
+                    Sub()
+                        Ticks += 1
+                        Dim F As FRM_Wall = Application.OpenForms.OfType(Of FRM_Wall)().FirstOrDefault()
+                        If F Is Nothing OrElse Not F.Visible Then
+                            If Ticks > 300 Then Tm.Stop()
+                            Exit Sub
+                        End If
+                        Tm.Stop()
+                        Try
+                            F.TXT_Lb.Text = "-3"
+                            Dim e1 As New System.ComponentModel.CancelEventArgs
+                            Raise(F.TXT_Lb, "OnValidating", e1)
+                            Refused = e1.Cancel
+                            RefusedMark = F.ErrorProvider1.GetError(F.TXT_Lb)
+
+                            F.TXT_Lb.Text = "7.5"
+                            Dim e2 As New System.ComponentModel.CancelEventArgs
+                            Raise(F.TXT_Lb, "OnValidating", e2)
+                            AcceptedCancel = e2.Cancel
+                            If Not e2.Cancel Then Raise(F.TXT_Lb, "OnValidated", EventArgs.Empty)
+                            ClearedMark = F.ErrorProvider1.GetError(F.TXT_Lb)
+                            F.BTNOk.PerformClick()
+                        Finally
+                            ' If OK did not close it, Cancel does, so the test cannot hang.
+                            If F.Visible Then F.BTNCancel.PerformClick()
+                        End Try
+                    End Sub
+                Tm.Start()
+
+                Dim Pressed As Boolean = False
+                Dim Frm As New FRM_Wall(False, 0, Pressed)
+                Tm.Dispose()
+
+                Assert.True(Refused)
+                Assert.NotEqual("", RefusedMark)
+                Assert.False(AcceptedCancel)
+                Assert.Equal("", ClearedMark)
+                Assert.True(Pressed)
+                Assert.Equal(7.5, ModMain.WallSections(0).Lb)
+            End Sub)
+    End Sub
+
+    ' FRM_Wizard: Next steps to the following page and Previous back, and Previous shows only
+    ' after the first page. (The export constructor builds the wizard without showing it.)
+    <Fact>
+    Public Sub Wizard_NextAndPrevious_StepThroughPages()
+        RunSta(
+            Sub()
+                Dim F As New FRM_Wizard(New Xml.XmlDocument, Nothing)
+                Try
+                    Dim nPages As Integer = F.TBC_Wizard.TabCount
+                    Assert.True(nPages > 2)
+                    F.TBC_Wizard.SelectedIndex = 0
+                    Raise(F.BTN_Next, "OnClick", EventArgs.Empty)
+                    Assert.Equal(1, F.TBC_Wizard.SelectedIndex)
+                    Raise(F.BTN_Next, "OnClick", EventArgs.Empty)
+                    Assert.Equal(2, F.TBC_Wizard.SelectedIndex)
+                    Raise(F.BTN_Previous, "OnClick", EventArgs.Empty)
+                    Assert.Equal(1, F.TBC_Wizard.SelectedIndex)
+                    Raise(F.BTN_Previous, "OnClick", EventArgs.Empty)
+                    Assert.Equal(0, F.TBC_Wizard.SelectedIndex)
+                    ' On the first page Previous does nothing.
+                    Raise(F.BTN_Previous, "OnClick", EventArgs.Empty)
+                    Assert.Equal(0, F.TBC_Wizard.SelectedIndex)
+                Finally
+                    F.Dispose()
+                End Try
+            End Sub)
+    End Sub
+
+End Class

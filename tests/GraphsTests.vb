@@ -1,0 +1,66 @@
+Public Class GraphsTests
+
+    ' The section view sets its GraphSetting up as FormMainNew does (SetDefaultGlobal from the
+    ' project box, then SetDrawingScales for the drawing area and origin). A ground surface drawn
+    ' through DrawDataSeries must then lie on the pixel row of its elevation, and a dimension line
+    ' drawn below it must show up MyOffset pixels off the measured points.
+    <Fact>
+    Public Sub SectionView_DrawsSurfaceAndDimensionWhereTheScalesPutThem()
+        Dim Info As MODprojectInfo.ProjectInformation
+        Info.Left = 0 : Info.Right = 40 : Info.Top = 100 : Info.Bottom = 80
+        Dim GR As New MODgraphs.GraphSetting
+        ModMain.SetDefaultGlobal(GR, Info)
+        Dim Xo As Integer = 40, Zo As Integer = 50
+        MODgraphs.SetDrawingScales(GR, 440, 250, Xo, Zo)  ' 400 px for 40 m, 200 px for 20 m
+        Assert.Equal(10.0, GR.ScaleX, 6)
+        Assert.Equal(10.0, GR.ScaleY, 6)
+
+        Dim D As New MODgraphs.DataSeriesSettings
+        MODgraphs.DefaultSingleDataSeriesSettings(D, Color.Red)
+        D.MyPen.Width = 3
+        Dim Surface(1) As ModMain.Dpoint
+        Surface(0).X = 0 : Surface(0).Y = 95
+        Surface(1).X = 40 : Surface(1).Y = 95
+
+        Dim bmp As New Bitmap(500, 320)
+        Dim g As Graphics = Graphics.FromImage(bmp)
+        Try
+            g.Clear(Color.White)
+            MODgraphs.DrawDataSeries(g, Xo, Zo, D, GR, Surface, -1, New Font("Arial", 8))
+            ' elevation 95 is 5 m below the top: row 50 + 5 * 10 = 100
+            Assert.Equal(Color.Red.ToArgb, bmp.GetPixel(240, 100).ToArgb)
+            Assert.Equal(Color.White.ToArgb, bmp.GetPixel(240, 95).ToArgb)
+            Assert.Equal(Color.White.ToArgb, bmp.GetPixel(240, 105).ToArgb)
+
+            ' 10 m wide dimension between x = 10 and x = 20 at elevation 90 (row 150), 10 px off
+            Dim x1 As Double = GR.ToPixelX(Xo, 10), x2 As Double = GR.ToPixelX(Xo, 20), z As Double = GR.ToPixelY(Zo, 90)
+            MODgraphs.DrawDimension(g, x1, z, x2, z, 10, 0, " ", Color.Blue, New Font("Arial", 8))
+            Assert.Equal(Color.Blue.ToArgb, bmp.GetPixel(190, 160).ToArgb)
+            Assert.Equal(Color.White.ToArgb, bmp.GetPixel(190, 150).ToArgb)
+        Finally
+            g.Dispose()
+            bmp.Dispose()
+        End Try
+    End Sub
+
+    ' With no translation file for the language, InitFormLocale must leave the form's own
+    ' (English) texts as the designer set them.
+    <Fact>
+    Public Sub InitFormLocale_KeepsOwnTextsWithoutTranslationFile()
+        Dim F As New Form, B As New Button
+        Try
+            F.Name = "FRM_LocaleTest" : F.Text = "Wall data"
+            B.Name = "BTN_OK" : B.Text = "OK"
+            F.Controls.Add(B)
+            MOD_Localization.Lang.initialize()
+            MOD_Localization.SetCurrentLanguage(1)
+            MOD_Localization.InitFormLocale(F)
+            Assert.Equal("Wall data", F.Text)
+            Assert.Equal("OK", B.Text)
+        Finally
+            F.Dispose()
+        End Try
+        MOD_Localization.SetCurrentLanguage(0)
+    End Sub
+
+End Class

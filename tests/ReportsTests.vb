@@ -1,0 +1,98 @@
+Public Class ReportsTests
+
+    ' Two reports go into the project text the way GetMyInputToText_V7_1 writes them (upper bound
+    ' line, then PrintReport_ToString per report) and come back through String_ToPrintReport in
+    ' the loop of the project reader; every field must read back equal and the reader must stop
+    ' exactly at the end of what was written (the slope-detail block follows there).
+    <Fact>
+    Public Sub PrintReports_RoundTripThroughProjectText()
+        Dim DIVchar As String = "~"
+        Dim Reps() As MOD_Reports.PrintReport
+        MOD_Reports.SetDefaultPrintReports(Reps)
+        ReDim Preserve Reps(1)
+        Reps(1).Detail = New Integer() {4, 5, 6}
+        Reps(1).nSTEP = 5
+        ReDim Reps(1).graph(1)
+        Reps(1).graph(0).IncludedGR = New Integer() {0, 3}
+        ' graph(1) left without codes
+
+        Dim AA As String = ""
+        AA = AA & Reps.GetUpperBound(0) & vbCrLf
+        For k As Integer = 0 To Reps.GetUpperBound(0)
+            MOD_Reports.PrintReport_ToString(Reps(k), AA, DIVchar)
+        Next
+        Dim tail As String = "SLOPE" & vbCrLf
+        AA = AA & tail
+
+        Dim n As Integer = 0
+        Dim s As String = ModMain.GetTextToChar(AA, n, AA.Length - 1, vbCrLf, True)
+        Dim i2 As Integer = CInt(s)
+        n = n + s.Length + 2
+        Dim R(i2) As MOD_Reports.PrintReport
+        For i1 As Integer = 0 To i2
+            n = MOD_Reports.String_ToPrintReport(R(i1), n, AA, DIVchar)
+        Next
+
+        Assert.Equal(1, i2)
+        Assert.Equal(AA.Length - tail.Length, n)
+        For k As Integer = 0 To 1
+            Assert.Equal(Reps(k).Detail, R(k).Detail)
+            Assert.Equal(Reps(k).nSTEP, R(k).nSTEP)
+            Assert.Equal(Reps(k).graph.Length, R(k).graph.Length)
+            For g As Integer = 0 To Reps(k).graph.GetUpperBound(0)
+                Assert.Equal(Reps(k).graph(g).IncludedGR, R(k).graph(g).IncludedGR)
+            Next
+        Next
+    End Sub
+
+    ' The steel check of a wall: PassWallResultsToActFile names the element of each stage in its
+    ' ELEM records; the checker reports a summary line per element (.SIN), which the existing
+    ' AnalyzeSteelWorldResultString parses (stage after "_", ratios at columns 71 and 88).
+    ' ReadResult_OneWall must put the larger ratio of each stage's line on every node of that
+    ' stage, and only for the lines of this wall.
+    <Fact>
+    Public Sub WallActionFileElements_ReadBackFromCheckerSummary()
+        Dim W As New ModMain.Wall
+        Dim Nd As Integer = 2, nST As Integer = 1
+        W.WallType = 0 : W.S = 1.0 : W.Nd = Nd
+        ReDim W.EL(Nd), W.P(Nd, nST), W.M(Nd, nST), W.VI(Nd, nST), W.VJ(Nd, nST), W.StressCheck(Nd, nST)
+        For i As Integer = 0 To Nd
+            W.EL(i) = 100 - 2 * i
+            For k As Integer = 0 To nST
+                W.P(i, k) = 1 + i : W.M(i, k) = 10 * (i + 1) * (k + 1) : W.VI(i, k) = 5 : W.VJ(i, k) = -5
+            Next
+        Next
+
+        Dim SW As New MOD_SteelWorld.SteelWorld
+        Dim act As String = SW.PassWallResultsToActFile(W, "WL0")
+        Dim names As New List(Of String)
+        For Each line As String In act.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.None)
+            If line.StartsWith("ELEM") Then names.Add(line.Substring(10, 19).Trim())
+        Next
+        Assert.Equal(New String() {"WL0_0", "WL0_1"}, names.ToArray())
+
+        ' checker summary lines for these elements, plus one of another wall
+        Dim ratios(,) As Double = {{0.512, 0.734}, {0.9, 0.25}}
+        Dim sin As New List(Of String)
+        For k As Integer = 0 To 1
+            sin.Add(SinLine(names(k), ratios(k, 0), ratios(k, 1)))
+        Next
+        sin.Add(SinLine("WL1_0", 5.0, 5.0))
+        Dim TS() As String = sin.ToArray()
+
+        SW.ReadResult_OneWall("WL0", W, TS)
+        For k As Integer = 0 To nST
+            For i As Integer = 0 To Nd
+                Assert.Equal(Math.Max(ratios(k, 0), ratios(k, 1)), W.StressCheck(i, k), 3)
+            Next
+        Next
+    End Sub
+
+    Private Shared Function SinLine(ByVal elem As String, ByVal r1 As Double, ByVal r2 As Double) As String
+        Dim s As String = (elem & " ").PadRight(70)
+        s = s & r1.ToString("0.000", Globalization.CultureInfo.CurrentCulture).PadRight(17)
+        s = s & r2.ToString("0.000", Globalization.CultureInfo.CurrentCulture).PadRight(10)
+        Return s
+    End Function
+
+End Class

@@ -1,0 +1,121 @@
+Public Class SlopeTests
+
+    ' A new project as CreateNewProject sets it up (metric units, the default boring of one soil),
+    ' with a 6 m cut on the right of the wall line in stage 0, the wall taken out and the water
+    ' table far below the model: a plain slope in one soil.
+    Private Function SimpleSlope() As DesignSection
+        Dim DS As DesignSection
+        Dim Unit As Integer = 2
+        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
+        MODprojectInfo.ResetProjectInfo(DS.MyInfo, Unit)
+        MODprojectInfo.ResetProjectInfo(DS.ProjectInfo, Unit)
+        MODprojectInfo.GeneralInfo = DS.MyInfo
+        ModMain.SetDefaultGlobal(DS.GlobalXY, DS.MyInfo)
+        DS.ProjectInfo = DS.MyInfo
+        DS.UseRightWall = False
+        DS.UseCustomLineMode = False
+        MODsoils.ResetSoils(MODprojectInfo.GeneralInfo)
+        ModBorings.ResetBorings()
+        MOD_SoilCodes.Set_DefaultSoilCodes(MOD_SoilCodes.SoilCodes)
+        ReDim DS.MyWall(0)
+        ReDim DS.Surfaces(0)
+        ReDim DS.Surfaces(0).Px(0)
+        ReDim DS.Surfaces(0).Pz(0)
+        ModMain.SetUpDefaultWall(DS.MyWall(0), MODprojectInfo.GeneralInfo, 0)
+        ModBorings.DetermineSurface(DS.Surfaces(0), True, DS.MyWall(0), DS.GlobalXY, DS.MyInfo, ModBorings.Borings)
+        ModBorings.DetermineLayers(DS.Surfaces, True, DS.MyWall(0), DS.GlobalXY, DS.MyInfo, ModBorings.Borings)
+        ModMain.SetUpDefaultStages(DS.Stages, DS.Nstages, DS)
+        For i As Integer = 0 To DS.Stages(0).SurfaceR.GetUpperBound(0)
+            DS.Stages(0).SurfaceR(i).Y = DS.MyWall(0).Top - 6
+        Next
+        ReDim DS.Water(0)
+        MODwater.ResetWater(DS.Water, DS, MODprojectInfo.GeneralInfo)
+        DS.Water(0).Z(0) = DS.MyWall(0).Top - 1000
+        DS.Water(0).Zexc(0) = DS.MyWall(0).Top - 1000
+        DS.MyWall(0).IsActive(0) = False
+        DS.Stages(0).WallIsActive = False
+        ReDim DS.SlopeSR(0)
+        MOD_SlopeStabl.DefaultSlopeSearch(DS.SlopeSR(0), DS)
+        DS.SlopeSR(0).UseWallShear = False
+        DS.BoringIndex = 1
+        DS.Stages(0).AnalyzeSlopeStability = True
+        ModMain.EnableSlopeItems = True
+        Return DS
+    End Function
+
+    Private Function CriticalFS(ByRef DS As DesignSection) As Double
+        Dim S As New MOD_SlopeStabl.SlidingSurface
+        S.CalculateForOneStage(0, DS, New TextBox)
+        Assert.True(DS.Stages(0).SlopeStabIsCalculated)
+        Assert.True(DS.Stages(0).SlopeSur.FSrotExists)
+        Return DS.Stages(0).SlopeSur.FSrot
+    End Function
+
+    ' The search keeps the lowest FS of its trial surfaces (also held by the critical centre), and
+    ' that FS belongs to the critical surface: Bishop's routine run again on the kept slices and
+    ' moments gives the same value within its iteration tolerance. A soil with 10 degrees more
+    ' friction gives a higher critical FS.
+    <Fact>
+    Public Sub SimpleSlope_CriticalSurfaceFS_AndStrongerSoilIsSafer()
+        Dim DS As DesignSection = SimpleSlope()
+        Dim FS1 As Double = CriticalFS(DS)
+        Assert.True(FS1 > 0)
+        ' The critical centre carries the same minimum.
+        Assert.Equal(FS1, DS.Stages(0).SLPcrit.FSrot, 6)
+        Dim SF As MOD_SlopeStabl.SlidingSurface = DS.Stages(0).SlopeSur
+        Assert.True(SF.Slices.Length > 0)
+        ' Bishop's iteration (SlopeSearch.Type 0) run again on the kept slices and moments.
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        SF.Slope_Bishop(0, DS, SF, DS.SlopeSR(0), ModBorings.Borings(1), SF.DR_Side, DS.Stages(0).SLPcrit, SF.YlimMIN, SF.YlimMax,
+                        DS.ProjectInfo.UnitSystem, MODsoils.Soils, Code)
+        Assert.True(SF.FSrotExists)
+        Assert.InRange(SF.FSrot, FS1 * 0.98, FS1 * 1.02)
+
+        Dim DS2 As DesignSection = SimpleSlope()
+        Dim s1 As Integer = ModBorings.Borings(1).Layers(1)
+        MODsoils.Soils(s1).FR = MODsoils.Soils(s1).FR + 10
+        Dim FS2 As Double = CriticalFS(DS2)
+        Assert.True(FS2 > FS1)
+    End Sub
+
+    ' Soil nails written by SoilNailsToString come back through SoilNailsFromString with the same
+    ' geometry and stage settings, and the reader stops right after the block.
+    <Fact>
+    Public Sub SoilNails_RoundTripThroughProjectText()
+        Dim caS As String = "~"
+        Dim Ver As Double = 9.041
+        Dim DS As DesignSection
+        ReDim DS.SoilNails(1)
+        DS.SoilNails(0) = New MOD_SlopeStabl.SoilNail(1, 0, 0.0, 100.0, 8.0, 96.0, 0)
+        DS.SoilNails(0).Name = "Nail 1"
+        DS.SoilNails(1) = New MOD_SlopeStabl.SoilNail(1, 1, 0.0, 98.5, 9.5, 94.0, 0)
+        DS.SoilNails(1).Name = "Nail 2"
+        DS.SoilNails(1).S = 1.25
+        DS.SoilNails(1).PlateIndex = 3
+
+        Dim e As String = "before" & vbCrLf
+        Dim n As Integer = e.Length
+        MOD_SlopeStabl.SoilNailsToString(DS, caS, e, Ver)
+        e &= "after" & vbCrLf
+
+        Dim DS2 As DesignSection
+        MOD_SlopeStabl.SoilNailsFromString(e, n, DS2, caS, Ver)
+
+        Assert.Equal(1, DS2.SoilNails.GetUpperBound(0))
+        For i As Integer = 0 To 1
+            Assert.Equal(DS.SoilNails(i).Name, DS2.SoilNails(i).Name)
+            Assert.Equal(DS.SoilNails(i).X, DS2.SoilNails(i).X)
+            Assert.Equal(DS.SoilNails(i).Z, DS2.SoilNails(i).Z)
+            Assert.Equal(DS.SoilNails(i).X2, DS2.SoilNails(i).X2)
+            Assert.Equal(DS.SoilNails(i).Z2, DS2.SoilNails(i).Z2)
+            Assert.Equal(DS.SoilNails(i).Angle, DS2.SoilNails(i).Angle)
+            Assert.Equal(DS.SoilNails(i).S, DS2.SoilNails(i).S)
+            Assert.Equal(DS.SoilNails(i).PlateIndex, DS2.SoilNails(i).PlateIndex)
+            Assert.Equal(DS.SoilNails(i).IsActive, DS2.SoilNails(i).IsActive)
+        Next
+        Assert.Equal("after", e.Substring(n, 5))
+    End Sub
+
+End Class

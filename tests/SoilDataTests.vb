@@ -1,0 +1,37 @@
+Public Class SoilDataTests
+
+    ' The project settings and soils a new project starts with (CreateNewProject): one design
+    ' section with the project information of unit system 1 and the eight default soils.
+    Private Sub NewProject()
+        Dim Unit As Integer = 1
+        ReDim ModMain.DesignSections(0)
+        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
+        MODprojectInfo.ResetProjectInfo(ModMain.DesignSections(0).MyInfo, Unit)
+        MODprojectInfo.ResetProjectInfo(ModMain.DesignSections(0).ProjectInfo, Unit)
+        MODprojectInfo.GeneralInfo = ModMain.DesignSections(0).MyInfo
+        MODsoils.ResetSoils(MODprojectInfo.GeneralInfo)
+        ModMain.IsCalculated = False
+    End Sub
+
+    ' The soil editor opened on soil 2 shows that soil's friction angle; a new angle entered and
+    ' confirmed with OK is written to that soil of the project, and only to it.
+    <Fact>
+    Public Sub OK_WritesFrictionAngleToSoil()
+        NewProject()
+        Dim FR2 As Double = MODsoils.Soils(2).FR
+        Dim FR3 As Double = MODsoils.Soils(3).FR
+        Dim F As New SoilData(0, 2, False)
+        Try
+            F.Show()
+            Assert.Equal(CStr(FR2), F.TXT_FR.Text)
+            Assert.Equal(MODsoils.Soils(2).Name, F.TXT_Name.Text)
+            F.TXT_FR.Text = CStr(FR2 + 3)
+            F.BTNOk.PerformClick()
+            Assert.True(F.GetValues)
+        Finally
+            F.Dispose()
+        End Try
+        Assert.Equal(FR2 + 3, MODsoils.Soils(2).FR)
+        Assert.Equal(FR3, MODsoils.Soils(3).FR)
+    End Sub
+End Class
