@@ -1,5 +1,9 @@
 Public Class AnalysisTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' A new project as CreateNewProject sets it up (US units, default sheet-pile wall, the default
     ' boring of one soil, one stage), analysed by the conventional method only, with the ground on
     ' the right of the wall excavated Hexc below the wall top: a cantilever wall, one excavation

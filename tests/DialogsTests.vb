@@ -1,5 +1,9 @@
 Public Class DialogsTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' Presses an Elegant.Ui button the way a mouse click does (it has no PerformClick).
     Private Sub Click(ByVal B As Control)
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(B, New Object() {EventArgs.Empty})

@@ -1,5 +1,9 @@
 Public Class EnumsTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' A cost table written by Default_GeneralCost_To_String into the project text must come back
     ' field for field through GeneneralCost_From_String, the reader of the project file, with the
     ' read position ending where the written block ends, and through Save_Default_GeneralCost /

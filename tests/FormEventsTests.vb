@@ -1,5 +1,9 @@
 Public Class FormEventsTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' Raises a protected Control event method (OnValidating, OnValidated, OnClick) the way the
     ' focus change or the mouse does.
     Private Shared Sub Raise(ByVal C As Control, ByVal Method As String, ByVal e As EventArgs)

@@ -1,5 +1,9 @@
 Public Class GraphsTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' The section view sets its GraphSetting up as FormMainNew does (SetDefaultGlobal from the
     ' project box, then SetDrawingScales for the drawing area and origin). A ground surface drawn
     ' through DrawDataSeries must then lie on the pixel row of its elevation, and a dimension line

@@ -1,5 +1,9 @@
 Public Class ImportTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' A default metric section as CreateNewProject sets it up (default wall, the default boring,
     ' default stages and water), which the import then fills.
     Private Function DefaultSection() As DesignSection

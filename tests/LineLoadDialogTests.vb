@@ -1,5 +1,9 @@
 Public Class LineLoadDialogTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' FRM_EditLineLoad opened on a line load of the current stage of DesignSections(0) shows the
     ' load's values; a new magnitude typed in the Pz box and OK change the load in that stage only
     ' (and GetValues reports OK). The dialog runs modally inside the constructor, so a timer on

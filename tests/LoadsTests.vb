@@ -1,5 +1,9 @@
 Public Class LoadsTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' A design section's strip surcharge plus the project's point load and vehicle go into the
     ' project text the way GetMyInputToText_V8 joins them (section surcharge list: upper bound
     ' line then SurchargeToString records; after the sections: area loads, surcharge grids, point

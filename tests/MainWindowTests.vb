@@ -1,5 +1,9 @@
 Public Class MainWindowTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     Private Const AllInstance As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
 
     ' The main window's only constructor runs the licence check (and ends in ShowDialog), so the

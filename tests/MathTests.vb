@@ -1,5 +1,9 @@
 Public Class MathTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' Linear interpolation as the slope and water code call it (x, x1, y1, x2, y2): inside the
     ' interval, beyond it (the line goes on), and with equal abscissae (no division by zero).
     <Fact>

@@ -1,5 +1,9 @@
 Public Class ReportsTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' Two reports go into the project text the way GetMyInputToText_V7_1 writes them (upper bound
     ' line, then PrintReport_ToString per report) and come back through String_ToPrintReport in
     ' the loop of the project reader; every field must read back equal and the reader must stop

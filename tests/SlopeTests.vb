@@ -1,5 +1,9 @@
 Public Class SlopeTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' A new project as CreateNewProject sets it up (metric units, the default boring of one soil),
     ' with a 6 m cut on the right of the wall line in stage 0, the wall taken out and the water
     ' table far below the model: a plain slope in one soil.

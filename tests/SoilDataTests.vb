@@ -1,5 +1,9 @@
 Public Class SoilDataTests
 
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
     ' The project settings and soils a new project starts with (CreateNewProject): one design
     ' section with the project information of unit system 1 and the eight default soils.
     Private Sub NewProject()

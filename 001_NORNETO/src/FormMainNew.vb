@@ -74,7 +74,7 @@ Partial Public Class FormMainNew
     Dim tempPrescribed As PrescribedLoad
     Dim tempMomentLoad As MomentLoad
     Dim tempWallElement As WallElement
-    Dim tempSoilNail As SoilNail
+    Dim tempSoilNail As New SoilNail(0, 0, 0, 0, 0, 0, 0)
     ''' <summary>
     ''' Stays Nothing until sized or assigned, so loops over it need a Nothing check first.
     ''' </summary>

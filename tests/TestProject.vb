@@ -1,0 +1,51 @@
+''' <summary>
+''' Tests begin behind the licence check: the main window's only constructor holds it (and ends in
+''' ShowDialog), so the window is built without it, from an uninitialised object, the Form base
+''' constructor and the designer code, then given what the start-up sequence sets. A new project
+''' comes from the program's own File > New.
+''' </summary>
+Public Module TestProject
+    Public Const AllInstance As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+    Private Window As DeepMainElegant
+
+    ''' <summary>The main window, built once behind the licence check, with a new project of the unit system given (1 = US, 2 = metric).</summary>
+    Public Function MainWindow(Optional ByVal UnitSystem As Integer = 1) As DeepMainElegant
+        TestUi.Start()
+        If Window Is Nothing Then
+            Window = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(DeepMainElegant)), DeepMainElegant)
+            GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(Window, Nothing)
+            GetType(DeepMainElegant).GetMethod("InitializeComponent", AllInstance, Nothing, Type.EmptyTypes, Nothing).Invoke(Window, Nothing)
+            Window.FileIsSaveAs = False
+            Window.recentFiles = New List(Of RecentFile)
+            Window.tabFormHash = New Dictionary(Of TabPage, FormMainNew)
+            Window.Tag = "Test: "
+            ModMain.MyMainForm = Window
+            ModMain.MyInputVersion = ModMain.MyVersion
+            Dim Dir As String = IO.Path.GetDirectoryName(GetType(TestProject).Assembly.Location)
+            If Not Dir.EndsWith("\") Then Dir = Dir & "\"
+            ModMain.ParentDirectory = Dir
+            ReDim Preserve MOD_SoilCodes.GeneralCodeModes(3)
+            Dim GCM As New GeneralCodeMode
+            GCM.SetDefault(MOD_SoilCodes.GeneralCodeModes)
+            FRM_Reports.defaultTemplate = New ReportTemplate
+            SetDefaultConcreteCodes()
+        End If
+        NewProject(UnitSystem)
+        Return Window
+    End Function
+
+    ''' <summary>File > New on the window, in the unit system given.</summary>
+    Public Sub NewProject(Optional ByVal UnitSystem As Integer = 1)
+        If Window Is Nothing Then
+            MainWindow(UnitSystem)
+            Exit Sub
+        End If
+        ReDim ModMain.DesignSections(0)
+        ModMain.DesignSections(0).ProjectInfo.UnitSystem = UnitSystem
+        ModMain.nDesignSection = 0
+        ModMain.nWINDEX = 0
+        ModMain.MyTabsAreUpdatingNow = False
+        Window.NewProject()
+        ModMain.nDesignSection = 0
+    End Sub
+End Module

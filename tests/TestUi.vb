@@ -1,0 +1,30 @@
+''' <summary>
+''' The program reports its errors in message boxes; under Xvfb nobody answers them, so this closes
+''' every message box it sees and writes its text to the test output instead.
+''' </summary>
+Public Module TestUi
+    Private Closer As System.Threading.Thread
+
+    Public Sub Start()
+        If Closer IsNot Nothing Then Exit Sub
+        Closer = New System.Threading.Thread(AddressOf CloseMessageBoxes)
+        Closer.IsBackground = True
+        Closer.Start()
+    End Sub
+
+    Private Sub CloseMessageBoxes()
+        Do
+            System.Threading.Thread.Sleep(200)
+            Try
+                For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    If F.GetType().Name = "MessageBoxForm" Then
+                        Dim Field = F.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                        Console.WriteLine("message box: " & F.Text & ": " & If(Field Is Nothing, "", CStr(Field.GetValue(F))))
+                        F.BeginInvoke(New MethodInvoker(AddressOf F.Close))
+                    End If
+                Next
+            Catch
+            End Try
+        Loop
+    End Sub
+End Module
