@@ -27,44 +27,6 @@ Public Class FormEventsTests
         If Failure IsNot Nothing Then Throw New Exception("form test failed", Failure)
     End Sub
 
-    ' A new US-unit project as CreateNewProject sets it up: default wall, one boring, one stage,
-    ' materials and rebars; the wall is also wall section 0 (what FRM_Wall edits).
-    Private Shared Sub NewProject()
-        Dim DS As DesignSection
-        Dim Unit As Integer = 1
-        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
-        MODprojectInfo.ResetProjectInfo(DS.MyInfo, Unit)
-        MODprojectInfo.ResetProjectInfo(DS.ProjectInfo, Unit)
-        MODprojectInfo.GeneralInfo = DS.MyInfo
-        ModMain.SetDefaultGlobal(DS.GlobalXY, DS.MyInfo)
-        DS.Name = "Base model"
-        MOD_Materials.SetDefaultMaterials(Unit)
-        MODsoils.ResetSoils(MODprojectInfo.GeneralInfo)
-        ModBorings.ResetBorings()
-        MOD_Concrete.SetUpUSrebars(MODprojectInfo.GeneralInfo.UnitSystem)
-        MOD_Concrete.SetUpDesignCodes()
-        ReDim DS.MyWall(0)
-        ReDim DS.RT_Wal(0)
-        ReDim DS.Surfaces(0)
-        ReDim DS.Surfaces(0).Px(0)
-        ReDim DS.Surfaces(0).Pz(0)
-        ReDim DS.DEEP_RED(0)
-        MOD_Concrete.SetDefaultConcreteCodes()
-        ModMain.SetUpDefaultWall(DS.MyWall(0), MODprojectInfo.GeneralInfo, 0)
-        ModBorings.DetermineSurface(DS.Surfaces(0), True, DS.MyWall(0), DS.GlobalXY, DS.MyInfo, ModBorings.Borings)
-        ModBorings.DetermineLayers(DS.Surfaces, True, DS.MyWall(0), DS.GlobalXY, DS.MyInfo, ModBorings.Borings)
-        ModMain.SetUpDefaultStages(DS.Stages, DS.Nstages, DS)
-        ReDim DS.Water(0)
-        MODwater.ResetWater(DS.Water, DS, MODprojectInfo.GeneralInfo)
-        DS.BoringIndex = 1
-        ReDim ModMain.DesignSections(0)
-        ModMain.DesignSections(0) = DS
-        ModMain.nDesignSection = 0
-        ModMain.IsCalculated = False
-        ReDim ModMain.WallSections(0)
-        ModMain.CopyWall(DS.MyWall(0), ModMain.WallSections(0), 0, True, False, False, False, False, ModMain.DesignSections(0), False, 0, False, False, False, 0, False)
-    End Sub
-
     ' FRM_Wall (opened on wall section 0 as the main window does): a negative setback Lb is
     ' refused (Validating cancels and the error mark shows); a valid one clears the mark and,
     ' after OK, is in the wall section the dialog returns. GetWall does not read this box, so
@@ -73,7 +35,9 @@ Public Class FormEventsTests
     Public Sub Wall_NegativeRefused_ValidStoredInReturnedWall()
         RunSta(
             Sub()
-                NewProject()
+                ' A new US-unit project through the program's File > New; its wall is also wall
+                ' section 0 (what FRM_Wall edits).
+                TestProject.MainWindow(1)
                 Dim Refused As Boolean = False, RefusedMark As String = "", ClearedMark As String = Nothing
                 Dim AcceptedCancel As Boolean = True
                 Dim Ticks As Integer = 0

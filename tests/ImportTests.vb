@@ -4,38 +4,6 @@ Public Class ImportTests
         TestUi.Start()
     End Sub
 
-    ' A default metric section as CreateNewProject sets it up (default wall, the default boring,
-    ' default stages and water), which the import then fills.
-    Private Function DefaultSection() As DesignSection
-        Dim DS As DesignSection
-        Dim Unit As Integer = 2
-        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
-        MODprojectInfo.ResetProjectInfo(DS.MyInfo, Unit)
-        MODprojectInfo.ResetProjectInfo(DS.ProjectInfo, Unit)
-        MODprojectInfo.GeneralInfo = DS.MyInfo
-        ModMain.SetDefaultGlobal(DS.GlobalXY, DS.MyInfo)
-        DS.ProjectInfo = DS.MyInfo
-        DS.UseRightWall = False
-        MOD_Materials.SetDefaultMaterials(Unit)
-        MODsoils.ResetSoils(MODprojectInfo.GeneralInfo)
-        ModBorings.ResetBorings()
-        ReDim DS.MyWall(0)
-        ReDim DS.RT_Wal(0)
-        ReDim DS.Surfaces(0)
-        ReDim DS.Surfaces(0).Px(0)
-        ReDim DS.Surfaces(0).Pz(0)
-        ReDim DS.DEEP_RED(0)
-        ModMain.SetUpDefaultWall(DS.MyWall(0), MODprojectInfo.GeneralInfo, 0)
-        ModMain.SetUpDefaultStages(DS.Stages, DS.Nstages, DS)
-        ReDim DS.Water(0)
-        MODwater.ResetWater(DS.Water, DS, MODprojectInfo.GeneralInfo)
-        ModMain.SetDefaultSupports(DS.Supports, DS.Nstages, DS)
-        DS.BoringIndex = 1
-        ReDim ModMain.DesignSections(0)
-        ModMain.DesignSections(0) = DS
-        Return DS
-    End Function
-
     ' An engine project with one wall (top 0, bottom -15), one soil, a boring row, and two steps:
     ' the second digs the right side to -5. The imported section has two stages with those names
     ' and levels, the wall from the project object, the soil and the boring row.
@@ -74,7 +42,9 @@ Public Class ImportTests
             "LeftZField 0",
             "LeftZEscav -5",
             "End"})
-        Dim DS As DesignSection = DefaultSection()
+        ' A new metric project through the program's File > New, which the import then fills.
+        TestProject.MainWindow(2)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
         Assert.True(MOD_ImportParatie.WINPARA_ImportProject(T, DS))
         Assert.Equal(1, DS.Nstages)
         Assert.Equal(1, DS.Stages.GetUpperBound(0))

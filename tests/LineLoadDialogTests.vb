@@ -26,24 +26,23 @@ Public Class LineLoadDialogTests
     End Sub
 
     Private Shared Sub RunEditLineLoad()
-        ' One wall at X = 0 from EL 0 down 20, ground at EL 0 on the left in both stages.
-        Dim DS As New MOD_DesignSections.DesignSection
-        Dim W As New ModMain.Wall
-        W.Name = "Wall 1" : W.X = 0 : W.Top = 0 : W.L = 20 : W.W = 2
-        DS.MyWall = {W}
-        ReDim DS.Stages(1)
-        For i As Integer = 0 To 1
-            ReDim DS.Stages(i).SurfaceL(1)
-            ReDim DS.Stages(i).SurfaceR(1)
-            DS.Stages(i).SurfaceL(0).X = -30 : DS.Stages(i).SurfaceL(0).Y = 0
-            DS.Stages(i).SurfaceL(1).X = 0 : DS.Stages(i).SurfaceL(1).Y = 0
-            DS.Stages(i).SurfaceR(0).X = 0 : DS.Stages(i).SurfaceR(0).Y = -5 * i
-            DS.Stages(i).SurfaceR(1).X = 30 : DS.Stages(i).SurfaceR(1).Y = -5 * i
-        Next
-        DS.StageCur = 1
-        ModMain.DesignSections = {DS}
-        ' A surface line load of Pz = 2 at X = -10, added the way the program adds one.
-        ModMain.AddNewSurfaceLineLoad(ModMain.DesignSections(0).LineLoads, True, -10, 0, 2, 0, 0)
+        ' A new US-unit project through the program's File > New, with a second stage added by
+        ' the section view's Add Stage command (which makes it the current stage).
+        ' The view's drawing is held (UserIsDeletingStagesNow, the program's flag for stages in
+        ' flux) while its stage tabs are rebuilt: under Mono, adding the first tab raises
+        ' SelectedIndexChanged, whose redraw would start the rebuild again without end.
+        Dim View As FormMainNew = TestProject.MainWindow(1).tabFormHash.Values.First()
+        MOD_DesignSections.UserIsDeletingStagesNow = True
+        Try
+            View.AddStageToolStripMenuItem.PerformClick()
+        Finally
+            MOD_DesignSections.UserIsDeletingStagesNow = False
+        End Try
+        Assert.Equal(1, ModMain.DesignSections(0).StageCur)
+        ' A surface line load of Pz = 2 on the ground 10 left of the wall, added the way the
+        ' program adds one.
+        Dim W As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
+        ModMain.AddNewSurfaceLineLoad(ModMain.DesignSections(0).LineLoads, True, W.X - 10, W.Top, 2, 0, 0)
 
         Dim Shown As String = Nothing
         Dim Ticks As Integer = 0

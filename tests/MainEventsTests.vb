@@ -4,41 +4,10 @@ Public Class MainEventsTests
         TestUi.Start()
     End Sub
 
-    Private Const AllInstance As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
-
-    ' The main window's only constructor runs the licence check, so the window is built without
-    ' it: an uninitialised object, the Form base constructor, the designer code, then what the
-    ' start-up sequence sets before a project can be used.
-    Private Shared Function BuildMainWindowBehindLicenceCheck() As DeepMainElegant
-        Dim W As DeepMainElegant = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(DeepMainElegant)), DeepMainElegant)
-        GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(W, Nothing)
-        GetType(DeepMainElegant).GetMethod("InitializeComponent", AllInstance, Nothing, Type.EmptyTypes, Nothing).Invoke(W, Nothing)
-
-        W.FileIsSaveAs = False
-        W.recentFiles = New List(Of RecentFile)
-        W.tabFormHash = New Dictionary(Of TabPage, FormMainNew)
-        ModMain.MyMainForm = W
-        ModMain.MyInputVersion = ModMain.MyVersion
-        Dim Dir As String = AppDomain.CurrentDomain.BaseDirectory
-        If Not Dir.EndsWith("\") Then Dir = Dir & "\"
-        ModMain.ParentDirectory = Dir
-        ReDim Preserve MOD_SoilCodes.GeneralCodeModes(3)
-        Dim GCM As New GeneralCodeMode
-        GCM.SetDefault(MOD_SoilCodes.GeneralCodeModes)
-        SetDefaultConcreteCodes()
-        Dim Args As Object() = New Object() {ModMain.DesignSections, True, False}
-        GetType(DeepMainElegant).GetMethod("CreateNewProject", AllInstance).Invoke(W, Args)
-        ModMain.DesignSections = CType(Args(0), MOD_DesignSections.DesignSection())
-        ModMain.nDesignSection = 0
-        ModMain.nWINDEX = 0
-        ModMain.MyTabsAreUpdatingNow = False
-        Return W
-    End Function
-
     ' Runs the private handler Name of the window with the given sender and event arguments, as
     ' the control's event would.
     Private Shared Sub Raise(ByVal W As DeepMainElegant, ByVal Name As String, ByVal Sender As Object, ByVal E As EventArgs)
-        GetType(DeepMainElegant).GetMethod(Name, AllInstance).Invoke(W, New Object() {Sender, E})
+        GetType(DeepMainElegant).GetMethod(Name, TestProject.AllInstance).Invoke(W, New Object() {Sender, E})
     End Sub
 
     ' Issue 18: a result toggle switches its DrawMyResults slot (moments, 8), an analysis-option
@@ -46,7 +15,7 @@ Public Class MainEventsTests
     ' stores the typed value (allowable long-term crack width).
     <Fact>
     Public Sub RibbonControls_WriteTheFlagOrFieldTheyShow()
-        Dim W As DeepMainElegant = BuildMainWindowBehindLicenceCheck()
+        Dim W As DeepMainElegant = TestProject.MainWindow(1)
         Dim OldSlot As Boolean = ModMain.DrawMyResults(8)
         Try
             ModMain.DrawMyResults(8) = False
@@ -65,7 +34,6 @@ Public Class MainEventsTests
             Assert.Equal(0.35, ModMain.DesignSections(0).Crack_AllowWidth_LongTerm)
         Finally
             ModMain.DrawMyResults(8) = OldSlot
-            W.Dispose()
         End Try
     End Sub
 

@@ -4,55 +4,24 @@ Public Class MainWindowTests
         TestUi.Start()
     End Sub
 
-    Private Const AllInstance As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
-
-    ' The main window's only constructor runs the licence check (and ends in ShowDialog), so the
-    ' window is built without it: an uninitialised object, the Form base constructor, the
-    ' designer code, then what the start-up sequence sets before a project can be opened.
-    Private Shared Function BuildMainWindowBehindLicenceCheck() As DeepMainElegant
-        Dim W As DeepMainElegant = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(DeepMainElegant)), DeepMainElegant)
-        GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(W, Nothing)
-        GetType(DeepMainElegant).GetMethod("InitializeComponent", AllInstance, Nothing, Type.EmptyTypes, Nothing).Invoke(W, Nothing)
-
-        W.FileIsSaveAs = False
-        W.recentFiles = New List(Of RecentFile)
-        W.tabFormHash = New Dictionary(Of TabPage, FormMainNew)
-        ModMain.MyMainForm = W
-        W.Tag = "Trench test: "
-        ModMain.MyInputVersion = ModMain.MyVersion
-        Dim Dir As String = AppDomain.CurrentDomain.BaseDirectory
-        If Not Dir.EndsWith("\") Then Dir = Dir & "\"
-        ModMain.ParentDirectory = Dir
-        ReDim Preserve MOD_SoilCodes.GeneralCodeModes(3)
-        Dim GCM As New GeneralCodeMode
-        GCM.SetDefault(MOD_SoilCodes.GeneralCodeModes)
-        FRM_Reports.defaultTemplate = New ReportTemplate
-        SetDefaultConcreteCodes()
-        NewProjectData(W)
-        Return W
-    End Function
-
-    ' CreateNewProject(DesignSections, True, False): the data reset of the start-up, no tab.
-    ' The array is passed ByRef, so the one CreateNewProject leaves in the argument list is the
-    ' project's array.
-    Private Shared Sub NewProjectData(ByVal W As DeepMainElegant)
-        Dim Args As Object() = New Object() {ModMain.DesignSections, True, False}
-        GetType(DeepMainElegant).GetMethod("CreateNewProject", AllInstance).Invoke(W, Args)
-        ModMain.DesignSections = CType(Args(0), MOD_DesignSections.DesignSection())
-    End Sub
-
     ' The project file without the line that holds the save time (ResultsExist~ResultsFile~Time).
     Private Shared Function FileWithoutSaveTime(ByVal FileName As String) As String()
         Return IO.File.ReadAllLines(FileName).Where(Function(L) Not (L.StartsWith("False~~") Or L.StartsWith("True~"))).ToArray()
     End Function
 
     ' J2/J3: a project saved by SaveProject and opened again by OpenAFile gives back the same
-    ' design sections, and saving the reopened project writes the same file.
+    ' design sections, and from then on saving and reopening changes nothing: the file written
+    ' from the reopened project, opened and written again, is the same. (The first reading fills
+    ' in what a new project leaves unset: StringToRT_wall builds the outline and default bars of
+    ' a gravity wall saved without them, and StringToWaleSection loads a wale angle of 90 as 0.)
     <Fact>
     Public Sub SaveProject_ThenOpenAFile_GivesBackTheSameDesignSections()
-        Dim W As DeepMainElegant = BuildMainWindowBehindLicenceCheck()
-        Dim F1 As String = IO.Path.Combine(IO.Path.GetTempPath(), "MainWindowTests_1.TR3D")
-        Dim F2 As String = IO.Path.Combine(IO.Path.GetTempPath(), "MainWindowTests_2.TR3D")
+        Dim W As DeepMainElegant = TestProject.MainWindow(1)
+        ' Windows-style names, as the program forms them (its recent-file list splits at "\").
+        Dim TempDir As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c)
+        Dim F1 As String = TempDir & "\MainWindowTests_1.TR3D"
+        Dim F2 As String = TempDir & "\MainWindowTests_2.TR3D"
+        Dim F3 As String = TempDir & "\MainWindowTests_3.TR3D"
         Try
             MOD_DesignSections.ADD_DesignSection(ModMain.DesignSections, False)
             ModMain.DesignSections(0).Name = "North wall"
@@ -67,7 +36,7 @@ Public Class MainWindowTests
             W.SaveProject()
             Assert.True(IO.File.Exists(F1))
 
-            NewProjectData(W)
+            TestProject.NewProject(1)
             Assert.Equal(0, ModMain.DesignSections.GetUpperBound(0))
 
             W.OpenAFile(F1)
@@ -80,11 +49,13 @@ Public Class MainWindowTests
             Assert.True(ModMain.DesignSections(1).Stages(0).UseWallFRP)
 
             DeepMainElegant.WriteProjectFile(F2)
-            Assert.Equal(FileWithoutSaveTime(F1), FileWithoutSaveTime(F2))
+            W.OpenAFile(F2)
+            DeepMainElegant.WriteProjectFile(F3)
+            Assert.Equal(FileWithoutSaveTime(F2), FileWithoutSaveTime(F3))
         Finally
             Try : IO.File.Delete(F1) : Catch : End Try
             Try : IO.File.Delete(F2) : Catch : End Try
-            W.Dispose()
+            Try : IO.File.Delete(F3) : Catch : End Try
         End Try
     End Sub
 

@@ -99,4 +99,21 @@ Public Class ReportsTests
         Return s
     End Function
 
+    ' The report job: the program's own quick summary of all design sections, laid out and exported
+    ' to RTF the way the Word export does it, gives an RTF file that names the section.
+    <Fact>
+    Public Sub QuickSummaryReport_ExportsToRtf()
+        TestProject.MainWindow(1)
+        ModMain.DesignSections(0).Name = "North pit"
+        Dim Rep As DevExpress.XtraReports.UI.XtraReport = Reports.createReportQuickSummaryAllDS()
+        Assert.NotNull(Rep)
+        Dim FileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "ReportsTests_summary.rtf")
+        Rep.CreateDocument()
+        Assert.True(Rep.Pages.Count > 0)
+        Rep.ExportToRtf(FileName)
+        Dim Text As String = IO.File.ReadAllText(FileName)
+        Assert.StartsWith("{\rtf1", Text)
+        Assert.Contains("North pit", Text)
+    End Sub
+
 End Class

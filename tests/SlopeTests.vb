@@ -4,47 +4,24 @@ Public Class SlopeTests
         TestUi.Start()
     End Sub
 
-    ' A new project as CreateNewProject sets it up (metric units, the default boring of one soil),
+    ' A new metric project through the program's File > New (the default boring of one soil),
     ' with a 6 m cut on the right of the wall line in stage 0, the wall taken out and the water
     ' table far below the model: a plain slope in one soil.
     Private Function SimpleSlope() As DesignSection
-        Dim DS As DesignSection
-        Dim Unit As Integer = 2
-        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
-        MODprojectInfo.ResetProjectInfo(DS.MyInfo, Unit)
-        MODprojectInfo.ResetProjectInfo(DS.ProjectInfo, Unit)
-        MODprojectInfo.GeneralInfo = DS.MyInfo
-        ModMain.SetDefaultGlobal(DS.GlobalXY, DS.MyInfo)
-        DS.ProjectInfo = DS.MyInfo
-        DS.UseRightWall = False
-        DS.UseCustomLineMode = False
-        MODsoils.ResetSoils(MODprojectInfo.GeneralInfo)
-        ModBorings.ResetBorings()
-        MOD_SoilCodes.Set_DefaultSoilCodes(MOD_SoilCodes.SoilCodes)
-        ReDim DS.MyWall(0)
-        ReDim DS.Surfaces(0)
-        ReDim DS.Surfaces(0).Px(0)
-        ReDim DS.Surfaces(0).Pz(0)
-        ModMain.SetUpDefaultWall(DS.MyWall(0), MODprojectInfo.GeneralInfo, 0)
-        ModBorings.DetermineSurface(DS.Surfaces(0), True, DS.MyWall(0), DS.GlobalXY, DS.MyInfo, ModBorings.Borings)
-        ModBorings.DetermineLayers(DS.Surfaces, True, DS.MyWall(0), DS.GlobalXY, DS.MyInfo, ModBorings.Borings)
-        ModMain.SetUpDefaultStages(DS.Stages, DS.Nstages, DS)
-        For i As Integer = 0 To DS.Stages(0).SurfaceR.GetUpperBound(0)
-            DS.Stages(0).SurfaceR(i).Y = DS.MyWall(0).Top - 6
-        Next
-        ReDim DS.Water(0)
-        MODwater.ResetWater(DS.Water, DS, MODprojectInfo.GeneralInfo)
-        DS.Water(0).Z(0) = DS.MyWall(0).Top - 1000
-        DS.Water(0).Zexc(0) = DS.MyWall(0).Top - 1000
-        DS.MyWall(0).IsActive(0) = False
-        DS.Stages(0).WallIsActive = False
-        ReDim DS.SlopeSR(0)
-        MOD_SlopeStabl.DefaultSlopeSearch(DS.SlopeSR(0), DS)
-        DS.SlopeSR(0).UseWallShear = False
-        DS.BoringIndex = 1
-        DS.Stages(0).AnalyzeSlopeStability = True
+        TestProject.MainWindow(2)
+        With ModMain.DesignSections(0)
+            For i As Integer = 0 To .Stages(0).SurfaceR.GetUpperBound(0)
+                .Stages(0).SurfaceR(i).Y = .MyWall(0).Top - 6
+            Next
+            .Water(0).Z(0) = .MyWall(0).Top - 1000
+            .Water(0).Zexc(0) = .MyWall(0).Top - 1000
+            .MyWall(0).IsActive(0) = False
+            .Stages(0).WallIsActive = False
+            .SlopeSR(0).UseWallShear = False
+            .Stages(0).AnalyzeSlopeStability = True
+        End With
         ModMain.EnableSlopeItems = True
-        Return DS
+        Return ModMain.DesignSections(0)
     End Function
 
     Private Function CriticalFS(ByRef DS As DesignSection) As Double

@@ -4,24 +4,12 @@ Public Class SoilDataTests
         TestUi.Start()
     End Sub
 
-    ' The project settings and soils a new project starts with (CreateNewProject): one design
-    ' section with the project information of unit system 1 and the eight default soils.
-    Private Sub NewProject()
-        Dim Unit As Integer = 1
-        ReDim ModMain.DesignSections(0)
-        ModMain.SetNewUnitConversions(ModMain.UnitConvert)
-        MODprojectInfo.ResetProjectInfo(ModMain.DesignSections(0).MyInfo, Unit)
-        MODprojectInfo.ResetProjectInfo(ModMain.DesignSections(0).ProjectInfo, Unit)
-        MODprojectInfo.GeneralInfo = ModMain.DesignSections(0).MyInfo
-        MODsoils.ResetSoils(MODprojectInfo.GeneralInfo)
-        ModMain.IsCalculated = False
-    End Sub
-
     ' The soil editor opened on soil 2 shows that soil's friction angle; a new angle entered and
     ' confirmed with OK is written to that soil of the project, and only to it.
     <Fact>
     Public Sub OK_WritesFrictionAngleToSoil()
-        NewProject()
+        ' A new US-unit project through the program's File > New, with its eight default soils.
+        TestProject.MainWindow(1)
         Dim FR2 As Double = MODsoils.Soils(2).FR
         Dim FR3 As Double = MODsoils.Soils(3).FR
         Dim F As New SoilData(0, 2, False)

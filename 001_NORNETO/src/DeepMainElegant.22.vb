@@ -227,6 +227,8 @@ Partial Public Class DeepMainElegant
         If tabFormHash Is Nothing Then tabFormHash = New Dictionary(Of TabPage, FormMainNew)
         CloseAllSectionViews()
         CreateNewProject(DesignSections, False, True)
+        ' A new project holds no results.
+        IsCalculated = False
         MyProjectFilename = ""
         Me.Text = Me.Tag & "New Project"
         UpdateMainWindowAfterLoad()

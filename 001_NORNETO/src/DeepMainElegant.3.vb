@@ -177,6 +177,7 @@ Partial Public Class DeepMainElegant
         Set_SteelDesign_Codes(SteelCodes)
 
         ReDim Preserve DS(0).MyWall(0)
+        ReDim Preserve DS(0).MyWallIndex(0) : ReDim Preserve DS(0).MyRT_WallIndex(0) : ReDim Preserve DS(0).UseRT_Wall(0)
         ' Only the first wall and RT wall are kept. Both are then filled with defaults further
         ' down.
         ReDim Preserve DS(0).RT_Wal(0)

@@ -213,5 +213,6 @@ Partial Public Class DeepMainElegant
         ToolBarButton47NN.Pressed = Show_Dimensions
         btnAxesOn2.Pressed = ShowAxes
         btnAxesOnOff.Pressed = ShowAxes
+        TOG_BoringSide.Pressed = ShowBoringOnSide
     End Sub
 End Class

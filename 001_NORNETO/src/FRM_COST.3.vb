@@ -414,9 +414,9 @@ Partial Public Class FRM_COST
             pppFN = ModMain.ParentDirectory + "TXTdata\DEFAULT_COST_OPTIONS.txt"
 
             If ModMain.MyInputVersion <= 5.14 Then
-
+                optionsDiv = ","
             Else
-
+                optionsDiv = "~"
             End If
             MOD_COST.Save_Default_GeneralOptions(Ctemp, pppFN, optionsDiv)
 

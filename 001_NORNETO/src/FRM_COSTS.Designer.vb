@@ -11,7 +11,7 @@ Partial Class FRM_COST
     Private nCity As Integer
     Private nChangeCur As Integer
     Private GetVals As Boolean
-    Private DIVchar As String
+    Private DIVchar As String = "~"
 
     Friend WithEvents FormFrameSkinner1 As Elegant.Ui.FormFrameSkinner
 
