@@ -10,23 +10,6 @@ Public Class FormEventsTests
         GetType(Control).GetMethod(Method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, New Object() {e})
     End Sub
 
-    ' Runs a WinForms scenario on an STA thread (dialogs run modally inside their constructors).
-    Private Shared Sub RunSta(ByVal Body As Action)
-        Dim Failure As Exception = Nothing
-        Dim T As New System.Threading.Thread(
-            Sub()
-                Try
-                    Body()
-                Catch ex As Exception
-                    Failure = ex
-                End Try
-            End Sub)
-        T.SetApartmentState(System.Threading.ApartmentState.STA)
-        T.Start()
-        Assert.True(T.Join(120000), "the dialog did not close")
-        If Failure IsNot Nothing Then Throw New Exception("form test failed", Failure)
-    End Sub
-
     ' FRM_Wall (opened on wall section 0 as the main window does): a negative setback Lb is
     ' refused (Validating cancels and the error mark shows); a valid one clears the mark and,
     ' after OK, is in the wall section the dialog returns. GetWall does not read this box, so

@@ -10,19 +10,7 @@ Public Class LineLoadDialogTests
     ' the same STA thread plays the user while it is shown.
     <Fact>
     Public Sub EditLineLoad_OkWritesNewMagnitudeToStage()
-        Dim Failure As Exception = Nothing
-        Dim T As New System.Threading.Thread(
-            Sub()
-                Try
-                    RunEditLineLoad()
-                Catch ex As Exception
-                    Failure = ex
-                End Try
-            End Sub)
-        T.SetApartmentState(System.Threading.ApartmentState.STA)
-        T.Start()
-        Assert.True(T.Join(60000), "the dialog did not close")
-        If Failure IsNot Nothing Then Throw New Exception("dialog test failed", Failure)
+        TestUi.RunSta(AddressOf RunEditLineLoad)
     End Sub
 
     Private Shared Sub RunEditLineLoad()

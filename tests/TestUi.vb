@@ -12,6 +12,23 @@ Public Module TestUi
         Closer.Start()
     End Sub
 
+    ' Runs a WinForms scenario on an STA thread (dialogs run modally inside their constructors).
+    Public Sub RunSta(ByVal Body As Action)
+        Dim Failure As Exception = Nothing
+        Dim T As New System.Threading.Thread(
+            Sub()
+                Try
+                    Body()
+                Catch ex As Exception
+                    Failure = ex
+                End Try
+            End Sub)
+        T.SetApartmentState(System.Threading.ApartmentState.STA)
+        T.Start()
+        Assert.True(T.Join(120000), "the dialog did not close")
+        If Failure IsNot Nothing Then Throw New Exception("form test failed", Failure)
+    End Sub
+
     Private Sub CloseMessageBoxes()
         Do
             System.Threading.Thread.Sleep(200)

@@ -1,6 +1,4 @@
 ' Stand-in for the reports library (DevExpress XtraReports report controls and bands), written from the program's calls.
-Imports System.Drawing
-Imports DevExpress.XtraPrinting
 
 Namespace DevExpress.XtraReports.UI
 

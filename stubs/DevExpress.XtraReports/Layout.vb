@@ -1,7 +1,4 @@
 ' Stand-in for the reports library (DevExpress XtraReports document layout: bands into pages), written from the program's calls.
-Imports System.Drawing
-Imports System.Collections.Generic
-Imports DevExpress.XtraPrinting
 
 Namespace DevExpress.XtraReports.UI
 

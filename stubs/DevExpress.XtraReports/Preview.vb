@@ -1,8 +1,4 @@
 ' Stand-in for the reports library (DevExpress print preview: pages drawn with System.Drawing in a plain window), written from the program's calls.
-Imports System.Drawing
-Imports System.Windows.Forms
-Imports System.Collections.Generic
-Imports DevExpress.XtraPrinting
 
 Namespace DevExpress.XtraReports.UI
 

@@ -1,5 +1,4 @@
 ' Stand-in for the reports library (DevExpress XtraPrinting): enums, padding, pages and page bricks, written from the program's calls.
-Imports System.Drawing
 
 Namespace DevExpress.XtraPrinting
 

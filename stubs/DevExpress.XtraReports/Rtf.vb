@@ -1,7 +1,4 @@
 ' Stand-in for the reports library (DevExpress XtraPrinting RTF export of laid-out pages), written from the program's calls.
-Imports System.Drawing
-Imports System.Text
-Imports System.Collections.Generic
 
 Namespace DevExpress.XtraPrinting
 

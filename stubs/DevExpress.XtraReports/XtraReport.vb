@@ -1,6 +1,4 @@
 ' Stand-in for the reports library (DevExpress XtraReport: bands, document creation, pages, RTF export, preview), written from the program's calls.
-Imports System.Drawing
-Imports DevExpress.XtraPrinting
 
 Namespace DevExpress.XtraReports.UI
 

@@ -1,7 +1,4 @@
 ' Stand-in for the Elegant UI library (Elegant.Ui), written from the program's calls: command buttons, toggle/radio/check buttons, drop-downs.
-Imports System.Drawing
-Imports System.ComponentModel
-Imports WF = System.Windows.Forms
 
 Namespace Elegant.Ui
 

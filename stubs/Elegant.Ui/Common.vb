@@ -1,8 +1,4 @@
 ' Stand-in for the Elegant UI library (Elegant.Ui), written from the program's calls: base control, images, screen tips, licenser, enums.
-Imports System.Drawing
-Imports System.ComponentModel
-Imports System.Collections.ObjectModel
-Imports WF = System.Windows.Forms
 
 Namespace Elegant.Ui
 

@@ -1,7 +1,4 @@
 ' Stand-in for the Elegant UI library (Elegant.Ui), written from the program's calls: labelled editors (TextBox, ComboBox, NumericUpDown).
-Imports System.Drawing
-Imports System.ComponentModel
-Imports WF = System.Windows.Forms
 
 Namespace Elegant.Ui
 

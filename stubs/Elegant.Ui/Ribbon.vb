@@ -1,7 +1,4 @@
 ' Stand-in for the Elegant UI library (Elegant.Ui), written from the program's calls: ribbon, tab pages, groups, button groups, separators.
-Imports System.Drawing
-Imports System.Drawing.Drawing2D
-Imports WF = System.Windows.Forms
 
 Namespace Elegant.Ui
 
