@@ -105,4 +105,16 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    ' The start: Sub Main opens the main window on no project file; on a machine without a licence
+    ' the licence check in the window's constructor refuses with its message, and the start ends.
+    <Fact>
+    Public Sub Start_WithoutLicence_EndsWithTheLicenceMessage()
+        TestUi.Start()
+        SyncLock TestUi.Messages
+            TestUi.Messages.Clear()
+        End SyncLock
+        TestUi.RunSta(Sub() MOD_Startup.Main(New String() {}))
+        Assert.Contains(TestUi.Messages, Function(M) M.Contains("not licensed"))
+    End Sub
+
 End Class

@@ -45,6 +45,7 @@ Public Module TestProject
         ModMain.nDesignSection = 0
         ModMain.nWINDEX = 0
         ModMain.MyTabsAreUpdatingNow = False
+        ModMain.MyMainForm = Window
         Window.NewProject()
         ModMain.nDesignSection = 0
     End Sub

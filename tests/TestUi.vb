@@ -4,6 +4,8 @@
 ''' </summary>
 Public Module TestUi
     Private Closer As System.Threading.Thread
+    ''' <summary>The texts of the message boxes closed so far.</summary>
+    Public ReadOnly Messages As New List(Of String)
 
     Public Sub Start()
         If Closer IsNot Nothing Then Exit Sub
@@ -36,7 +38,11 @@ Public Module TestUi
                 For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
                     If F.GetType().Name = "MessageBoxForm" Then
                         Dim Field = F.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-                        Console.WriteLine("message box: " & F.Text & ": " & If(Field Is Nothing, "", CStr(Field.GetValue(F))))
+                        Dim Message As String = F.Text & ": " & If(Field Is Nothing, "", CStr(Field.GetValue(F)))
+                        SyncLock Messages
+                            Messages.Add(Message)
+                        End SyncLock
+                        Console.WriteLine("message box: " & Message)
                         F.BeginInvoke(New MethodInvoker(AddressOf F.Close))
                     End If
                 Next
