@@ -319,7 +319,7 @@ Public Class FRM_Helical
     ''' Removes the selected anchor; the last remaining one cannot be deleted.
     ''' </summary>
     Private Sub BTN_Delete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_Delete.Click
-        Dim i, k, n As Integer
+        Dim k, n As Integer
         k = LST_Helicals.SelectedIndex
         If k < 0 Or MyH1 Is Nothing Then Exit Sub
         n = MyH1.GetUpperBound(0)
@@ -328,10 +328,7 @@ Public Class FRM_Helical
             Exit Sub
         End If
         If MsgBox("Delete helical anchor " & MyH1(k).Name & "?", MsgBoxStyle.YesNo, "DEEP: Helical anchors") <> MsgBoxResult.Yes Then Exit Sub
-        For i = k To n - 1
-            MyH1(i) = MyH1(i + 1)
-        Next
-        ReDim Preserve MyH1(n - 1)
+        Array_RemoveItem(MyH1, k)
         CurH = -1
         LST_Helicals.Items.RemoveAt(k)
         LST_Helicals.SelectedIndex = Math.Min(k, n - 1)

@@ -339,7 +339,7 @@ Public Class FRM_Tiebacks
     ''' Removes the selected section; the last remaining one cannot be deleted.
     ''' </summary>
     Private Sub BTN_Delete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_Delete.Click
-        Dim i, k, n As Integer
+        Dim k, n As Integer
         k = LST_Tiebacks.SelectedIndex
         If k < 0 Or MyTB1 Is Nothing Then Exit Sub
         n = MyTB1.GetUpperBound(0)
@@ -348,10 +348,7 @@ Public Class FRM_Tiebacks
             Exit Sub
         End If
         If MsgBox("Delete tieback section " & MyTB1(k).Name & "?", MsgBoxStyle.YesNo, "DEEP: Tieback sections") <> MsgBoxResult.Yes Then Exit Sub
-        For i = k To n - 1
-            MyTB1(i) = MyTB1(i + 1)
-        Next
-        ReDim Preserve MyTB1(n - 1)
+        Array_RemoveItem(MyTB1, k)
         CurTB = -1
         LST_Tiebacks.Items.RemoveAt(k)
         LST_Tiebacks.SelectedIndex = Math.Min(k, n - 1)

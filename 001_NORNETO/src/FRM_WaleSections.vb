@@ -318,7 +318,7 @@ Public Class FRM_WaleSections
     ''' Removes the selected section; the last remaining one cannot be deleted.
     ''' </summary>
     Private Sub BTN_Delete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_Delete.Click
-        Dim i, k, n As Integer
+        Dim k, n As Integer
         k = LST_Wales.SelectedIndex
         If k < 0 Or MyWS1 Is Nothing Then Exit Sub
         n = MyWS1.GetUpperBound(0)
@@ -327,10 +327,7 @@ Public Class FRM_WaleSections
             Exit Sub
         End If
         If MsgBox("Delete wale section " & MyWS1(k).Name & "?", MsgBoxStyle.YesNo, "DEEP: Wale sections") <> MsgBoxResult.Yes Then Exit Sub
-        For i = k To n - 1
-            MyWS1(i) = MyWS1(i + 1)
-        Next
-        ReDim Preserve MyWS1(n - 1)
+        Array_RemoveItem(MyWS1, k)
         CurW = -1
         LST_Wales.Items.RemoveAt(k)
         LST_Wales.SelectedIndex = Math.Min(k, n - 1)

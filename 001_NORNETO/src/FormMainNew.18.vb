@@ -81,14 +81,7 @@ Partial Public Class FormMainNew
                 Next
                 Lines(n) = L
             Case 3
-                If n = 0 Then
-                    Lines = Nothing
-                Else
-                    For i = k To n - 1
-                        Lines(i) = Lines(i + 1)
-                    Next
-                    ReDim Preserve Lines(n - 1)
-                End If
+                Array_RemoveItem(Lines, k)
             Case Else
                 Exit Sub
         End Select

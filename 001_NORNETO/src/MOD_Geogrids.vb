@@ -9,11 +9,18 @@ Module MOD_Geogrids
     Public GeoGrids() As GeoGrid
     Public Geotextiles() As Geotextile
 
+    ''' <summary>An item of the three lists: it writes and reads its own project-file record.</summary>
+    Public Interface IProjectRecord
+        Function ToString(ByRef DIVS As String, ByRef MyVER As Double) As String
+        Sub FromString(ByRef n As Integer, ByRef e As String, ByRef DIVS As String, ByRef MyVER As Double)
+    End Interface
+
     ''' <summary>
     ''' Steel strip (b wide, Ec thick, Ac = b x Ec) or steel grid (bars R at spacing St, net area Anet).
     ''' Fy comes from the rebar material Rebar_mat_index (PassSteelStripMat).
     ''' </summary>
     Public Class SteelStrip
+        Implements IProjectRecord
         Public Name As String
         Public b As Double                  'strip width
         Public Ec As Double                 'strip thickness
@@ -25,7 +32,7 @@ Module MOD_Geogrids
         Public R As MOD_Concrete.Rebar      'bar of a steel grid
         Public St As Double                 'transverse bar spacing of a steel grid
 
-        Public Function ToString(ByRef DIVS As String, ByRef MyVER As Double) As String
+        Public Function ToString(ByRef DIVS As String, ByRef MyVER As Double) As String Implements IProjectRecord.ToString
             If Me.Name = "" Then Me.Name = " "
             If R.Name = "" Then R.Name = " "
             ToString = Me.Name & vbCrLf
@@ -35,7 +42,7 @@ Module MOD_Geogrids
             ToString &= R.D & DIVS & R.Ast & DIVS & R.Standard & vbCrLf
         End Function
 
-        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByRef DIVS As String, ByRef MyVER As Double)
+        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByRef DIVS As String, ByRef MyVER As Double) Implements IProjectRecord.FromString
             Me.Name = GetTextToCharNew(e, n)
             Me.b = CDbl(GetTextToCharNew(e, n, DIVS, True))
             Me.Ec = CDbl(GetTextToCharNew(e, n, DIVS, True))
@@ -58,6 +65,7 @@ Module MOD_Geogrids
     ''' allowable tension of a reinforcement.
     ''' </summary>
     Public Class GeoGrid
+        Implements IProjectRecord
         Public Name As String
         Public Is_Unixial As Boolean
         Public LL As Double
@@ -74,7 +82,7 @@ Module MOD_Geogrids
         Public carbon As Double
         Public ULS As Double            'ultimate tensile strength
 
-        Public Function ToString(ByRef DIVS As String, ByRef MyVER As Double) As String
+        Public Function ToString(ByRef DIVS As String, ByRef MyVER As Double) As String Implements IProjectRecord.ToString
             If Me.Name = "" Then Me.Name = " "
             If Me.Polymer = "" Then Me.Polymer = " "
             ToString = Me.Name & vbCrLf
@@ -84,7 +92,7 @@ Module MOD_Geogrids
                         Me.WTR & DIVS & Me.carbon & DIVS & Me.ULS & vbCrLf
         End Function
 
-        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByRef DIVS As String, ByRef MyVER As Double)
+        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByRef DIVS As String, ByRef MyVER As Double) Implements IProjectRecord.FromString
             Me.Name = GetTextToCharNew(e, n)
             Me.Polymer = GetTextToCharNew(e, n)
             Me.Is_Unixial = CBool(GetTextToCharNew(e, n, DIVS, True))
@@ -108,6 +116,7 @@ Module MOD_Geogrids
     ''' reinforcement.
     ''' </summary>
     Public Class Geotextile
+        Implements IProjectRecord
         Public Name As String
         Public LL As Double
         Public LW As Double
@@ -118,7 +127,7 @@ Module MOD_Geogrids
         Public Polymer As String
         Public Uweight As Double
 
-        Public Function ToString(ByRef DIVS As String, ByRef MyVER As Double) As String
+        Public Function ToString(ByRef DIVS As String, ByRef MyVER As Double) As String Implements IProjectRecord.ToString
             If Me.Name = "" Then Me.Name = " "
             If Me.Polymer = "" Then Me.Polymer = " "
             ToString = Me.Name & vbCrLf
@@ -127,7 +136,7 @@ Module MOD_Geogrids
                         Me.Creep & DIVS & Me.Uweight & vbCrLf
         End Function
 
-        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByRef DIVS As String, ByRef MyVER As Double)
+        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByRef DIVS As String, ByRef MyVER As Double) Implements IProjectRecord.FromString
             Me.Name = GetTextToCharNew(e, n)
             Me.Polymer = GetTextToCharNew(e, n)
             Me.LL = CDbl(GetTextToCharNew(e, n, DIVS, True))
@@ -151,7 +160,7 @@ Module MOD_Geogrids
     ''' True when the line at n is the block header MyHead. The writer leaves a list out when it is
     ''' Nothing (and the later lists with it), so the reader looks for the header before reading.
     ''' </summary>
-    Private Function BlockStartsAt(ByRef e As String, ByRef n As Integer, ByVal MyHead As String) As Boolean
+    Friend Function BlockStartsAt(ByRef e As String, ByRef n As Integer, ByVal MyHead As String) As Boolean
         Try
             Return String.CompareOrdinal(e, n, MyHead & vbCrLf, 0, MyHead.Length + 2) = 0
         Catch ex As Exception
@@ -160,99 +169,65 @@ Module MOD_Geogrids
     End Function
 
     ''' <summary>
-    ''' Header, upper bound (-1 for none), one record per strip, end line.
+    ''' Header, upper bound (-1 for none), one record per item, end line.
     ''' </summary>
-    Public Function SteelStripsToString(ByRef S() As SteelStrip, ByRef DIVS As String, ByRef MyVER As Double) As String
+    Private Function ListToString(Of T As IProjectRecord)(ByRef S() As T, ByVal MyHead As String, ByVal MyEnd As String, ByRef DIVS As String, ByRef MyVER As Double) As String
         Dim i, N As Integer
         N = -1
         If S IsNot Nothing Then N = S.GetUpperBound(0)
-        SteelStripsToString = HeadSteelStrips & vbCrLf & N & vbCrLf
+        ListToString = MyHead & vbCrLf & N & vbCrLf
         For i = 0 To N
-            SteelStripsToString &= S(i).ToString(DIVS, MyVER)
+            ListToString &= S(i).ToString(DIVS, MyVER)
         Next
-        SteelStripsToString &= EndSteelStrips & vbCrLf
+        ListToString &= MyEnd & vbCrLf
+    End Function
+
+    ''' <summary>
+    ''' Reads a list written by ListToString at n; without its header the list is Nothing and n
+    ''' stays.
+    ''' </summary>
+    Private Sub ListFromString(Of T As {IProjectRecord, New})(ByRef e As String, ByRef S() As T, ByVal MyHead As String, ByRef DIVS As String, ByRef MyVER As Double, ByRef n As Integer)
+        Dim i, N1 As Integer
+        If BlockStartsAt(e, n, MyHead) = False Then
+            S = Nothing
+            Exit Sub
+        End If
+        GetTextToCharNew(e, n)
+        N1 = CInt(GetTextToCharNew(e, n))
+        If N1 >= 0 Then
+            ReDim S(N1)
+            For i = 0 To N1
+                S(i) = New T
+                S(i).FromString(n, e, DIVS, MyVER)
+            Next
+        Else
+            S = Nothing
+        End If
+        GetTextToCharNew(e, n)
+    End Sub
+
+    Public Function SteelStripsToString(ByRef S() As SteelStrip, ByRef DIVS As String, ByRef MyVER As Double) As String
+        Return ListToString(S, HeadSteelStrips, EndSteelStrips, DIVS, MyVER)
     End Function
 
     Public Sub SteelStripsFromString(ByRef e As String, ByRef S() As SteelStrip, ByRef DIVS As String, ByRef MyVER As Double, ByRef n As Integer)
-        Dim i, N1 As Integer
-        If BlockStartsAt(e, n, HeadSteelStrips) = False Then
-            S = Nothing
-            Exit Sub
-        End If
-        GetTextToCharNew(e, n)
-        N1 = CInt(GetTextToCharNew(e, n))
-        If N1 >= 0 Then
-            ReDim S(N1)
-            For i = 0 To N1
-                S(i) = New SteelStrip
-                S(i).FromString(n, e, DIVS, MyVER)
-            Next
-        Else
-            S = Nothing
-        End If
-        GetTextToCharNew(e, n)
+        ListFromString(e, S, HeadSteelStrips, DIVS, MyVER, n)
     End Sub
 
     Public Function GeoGridsToString(ByRef S() As GeoGrid, ByRef DIVS As String, ByRef MyVER As Double) As String
-        Dim i, N As Integer
-        N = -1
-        If S IsNot Nothing Then N = S.GetUpperBound(0)
-        GeoGridsToString = HeadGeoGrids & vbCrLf & N & vbCrLf
-        For i = 0 To N
-            GeoGridsToString &= S(i).ToString(DIVS, MyVER)
-        Next
-        GeoGridsToString &= EndGeoGrids & vbCrLf
+        Return ListToString(S, HeadGeoGrids, EndGeoGrids, DIVS, MyVER)
     End Function
 
     Public Sub GeoGridsFromString(ByRef e As String, ByRef S() As GeoGrid, ByRef DIVS As String, ByRef MyVER As Double, ByRef n As Integer)
-        Dim i, N1 As Integer
-        If BlockStartsAt(e, n, HeadGeoGrids) = False Then
-            S = Nothing
-            Exit Sub
-        End If
-        GetTextToCharNew(e, n)
-        N1 = CInt(GetTextToCharNew(e, n))
-        If N1 >= 0 Then
-            ReDim S(N1)
-            For i = 0 To N1
-                S(i) = New GeoGrid
-                S(i).FromString(n, e, DIVS, MyVER)
-            Next
-        Else
-            S = Nothing
-        End If
-        GetTextToCharNew(e, n)
+        ListFromString(e, S, HeadGeoGrids, DIVS, MyVER, n)
     End Sub
 
     Public Function GeoTextilesToString(ByRef S() As Geotextile, ByRef DIVS As String, ByRef MyVER As Double) As String
-        Dim i, N As Integer
-        N = -1
-        If S IsNot Nothing Then N = S.GetUpperBound(0)
-        GeoTextilesToString = HeadGeotextiles & vbCrLf & N & vbCrLf
-        For i = 0 To N
-            GeoTextilesToString &= S(i).ToString(DIVS, MyVER)
-        Next
-        GeoTextilesToString &= EndGeotextiles & vbCrLf
+        Return ListToString(S, HeadGeotextiles, EndGeotextiles, DIVS, MyVER)
     End Function
 
     Public Sub GeoTextilesFromString(ByRef e As String, ByRef S() As Geotextile, ByRef DIVS As String, ByRef MyVER As Double, ByRef n As Integer)
-        Dim i, N1 As Integer
-        If BlockStartsAt(e, n, HeadGeotextiles) = False Then
-            S = Nothing
-            Exit Sub
-        End If
-        GetTextToCharNew(e, n)
-        N1 = CInt(GetTextToCharNew(e, n))
-        If N1 >= 0 Then
-            ReDim S(N1)
-            For i = 0 To N1
-                S(i) = New Geotextile
-                S(i).FromString(n, e, DIVS, MyVER)
-            Next
-        Else
-            S = Nothing
-        End If
-        GetTextToCharNew(e, n)
+        ListFromString(e, S, HeadGeotextiles, DIVS, MyVER, n)
     End Sub
 
 End Module

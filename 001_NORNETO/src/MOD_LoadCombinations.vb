@@ -17,6 +17,7 @@ Module MOD_LoadCombinations
     End Class
 
     Public Class LoadCombination
+        Implements ILoadRecord
         Public Name As String
         Public LineLoadFactors() As LoadCombinationFactor
         Public SurchargeFactors() As LoadCombinationFactor
@@ -55,7 +56,7 @@ Module MOD_LoadCombinations
         End Function
 
         ''' <summary>Record: the name on one line, then the seven factor lists in declaration order.</summary>
-        Public Overloads Function ToString(ByVal DIVS As String) As String
+        Public Overloads Function ToString(ByVal DIVS As String) As String Implements ILoadRecord.ToString
             Dim S As String
             S = Name & vbCrLf
             S = S & FactorsToString(LineLoadFactors, DIVS)
@@ -68,7 +69,7 @@ Module MOD_LoadCombinations
             Return S
         End Function
 
-        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByVal MyVER As Double, ByVal DIVS As String)
+        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByVal MyVER As Double, ByVal DIVS As String) Implements ILoadRecord.FromString
             Dim Mypos As Integer
             Mypos = e.IndexOf(vbCrLf, n)
             Name = e.Substring(n, Mypos - n)
@@ -86,27 +87,11 @@ Module MOD_LoadCombinations
 #Region "PROJECT FILE"
     ''' <summary>Upper bound on the first line (-1 for none), then the combinations.</summary>
     Public Function LoadCombinationsToString(ByRef LC() As LoadCombination, ByVal DIVS As String) As String
-        Dim n, i As Integer
-        Dim S As String = ""
-        Try : n = LC.GetUpperBound(0) : Catch ex As Exception : n = -1 : End Try
-        S = S & n & vbCrLf
-        For i = 0 To n
-            S = S & LC(i).ToString(DIVS)
-        Next
-        Return S
+        Return LoadListToString(LC, DIVS)
     End Function
 
     Public Sub StringToLoadCombinations(ByRef LC() As LoadCombination, ByRef n As Integer, ByRef e As String, ByVal DIVS As String, ByVal MyVER As Double)
-        Dim Mypos, NC, i As Integer
-        Mypos = e.IndexOf(vbCrLf, n)
-        NC = CInt(e.Substring(n, Mypos - n))
-        n = Mypos + 2
-        If NC < 0 Then LC = Nothing : Exit Sub
-        ReDim LC(NC)
-        For i = 0 To NC
-            LC(i) = New LoadCombination("")
-            LC(i).FromString(n, e, MyVER, DIVS)
-        Next
+        LoadListFromString(e, n, LC, Function() New LoadCombination(""), MyVER, DIVS)
     End Sub
 
     ''' <summary>Lists the combination names ("index: name") in the ribbon combo box.</summary>

@@ -12,14 +12,6 @@ Partial Module MOD_SlopeStabl
     Private Const HeadBearingPlates As String = "*BEARING PLATE DATA*"
     Private Const EndBearingPlates As String = "*END BEARING PLATE DATA*"
 
-    Private Function SN_BlockStartsAt(ByRef e As String, ByRef n As Integer, ByVal MyHead As String) As Boolean
-        Try
-            Return String.CompareOrdinal(e, n, MyHead & vbCrLf, 0, MyHead.Length + 2) = 0
-        Catch ex As Exception
-            Return False
-        End Try
-    End Function
-
     ''' <summary>
     ''' Appends the soil nails of DS to e.
     ''' </summary>
@@ -41,7 +33,7 @@ Partial Module MOD_SlopeStabl
     ''' </summary>
     Public Sub SoilNailsFromString(ByRef e As String, ByRef n As Integer, ByRef DS As MOD_DesignSections.DesignSection, ByRef DIVS As String, ByRef MyVER As Double)
         Dim i, N1 As Integer
-        If SN_BlockStartsAt(e, n, HeadSoilNails) = False Then
+        If MOD_Geogrids.BlockStartsAt(e, n, HeadSoilNails) = False Then
             DS.SoilNails = Nothing
             Exit Sub
         End If
@@ -76,7 +68,7 @@ Partial Module MOD_SlopeStabl
     Public Sub SoilNailFacingsFromString(ByRef e As String, ByRef n As Integer, ByRef MyVER As Double, ByRef F() As SoilNailFacing, ByRef DIVS As String)
         Dim i, N1 As Integer
         ' Files before 9.04 carry no facings.
-        If MyVER < 9.04 OrElse SN_BlockStartsAt(e, n, HeadSoilNailFacings) = False Then
+        If MyVER < 9.04 OrElse MOD_Geogrids.BlockStartsAt(e, n, HeadSoilNailFacings) = False Then
             F = Nothing
             Exit Sub
         End If
@@ -113,7 +105,7 @@ Partial Module MOD_SlopeStabl
     ''' </summary>
     Public Sub BearingPlatesFromString(ByRef e As String, ByRef P() As BearingPlate, ByRef n As Integer, ByRef MyVER As Double, ByRef DIVS As String, ByRef MyI As MODprojectInfo.ProjectInformation)
         Dim i, N1 As Integer
-        If MyVER < 9.041 OrElse SN_BlockStartsAt(e, n, HeadBearingPlates) = False Then
+        If MyVER < 9.041 OrElse MOD_Geogrids.BlockStartsAt(e, n, HeadBearingPlates) = False Then
             Dim BP As New BearingPlate
             BP.SetDefault(P, MyI.UnitSystem)
             Exit Sub

@@ -16,6 +16,7 @@ Module MOD_Surcharges
     ''' A uniform vertical pressure qZ acting over a closed plan polygon (X(), Y()) at elevation Z.
     ''' </summary>
     Public Class UniformAreaSurcharge
+        Implements ILoadRecord
         Public Name As String
         Public X() As Double 'plan polygon X coordinates
         Public Y() As Double 'plan polygon Y coordinates
@@ -77,7 +78,7 @@ Module MOD_Surcharges
         ''' Record: Name, IsPerm, colour (ARGB), point count, stage count on one line; then one line
         ''' of X,Y pairs; then one line per stage with IsActive, Z, qZ.
         ''' </summary>
-        Public Overloads Function ToString(ByVal DIVS As String) As String
+        Public Overloads Function ToString(ByVal DIVS As String) As String Implements ILoadRecord.ToString
             Dim S As String, i As Integer
             Dim nP As Integer = X.GetUpperBound(0)
             Dim nS As Integer = IsActive.GetUpperBound(0)
@@ -92,7 +93,7 @@ Module MOD_Surcharges
             Return S
         End Function
 
-        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByVal MyVER As Double, ByVal DIVS As String)
+        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByVal MyVER As Double, ByVal DIVS As String) Implements ILoadRecord.FromString
             Dim F() As String, i As Integer, nP As Integer, nS As Integer
             F = ReadRecordLine(e, n, DIVS)
             Name = F(0)
@@ -122,6 +123,7 @@ Module MOD_Surcharges
     ''' A vertical point load Pz (positive downwards) at plan point (X, Y) and elevation Z.
     ''' </summary>
     Public Class PointLoad
+        Implements ILoadRecord
         Public Name As String
         Public X As Double
         Public Y As Double
@@ -142,7 +144,7 @@ Module MOD_Surcharges
         ''' Record: Name, IsPerm, X, Y, stage count on one line; then one line per stage with
         ''' IsActive, Z, Pz.
         ''' </summary>
-        Public Overloads Function ToString(ByVal DIVS As String) As String
+        Public Overloads Function ToString(ByVal DIVS As String) As String Implements ILoadRecord.ToString
             Dim S As String, i As Integer
             Dim nS As Integer = IsActive.GetUpperBound(0)
             S = Name & DIVS & IsPerm & DIVS & X & DIVS & Y & DIVS & nS & vbCrLf
@@ -152,7 +154,7 @@ Module MOD_Surcharges
             Return S
         End Function
 
-        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByVal MyVER As Double, ByVal DIVS As String)
+        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByVal MyVER As Double, ByVal DIVS As String) Implements ILoadRecord.FromString
             Dim F() As String, i As Integer, nS As Integer
             F = ReadRecordLine(e, n, DIVS)
             Name = F(0)
@@ -182,6 +184,7 @@ Module MOD_Surcharges
     ''' ahead of a tractor Ltract long).
     ''' </summary>
     Public Class Vehicle
+        Implements ILoadRecord
         Public name As String
         Public Type As Integer
         Public Width As Double
@@ -258,7 +261,7 @@ Module MOD_Surcharges
         ''' WheelThick, axle count, stage count; one line per axle (AxleOffset, AxleWidth, AxleLoad,
         ''' IsTandem); one line per stage (IsActive, X, Y, Z, THETA).
         ''' </summary>
-        Public Overloads Function ToString(ByVal DIVS As String) As String
+        Public Overloads Function ToString(ByVal DIVS As String) As String Implements ILoadRecord.ToString
             Dim S As String, i As Integer
             Dim nA As Integer = AxleOffset.GetUpperBound(0)
             Dim nS As Integer = IsActive.GetUpperBound(0)
@@ -273,7 +276,7 @@ Module MOD_Surcharges
             Return S
         End Function
 
-        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByVal MyVER As Double, ByVal DIVS As String)
+        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByVal MyVER As Double, ByVal DIVS As String) Implements ILoadRecord.FromString
             Dim F() As String, i As Integer, nA As Integer, nS As Integer
             F = ReadRecordLine(e, n, DIVS)
             name = F(0)
@@ -303,6 +306,7 @@ Module MOD_Surcharges
     ''' vertical surcharge stress is reported once a stage is calculated.
     ''' </summary>
     Public Class SurchargeGrid
+        Implements ILoadRecord
         Public Name As String
         Public X As Double, Y As Double, Z As Double
         Public Nx As Integer, Ny As Integer
@@ -322,7 +326,7 @@ Module MOD_Surcharges
         End Sub
 
         ''' <summary>Record: Name, X, Y, Z, Nx, Ny, Dx, Dy, stage count; then the IsActive flags on one line.</summary>
-        Public Overloads Function ToString(ByVal DIVS As String) As String
+        Public Overloads Function ToString(ByVal DIVS As String) As String Implements ILoadRecord.ToString
             Dim S As String, i As Integer
             Dim nS As Integer = IsActive.GetUpperBound(0)
             S = Name & DIVS & X & DIVS & Y & DIVS & Z & DIVS & Nx & DIVS & Ny & DIVS & Dx & DIVS & Dy & DIVS & nS & vbCrLf
@@ -333,7 +337,7 @@ Module MOD_Surcharges
             Return S
         End Function
 
-        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByVal MyVER As Double, ByVal DIVS As String)
+        Public Sub FromString(ByRef n As Integer, ByRef e As String, ByVal MyVER As Double, ByVal DIVS As String) Implements ILoadRecord.FromString
             Dim F() As String, i As Integer, nS As Integer
             F = ReadRecordLine(e, n, DIVS)
             Name = F(0)
@@ -372,94 +376,67 @@ Module MOD_Surcharges
         Return CInt(S)
     End Function
 
+    ''' <summary>An item of the load lists: it writes and reads its own project-file record.</summary>
+    Public Interface ILoadRecord
+        Function ToString(ByVal DIVS As String) As String
+        Sub FromString(ByRef n As Integer, ByRef e As String, ByVal MyVER As Double, ByVal DIVS As String)
+    End Interface
+
     ' Every list starts with its upper bound on its own line (-1 when the array is Nothing),
     ' followed by the records, as the other project lists do (TimberLaggingToString).
-    Public Function UniformAreaSurcharges_ToString(ByRef U() As UniformAreaSurcharge, ByVal DIVS As String) As String
+    Friend Function LoadListToString(Of T As ILoadRecord)(ByRef L() As T, ByVal DIVS As String) As String
         Dim n, i As Integer
         Dim S As String = ""
-        Try : n = U.GetUpperBound(0) : Catch ex As Exception : n = -1 : End Try
+        Try : n = L.GetUpperBound(0) : Catch ex As Exception : n = -1 : End Try
         S = S & n & vbCrLf
         For i = 0 To n
-            S = S & U(i).ToString(DIVS)
+            S = S & L(i).ToString(DIVS)
         Next
         Return S
+    End Function
+
+    ''' <summary>Reads a list written by LoadListToString at n; Blank makes the item each record is read into.</summary>
+    Friend Sub LoadListFromString(Of T As ILoadRecord)(ByRef e As String, ByRef n As Integer, ByRef L() As T, ByVal Blank As Func(Of T), ByVal MyVER As Double, ByVal DIVS As String)
+        Dim NC, i As Integer
+        NC = ReadUpperBound(e, n)
+        If NC < 0 Then L = Nothing : Exit Sub
+        ReDim L(NC)
+        For i = 0 To NC
+            L(i) = Blank()
+            L(i).FromString(n, e, MyVER, DIVS)
+        Next
+    End Sub
+
+    Public Function UniformAreaSurcharges_ToString(ByRef U() As UniformAreaSurcharge, ByVal DIVS As String) As String
+        Return LoadListToString(U, DIVS)
     End Function
 
     Public Sub UniformAreaSurcharges_FromString(ByRef e As String, ByRef n As Integer, ByRef U() As UniformAreaSurcharge, ByVal DIVS As String, ByVal MyVER As Double)
-        Dim NC, i As Integer
-        NC = ReadUpperBound(e, n)
-        If NC < 0 Then U = Nothing : Exit Sub
-        ReDim U(NC)
-        For i = 0 To NC
-            U(i) = New UniformAreaSurcharge(0, 0, 0, 0, Nothing, 0, 0, "")
-            U(i).FromString(n, e, MyVER, DIVS)
-        Next
+        LoadListFromString(e, n, U, Function() New UniformAreaSurcharge(0, 0, 0, 0, Nothing, 0, 0, ""), MyVER, DIVS)
     End Sub
 
     Public Function PointLoads_ToString(ByRef P() As PointLoad, ByVal DIVS As String) As String
-        Dim n, i As Integer
-        Dim S As String = ""
-        Try : n = P.GetUpperBound(0) : Catch ex As Exception : n = -1 : End Try
-        S = S & n & vbCrLf
-        For i = 0 To n
-            S = S & P(i).ToString(DIVS)
-        Next
-        Return S
+        Return LoadListToString(P, DIVS)
     End Function
 
     Public Sub PointLoads_FromString(ByRef e As String, ByRef n As Integer, ByRef P() As PointLoad, ByVal DIVS As String, ByVal MyVER As Double)
-        Dim NC, i As Integer
-        NC = ReadUpperBound(e, n)
-        If NC < 0 Then P = Nothing : Exit Sub
-        ReDim P(NC)
-        For i = 0 To NC
-            P(i) = New PointLoad(0, "")
-            P(i).FromString(n, e, MyVER, DIVS)
-        Next
+        LoadListFromString(e, n, P, Function() New PointLoad(0, ""), MyVER, DIVS)
     End Sub
 
     Public Function Vehicles_ToString(ByRef V() As Vehicle, ByVal DIVS As String) As String
-        Dim n, i As Integer
-        Dim S As String = ""
-        Try : n = V.GetUpperBound(0) : Catch ex As Exception : n = -1 : End Try
-        S = S & n & vbCrLf
-        For i = 0 To n
-            S = S & V(i).ToString(DIVS)
-        Next
-        Return S
+        Return LoadListToString(V, DIVS)
     End Function
 
     Public Sub Vehicles_FromString(ByRef e As String, ByRef n As Integer, ByRef V() As Vehicle, ByVal DIVS As String, ByVal MyVER As Double)
-        Dim NC, i As Integer
-        NC = ReadUpperBound(e, n)
-        If NC < 0 Then V = Nothing : Exit Sub
-        ReDim V(NC)
-        For i = 0 To NC
-            V(i) = New Vehicle(0, 0, 0, 0, Nothing, "")
-            V(i).FromString(n, e, MyVER, DIVS)
-        Next
+        LoadListFromString(e, n, V, Function() New Vehicle(0, 0, 0, 0, Nothing, ""), MyVER, DIVS)
     End Sub
 
     Public Function SurchargeGrids_ToString(ByRef G() As SurchargeGrid, ByVal DIVS As String) As String
-        Dim n, i As Integer
-        Dim S As String = ""
-        Try : n = G.GetUpperBound(0) : Catch ex As Exception : n = -1 : End Try
-        S = S & n & vbCrLf
-        For i = 0 To n
-            S = S & G(i).ToString(DIVS)
-        Next
-        Return S
+        Return LoadListToString(G, DIVS)
     End Function
 
     Public Sub SurchargeGrids_FromString(ByRef e As String, ByRef n As Integer, ByRef G() As SurchargeGrid, ByVal DIVS As String, ByVal MyVER As Double)
-        Dim NC, i As Integer
-        NC = ReadUpperBound(e, n)
-        If NC < 0 Then G = Nothing : Exit Sub
-        ReDim G(NC)
-        For i = 0 To NC
-            G(i) = New SurchargeGrid(0, 0, 0, 0, 0, 0, 0, 0, 0, "")
-            G(i).FromString(n, e, MyVER, DIVS)
-        Next
+        LoadListFromString(e, n, G, Function() New SurchargeGrid(0, 0, 0, 0, 0, 0, 0, 0, 0, ""), MyVER, DIVS)
     End Sub
 #End Region
 
