@@ -8,7 +8,7 @@ Public Module TestProject
     Public Const AllInstance As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
     Private Window As DeepMainElegant
 
-    ''' <summary>The main window, built once behind the licence check, with a new project of the unit system given (1 = US, 2 = metric).</summary>
+    ''' <summary>The main window, built once behind the licence check and shown, with a new project of the unit system given (1 = US, 2 = metric).</summary>
     Public Function MainWindow(Optional ByVal UnitSystem As Integer = 1) As DeepMainElegant
         TestUi.Start()
         If Window Is Nothing Then
@@ -29,6 +29,10 @@ Public Module TestProject
             GCM.SetDefault(MOD_SoilCodes.GeneralCodeModes)
             FRM_Reports.defaultTemplate = New ReportTemplate
             SetDefaultConcreteCodes()
+            NewProject(UnitSystem)
+            Window.Show()
+            Application.DoEvents()
+            Return Window
         End If
         NewProject(UnitSystem)
         Return Window
@@ -48,5 +52,6 @@ Public Module TestProject
         ModMain.MyMainForm = Window
         Window.NewProject()
         ModMain.nDesignSection = 0
+        Application.DoEvents()
     End Sub
 End Module

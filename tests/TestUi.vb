@@ -31,6 +31,12 @@ Public Module TestUi
         If Failure IsNot Nothing Then Throw New Exception("form test failed", Failure)
     End Sub
 
+    ''' <summary>Clicks a control as the user does (a ribbon button raises its Click).</summary>
+    Public Sub Press(ByVal C As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(C, New Object() {EventArgs.Empty})
+        Application.DoEvents()
+    End Sub
+
     Private Sub CloseMessageBoxes()
         Do
             System.Threading.Thread.Sleep(200)

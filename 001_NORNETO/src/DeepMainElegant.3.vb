@@ -488,13 +488,12 @@ Partial Public Class DeepMainElegant
         SLcomb(i) = New SlurryCombination
         SLcomb(i).ResetSlurryCombination(SLcomb(i), DS(0), 0)
 
+        DS(0).Name = "Base model"
         ' When SKIP_NEWmdiChild is True, only the data is reset. No tab is opened and the lists
         ' and tree are not refreshed.
         If Not SKIP_NEWmdiChild Then
             'Set to main
             nDesignSection = 0
-            ' The tab caption is read from DS(0).Name here, before the name is set to "Base model"
-            ' at the end of this routine, so the tab shows whatever name DS(0) held on entry.
             Dim newMDIChild As New FormMainNew(nDesignSection)
             Try
                 Dim newtab1 As New TabPage(DS(nDesignSection).Name)
@@ -557,8 +556,6 @@ Partial Public Class DeepMainElegant
             Catch ex As Exception
             End Try
         End If
-
-        DS(0).Name = "Base model"
     End Sub
 
 End Class

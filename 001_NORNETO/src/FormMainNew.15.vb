@@ -131,6 +131,7 @@ Partial Public Class FormMainNew
                     For k = TB.TabPages.Count - 1 To nstages + 1 Step -1
                         TB.TabPages.RemoveAt(k)
                     Next k
+                    UpdateTabStagesNow = False
                     ' The trim path returns without a rebuild, so tab texts stay as they were.
                     Exit Sub
                 End If
@@ -142,6 +143,7 @@ Partial Public Class FormMainNew
                 ' A tab count that differs from the stage count forces a rebuild, even when no
                 ' rebuild was requested. This is skipped while a file is being opened.
                 If mstages <> DS.Stages.GetUpperBound(0) Then
+                    UpdateTabStagesNow = True
                     TB.TabPages.Clear()
                     GoTo clear_done
                 End If
@@ -233,8 +235,8 @@ clear_done:
                 Else
                     Exit Sub
                 End If
-            ElseIf (UpdateTabStagesNow = True And FileIsBeingOpened = False) Then
             Else
+                ' While the tabs are rebuilt (or a file opens) the event is ignored.
                 Exit Sub
             End If
         End If

@@ -38,7 +38,7 @@ Partial Public Class FormMainNew
     Private CurrentItemIndex As Integer
     Private CurrentGenMenuCommand As Integer
     Private UserIsPressingDeleteB As Boolean
-    Private UpdateTabStagesNow As Boolean
+    Private UpdateTabStagesNow As Boolean = True
 
 #End Region
     Public nSectionCur As Integer
