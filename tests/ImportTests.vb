@@ -60,4 +60,105 @@ Public Class ImportTests
         Assert.Equal(0.0, ModBorings.Borings(1).EL(1), 6)
     End Sub
 
+    ' J47 from File > Import on a three-stage project: a file whose right wall stands left of its
+    ' left wall is refused and leaves the project as it was; the engine project with two steps
+    ' then replaces it with the file's two stages.
+    <Fact>
+    Public Sub FileImport_RefusedFileKeepsTheProject_GoodFileGivesItsStages()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        TestUi.Press(W.BTN_Stage_Add)
+        TestUi.Press(W.BTN_Stage_Add)
+        Dim Good As String = String.Join(vbCrLf, {"Project", "MeasUnit 3 1 0 1", "bLW_Active 1", "LW_Horiz_Coordinate 0",
+            "LW_Bottom_Elevation -15", "LW_Top_Elevation 0", "bRW_Active 0", "ProblemType 0", "End",
+            "Layer", "Id ""Clay""", "End", "Soil", "Idx 1", "TopElevation 0", "Id ""L1""", "LayerId ""Clay""", "End",
+            "Step", "IdxLC 0", "Note ""Initial""", "LeftZField 0", "LeftZEscav 0", "End",
+            "Step", "IdxLC 1", "Note ""Dig""", "LeftZField 0", "LeftZEscav -5", "End"})
+        Dim Refused As String = Good.Replace("bRW_Active 0", "bRW_Active 1" & vbCrLf & "RW_Horiz_Coordinate -5" & vbCrLf & "RW_Bottom_Elevation -15" & vbCrLf & "RW_Top_Elevation 0")
+        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ImportTests_engine.txt")
+        Try
+            IO.File.WriteAllText(F, Refused)
+            AnswerDialogs(F, 1)
+            TestUi.Press(W.ButtonImport)
+            Assert.Equal(2, ModMain.DesignSections(0).Nstages)
+            Assert.Equal(2, ModMain.DesignSections(0).Stages.GetUpperBound(0))
+
+            IO.File.WriteAllText(F, Good)
+            AnswerDialogs(F, 1)
+            TestUi.Press(W.ButtonImport)
+            Assert.Equal(1, ModMain.DesignSections(0).Nstages)
+            Assert.Equal("Dig", ModMain.DesignSections(0).Stages(1).Name)
+            Assert.Equal(-5.0, ModMain.DesignSections(0).Stages(1).SurfaceR(0).Y, 6)
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
+    ' J48 on a three-stage section: a DXF holding only its ENTITIES section (no HEADER) gives the
+    ' ground surface, two layer lines, the water surface and two nails, and the section cut to one
+    ' stage counts one stage.
+    <Fact>
+    Public Sub ImportDxf_EntitiesOnly_GivesSurfaceLayersWaterAndNails()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        TestUi.Press(W.BTN_Stage_Add)
+        TestUi.Press(W.BTN_Stage_Add)
+        Dim E As New List(Of String) From {"0", "SECTION", "2", "ENTITIES"}
+        For Each L As String() In {New String() {"SURFACE", "-20", "0", "20", "0"}, New String() {"LAYER_1", "-20", "-4", "20", "-4"},
+                                   New String() {"LAYER_2", "-20", "-9", "20", "-9"}, New String() {"WATER", "-20", "-2", "20", "-2"}}
+            E.AddRange({"0", "LWPOLYLINE", "8", L(0), "90", "2", "70", "0", "10", L(1), "20", L(2), "10", L(3), "20", L(4)})
+        Next
+        For Each Y As String In {"-3", "-6"}
+            E.AddRange({"0", "LINE", "8", "NAILS", "10", "0", "20", Y, "11", "8", "21", CStr(CDbl(Y) - 2)})
+        Next
+        E.AddRange({"0", "ENDSEC", "0", "EOF"})
+        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ImportTests.dxf")
+        Try
+            IO.File.WriteAllLines(F, E)
+            AnswerDialogs(F, 2)
+            TestUi.Press(W.BTN_ImportDXF)
+            Dim DS As DesignSection = ModMain.DesignSections(0)
+            Assert.Equal(0, DS.Nstages)
+            Assert.Equal(0, DS.Stages.GetUpperBound(0))
+            Assert.Equal(2, DS.LayerLines.GetUpperBound(0))
+            Assert.Equal(0.0, DS.LayerLines(0).PT(0).Y, 6)
+            Assert.Equal(-9.0, DS.LayerLines(2).PT(0).Y, 6)
+            Assert.Equal(-2.0, DS.Water(0).CustomSurface(0).PT(0).Y, 6)
+            Assert.Equal(1, DS.SoilNails.GetUpperBound(0))
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
+    ' Answers the next Count dialogs as a user does: a file dialog gets FileName and Open, the DXF
+    ' placement form its OK.
+    Private Shared Sub AnswerDialogs(ByVal FileName As String, ByVal Count As Integer)
+        Dim T As New Threading.Thread(
+            Sub()
+                Dim Done As New List(Of Form)
+                For Tries As Integer = 1 To 600
+                    If Done.Count >= Count Then Exit For
+                    Threading.Thread.Sleep(100)
+                    Try
+                        For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                            If Done.Contains(F) Then Continue For
+                            If F.GetType().Name = "DialogForm" Then
+                                Dim D As Object = F.GetType().GetField("owner", TestProject.AllInstance).GetValue(F)
+                                Done.Add(F)
+                                F.BeginInvoke(New MethodInvoker(
+                                    Sub()
+                                        CType(GetType(FileDialog).GetField("fileNameComboBox", TestProject.AllInstance).GetValue(D), ComboBox).Text = FileName
+                                        GetType(FileDialog).GetMethod("OnClickOpenSaveButton", TestProject.AllInstance).Invoke(D, New Object() {Nothing, EventArgs.Empty})
+                                    End Sub))
+                            ElseIf TypeOf F Is FRM_ImportDXF AndAlso F.Visible Then
+                                Done.Add(F)
+                                F.BeginInvoke(New MethodInvoker(Sub() CType(F, FRM_ImportDXF).BTNOk.PerformClick()))
+                            End If
+                        Next
+                    Catch
+                    End Try
+                Next
+            End Sub)
+        T.IsBackground = True
+        T.Start()
+    End Sub
+
 End Class

@@ -145,10 +145,18 @@ Partial Public Class DeepMainElegant
             Dim imp As New MOD_ImportCPT.ImportCPT
             Dim Istart As Integer = 0
             Dim Nfinish As Integer = MOD_ImportCPT.CPTlogs.GetUpperBound(0)
-            Dim H_EL As Double = 0
+            ' The logs start at the wall top of the section shown, and their borings stand at the wall.
+            Dim ds As Integer = GetMyDSparent(DesignSections, nDesignSection)
+            Dim H_EL As Double = DesignSections(ds).MyWall(0).Top
             Dim DoRound As Boolean = True
             Dim TempM As Double = 0
+            Dim FirstNew As Integer = Borings.GetUpperBound(0) + 1
             imp.GenerateSoilsFromCPT(Borings, Soils, MOD_ImportCPT.CPTlogs, Istart, Nfinish, H_EL, DoRound, TempM)
+            For i As Integer = FirstNew To Borings.GetUpperBound(0)
+                Borings(i).X = DesignSections(ds).MyWall(0).X
+            Next
+            Nsoils = Soils.GetUpperBound(0)
+            Nborings = Borings.GetUpperBound(0)
             Update_TreeALL(TREE_ALL, False, 0, True)
         Catch ex As Exception
         End Try

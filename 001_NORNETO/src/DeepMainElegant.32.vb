@@ -35,13 +35,14 @@ Partial Public Class DeepMainElegant
 
     ''' <summary>
     ''' Builds the project from the engine's text: a new default project in the file's unit
-    ''' system, section 0 filled from the text, then the views refreshed. False when the text
-    ''' holds no project object with a MeasUnit line (the project is then left as it was) or when
-    ''' WINPARA_ImportProject refuses the project object (the new default project stays).
+    ''' system, section 0 filled from the text, then the views refreshed. False, with the project
+    ''' left as it was, when the text holds no project object with a MeasUnit line or when its
+    ''' project object is refused.
     ''' </summary>
     Public Function ImportFromParatieText(ByVal Text As String) As Boolean
         Dim MyU As Integer = MOD_ImportParatie.WINPARA_FileUnitSystem(Text)
         If MyU = 0 Then Return False
+        If Not MOD_ImportParatie.WINPARA_ProjectAccepted(Text, DesignSections(0)) Then Return False
         If tabFormHash Is Nothing Then tabFormHash = New Dictionary(Of TabPage, FormMainNew)
         CloseAllSectionViews()
         ' CreateNewProject builds its defaults in the unit system the section already holds

@@ -62,9 +62,11 @@ Module MOD_ImportCPT
     End Function
 
     ''' <summary>
-    ''' Native export that writes the XML file read back by ReadXMLcpt from OutputPath.
+    ''' Native export that writes the XML file read back by ReadXMLcpt from OutputPath. The
+    ''' strings go as Ansi char** (LPStr by reference): Mono has no marshalling for the Declare's
+    ''' default Ansi BSTR and refuses the call.
     ''' </summary>
-    Private Declare Sub ExportCPTLog Lib "geologismiki.dll" (ByRef OutputPath As String, ByRef InputFile As String, ByVal AutoSelect As Boolean)
+    Private Declare Sub ExportCPTLog Lib "geologismiki.dll" (<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByRef OutputPath As String, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByRef InputFile As String, ByVal AutoSelect As Boolean)
 
     Public Class ImportCPT
 
@@ -597,7 +599,7 @@ ExitImportFile:
                 MyB(CInt(ig)).EL(0) = MyB(CInt(ig)).EL(1)
                 ' The boring name carries the log's index in MyCPT, not its name.
                 MyB(CInt(ig)).Name = "CPTimport" & CStr(g2)
-                MyB(CInt(ig)).Z = 0.0
+                MyB(CInt(ig)).Z = H_EL
             Next g2
         End Sub
 

@@ -132,6 +132,25 @@ Partial Module MOD_ImportParatie
         Return 0
     End Function
 
+    ''' <summary>
+    ''' True when WINPARA_ImportProject takes the file's project object: WINPARA_Get_DS_ProjParam
+    ''' reads it into a copy of DS with its own walls, so DS stays as it was.
+    ''' </summary>
+    Public Function WINPARA_ProjectAccepted(ByVal Text As String, ByVal DS As MOD_DesignSections.DesignSection) As Boolean
+        Dim Winp() As String = Nothing
+        Dim ProbType As Integer, UnitF As Integer, UnitL As Integer
+        Dim ConvF As Double = 1, ConvL As Double = 1, ConvDX As Double = 1
+        Dim LTop, LBot, RTop, RBot As Double
+        DS.MyWall = CType(DS.MyWall.Clone(), Wall())
+        For Each B As WINPARA_Block In WINPARA_SplitObjects(Text)
+            If B.Kind = "proj" Then
+                Dim AO As Object = B.AO
+                Return WINPARA_Get_DS_ProjParam(AO, DS, Winp, ProbType, UnitF, UnitL, ConvF, ConvL, ConvDX, LTop, LBot, RTop, RBot) AndAlso Winp IsNot Nothing
+            End If
+        Next
+        Return False
+    End Function
+
     ' Stage of an object with an IdxLC line: the position of the step with that IdxLC, else the
     ' number itself; objects without IdxLC take Def.
     Private Function WINPARA_BlockStage(ByVal B As WINPARA_Block, ByVal StepIdx As Dictionary(Of String, Integer), ByVal nST As Integer, ByVal Def As Integer) As Integer

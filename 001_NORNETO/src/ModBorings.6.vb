@@ -686,6 +686,7 @@ L0:
         ' wall removed, before the DXF data is read into it. Clearing IsCalculated forces results
         ' to be recalculated.
         ReDim Preserve DS.Stages(0)
+        DS.Nstages = 0
         ReDim Preserve DS.MyWall(0)
         ReDim Preserve DS.MyWallIndex(0) 'uses indexing with wall.
         ReDim Preserve DS.MyRT_WallIndex(0)

@@ -144,7 +144,10 @@ skip2:      ReDim Preserve lay(0 To n)
             Dim action As String = ""
 
 
+            ' The first tag is handed to the loop ("-999"), so a file that opens with its ENTITIES
+            ' section is read too.
             t = getTag(inStream)
+            t.code = "-999"
 
             While Not inStream.EndOfStream
                 ' After an entity, t already holds the "0" tag that ended it; "-999" makes the

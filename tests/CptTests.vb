@@ -1,0 +1,55 @@
+Public Class CptTests
+
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
+    ' J49: the import folder holds two raw CPT files (3 and 2 one-metre samples) and one with a
+    ' line that is not a number. The CPT button converts them through geologismiki.dll and keeps
+    ' the two logs (the refused file gives none); "CPT to borings" adds two borings at the wall,
+    ' their layers from the wall top down, and one soil per sample; all come back after Save and
+    ' Open.
+    <Fact>
+    Public Sub ImportCpt_TwoFilesAndARefusedOne_GivesTwoLogsAndTwoBoringsKeptInTheProject()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        Dim Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "CptTests")
+        Dim F As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c) & "\CptTests.TR3D"
+        If IO.Directory.Exists(Folder) Then IO.Directory.Delete(Folder, True)
+        IO.Directory.CreateDirectory(Folder)
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "a.cpt"), "0.5 1.2 20" & vbLf & "1.5 0.8 40" & vbLf & "2.5 0.6 35" & vbLf)
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "b.cpt"), "0.2 8 40" & vbLf & "1.4 10 50" & vbLf)
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "c.cpt"), "0.5 8 40" & vbLf & "1.0 ten 50" & vbLf)
+        MOD_ImportCPT.ImportCPTdirectory = Folder
+        MOD_ImportCPT.CPTlogs = Nothing
+        Dim NB As Integer = ModBorings.Borings.GetUpperBound(0)
+        Dim NS As Integer = MODsoils.Soils.GetUpperBound(0)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Try
+            TestUi.Press(W.BTN_CPT)
+            Assert.Equal({3, 2}, MOD_ImportCPT.CPTlogs.Select(Function(C) C.Number_of_Samples).ToArray())
+            SyncLock TestUi.Messages
+                Assert.Contains(TestUi.Messages, Function(M) M.Contains("CPT-1, Points: 3") AndAlso M.Contains("CPT-2, Points: 2"))
+            End SyncLock
+
+            TestUi.Press(W.BTN_ExtractCPTtoBorings)
+            Assert.Equal(NB + 2, ModBorings.Nborings)
+            Assert.Equal(NS + 5, MODsoils.Nsoils)
+            Assert.Equal(DS.MyWall(0).X, ModBorings.Borings(NB + 1).X, 6)
+            Assert.Equal(DS.MyWall(0).Top - 1.0, ModBorings.Borings(NB + 1).EL(2), 6)
+            Assert.True(MODsoils.Soils(NS + 1).IsClay)
+            Assert.True(MODsoils.Soils(NS + 4).IsSand)
+
+            ModMain.MyProjectFilename = F
+            W.SaveProject()
+            TestProject.NewProject(2)
+            W.OpenAFile(F)
+            Assert.Equal(NB + 2, ModBorings.Nborings)
+            Assert.Equal(2, ModBorings.Borings(NB + 2).Nlayers)
+            Assert.Equal(MODsoils.Soils(NS + 5).Name, ModBorings.Borings(NB + 2).LayerName(2))
+            Assert.Equal(NS + 5, MODsoils.Nsoils)
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
+End Class
