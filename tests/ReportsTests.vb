@@ -116,4 +116,90 @@ Public Class ReportsTests
         Assert.Contains("North pit", Text)
     End Sub
 
+    ' Issue 27: two design sections analysed; the report dialog's Export to Word (file chosen in
+    ' its save dialog) writes one document: the cover with the project's name, each section's
+    ' heading and pieces with its maximum moment, page breaks between. A folder that does not
+    ' exist gives the program's error message and no file.
+    <Fact>
+    Public Sub ReportDialog_ExportToWord_TwoSections()
+        Dim Window As DeepMainElegant = TestProject.MainWindow(1)
+        Reports.ReportContent.fileDir = ModMain.ParentDirectory & "Report\"
+        Reports.ReportContent.imageDir = Reports.ReportContent.fileDir & "Images\"
+        MOD_Localization.Lang.initialize()
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        DS.DoNotPerformStructuralDesign = True
+        DS.Supports = Nothing
+        DS.Stages(0).UseConventional = True
+        DS.Stages(0).UseSprings = False
+        DS.Water(0).Z(0) = DS.MyWall(0).Top - 1000
+        DS.Water(0).Zexc(0) = DS.MyWall(0).Top - 1000
+        DS.ProjectInfo.Name = "Harbour Road"
+        ModMain.DesignSections(0) = DS
+        ReDim Preserve ModMain.DesignSections(1)
+        MOD_DesignSections.Copy_DesignSection(ModMain.DesignSections(0), ModMain.DesignSections(1), True, True, True, True, True, True, True, True, True, True)
+        Dim Names() As String = {"North pit", "South pit"}
+        Dim Cuts() As Double = {10, 15}
+        For k As Integer = 0 To 1
+            ModMain.DesignSections(k).Name = Names(k)
+            For i As Integer = 0 To ModMain.DesignSections(k).Stages(0).SurfaceR.GetUpperBound(0)
+                ModMain.DesignSections(k).Stages(0).SurfaceR(i).Y = ModMain.DesignSections(k).MyWall(0).Top - Cuts(k)
+            Next
+            ModMain.CalculateALL(ModMain.DesignSections(k), New TextBox, New TextBox, k, New ProgressBar, 0)
+            Assert.True(ModMain.DesignSections(k).IsCalculated)
+        Next
+
+        Dim FileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "ReportsTests_export.doc")
+        IO.File.Delete(FileName)
+        ExportFromReportDialog(Window, FileName)
+        Dim Text As String = IO.File.ReadAllText(FileName)
+        Assert.StartsWith("{\rtf1", Text)
+        Assert.Contains("Harbour Road", Text)
+        Assert.True(Text.IndexOf("North pit") < Text.IndexOf("South pit") And Text.IndexOf("North pit") > 0)
+        Assert.True(System.Text.RegularExpressions.Regex.Matches(Text, "\\page\b").Count >= 2)
+        For k As Integer = 0 To 1
+            Dim M As Double = 0
+            For i As Integer = 0 To ModMain.DesignSections(k).MyWall(0).M.GetUpperBound(0)
+                M = Math.Max(M, Math.Abs(ModMain.DesignSections(k).MyWall(0).M(i, 0)))
+            Next
+            Assert.Contains(Math.Round(M, 2).ToString(), Text)
+        Next
+
+        TestUi.Messages.Clear()
+        Dim Missing As String = IO.Path.Combine(IO.Path.GetTempPath(), "no_such_folder_27", "report.doc")
+        ExportFromReportDialog(Window, Missing)
+        Assert.False(IO.File.Exists(Missing))
+        Assert.Contains(TestUi.Messages, Function(m) m.Contains("DirectoryNotFoundException") Or m.Contains("Could not find"))
+    End Sub
+
+    ' Opens the report options from the ribbon, presses Export to Word and answers the save
+    ' dialog with FileName.
+    Private Shared Sub ExportFromReportDialog(ByVal Window As DeepMainElegant, ByVal FileName As String)
+        Dim Ticks As Integer = 0
+        Dim Pressed As Boolean = False
+        Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler Tm.Tick,
+            Sub()
+                Ticks += 1
+                If Ticks > 600 Then Tm.Stop()
+                Dim F As FRM_Reports = Application.OpenForms.OfType(Of FRM_Reports)().FirstOrDefault()
+                If F Is Nothing OrElse Not F.Visible Then Exit Sub
+                Dim D As SaveFileDialog = F.SFD_Report
+                Dim Fl As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+                Dim Box As ComboBox = CType(GetType(FileDialog).GetField("fileNameComboBox", Fl).GetValue(D), ComboBox)
+                If Not Pressed Then
+                    Pressed = True
+                    F.BeginInvoke(New MethodInvoker(Sub() TestUi.Press(F.BTN_ExportWord)))
+                ElseIf Box IsNot Nothing AndAlso Box.Visible Then
+                    Box.Text = FileName
+                    CType(GetType(FileDialog).GetField("openSaveButton", Fl).GetValue(D), Button).PerformClick()
+                ElseIf Not Box.Visible Then
+                    Tm.Stop()
+                    TestUi.Press(F.BTNCancel)
+                End If
+            End Sub
+        Tm.Start()
+        TestUi.Press(Window.BTN_REP_Options)
+        Tm.Dispose()
+    End Sub
+
 End Class

@@ -39,6 +39,8 @@ Partial Class FRM_Reports
     Friend WithEvents BTNCancel As Elegant.Ui.Button
     Friend WithEvents BTNOk As Elegant.Ui.Button
     Friend WithEvents BTN_Default As Elegant.Ui.Button
+    Friend WithEvents BTN_ExportWord As Elegant.Ui.Button
+    Friend WithEvents SFD_Report As System.Windows.Forms.SaveFileDialog
     Friend WithEvents FormFrameSkinner1 As Elegant.Ui.FormFrameSkinner
 
     'NOTE: The following procedure is required by the Windows Form Designer
@@ -67,6 +69,8 @@ Partial Class FRM_Reports
         Me.BTNCancel = New Elegant.Ui.Button()
         Me.BTNOk = New Elegant.Ui.Button()
         Me.BTN_Default = New Elegant.Ui.Button()
+        Me.BTN_ExportWord = New Elegant.Ui.Button()
+        Me.SFD_Report = New System.Windows.Forms.SaveFileDialog()
         Me.FormFrameSkinner1 = New Elegant.Ui.FormFrameSkinner()
         Me.TabControl1.SuspendLayout()
         Me.TabPage1.SuspendLayout()
@@ -243,6 +247,7 @@ Partial Class FRM_Reports
         'Panel1
         '
         Me.Panel1.Controls.Add(Me.BTN_Default)
+        Me.Panel1.Controls.Add(Me.BTN_ExportWord)
         Me.Panel1.Controls.Add(Me.BTNCancel)
         Me.Panel1.Controls.Add(Me.BTNOk)
         Me.Panel1.Dock = System.Windows.Forms.DockStyle.Bottom
@@ -259,6 +264,19 @@ Partial Class FRM_Reports
         Me.BTN_Default.Size = New System.Drawing.Size(75, 23)
         Me.BTN_Default.TabIndex = 2
         Me.BTN_Default.Text = "Default"
+        '
+        'BTN_ExportWord
+        '
+        Me.BTN_ExportWord.Location = New System.Drawing.Point(89, 5)
+        Me.BTN_ExportWord.Name = "BTN_ExportWord"
+        Me.BTN_ExportWord.Size = New System.Drawing.Size(110, 23)
+        Me.BTN_ExportWord.TabIndex = 3
+        Me.BTN_ExportWord.Text = "Export to Word..."
+        '
+        'SFD_Report
+        '
+        Me.SFD_Report.DefaultExt = "doc"
+        Me.SFD_Report.Filter = "Word document (*.doc)|*.doc"
         '
         'BTNCancel
         '

@@ -247,6 +247,19 @@ Partial Public Class FRM_Reports
         Me.Hide()
     End Sub
 
+    ''' <summary>
+    ''' Exports the report of the sections checked, in their order, to the Word file chosen
+    ''' (exportToWordSelDS reports its own errors).
+    ''' </summary>
+    Private Sub BTN_ExportWord_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_ExportWord.Click
+        If SFD_Report.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+        MyT.sections.clear()
+        For i As Integer = 0 To LST_Sections.Items.Count - 1
+            If LST_Sections.GetItemChecked(i) Then MyT.sections.add(CType(LST_Sections.Items(i), SectionItem).Id)
+        Next
+        exportToWordSelDS(MyT, SFD_Report.FileName, False)
+    End Sub
+
     Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
         Me.Hide()
     End Sub

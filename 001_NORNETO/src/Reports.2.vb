@@ -46,9 +46,8 @@ Partial Module Reports
 
             Dim TempFileLocation As String
             ' Temp pieces take the leaf of fileName with ".doc" replaced by the piece number. For
-            ' example, "Wall.doc" and piece 3 give "Wall3.rtf" in the temp folder. With no
-            ' backslash in fileName, LastIndexOf gives -1 and the whole name is used.
-            TempFileLocation = tempdirectory & fileName.Substring(fileName.LastIndexOf("\") + 1)
+            ' example, "Wall.doc" and piece 3 give "Wall3.rtf" in the temp folder.
+            TempFileLocation = tempdirectory & IO.Path.GetFileName(fileName)
 
             Dim RepCount As Integer = 0
 
@@ -389,8 +388,7 @@ Partial Module Reports
             Dim objPropertyAttr As System.Reflection.BindingFlags
             objBindingAttr = Reflection.BindingFlags.InvokeMethod
             objPropertyAttr = Reflection.BindingFlags.GetProperty
-            objTypeWord = Type.GetTypeFromProgID("Word.Application")
-            objWord = Activator.CreateInstance(objTypeWord)
+            objWord = CreateObject("Word.Application")
             objDoc = objWord.GetType().InvokeMember("Documents", objBindingAttr Or objPropertyAttr, Nothing, objWord, Nothing)
             objNewDoc = objDoc.GetType().InvokeMember("Add", objBindingAttr Or objPropertyAttr, Nothing, objDoc, Nothing)
 
