@@ -15,8 +15,9 @@ Partial Public Class DeepMainElegant
     ''' <summary>
     ''' Slots of DrawMyResults switched by the result buttons. The flow-net slots are those the
     ''' drawing code reads (FormMainNew.3.vb, MODwater.2.vb): 11 total head, 12 pore pressure,
-    ''' 15 FS on total vertical stress, 16 FS on effective vertical stress, 17 uplift FS. The
-    ''' global-result, global-contour and cost/time switches use the free slots 33, 34 and 27.
+    ''' 15 FS on total vertical stress, 16 FS on effective vertical stress, 17 uplift FS; the
+    ''' stage time (start, end, duration) is slot 22 (ModMain.24.vb, Draw_StageTime). The
+    ''' global-result and global-contour switches use the free slots 33 and 34.
     ''' </summary>
     Public Enum ResultType As Integer
         Head = 11
@@ -24,7 +25,7 @@ Partial Public Class DeepMainElegant
         SVsurfT = 15
         SVsurfE = 16
         FS = 17
-        ShowCostTime = 27
+        ShowCostTime = 22
         ShowGlobalResults = 33
         ShowGlobalContours = 34
     End Enum

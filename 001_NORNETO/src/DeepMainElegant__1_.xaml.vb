@@ -380,6 +380,10 @@ Partial Public Class DeepMainElegant
         Try
             ' A default project is created first, so DesignSections holds data even if the default
             ' file or the user file fails to load.
+            ' The default project takes the unit system of the program settings.
+            settingsPath = ParentDirectory & "TXTdata\Default.xml"
+            ReDim Preserve DesignSections(0)
+            DesignSections(0).ProjectInfo.UnitSystem = ReadSettingsUnitSystem()
             Call CreateNewProject(DesignSections, True, False)
         Catch ex As Exception
             MsgBox("Error generating default project" & vbNewLine & ex.ToString, MsgBoxStyle.OkOnly, "Trench: Initializing Error")

@@ -87,6 +87,36 @@ Partial Module ModMain
         Return I
     End Function
 
+    ''' <summary>
+    ''' Writes the program settings file (the file ReadSettingsFromFile reads) from the current
+    ''' settings, with UnitSystem as the default unit system of new projects.
+    ''' </summary>
+    Public Sub WriteSettingsToFile(ByVal UnitSystem As Integer)
+        Dim FileName As String = DeepMainElegant.settingsPath
+        If FileName Is Nothing OrElse FileName = "" Then FileName = ParentDirectory & "TXTdata\Default.xml"
+        Dim Root As New XElement("Settings",
+            New XElement("DefaultCompany", DefaultCompany),
+            New XElement("DefaultEngineer", DefaultEngineer),
+            New XElement("UnitSystem", UnitSystem),
+            New XElement("UseCodeMode", UseCodeMode),
+            New XElement("CodeModeIndex", CodeModeIndex),
+            New XElement("AutoSave", AutoSave),
+            New XElement("AutoSaveTime", AutoSaveTime),
+            New XElement("UseWorkDirectory", UseWorkDirectory),
+            New XElement("WorkDirectory", WorkDirectory),
+            New XElement("WriteTemporaryFilesInMyDocuments", WriteTemporaryFilesInMyDocuments))
+        Dim Doc As New XDocument(New XDeclaration("1.0", "utf-8", Nothing), Root)
+        Doc.Save(FileName)
+    End Sub
+
+    ''' <summary>The default unit system of the program settings file (1 when it holds none).</summary>
+    Public Function ReadSettingsUnitSystem() As Integer
+        Dim FileName As String = DeepMainElegant.settingsPath
+        If FileName Is Nothing OrElse FileName = "" Then FileName = ParentDirectory & "TXTdata\Default.xml"
+        If Not IO.File.Exists(FileName) Then Return 1
+        Return SettingInt(XDocument.Load(FileName).Root, "UnitSystem", 1)
+    End Function
+
 #End Region
 
 #Region "Tables drawn beside the section (ShowInfoOnSide)"
