@@ -14,8 +14,9 @@ Public Class AboutForm
     End Sub
 
     ''' <summary>
-    ''' myki is the Tag of the button that opened the box: 1 opens it on the system information page,
-    ''' any other value on the product page. The box is shown modally; New returns when it is closed.
+    ''' myki is the Tag of the button that opened the box: 1 (Check for Updates) checks the update
+    ''' list first (MOD_Updates) and offers the download of a newer version of this edition; the box
+    ''' opens on the product page. The box is shown modally; New returns when it is closed.
     ''' </summary>
     Public Sub New(ByRef myki As Integer)
         ' This call is required by the designer.
@@ -47,10 +48,14 @@ Public Class AboutForm
         Catch ex As Exception
         End Try
 
+        TAB_About.SelectedTab = TAB_Product
         If myki = 1 Then
-            TAB_About.SelectedTab = TAB_System
-        Else
-            TAB_About.SelectedTab = TAB_Product
+            Try
+                Dim wwwAD As String = ""
+                Dim sameEdition As Boolean = False
+                If Check_Update(MyProgName, wwwAD, sameEdition) And sameEdition Then Download_Update(wwwAD, True)
+            Catch ex As Exception
+            End Try
         End If
 
         ShowDialog()

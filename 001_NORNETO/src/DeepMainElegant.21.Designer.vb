@@ -9036,6 +9036,7 @@ Partial Public Class DeepMainElegant
         'listMeasurementUnits
         '
         Me.listMeasurementUnits.Id = "listMeasurementUnits"
+        Me.listMeasurementUnits.Items.AddRange(New Object() {"English Units (kips, ft, inches)", "Metric Units (kN, m, cm)", "Metric Units (N, m, mm)", "Engineering Metric Units (Tons, m, cm)", "Engineering Metric Units (kgf, m, cm)", "Consistent SI (kN, m, m)"})
         Me.listMeasurementUnits.Location = New System.Drawing.Point(4, 28)
         Me.listMeasurementUnits.Name = "listMeasurementUnits"
         Me.listMeasurementUnits.Size = New System.Drawing.Size(193, 22)
@@ -9247,6 +9248,7 @@ Partial Public Class DeepMainElegant
         Me.Button2.Name = "Button2"
         Me.Button2.Size = New System.Drawing.Size(125, 22)
         Me.Button2.TabIndex = 1
+        Me.Button2.Tag = 1
         Me.Button2.Text = "Check for Updates"
         '
         'Button3

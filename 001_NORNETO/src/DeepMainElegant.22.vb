@@ -234,9 +234,13 @@ Partial Public Class DeepMainElegant
         UpdateMainWindowAfterLoad()
     End Sub
 
-    ''' <summary>File > Open: asks for a project file and opens it.</summary>
+    ''' <summary>File > Open: asks for a project file and opens it; a file that cannot be read gets the program's message.</summary>
     Public Sub OpenProject()
-        OpenAFile("")
+        Try
+            OpenAFile("")
+        Catch ex As Exception
+            MsgBox("The Trench data file can not be opened." & vbNewLine & ex.Message, MsgBoxStyle.OkOnly, "Trench: Error Opening File")
+        End Try
     End Sub
 
     ''' <summary>

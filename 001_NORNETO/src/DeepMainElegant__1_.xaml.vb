@@ -439,6 +439,19 @@ Partial Public Class DeepMainElegant
             MsgBox("Error opening default company" & vbNewLine & ex.ToString, MsgBoxStyle.OkOnly, "Trench: Initializing Error")
         End Try
 
+        ' Automatic update check, every number of days kept in TXTdata\LASTUPDATE.txt.
+        Try
+            Dim CheckDays As Double
+            Dim LastCheckDate As Date
+            If Auto_CheckUpdate(CheckDays, LastCheckDate) Then
+                Dim wwwAD As String = ""
+                Dim sameEdition As Boolean = False
+                If Check_Update(MyProgName, wwwAD, sameEdition) And sameEdition Then Download_Update(wwwAD, True)
+                UpdateCheck_File(CheckDays, Today)
+            End If
+        Catch ex As Exception
+        End Try
+
 
         '----------------------------------
         If MyFileToOpen <> "" And VersionRelease = True Then
@@ -613,9 +626,9 @@ Partial Public Class DeepMainElegant
         DrawMyResults(36) = True
         Show_KpKaValues = False
 
-        ' AutoSaveTime is in seconds and the timer interval is in milliseconds. For example, 60
-        ' becomes 60000.
-        autosaveTimer.Interval = AutoSaveTime * 1000
+        ' AutoSaveTime is in minutes (as in autosaveTimer_Tick) and the timer interval is in
+        ' milliseconds. For example, 10 becomes 600000.
+        autosaveTimer.Interval = AutoSaveTime * 60 * 1000
         autosaveTimer.Enabled = AutoSave
         Me.Focus()
 

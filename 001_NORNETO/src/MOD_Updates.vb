@@ -1,5 +1,8 @@
 Module MOD_Updates
 #Region "Check for Updates"
+    ''' <summary>Host (and port) of the update list; the UpdateServer setting of TXTdata\Default.xml.</summary>
+    Public UpdateServer As String = "www.vendor.example"
+
     ''Function to Check for Updates
     Function Check_Update(ByRef myS As String, ByRef wwwAD As String, ByRef sameEdition As Boolean) As Boolean
         Dim FoundUpdate As Boolean = False
@@ -7,8 +10,8 @@ Module MOD_Updates
         Dim begin As Integer
         Try
             Dim weburl, fileurl As String
-            weburl = "http://www.vendor.example/UPDATES/UPDATELIST.txt"
-            fileurl = ParentDirectory + "TXTData\UPDATES.TXT"
+            weburl = "http://" & UpdateServer & "/UPDATES/UPDATELIST.txt"
+            fileurl = ParentDirectory + "TXTdata\UPDATES.TXT"
 
             Dim _WebClient As New System.Net.WebClient()
             'download file to UPDATES.TXT
@@ -87,6 +90,9 @@ Module MOD_Updates
                         sameEdition = True
 
 
+                    Else
+                        MSG = "Version " & MyVersion & " of " & myS & " is the latest version."
+                        MsgBox(MSG, , "DEEP: No Update")
                     End If
                 End If
 
@@ -94,6 +100,7 @@ Module MOD_Updates
             End Try
 
         Catch ex As Exception
+            MsgBox("The update list could not be read from " & UpdateServer & "." & vbCrLf & ex.Message, , "DEEP: Update Check Error")
         End Try
 
         Try

@@ -175,11 +175,11 @@ Partial Module ModMain
         e &= W.Y & vbCrLf
         e &= W.UseReinforcement & vbCrLf
         Dim U As Integer, I As Integer
-        ' Version 8.136 and older hold a single slab. ReDim without Preserve drops any existing
-        ' slabs and writes one slab with a section length of 10.
+        ' Version 8.136 and older hold a single slab. ReDim Preserve keeps the first slab, drops
+        ' any others and writes it with a section length of 10.
         If MyVER <= 8.136 Then
             Try
-                ReDim W.Diaphragm(0)
+                ReDim Preserve W.Diaphragm(0)
                 ReDim W.Lslabsection(0)
                 W.Lslabsection(0) = 10
                 If W.Diaphragm(0).Name = "" Then W.Diaphragm(0).Name = " "
@@ -190,6 +190,7 @@ Partial Module ModMain
                 W.Diaphragm(0).E = W.Econc
                 W.Diaphragm(0).Fy = W.FyRebar
                 W.Diaphragm(0).Fc = W.Fc
+                SlabResetReinforcementLayers(W.Diaphragm(0), 0, 0)
                 SlabToString(e, W.Diaphragm(0), DIVS)
             End Try
 

@@ -19,8 +19,8 @@ Partial Module ModMain
     ''' <summary>
     ''' Reads the program settings file (DeepMainElegant.settingsPath, by default
     ''' TXTdata\Default.xml in the program folder): default company and engineer (copied into
-    ''' the first design section), code mode, autosave, work directory and temporary-file
-    ''' options. With UpdateUnitsB the default unit system of the file is applied to the first
+    ''' the first design section), code mode, autosave, work directory, temporary-file
+    ''' options and the host of the update list. With UpdateUnitsB the default unit system of the file is applied to the first
     ''' design section as well. Elements that are missing keep their current values; a missing
     ''' file changes nothing.
     ''' </summary>
@@ -45,6 +45,7 @@ Partial Module ModMain
         UseWorkDirectory = SettingBool(Root, "UseWorkDirectory", UseWorkDirectory)
         WorkDirectory = SettingText(Root, "WorkDirectory", WorkDirectory)
         WriteTemporaryFilesInMyDocuments = SettingBool(Root, "WriteTemporaryFilesInMyDocuments", WriteTemporaryFilesInMyDocuments)
+        UpdateServer = SettingText(Root, "UpdateServer", UpdateServer)
 
         Try
             DesignSections(0).MyInfo.Company = DefaultCompany

@@ -26,8 +26,8 @@ Partial Module ModMain
     ''' Converts every design section from unit system OldIndex to NewIndex (zero-based indexes of
     ''' UnitConvert, i.e. UnitSystem - 1): plan limits, stages of both walls, walls, supports,
     ''' strip surcharges, line loads and water levels, each with its ModifyUnits_ routine, then sets
-    ''' the unit texts and factors of ProjectInfo and MyInfo for the new system. A part that is
-    ''' missing in a section is skipped.
+    ''' the unit texts and factors of ProjectInfo and MyInfo for the new system, then the soils and
+    ''' borings. A part that is missing in a section is skipped.
     ''' </summary>
     Public Sub ModifyUnitsNew(ByVal OldIndex As Integer, ByVal NewIndex As Integer, ByRef U() As UnitConversion, ByVal DoRound As Boolean, ByRef DS() As MOD_DesignSections.DesignSection)
         If OldIndex = NewIndex Then Exit Sub
@@ -76,6 +76,20 @@ Partial Module ModMain
             MODprojectInfo.ResetProjectInfo(DS(i).ProjectInfo, NewSystem)
             DS(i).MyInfo = DS(i).ProjectInfo
         Next
+        ' Soils (unit weights, strengths) and borings (coordinates, layer elevations) are shared
+        ' by all sections and are converted once.
+        Try
+            For j = 0 To Soils.GetUpperBound(0)
+                ModifyUnits_Soil(Soils(j), UC, DoRound)
+            Next
+        Catch ex As Exception
+        End Try
+        Try
+            For j = 0 To Borings.GetUpperBound(0)
+                ModifyUnits_Layers(Borings(j), UC, DoRound)
+            Next
+        Catch ex As Exception
+        End Try
     End Sub
 
 

@@ -166,9 +166,13 @@ Namespace Elegant.Ui
 
         Protected Overrides Sub Dispose(disposing As Boolean)
             If disposing AndAlso _dropDown IsNot Nothing Then
-                _host.Dispose()
-                _dropDown.Dispose()
+                ' The host disposes the control it hosts (this menu), so the fields are cleared first.
+                Dim DropDown As WF.ToolStripDropDown = _dropDown
+                Dim Host As WF.ToolStripControlHost = _host
                 _dropDown = Nothing
+                _host = Nothing
+                Host.Dispose()
+                DropDown.Dispose()
             End If
             MyBase.Dispose(disposing)
         End Sub

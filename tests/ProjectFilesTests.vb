@@ -1,0 +1,149 @@
+''' <summary>
+''' Project files, units, language and update check, each started from the shown main window.
+''' </summary>
+Public Class ProjectFilesTests
+
+    ' Answers the next Yes/No message box with Yes (the shared closer would answer it with No).
+    Private Shared Sub AnswerYes()
+        Dim T As New System.Threading.Thread(
+            Sub()
+                For k As Integer = 1 To 400
+                    System.Threading.Thread.Sleep(5)
+                    Try
+                        For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                            If F.GetType().Name = "MessageBoxForm" Then
+                                F.BeginInvoke(New MethodInvoker(Sub()
+                                                                    F.DialogResult = DialogResult.Yes
+                                                                End Sub))
+                                Exit Sub
+                            End If
+                        Next
+                    Catch
+                    End Try
+                Next
+            End Sub)
+        T.IsBackground = True
+        T.Start()
+    End Sub
+
+    ' J1: File > New after stages were added and stage 2 is current.
+    <Fact>
+    Public Sub NewAfterStageWork()
+        Dim W = TestProject.MainWindow(1)
+        TestUi.Press(W.BTN_Stage_Add)
+        TestUi.Press(W.BTN_Stage_Add)
+        Assert.Equal(2, ModMain.DesignSections(0).Stages.GetUpperBound(0))
+        Dim Page As TabPage = W.TabControlDesignSection.TabPages(0)
+        W.tabFormHash(Page).TBC_Stages.SelectedIndex = 1
+        Application.DoEvents()
+        TestProject.NewProject(1)
+        Assert.Equal(0, ModMain.DesignSections(0).Stages.GetUpperBound(0))
+        Assert.EndsWith("New Project", W.Text)
+    End Sub
+
+    ' J7: the units list converts the project (wall, soils, borings) to kN-m-cm and back.
+    <Fact>
+    Public Sub UnitSwitchConvertsAndBack()
+        Dim W = TestProject.MainWindow(1)
+        Assert.Equal(6, W.listMeasurementUnits.Items.Count)
+        Dim Gt As Double = MODsoils.Soils(0).gt
+        Dim Top As Double = ModMain.DesignSections(0).MyWall(0).Top
+        Dim BoringZ As Double = ModBorings.Borings(1).Z
+        Dim El As Double = ModBorings.Borings(1).EL(1)
+        AnswerYes()
+        W.listMeasurementUnits.SelectedIndex = 1
+        Application.DoEvents()
+        Assert.Equal(2, ModMain.DesignSections(0).ProjectInfo.UnitSystem)
+        Assert.Equal(Gt * ModMain.UnitConvert(0).g, MODsoils.Soils(0).gt, 2)
+        Assert.Equal(Math.Round(Top * 0.3048, 3), ModMain.DesignSections(0).MyWall(0).Top, 3)
+        Assert.Equal(Math.Round(El * 0.3048, 3), ModBorings.Borings(1).EL(1), 3)
+        AnswerYes()
+        W.listMeasurementUnits.SelectedIndex = 0
+        Application.DoEvents()
+        Assert.Equal(1, ModMain.DesignSections(0).ProjectInfo.UnitSystem)
+        Assert.Equal(Gt, MODsoils.Soils(0).gt, 2)
+        Assert.Equal(Top, ModMain.DesignSections(0).MyWall(0).Top, 2)
+        Assert.Equal(BoringZ, ModBorings.Borings(1).Z, 2)
+    End Sub
+
+    ' J8: choosing Italian uses the code's Italian texts and the texts of Language\Italian.xml; English brings the own texts back.
+    <Fact>
+    Public Sub LanguageItalianAndBack()
+        Dim W = TestProject.MainWindow(1)
+        ' The language files are found beside the executable (here the test runner).
+        Dim Folder As String = IO.Path.Combine(Application.StartupPath, "Language")
+        Dim Made As Boolean = Not IO.Directory.Exists(Folder)
+        If Made Then IO.Directory.CreateDirectory(Folder)
+        Try
+            For Each F As String In IO.Directory.GetFiles(ModMain.ParentDirectory & "Language")
+                IO.File.Copy(F, IO.Path.Combine(Folder, IO.Path.GetFileName(F)), True)
+            Next
+            W.listLanguages.Items.Clear()
+            MOD_Localization.Lang.initialize()
+            For Each L As MOD_Localization.Lang.Language In MOD_Localization.Lang.GetLangaugesOrderedById()
+                W.listLanguages.Items.Add(L)
+            Next
+            W.listLanguages.SelectedIndex = 1
+            Application.DoEvents()
+            Assert.Equal(1, ModMain.LangNumber)
+            Assert.Equal("Condizioni lungo termine", W.CHK_UseLongTerm.Text)
+            Assert.Equal("Analisi", W.TabPage15.Text)
+            W.listLanguages.SelectedIndex = 0
+            Application.DoEvents()
+            Assert.Equal(0, ModMain.LangNumber)
+            Assert.Equal("Analysis", W.TabPage15.Text)
+        Finally
+            If Made Then IO.Directory.Delete(Folder, True)
+        End Try
+    End Sub
+
+    ' J52: Help > Check for Updates against the local update list: newer version, same version, no server.
+    <Fact>
+    Public Sub CheckForUpdates()
+        Dim W = TestProject.MainWindow(1)
+        Dim Root As String = ModMain.ParentDirectory
+        Do Until IO.Directory.Exists(IO.Path.Combine(Root, "stubs"))
+            Root = IO.Path.GetDirectoryName(Root.TrimEnd("\"c, "/"c))
+        Loop
+        Dim L As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        L.Start()
+        Dim Port As Integer = CType(L.LocalEndpoint, Net.IPEndPoint).Port
+        L.Stop()
+        Dim Server As Process = Process.Start(New ProcessStartInfo("python3", "-m http.server " & Port & " --bind 127.0.0.1") With {.WorkingDirectory = IO.Path.Combine(Root, "stubs", "update-server"), .UseShellExecute = False, .RedirectStandardError = True, .RedirectStandardOutput = True})
+        Dim Settings As String = IO.Path.GetTempFileName()
+        Dim OldPath As String = DeepMainElegant.settingsPath
+        Dim OldVersion As Double = ModMain.MyVersion
+        Dim Closer As New Timer With {.Interval = 300}
+        AddHandler Closer.Tick, Sub()
+                                    For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                        If TypeOf F Is AboutForm Then F.Close()
+                                    Next
+                                End Sub
+        Closer.Start()
+        Try
+            IO.File.WriteAllText(Settings, "<Settings><UpdateServer>127.0.0.1:" & Port & "</UpdateServer></Settings>")
+            DeepMainElegant.settingsPath = Settings
+            ModMain.ReadSettingsFromFile(False)
+            Threading.Thread.Sleep(1500)
+            TestUi.Messages.Clear()
+            TestUi.Press(W.Button2)
+            ModMain.MyVersion = 9.1
+            TestUi.Press(W.Button2)
+            Server.Kill()
+            Server.WaitForExit()
+            TestUi.Press(W.Button2)
+            Threading.Thread.Sleep(500)
+            Application.DoEvents()
+            Dim M As String = String.Join("|", TestUi.Messages)
+            Assert.Contains("New Version Exists", M)
+            Assert.Contains("9.1 of Trench is the latest version", M)
+            Assert.Contains("could not be read from 127.0.0.1:" & Port, M)
+        Finally
+            Closer.Stop()
+            ModMain.MyVersion = OldVersion
+            DeepMainElegant.settingsPath = OldPath
+            If Not Server.HasExited Then Server.Kill()
+            IO.File.Delete(Settings)
+        End Try
+    End Sub
+End Class
