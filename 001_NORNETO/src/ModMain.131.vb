@@ -105,7 +105,8 @@ Partial Module ModMain
             New XElement("AutoSaveTime", AutoSaveTime),
             New XElement("UseWorkDirectory", UseWorkDirectory),
             New XElement("WorkDirectory", WorkDirectory),
-            New XElement("WriteTemporaryFilesInMyDocuments", WriteTemporaryFilesInMyDocuments))
+            New XElement("WriteTemporaryFilesInMyDocuments", WriteTemporaryFilesInMyDocuments),
+            New XElement("UpdateServer", UpdateServer))
         Dim Doc As New XDocument(New XDeclaration("1.0", "utf-8", Nothing), Root)
         Doc.Save(FileName)
     End Sub
