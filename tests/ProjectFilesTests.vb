@@ -26,21 +26,6 @@ Public Class ProjectFilesTests
         T.Start()
     End Sub
 
-    ' J1: File > New after stages were added and stage 2 is current.
-    <Fact>
-    Public Sub NewAfterStageWork()
-        Dim W = TestProject.MainWindow(1)
-        TestUi.Press(W.BTN_Stage_Add)
-        TestUi.Press(W.BTN_Stage_Add)
-        Assert.Equal(2, ModMain.DesignSections(0).Stages.GetUpperBound(0))
-        Dim Page As TabPage = W.TabControlDesignSection.TabPages(0)
-        W.tabFormHash(Page).TBC_Stages.SelectedIndex = 1
-        Application.DoEvents()
-        TestProject.NewProject(1)
-        Assert.Equal(0, ModMain.DesignSections(0).Stages.GetUpperBound(0))
-        Assert.EndsWith("New Project", W.Text)
-    End Sub
-
     ' J7: the units list converts the project (wall, soils, borings) to kN-m-cm and back.
     <Fact>
     Public Sub UnitSwitchConvertsAndBack()

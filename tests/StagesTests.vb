@@ -6,7 +6,8 @@ Public Class StagesTests
 
     ' J16: the ribbon's Add Stage on the shown section view adds a stage and its tab (the tab
     ' rebuild no longer re-enters itself through the tab control's events), a user's tab pick
-    ' makes that stage current, and the section's tab carries the section's name.
+    ' makes that stage current, File > New from there gives one stage again, and the section's
+    ' tab carries the section's name.
     <Fact>
     Public Sub RibbonAddStage_AddsStagesAndTabs_AndTabPickSetsTheStage()
         Dim W As DeepMainElegant = TestProject.MainWindow(2)
@@ -23,6 +24,7 @@ Public Class StagesTests
         TestProject.NewProject(2)
         Assert.Equal(0, ModMain.DesignSections(0).Stages.GetUpperBound(0))
         Assert.Equal(1, W.tabFormHash(W.TabControlDesignSection.SelectedTab).TBC_Stages.TabPages.Count)
+        Assert.EndsWith("New Project", W.Text)
     End Sub
 
 End Class
