@@ -25,4 +25,44 @@ Public Class StagesTests
         Assert.Equal(1, W.tabFormHash(W.TabControlDesignSection.SelectedTab).TBC_Stages.TabPages.Count)
     End Sub
 
+    ' J16 on a section with a tieback and three stages: the ribbon's Insert Stage adds a stage
+    ' (and a stage to the tieback) before the stage shown, Delete Stage refused at its question
+    ' keeps it and answered Yes removes it, and the saved project opens through File > Open with
+    ' its three stages in the tabs and in the tree.
+    <Fact>
+    Public Sub RibbonInsertDelete_AndOpenOfThreeStages()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        ReDim ModMain.Tiebacks(0)
+        Dim Wl As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
+        ModMain.AddNewTieback(ModMain.DesignSections(0).Supports, Wl.X, Wl.Top - 2, Wl.X + 10, Wl.Top - 6, 5, ModMain.Tiebacks(0), 0, 0, -1, 0)
+        TestUi.Press(W.BTN_Stage_Add)
+        TestUi.Press(W.BTN_Stage_Add)
+        Dim View As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)
+        View.TBC_Stages.SelectedIndex = 1
+        Application.DoEvents()
+        TestUi.Press(W.BTN_Stage_Insert)
+        Assert.Equal(4, View.TBC_Stages.TabPages.Count)
+        Assert.Equal(3, ModMain.DesignSections(0).Supports(0).IsActive.GetUpperBound(0))
+        TestUi.Press(W.BTN_Stage_Delete)
+        Assert.Equal(3, ModMain.DesignSections(0).Stages.GetUpperBound(0))
+        Dim Tm As New Timer With {.Interval = 20}
+        AddHandler Tm.Tick, Sub()
+                                For Each B As Button In Application.OpenForms.Cast(Of Form)().Where(Function(F) F.GetType().Name = "MessageBoxForm").SelectMany(Function(F) F.Controls.OfType(Of Button)()).ToList()
+                                    If B.Text.Replace("&", "") = "Yes" Then B.PerformClick()
+                                Next
+                            End Sub
+        Tm.Start()
+        TestUi.Press(W.BTN_Stage_Delete)
+        Tm.Dispose()
+        Assert.Equal(3, View.TBC_Stages.TabPages.Count)
+        Assert.Equal(2, ModMain.DesignSections(0).Supports(0).IsActive.GetUpperBound(0))
+        Dim Path As String = IO.Path.Combine(IO.Path.GetTempPath(), "StagesTests3.TR3D")
+        DeepMainElegant.WriteProjectFile(Path)
+        TestProject.NewProject(2)
+        W.OpenAFile(Path)
+        Assert.Equal(3, W.tabFormHash(W.TabControlDesignSection.SelectedTab).TBC_Stages.TabPages.Count)
+        Assert.Equal(3, W.TREE_ALL.Nodes(0).Nodes(0).Nodes(0).Nodes.Count)
+        Assert.Equal(2, ModMain.DesignSections(0).Supports(0).IsActive.GetUpperBound(0))
+    End Sub
+
 End Class

@@ -11,7 +11,7 @@ Imports DevExpress.XtraPrinting
 Partial Public Class DeepMainElegant
     Inherits System.Windows.Forms.Form
 
-    Private Sub Me_Invalidate(sender As Object, e As EventArgs)
+    Private Sub Me_Invalidate(sender As Object, e As EventArgs) Handles Me.Invalidated
         ' SAVE ANY CHANGES TO SECTION LIST
         Dim i As Integer
         ' Each step has its own Try, so one failure does not stop the later updates.
