@@ -132,7 +132,7 @@ Partial Public Class FRM_StructuralMaterials
                 MCindex(new_Mname) = -1
                 Call Copy_Material(temp_mat, Mconc(new_Mname))
                 LST_CONC.Items.Add(Mconc(new_Mname).Name)
-                Call Update_Conc_Panel(Mconc(new_Mname))
+                LST_CONC.SelectedIndex = new_Mname
             End If
         Catch ex As Exception
 
@@ -426,7 +426,7 @@ Partial Public Class FRM_StructuralMaterials
                 ' slot.
                 Call Copy_Material(temp_mat, Mrebar(new_Mname))
                 LST_REB.Items.Add(Mrebar(new_Mname).Name)
-                Call Update_REB_Panel(Mrebar(new_Mname))
+                LST_REB.SelectedIndex = new_Mname
             End If
         Catch ex As Exception
 

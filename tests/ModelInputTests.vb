@@ -1,0 +1,197 @@
+Public Class ModelInputTests
+
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
+    ' Plays the dialog of type T once it is shown (a timer on the same STA thread), then presses
+    ' Button on the main window; the dialog is closed if Play left it open.
+    Private Shared Sub PressWithDialog(Of T As Form)(ByVal Button As Control, ByVal Play As Action(Of T))
+        Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+        Dim Ticks As Integer = 0
+        AddHandler Tm.Tick,
+            Sub()
+                Ticks += 1
+                Dim F As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                If F Is Nothing OrElse Not F.Visible Then
+                    If Ticks > 100 Then Tm.Stop()
+                    Exit Sub
+                End If
+                Tm.Stop()
+                Try
+                    Play(F)
+                Finally
+                    If F.Visible Then F.Close()
+                End Try
+            End Sub
+        Tm.Start()
+        TestUi.Press(Button)
+        Tm.Dispose()
+    End Sub
+
+    ' Runs a box's Validating as the focus change does; True when the box refuses its text.
+    Private Shared Function Refused(ByVal C As Control) As Boolean
+        Dim e As New System.ComponentModel.CancelEventArgs
+        GetType(Control).GetMethod("OnValidating", TestProject.AllInstance).Invoke(C, New Object() {e})
+        If Not e.Cancel Then GetType(Control).GetMethod("OnValidated", TestProject.AllInstance).Invoke(C, New Object() {EventArgs.Empty})
+        Return e.Cancel
+    End Function
+
+    ' J1: File > New sets up one section of one stage with the default soils and boring and the
+    ' wall of its unit system: US in feet and pcf, metric in metres and kN/m3.
+    <Fact>
+    Public Sub NewProject_InEachUnitSystem()
+        TestProject.MainWindow(1)
+        For Each U As Object() In {New Object() {1, "ft", 60.0, 120.0}, New Object() {2, "m", 15.0, 18.84}}
+            TestProject.NewProject(CInt(U(0)))
+            Dim DS As DesignSection = ModMain.DesignSections(0)
+            Assert.Equal(0, ModMain.DesignSections.GetUpperBound(0))
+            Assert.Equal(0, DS.Stages.GetUpperBound(0))
+            Assert.Equal(CInt(U(0)), DS.ProjectInfo.UnitSystem)
+            Assert.Equal(CStr(U(1)), DS.MyInfo.UnitL)
+            Assert.Equal(CDbl(U(2)), DS.MyWall(0).L)
+            Assert.Equal(7, MODsoils.Soils.GetUpperBound(0))
+            Assert.Equal(CDbl(U(3)), MODsoils.Soils(1).gt)
+            Assert.Equal(1, ModBorings.Borings.GetUpperBound(0))
+            Assert.Equal(1, DS.BoringIndex)
+        Next
+    End Sub
+
+    ' J13: the boring editor adds a second boring with two layers; a second layer above the
+    ' first is refused, and after OK the section uses the new boring.
+    <Fact>
+    Public Sub Borings_SecondBoringWithTwoLayers()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                Dim nB As Integer = ModBorings.Borings.GetUpperBound(0)
+                Dim StillOpen As Boolean = False
+                PressWithDialog(Of LayerData)(W.btnBorings,
+                    Sub(F)
+                        TestUi.Press(F.BTN_AddBoring)
+                        F.TXT_Name.Text = "B-2"
+                        TestUi.Press(F.BTN_AddLayer)
+                        F.DGR.Rows(1).Cells(0).Value = "105"
+                        TestUi.Press(F.BTNOk)
+                        StillOpen = F.Visible
+                        F.DGR.Rows(1).Cells(0).Value = "90"
+                        TestUi.Press(F.BTNOk)
+                    End Sub)
+                Assert.True(StillOpen)
+                Dim B As ModBorings.Boring = ModBorings.Borings(nB + 1)
+                Assert.Equal("B-2", B.Name)
+                Assert.Equal(2, B.Nlayers)
+                Assert.Equal(100.0, B.EL(1))
+                Assert.Equal(90.0, B.EL(2))
+                Assert.Equal(nB + 1, ModMain.DesignSections(0).BoringIndex)
+            End Sub)
+    End Sub
+
+    ' J14: the ribbon level boxes move the left and right ground surface of the current stage;
+    ' a non-number typed in the left box leaves the surface where it was.
+    <Fact>
+    Public Sub GroundSurface_LevelBoxes()
+        Dim W As DeepMainElegant = TestProject.MainWindow(1)
+        Dim ST As Stage
+        W.RTXT_SurfaceEL_EL.Text = "98"
+        W.RTXT_SurfaceEL_R.Text = "85"
+        ST = ModMain.DesignSections(0).Stages(0)
+        Assert.True(ST.SurfaceL.All(Function(P) P.Y = 98))
+        Assert.True(ST.SurfaceR.All(Function(P) P.Y = 85))
+        W.RTXT_SurfaceEL_EL.Text = "abc"
+        GetType(DeepMainElegant).GetMethod("RTXT_SurfaceEL_EL_KeyDown", TestProject.AllInstance).Invoke(W, New Object() {W.RTXT_SurfaceEL_EL, New KeyEventArgs(Keys.Enter)})
+        ST = ModMain.DesignSections(0).Stages(0)
+        Assert.True(ST.SurfaceL.All(Function(P) P.Y = 98))
+    End Sub
+
+    ' J15: the water dialog stores the level and unit weight for all stages; a negative unit
+    ' weight is refused.
+    <Fact>
+    Public Sub Water_LevelAndUnitWeightForAllStages()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                TestUi.Press(W.BTN_Stage_Add)
+                Dim NegativeRefused As Boolean = False
+                PressWithDialog(Of WaterData)(W.btnWater,
+                    Sub(F)
+                        F.TXTgw.Text = "-62.4"
+                        NegativeRefused = Refused(F.TXTgw)
+                        F.TXTgw.Text = "64"
+                        Assert.False(Refused(F.TXTgw))
+                        F.TXBhydrostaticWater.Text = "93"
+                        Assert.False(Refused(F.TXBhydrostaticWater))
+                        F.RB_PrestALL.Checked = True
+                        TestUi.Press(F.BTNOk)
+                    End Sub)
+                Assert.True(NegativeRefused)
+                Dim Wt As MODwater.GroundWater = ModMain.DesignSections(0).Water(0)
+                Assert.Equal(64.0, Wt.g)
+                Assert.Equal(New Double() {93, 93}, Wt.Z)
+            End Sub)
+    End Sub
+
+    ' J19: a new slab section gets the depth typed (its area and inertia follow); an empty
+    ' depth is refused.
+    <Fact>
+    Public Sub Slabs_NewSlabSection()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                Dim nS As Integer = ModMain.Slabs.GetUpperBound(0)
+                Dim EmptyRefused As Boolean = False
+                PressWithDialog(Of FRM_Slabs)(W.btnSlabs,
+                    Sub(F)
+                        TestUi.Press(F.RBTN_New1)
+                        F.RB_IsRect.Checked = True
+                        F.TXT_D.Text = ""
+                        EmptyRefused = Refused(F.TXT_D)
+                        F.TXT_D.Text = "1.5"
+                        Assert.False(Refused(F.TXT_D))
+                        TestUi.Press(F.BTNOk)
+                    End Sub)
+                Assert.True(EmptyRefused)
+                Assert.Equal(nS + 1, ModMain.Slabs.GetUpperBound(0))
+                Dim S As Slab = ModMain.Slabs(nS + 1)
+                Assert.Equal(1.5, S.D)
+                Assert.Equal(Math.Round(S.Bf * 1.5, 2), S.A)
+                Assert.Equal(Math.Round(S.Bf * 1.5 ^ 3 / 12, 2), S.Ixx)
+            End Sub)
+    End Sub
+
+    ' J26: concretes added from the database get their modulus in the project's units (US:
+    ' ksi from the MPa stored: 31476 and 32837 MPa); a negative strength is refused, and the
+    ' strength typed is stored in the concrete added last (which the dialog shows).
+    <Fact>
+    Public Sub Materials_ConcreteAddedWithModulus()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                Dim nC As Integer = ModMain.Concrete.GetUpperBound(0)
+                Dim Fc0 As Double = ModMain.Concrete(0).Fc
+                Dim NegativeRefused As Boolean = False
+                PressWithDialog(Of FRM_StructuralMaterials)(W.btnMaterialConcrete,
+                    Sub(F)
+                        F.CBX_Conc.Text = "C25/30"
+                        TestUi.Press(F.BTN_Add_Conc)
+                        F.CBX_Conc.Text = "C30/37"
+                        TestUi.Press(F.BTN_Add_Conc)
+                        F.TXT_Fc.Text = "-4"
+                        NegativeRefused = Refused(F.TXT_Fc)
+                        F.TXT_Fc.Text = "5"
+                        Assert.False(Refused(F.TXT_Fc))
+                        TestUi.Press(F.BTNOk)
+                    End Sub)
+                Assert.True(NegativeRefused)
+                Assert.Equal(nC + 2, ModMain.Concrete.GetUpperBound(0))
+                Assert.Equal(Fc0, ModMain.Concrete(0).Fc)
+                Assert.Equal("C25/30", ModMain.Concrete(nC + 1).Name)
+                Assert.Equal(4561.7, ModMain.Concrete(nC + 1).E, 1)
+                Assert.Equal("C30/37", ModMain.Concrete(nC + 2).Name)
+                Assert.Equal(4759.0, ModMain.Concrete(nC + 2).E, 1)
+                ' the strength typed goes to the concrete shown, the one added last
+                Assert.Equal(5.0, ModMain.Concrete(nC + 2).Fc)
+            End Sub)
+    End Sub
+
+End Class

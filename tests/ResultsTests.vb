@@ -1,0 +1,133 @@
+Public Class ResultsTests
+
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
+    ' A new US project through File > New (default wall, boring, one stage); Setup first sets
+    ' options from the ribbon of the shown window. Then, as AnalysisTests does: conventional
+    ' analysis only, no supports or structural design, stage i cut Hexc + 5 i below the wall top,
+    ' the water table far below the tip; CalculateALL.
+    Private Shared Function Analyse(ByVal Hexc As Double, Optional ByVal Setup As Action(Of DeepMainElegant) = Nothing) As DesignSection
+        Dim W As DeepMainElegant = TestProject.MainWindow(1)
+        If Setup IsNot Nothing Then Setup(W)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        DS.DoNotPerformStructuralDesign = True
+        DS.Supports = Nothing
+        For k As Integer = 0 To DS.Stages.GetUpperBound(0)
+            DS.Stages(k).UseConventional = True
+            DS.Stages(k).UseSprings = False
+            For i As Integer = 0 To DS.Stages(k).SurfaceR.GetUpperBound(0)
+                DS.Stages(k).SurfaceR(i).Y = DS.MyWall(0).Top - Hexc - 5 * k
+            Next
+            DS.Water(0).Z(k) = DS.MyWall(0).Top - 1000
+            DS.Water(0).Zexc(k) = DS.MyWall(0).Top - 1000
+        Next
+        ModMain.DesignSections(0) = DS
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Return ModMain.DesignSections(0)
+    End Function
+
+    Private Shared Function MaxAbs(ByVal A(,) As Double, ByVal iST As Integer) As Double
+        Dim m As Double = 0
+        For i As Integer = 0 To A.GetUpperBound(0)
+            m = Math.Max(m, Math.Abs(A(i, iST)))
+        Next
+        Return m
+    End Function
+
+    ' J33: earthquake switched on from the ribbon, Mononobe-Okabe, 0.2 g: the stage moment is
+    ' larger than without; a non-number for the acceleration leaves it at 0.2.
+    <Fact>
+    Public Sub Seismic_MononobeRaisesMoment()
+        Dim M0 As Double = MaxAbs(Analyse(15).MyWall(0).M, 0)
+        Dim DS As DesignSection = Analyse(15,
+            Sub(W)
+                TestUi.Press(W.CHK_UseSeismic)
+                TestUi.Press(W.RBTM_EQ_Mononobe)
+                W.RTXT_EQ_Ax.Text = "0.2"
+                W.RTXT_EQ_Ax.Text = "x"
+                GetType(DeepMainElegant).GetMethod("RTXT_EQ_Ax_KeyDown", TestProject.AllInstance).Invoke(W, New Object() {W.RTXT_EQ_Ax, New KeyEventArgs(Keys.Enter)})
+            End Sub)
+        Assert.True(DS.Stages(0).EQ_Use)
+        Assert.Equal(5, DS.Stages(0).EQ_Method)
+        Assert.Equal(0.2, DS.Stages(0).EQ_ax)
+        Assert.True(MaxAbs(DS.MyWall(0).M, 0) > M0)
+    End Sub
+
+    ' J34: the basal and toe factors of safety are computed for the stage with the ribbon
+    ' toggles on (as a new project has them); the basal toggle switched off, the basal factor is
+    ' not computed, and the rotation toggle off stores the stage's choice.
+    <Fact>
+    Public Sub ToeAndBasal_ComputedOnlyWhenSwitchedOn()
+        Dim ST As Stage = Analyse(15).Stages(0)
+        Assert.True(ST.FS_BasalIsCalculated)
+        Assert.Equal(3.324, ST.FS_BasalStability, 3)
+        Assert.Equal(3.191, ST.ToeFS, 3)
+        ST = Analyse(15, Sub(W)
+                             TestUi.Press(W.TOG_BasalFS)
+                             TestUi.Press(W.TOG_ToeFS_Rotation)
+                         End Sub).Stages(0)
+        Assert.False(ST.Calculate_BasalFS)
+        Assert.False(ST.FS_BasalIsCalculated)
+        Assert.False(ST.Use_FS_ROT)
+    End Sub
+
+    ' J43: the moment diagram opened from the ribbon holds the computed moments of the stage,
+    ' one point a wall node, against elevation.
+    <Fact>
+    Public Sub MomentDiagram_HoldsStageMoments()
+        Dim DS As DesignSection = Analyse(15)
+        TestUi.Press(TestProject.MainWindow(1).RibbonButtonForcesMoments)
+        Assert.Empty(Application.OpenForms.OfType(Of FRM_ResultDiagram_new)())
+        DS = Analyse(15)
+        TestUi.Press(ModMain.MyMainForm.RibbonButtonForcesMoments)
+        Dim F As FRM_ResultDiagram_new = Application.OpenForms.OfType(Of FRM_ResultDiagram_new)().Single()
+        Try
+            Dim C As ZedGraph.CurveItem = F.Graph.GraphControl.GraphPane.CurveList(0)
+            Assert.Equal(DS.MyWall(0).M.GetUpperBound(0) + 1, C.Points.Count)
+            Dim Mmax As Double = 0
+            For i As Integer = 0 To C.Points.Count - 1
+                Mmax = Math.Max(Mmax, Math.Abs(C.Points(i).X))
+            Next
+            Assert.Equal(MaxAbs(DS.MyWall(0).M, 0), Mmax, 1)
+            Assert.Equal(DS.MyWall(0).Top, C.Points(0).Y)
+        Finally
+            F.Close()
+        End Try
+    End Sub
+
+    ' J44: the summary page opened from the ribbon lists one row a stage with the computed
+    ' maximum moment of the stage (two stages, the second cut deeper).
+    <Fact>
+    Public Sub SummaryPage_OneRowPerStageWithMaxMoment()
+        TestUi.RunSta(
+            Sub()
+                Dim DS As DesignSection = Analyse(15, Sub(W) TestUi.Press(W.BTN_Stage_Add))
+                Dim Rows As New List(Of String)
+                Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler Tm.Tick,
+                    Sub()
+                        Dim F As FRM_SummaryPage = Application.OpenForms.OfType(Of FRM_SummaryPage)().FirstOrDefault()
+                        If F Is Nothing OrElse Not F.Visible Then Exit Sub
+                        Tm.Stop()
+                        Try
+                            For Each R As DataGridViewRow In F.DGV_WallVsStage.Rows
+                                Rows.Add(CStr(R.Cells(0).Value))
+                            Next
+                        Finally
+                            F.Close()
+                        End Try
+                    End Sub
+                Tm.Start()
+                TestUi.Press(ModMain.MyMainForm.RBTN_ShowSummary)
+                Tm.Dispose()
+                Assert.Equal(2, Rows.Count)
+                For i As Integer = 0 To 1
+                    Assert.Equal(MaxAbs(DS.MyWall(0).M, i), Math.Abs(CDbl(Rows(i))), 2)
+                Next
+                Assert.True(MaxAbs(DS.MyWall(0).M, 1) > MaxAbs(DS.MyWall(0).M, 0))
+            End Sub)
+    End Sub
+
+End Class
