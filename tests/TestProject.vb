@@ -15,6 +15,9 @@ Public Module TestProject
             Window = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(DeepMainElegant)), DeepMainElegant)
             GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(Window, Nothing)
             GetType(DeepMainElegant).GetMethod("InitializeComponent", AllInstance, Nothing, Type.EmptyTypes, Nothing).Invoke(Window, Nothing)
+            ' The handler of the window's own event that its constructor wires.
+            Dim Invalidate As Reflection.MethodInfo = GetType(DeepMainElegant).GetMethod("Me_Invalidate", AllInstance)
+            AddHandler Window.Invalidated, Sub(s, e) Invalidate.Invoke(Window, New Object() {s, e})
             Window.FileIsSaveAs = False
             Window.recentFiles = New List(Of RecentFile)
             Window.tabFormHash = New Dictionary(Of TabPage, FormMainNew)

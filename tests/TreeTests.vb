@@ -1,14 +1,7 @@
 Public Class TreeTests
-    Implements IDisposable
 
     Public Sub New()
         TestUi.Start()
-    End Sub
-
-    ' The window is shared with the other test classes, which run it without the handler.
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If Wired IsNot Nothing Then RemoveHandler ModMain.MyMainForm.Invalidated, Wired
-        Wired = Nothing
     End Sub
 
     ' The tree: a double click on a soil node opens the soil editor on that soil, on a stage's
@@ -94,16 +87,10 @@ Public Class TreeTests
         End SyncLock
     End Sub
 
-    Private Shared Wired As InvalidateEventHandler
-
     ' The shown window of a new metric project with a tieback in stage 0 and two stages added by
-    ' the ribbon. The window's Invalidated handler (Me_Invalidate) is wired as its constructor,
-    ' which the tests skip, wires it.
+    ' the ribbon.
     Private Shared Function ThreeStageWindow() As DeepMainElegant
         Dim W As DeepMainElegant = TestProject.MainWindow(2)
-        Dim M As Reflection.MethodInfo = GetType(DeepMainElegant).GetMethod("Me_Invalidate", TestProject.AllInstance)
-        Wired = Sub(s, e) M.Invoke(W, New Object() {s, e})
-        AddHandler W.Invalidated, Wired
         ReDim ModMain.Tiebacks(0)
         Dim Wl As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
         ModMain.AddNewTieback(ModMain.DesignSections(0).Supports, Wl.X, Wl.Top - 2, Wl.X + 10, Wl.Top - 6, 5, ModMain.Tiebacks(0), 0, 0, -1, 0)
