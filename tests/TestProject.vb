@@ -11,7 +11,8 @@ Public Module TestProject
     ''' <summary>The main window, built once behind the licence check and shown, with a new project of the unit system given (1 = US, 2 = metric).</summary>
     Public Function MainWindow(Optional ByVal UnitSystem As Integer = 1) As DeepMainElegant
         TestUi.Start()
-        If Window Is Nothing Then
+        ' The start test's licence refusal closes the program's open windows.
+        If Window Is Nothing OrElse Window.IsDisposed Then
             Window = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(DeepMainElegant)), DeepMainElegant)
             GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(Window, Nothing)
             GetType(DeepMainElegant).GetMethod("InitializeComponent", AllInstance, Nothing, Type.EmptyTypes, Nothing).Invoke(Window, Nothing)
@@ -43,7 +44,7 @@ Public Module TestProject
 
     ''' <summary>File > New on the window, in the unit system given.</summary>
     Public Sub NewProject(Optional ByVal UnitSystem As Integer = 1)
-        If Window Is Nothing Then
+        If Window Is Nothing OrElse Window.IsDisposed Then
             MainWindow(UnitSystem)
             Exit Sub
         End If
