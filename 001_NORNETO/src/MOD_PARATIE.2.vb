@@ -611,7 +611,7 @@ Partial Module MOD_PARATIE
             ' IsCalculated, not just the return value.
             RetVal = True
         Catch ex As Exception
-            ModMain.Calc_Message = "Error generating paratie model file for design section:" & nDES & vbCrLf
+            ModMain.Calc_Message = "Error in the spring model analysis for design section:" & nDES & ": " & ex.Message & vbCrLf
             TXT_Up.Text = ModMain.Calc_Message & TXT_Up.Text & vbCrLf
             TXT_Up.Refresh()
         End Try

@@ -1,0 +1,75 @@
+Public Class EnginesTests
+
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
+    ' A metric project from the shown main window: two soils, the default wall, one tieback
+    ' 1.5 m below the top and three stages (Add Stage on the ribbon) cut 2, 4 and Hexc m on
+    ' the right, all by the spring (non-linear) method.
+    Private Shared Function TiebackModel(ByVal Hexc As Double) As DesignSection
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        MOD_PARATIE.PARATIE_FOLDER = ModMain.ParentDirectory & "ParatieFiles\"
+        ExamineTemporaryFileDirectory()
+        TestUi.Press(W.BTN_Stage_Add)
+        TestUi.Press(W.BTN_Stage_Add)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim B As Boring = ModBorings.Borings(DS.BoringIndex)
+        ReDim Preserve B.EL(2), B.Layers(2), B.OCR(2), B.Ko(2), B.LayerName(2)
+        B.EL(2) = DS.MyWall(0).Top - 5
+        B.Layers(2) = 2
+        B.OCR(2) = 1
+        B.Nlayers = 2
+        ModBorings.Borings(DS.BoringIndex) = B
+        ModMain.DesignSections(0) = DS
+        AddNewTieback(ModMain.DesignSections(0).Supports, DS.MyWall(0).X, DS.MyWall(0).Top - 1.5, DS.MyWall(0).X + 10, DS.MyWall(0).Top - 5, 5, ModMain.Tiebacks(0), 0, 0, -1, 1)
+        DS = ModMain.DesignSections(0)
+        Dim Cut() As Double = {2, 4, Hexc}
+        For iST As Integer = 0 To 2
+            DS.Stages(iST).UseConventional = False
+            DS.Stages(iST).UseSprings = True
+            For i As Integer = 0 To DS.Stages(iST).SurfaceR.GetUpperBound(0)
+                DS.Stages(iST).SurfaceR(i).Y = DS.MyWall(0).Top - Cut(iST)
+            Next
+        Next
+        ModMain.DesignSections(0) = DS
+        Return DS
+    End Function
+
+    Private Shared Function MaxAbs(ByRef A(,) As Double, ByVal iST As Integer) As Double
+        Dim m As Double = 0
+        For i As Integer = 0 To A.GetUpperBound(0)
+            m = Math.Max(m, Math.Abs(A(i, iST)))
+        Next
+        Return m
+    End Function
+
+    ' Spring-model engine (ParatieFiles\wgen, PMain, ppara stand-in): CalculateALL writes the
+    ' .d, runs the three programs and reads the .XYE back: every stage gets wall displacements
+    ' and moments, the tieback its force from the stage it is added; a deeper last cut gives a
+    ' larger tieback force and moment in that stage.
+    <Fact>
+    Public Sub SpringModel_ThreeStagesWithTieback_ResultsFromTheEngine_FollowTheCut()
+        TiebackModel(6)
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Assert.True(IO.File.Exists(MOD_PARATIE.PARATIE_TemporaryDirectory & "DS0.XYE"))
+        For iST As Integer = 0 To 2
+            Assert.True(DS.Stages(iST).SpringIsCalculated)
+            Assert.True(MaxAbs(DS.MyWall(0).dx, iST) > 0)
+            Assert.True(MaxAbs(DS.MyWall(0).M, iST) > 0)
+        Next
+        Assert.Equal(0.0, DS.Supports(0).Fx(0))
+        Dim F6 As Double = Math.Abs(DS.Supports(0).Fx(2))
+        Dim M6 As Double = MaxAbs(DS.MyWall(0).M, 2)
+        Assert.True(F6 > Math.Abs(DS.Supports(0).Fx(1)) And Math.Abs(DS.Supports(0).Fx(1)) > 0)
+
+        TiebackModel(8)
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        DS = ModMain.DesignSections(0)
+        Assert.True(DS.Stages(2).SpringIsCalculated)
+        Assert.True(Math.Abs(DS.Supports(0).Fx(2)) > F6)
+        Assert.True(MaxAbs(DS.MyWall(0).M, 2) > M6)
+    End Sub
+
+End Class
