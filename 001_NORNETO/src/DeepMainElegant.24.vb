@@ -1,4 +1,4 @@
-Partial Public Class DeepMainElegant
+﻿Partial Public Class DeepMainElegant
 
 #Region "Check boxes of the ribbon"
 
@@ -251,6 +251,46 @@ Partial Public Class DeepMainElegant
                 DesignSections(ds).UseLoadCombination = CHK_UseLC.Checked
                 ResetCalculatedDesignSection(DesignSections(ds), False)
             End If
+        Catch ex As Exception
+        End Try
+        ExamineAllLinks(ds, DesignSections)
+        refreshViews()
+        Me.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Replaces the load combinations with every permutation of unfavorable and favorable over
+    ''' the loads of the section shown, and lists them in CBX_LoadCombs.
+    ''' </summary>
+    Private Sub BTN_GenerateLCpermutations_Click(sender As Object, e As EventArgs) Handles BTN_GenerateLCpermutations.Click
+        Dim ds As Integer
+        Try
+            ds = GetMyDSparent(DesignSections, nDesignSection)
+            LoadCombinations = GenerateLoadCombinationPermutations(DesignSections(ds))
+            If LoadCombinations Is Nothing Then
+                MsgBox("The section has no loads to combine.", MsgBoxStyle.OkOnly, "DEEP: Load combinations")
+            End If
+            UpdateLoadCombList(LoadCombinations, CBX_LoadCombs)
+            DesignSections(ds).LoadCombinationIndex = 0
+            CBX_LoadCombs.SelectedIndex = If(LoadCombinations Is Nothing, -1, 0)
+            CHK_UseLC_CheckedChanged(sender, e)
+            ResetCalculatedDesignSection(DesignSections(ds), False)
+        Catch ex As Exception
+        End Try
+        ExamineAllLinks(ds, DesignSections)
+        refreshViews()
+        Me.Invalidate()
+    End Sub
+
+    ''' <summary>Lists the load combinations for editing the behaviour of every load.</summary>
+    Private Sub BTN_ShowLoadCombinations_Click(sender As Object, e As EventArgs) Handles BTN_ShowLoadCombinations.Click
+        Dim ds As Integer
+        Try
+            ds = GetMyDSparent(DesignSections, nDesignSection)
+            Dim f As New FRM_LoadCombinations()
+            UpdateLoadCombList(LoadCombinations, CBX_LoadCombs)
+            CBX_LoadCombs.SelectedIndex = Math.Min(DesignSections(ds).LoadCombinationIndex, CBX_LoadCombs.Items.Count - 1)
+            ResetCalculatedDesignSection(DesignSections(ds), False)
         Catch ex As Exception
         End Try
         ExamineAllLinks(ds, DesignSections)

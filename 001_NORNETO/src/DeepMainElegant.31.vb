@@ -1,4 +1,4 @@
-Partial Public Class DeepMainElegant
+﻿Partial Public Class DeepMainElegant
 
 #Region "Other buttons: analysis, sections, stages"
 
@@ -510,8 +510,13 @@ Partial Public Class DeepMainElegant
 
 #Region "Other buttons: trench, soil nails, reinforcements"
 
+    ''' <summary>
+    ''' The trench combinations are shown for creating and editing them; OK analyses them.
+    ''' </summary>
     Private Sub BTN_AnalyzeTrench_Click(sender As Object, e As EventArgs) Handles BTN_AnalyzeTrench.Click
         Try
+            Dim f As New FRM_SlurryCombinations(GetMyDSparent(DesignSections, nDesignSection))
+            If Not f.GetValues Then Exit Sub
             If MOD_SlurryTrench.SLcomb Is Nothing Then
                 MsgBox("No trench combinations are defined.", MsgBoxStyle.OkOnly, "Trench: Warning")
                 Exit Sub
@@ -524,16 +529,34 @@ Partial Public Class DeepMainElegant
         Me.Invalidate()
     End Sub
 
-    ''' <summary>Print preview of the trench combination table.</summary>
+    ''' <summary>
+    ''' The trench combination table, drawn on a page-sized picture (no printer is needed).
+    ''' </summary>
     Private Sub BTN_Trench_TableResults_Click(sender As Object, e As EventArgs) Handles BTN_Trench_TableResults.Click
         Try
             If MOD_SlurryTrench.SLcomb Is Nothing Then Exit Sub
-            Dim doc As New System.Drawing.Printing.PrintDocument
-            AddHandler doc.PrintPage, AddressOf TrenchTable_PrintPage
-            Dim dlg As New PrintPreviewDialog
-            dlg.Document = doc
-            dlg.ShowDialog(Me)
-            dlg.Dispose()
+            Dim Page As New Bitmap(850, 1100)
+            Using g As Graphics = Graphics.FromImage(Page)
+                g.Clear(Color.White)
+                TrenchTable_PrintPage(Me, New System.Drawing.Printing.PrintPageEventArgs(g, New Rectangle(50, 50, 750, 1000), New Rectangle(0, 0, 850, 1100), Nothing))
+            End Using
+            Dim f As New Form With {.Text = BTN_Trench_TableResults.Text, .Size = New Size(880, 700), .AutoScroll = True}
+            f.Controls.Add(New PictureBox With {.Image = Page, .Size = Page.Size})
+            f.Show(Me)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>The factor of safety tables of the calculated trench combinations (GenerateFSTHtable).</summary>
+    Private Sub TOG_SLURRY_FS_TABLES_Click(sender As Object, e As EventArgs) Handles TOG_SLURRY_FS_TABLES.Click
+        Try
+            For Each f As FRM_TrenchTables In Application.OpenForms.OfType(Of FRM_TrenchTables)().ToList()
+                f.Close()
+            Next
+            If TOG_SLURRY_FS_TABLES.Pressed And MOD_SlurryTrench.SLcomb IsNot Nothing Then
+                Dim f As New FRM_TrenchTables(MOD_SlurryTrench.SLcomb)
+                f.Show(Me)
+            End If
         Catch ex As Exception
         End Try
     End Sub

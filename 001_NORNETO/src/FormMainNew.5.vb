@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports System.Xml.Serialization
 Imports NORNETO.MODprojectInfo
 
@@ -1805,6 +1805,36 @@ Partial Public Class FormMainNew
                 Else
                     MsgBox("Nail cannot be added on a wall", MsgBoxStyle.OkOnly, "Warning")
                     Exit Sub
+                End If
+
+            ' Redesign tools: the wall or support clicked is redesigned by the optimizers.
+            ElseIf DeepCommandManager.IsActive("PushDesignWall") Or DeepCommandManager.IsActive("PushDesignSupport") Or DeepCommandManager.IsActive("PushAutoDesignGEO") Then
+                myCommand = MTXT_Command.Text
+                LineName = " "
+                isok2 = TEXT_ToCoordinates(myCommand, MX, MY, MZ, LineName, False)
+                If isok2 Then
+                    Xcur = MX
+                    Zcur = MY
+                    If DeepCommandManager.IsActive("PushDesignWall") Then
+                        SECXX = DetectWall(DesignSections(nWall), Xcur, Zcur, False, False, stage)
+                        If SECXX >= 0 Then RedesignWallNew(SECXX, nWall, False, stage, DesignSections, True)
+                    Else
+                        SECXX = DetectSupport(DesignSections(nWall), DesignSections(nWall).GlobalXY, Xcur, Zcur)
+                        If SECXX >= 0 And DeepCommandManager.IsActive("PushDesignSupport") Then RedesignSupport(DesignSections, nWall, SECXX, True)
+                        If SECXX >= 0 And DeepCommandManager.IsActive("PushAutoDesignGEO") Then
+                            If DesignSections(nWall).Supports(SECXX).Type = 0 Then
+                                Dim RED_SP(-1), RED_DS(-1) As Integer
+                                If Redesign_TiebackSupportGEO(SECXX, nWall, Tiebacks, Borings(DesignSections(nWall).BoringIndex), DesignSections(nWall).MyInfo, RED_SP, RED_DS, Soils, DesignSections, False) Then
+                                    MsgBox("Fixed length of support " & SECXX & " redesigned: " & Math.Round(DesignSections(nWall).Supports(SECXX).Lfix, 3) & " " & DesignSections(nWall).MyInfo.UnitL, MsgBoxStyle.OkOnly, "DEEP: Tieback GEO Optimization")
+                                End If
+                            End If
+                        End If
+                    End If
+                    If SECXX >= 0 Then
+                        ResetCalculatedDesignSection(DesignSections(nWall), False)
+                        DeepCommandManager.ResetAllCommand()
+                        UpdateGrph = True
+                    End If
                 End If
             Else
 

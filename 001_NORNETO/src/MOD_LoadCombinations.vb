@@ -1,4 +1,4 @@
-Module MOD_LoadCombinations
+﻿Module MOD_LoadCombinations
 
     ' Load combinations: for each combination, one entry per load of each kind telling how the
     ' load is treated when DS.UseLoadCombination is on and DS.LoadCombinationIndex selects it.
@@ -93,6 +93,38 @@ Module MOD_LoadCombinations
     Public Sub StringToLoadCombinations(ByRef LC() As LoadCombination, ByRef n As Integer, ByRef e As String, ByVal DIVS As String, ByVal MyVER As Double)
         LoadListFromString(e, n, LC, Function() New LoadCombination(""), MyVER, DIVS)
     End Sub
+
+    ''' <summary>
+    ''' Every permutation of unfavorable (0) and favorable (1) over the loads the load factors read
+    ''' for section DS: its line loads and strip surcharges, then the footings, buildings, area
+    ''' loads, point loads and vehicles. n loads give 2^n combinations, named "LC 1", "LC 2", ...
+    ''' </summary>
+    Public Function GenerateLoadCombinationPermutations(ByRef DS As DesignSection) As LoadCombination()
+        Dim Lists() As Array = {DS.LineLoads, DS.Surcharges, ModMain.Footings, MOD_Buildings.Buildings, MOD_Surcharges.UniformAreaSurcharges, MOD_Surcharges.PointLoads, MOD_Surcharges.Vehicles}
+        Dim Counts(6) As Integer
+        Dim n, c, k, i, Bit As Integer
+        For k = 0 To 6
+            If Lists(k) IsNot Nothing Then Counts(k) = Lists(k).Length
+            n += Counts(k)
+        Next
+        If n = 0 Then Return Nothing
+        Dim LC(CInt(2 ^ n) - 1) As LoadCombination
+        For c = 0 To LC.GetUpperBound(0)
+            Dim F(6)() As LoadCombinationFactor
+            Bit = 0
+            For k = 0 To 6
+                If Counts(k) > 0 Then ReDim F(k)(Counts(k) - 1)
+                For i = 0 To Counts(k) - 1
+                    F(k)(i) = New LoadCombinationFactor((c >> Bit) And 1)
+                    Bit += 1
+                Next
+            Next
+            LC(c) = New LoadCombination("LC " & c + 1)
+            LC(c).LineLoadFactors = F(0) : LC(c).SurchargeFactors = F(1) : LC(c).FootingFactors = F(2) : LC(c).BuildingFactors = F(3)
+            LC(c).AreaLoads = F(4) : LC(c).PointLoads = F(5) : LC(c).VehicleFactors = F(6)
+        Next
+        Return LC
+    End Function
 
     ''' <summary>Lists the combination names ("index: name") in the ribbon combo box.</summary>
     Public Sub UpdateLoadCombList(ByRef LC() As LoadCombination, ByRef CBX As Elegant.Ui.ComboBox)

@@ -1,4 +1,4 @@
-Partial Module ModMain
+﻿Partial Module ModMain
 
     ''' <summary>
     ''' Analyses one design section, all of its stages, as ThreadPanel.CalculateAllT asks for it.
@@ -160,6 +160,14 @@ Partial Module ModMain
             PBARbase = 0
             If UseConventional Or UseSprings Then
                 CALCALL_RunStages(DS, CodeList(iCode), nLast, nWalls, tempSoils, tempInfo, tbStatus, tbStatus0, nSec, ProgressBar1, PBARbase, UseCustomLineMode, MySpaceS)
+                '   automatic design of the toe (redesign options): the stages without an active
+                '   support deepen the wall until the toe safety factor is reached, and all stages
+                '   are analysed again with the new length
+                If DS.DEEP_RED(0).Use_Toe_FS AndAlso CALCALL_OptimizeToe(DS, CodeList(iCode), nLast, tempSoils, tempInfo, tbStatus, tbStatus0, nSec, ProgressBar1, UseCustomLineMode) Then
+                    CALCALL_SetUpWalls(DS, tempSoils, nWalls, UseCustomLineMode)
+                    PBARbase = 0
+                    CALCALL_RunStages(DS, CodeList(iCode), nLast, nWalls, tempSoils, tempInfo, tbStatus, tbStatus0, nSec, ProgressBar1, PBARbase, UseCustomLineMode, MySpaceS)
+                End If
                 '   with several codes, Clough displacements and settlements before the envelope
                 '   replaces the stage solution of the wall
                 If CodeList.Count > 1 Then
@@ -238,8 +246,18 @@ Partial Module ModMain
             Exit Sub
         End If
 
-        '7. Structural checks of the wall and of the supports
+        '7. Structural checks of the wall and of the supports; with automatic design of the
+        '   supports they are first redesigned for the forces of the stages
         Return_TempUserCode(0, DS, SoilCodeIndex1, tempUserCode)
+        If DS.Auto_Redesign_Supports And nSP >= 0 Then
+            Try
+                Dim OldSections As String = CALCALL_SupportSections(DS)
+                Support_Redesign(DS.DEEP_RED(0), DS.Stages, DS.Supports, DS.MyWall(0), ModBorings.Borings(DS.BoringIndex), DS.Water(0), DS.ProjectInfo, tempSoils, tempUserCode, DesignSections, nSec, UseCustomLineMode)
+                CALCALL_Message(tbStatus, "Automatic design of the supports: " & OldSections & " redesigned to " & CALCALL_SupportSections(DS) & vbCrLf)
+            Catch ex As Exception
+                CALCALL_Message(tbStatus, "Automatic design of the supports failed: " & ex.Message & vbCrLf)
+            End Try
+        End If
         If Not DS.DoNotPerformStructuralDesign Then
             For w = 0 To nWalls
                 Try
@@ -247,6 +265,19 @@ Partial Module ModMain
                     Calculate_DesignSectionWallCapacities(DS, tempUserCode, nST, w, tbStatus, nSec, SoilCodeIndex1, UseCustomLineMode)
                 Catch ex As Exception
                     MOD_ScratchWriter.MyScratch.WriteMSG("Structural checks of wall " & w & " failed: " & ex.Message)
+                End Try
+            Next
+        End If
+
+        '   with automatic design of the wall, the required wall section of every wall
+        If DS.Auto_Redesign_Wall Then
+            If DS.ReqWall Is Nothing OrElse DS.ReqWall.GetUpperBound(0) < nWalls Then ReDim Preserve DS.ReqWall(nWalls), DS.ReqWall_IsDetermined(nWalls)
+            For w = 0 To nWalls
+                Try
+                    DS.ReqWall_IsDetermined(w) = DET_ReqWall(DS.MyWall(w), If(w = 0, DS.Stages, DS.StagesR), DS.ReqWall(w), DS.Supports, DS.DEEP_RED(0), DS.ProjectInfo, DS.STAT_Use, DS, SoilCodeIndex1, w)
+                    If DS.ReqWall_IsDetermined(w) Then CALCALL_Message(tbStatus, "Automatic design, required section of wall " & w & ": " & RETURN_WallStringSTR(DS.ReqWall(w), ", ", DS.ProjectInfo.UnitSystem, DS.ProjectInfo, DS, w, True) & vbCrLf)
+                Catch ex As Exception
+                    DS.ReqWall_IsDetermined(w) = False
                 End Try
             Next
         End If
@@ -461,6 +492,60 @@ Partial Module ModMain
             End Try
         End If
     End Sub
+
+    ''' <summary>
+    ''' Toe embedment of the left wall for the stages with no active support
+    ''' (Optimize_ToeEmbedment_NoSupports, step and safety factor of DEEP_RED(0)); the deepest
+    ''' toe found is kept. True when the wall length changed.
+    ''' </summary>
+    Private Function CALCALL_OptimizeToe(ByRef DS As MOD_DesignSections.DesignSection, ByVal CodeIndex As Integer, ByVal nLast As Integer, ByRef MySoils() As MODsoils.Soil,
+                                         ByRef MyI As MODprojectInfo.ProjectInformation, ByRef tbStatus As TextBox, ByRef tbStatus0 As TextBox, ByRef nSec As Integer,
+                                         ByRef PBAR As ProgressBar, ByRef UseCustomLineMode As Boolean) As Boolean
+        Dim i, j As Integer
+        Dim L0 As Double = DS.MyWall(0).L
+        Dim Lmax As Double = 0
+        Dim PBARbase As Integer = 0
+        Dim tempUserCode As MOD_SoilCodes.General_SoilCode
+        ReDim tempUserCode.S(0)
+        For i = 0 To nLast
+            Dim HasSupport As Boolean = False
+            Try
+                For j = 0 To DS.Supports.GetUpperBound(0)
+                    If DS.Supports(j).IsActive(i) Then HasSupport = True
+                Next
+            Catch ex As Exception
+            End Try
+            If Not HasSupport Then
+                Return_TempUserCode(i, DS, Math.Max(CodeIndex, 0), tempUserCode)
+                Try
+                    If Optimize_ToeEmbedment_NoSupports(i, DS.MyWall(0), DS.Stages, DS.Water(0), ModBorings.Borings(DS.BoringIndex), DS.DEEP_RED(0), MyI, 0, MySoils, tempUserCode, DS, tbStatus, -1, nSec, UseCustomLineMode, tbStatus0, PBAR, PBARbase) Then
+                        Lmax = Math.Max(Lmax, DS.MyWall(0).L)
+                        CALCALL_Message(tbStatus, "Automatic design, toe of stage " & i & ": wall length " & DS.MyWall(0).L & " " & MyI.UnitL & ", toe FS= " & Math.Round(DS.Stages(i).ToeFS, 3) & vbCrLf)
+                    End If
+                Catch ex As Exception
+                End Try
+            End If
+        Next
+        If Lmax = 0 Then Lmax = L0
+        DS.MyWall(0).L = Lmax
+        Return Lmax <> L0
+    End Function
+
+    ''' <summary>Names of the sections of the supports, as the automatic design reports them.</summary>
+    Private Function CALCALL_SupportSections(ByRef DS As MOD_DesignSections.DesignSection) As String
+        Dim S As String = ""
+        For Each SP As Support In DS.Supports
+            Try
+                Select Case SP.Type
+                    Case 0 : S &= Tiebacks(SP.Index).Name & " (" & Tiebacks(SP.Index).Nstrands & " strands); "
+                    Case 1, 2 : S &= Struts(SP.Index).Section & "; "
+                    Case 3 : S &= "RE " & Slabs(SP.Index).D & " x " & Slabs(SP.Index).Bw & "; "
+                End Select
+            Catch ex As Exception
+            End Try
+        Next
+        Return S
+    End Function
 
     ''' <summary>
     ''' Records that the results of user soil code CodeIndex are part of a conventional stage.

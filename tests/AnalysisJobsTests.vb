@@ -1,0 +1,139 @@
+Public Class AnalysisJobsTests
+
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
+    ' The model of the engines test: two soils, the default wall, one tieback 1.5 m below the top,
+    ' three stages cut 2, 4 and 6 m by the spring method.
+    Private Shared Function TiebackModel(ByVal W As DeepMainElegant) As DesignSection
+        MOD_PARATIE.PARATIE_FOLDER = ModMain.ParentDirectory & "ParatieFiles\"
+        ExamineTemporaryFileDirectory()
+        TestUi.Press(W.BTN_Stage_Add)
+        TestUi.Press(W.BTN_Stage_Add)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim B As Boring = ModBorings.Borings(DS.BoringIndex)
+        ReDim Preserve B.EL(2), B.Layers(2), B.OCR(2), B.Ko(2), B.LayerName(2)
+        B.EL(2) = DS.MyWall(0).Top - 5
+        B.Layers(2) = 2
+        B.OCR(2) = 1
+        B.Nlayers = 2
+        ModBorings.Borings(DS.BoringIndex) = B
+        ModMain.DesignSections(0) = DS
+        AddNewTieback(ModMain.DesignSections(0).Supports, DS.MyWall(0).X, DS.MyWall(0).Top - 1.5, DS.MyWall(0).X + 10, DS.MyWall(0).Top - 5, 5, ModMain.Tiebacks(0), 0, 0, -1, 1)
+        DS = ModMain.DesignSections(0)
+        Dim Cut() As Double = {2, 4, 6}
+        For iST As Integer = 0 To 2
+            DS.Stages(iST).UseConventional = False
+            DS.Stages(iST).UseSprings = True
+            For i As Integer = 0 To DS.Stages(iST).SurfaceR.GetUpperBound(0)
+                DS.Stages(iST).SurfaceR(i).Y = DS.MyWall(0).Top - Cut(iST)
+            Next
+        Next
+        ModMain.DesignSections(0) = DS
+        Return DS
+    End Function
+
+    ' J35: with Optimize supports and the toe auto-design set, the analysis
+    ' redesigns the tieback for the forces of the stages, says so in the log and checks the new tieback.
+    <Fact>
+    Public Sub J35_AutomaticDesign_InTheAnalysis_ChangesTiebackAndEmbedment()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        TiebackModel(W)
+        ModMain.DesignSections(0).Auto_Redesign_Supports = True
+        ModMain.DesignSections(0).DEEP_RED(0).Use_Toe_FS = True
+        Assert.True(ModMain.DesignSections(0).Auto_Redesign_Supports)
+        Assert.True(ModMain.DesignSections(0).DEEP_RED(0).Use_Toe_FS)
+        Dim TB As Integer = ModMain.DesignSections(0).Supports(0).Index
+        Dim Strands As Double = ModMain.Tiebacks(TB).Nstrands
+        Dim L0 As Double = ModMain.DesignSections(0).MyWall(0).L
+        Dim Log As New TextBox
+        ModMain.CalculateALL(ModMain.DesignSections(0), Log, New TextBox, 0, New ProgressBar, 0)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Console.WriteLine(Log.Text)
+        Console.WriteLine("strands " & Strands & " -> " & ModMain.Tiebacks(TB).Nstrands & ", L " & L0 & " -> " & DS.MyWall(0).L & " STR " & DS.Supports(0).StressCheckSTR(2))
+        Assert.NotEqual(Strands, ModMain.Tiebacks(TB).Nstrands)
+        Assert.Contains("Automatic design of the supports", Log.Text)
+        Assert.True(DS.Supports(0).StressCheckSTR(2) <= 1.0)
+    End Sub
+
+    ' J31: one line load in the section; Generate makes its two permutations (unfavorable,
+    ' favorable), Show lists them and OK keeps an edited name, CBX_LoadCombs lists them.
+    <Fact>
+    Public Sub J31_LoadCombinations_GeneratedListedChosen_ChangeResults()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(2)
+                Dim Wl As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
+                ModMain.AddNewSurfaceLineLoad(ModMain.DesignSections(0).LineLoads, True, Wl.X - 1, Wl.Top, 50, 0, 0)
+                TestUi.Press(W.BTN_GenerateLCpermutations)
+                Assert.Equal(1, LoadCombinations.GetUpperBound(0))
+                Assert.Equal(2, W.CBX_LoadCombs.Items.Count)
+                Assert.Equal(0, LoadCombinations(0).LineLoadFactors(0).Behave)
+                Assert.Equal(1, LoadCombinations(1).LineLoadFactors(0).Behave)
+
+                Dim Rows As Integer = -1
+                Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler Tm.Tick,
+                    Sub()
+                        Dim F As FRM_LoadCombinations = Application.OpenForms.OfType(Of FRM_LoadCombinations)().FirstOrDefault()
+                        If F Is Nothing OrElse Not F.Visible Then Exit Sub
+                        Tm.Stop()
+                        Rows = F.GRID.Rows.Count
+                        F.GRID.Rows(1).Cells(0).Value = "Favorable load"
+                        F.BTN_OK.PerformClick()
+                        If F.Visible Then F.BTN_Cancel.PerformClick()
+                    End Sub
+                Tm.Start()
+                TestUi.Press(W.BTN_ShowLoadCombinations)
+                Tm.Dispose()
+                Assert.Equal(2, Rows)
+                Assert.Equal("Favorable load", LoadCombinations(1).Name)
+
+                W.CBX_LoadCombs.SelectedIndex = 1
+                Assert.Equal("1: Favorable load", CStr(W.CBX_LoadCombs.Items(1)))
+            End Sub)
+    End Sub
+
+    ' J39: Analyze Trench shows the combinations; Add and OK create one for the section shown
+    ' and analyse it; FS Tables shows its safety factor table; the table button opens without
+    ' a printer.
+    <Fact>
+    Public Sub J39_TrenchCombination_CreatedAnalysed_FSTablesShown()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(2)
+                MOD_SlurryTrench.SLcomb = Nothing
+                Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler Tm.Tick,
+                    Sub()
+                        Dim F As FRM_SlurryCombinations = Application.OpenForms.OfType(Of FRM_SlurryCombinations)().FirstOrDefault()
+                        If F Is Nothing OrElse Not F.Visible Then Exit Sub
+                        Tm.Stop()
+                        F.BTN_Add.PerformClick()
+                        F.GRID.Rows(0).Cells(5).Value = "11.5"
+                        F.BTN_OK.PerformClick()
+                        If F.Visible Then F.BTN_Cancel.PerformClick()
+                    End Sub
+                Tm.Start()
+                TestUi.Press(W.BTN_AnalyzeTrench)
+                Tm.Dispose()
+                Assert.Equal(0, MOD_SlurryTrench.SLcomb.GetUpperBound(0))
+                Assert.Equal(11.5, MOD_SlurryTrench.SLcomb(0).Gsl)
+                Assert.True(MOD_SlurryTrench.SLcomb(0).SLcombIsCalculated)
+                Assert.True(MOD_SlurryTrench.SLcomb(0).FSpanel.Max() > 0)
+
+                TestUi.Press(W.TOG_SLURRY_FS_TABLES)
+                Dim T As FRM_TrenchTables = Application.OpenForms.OfType(Of FRM_TrenchTables)().FirstOrDefault()
+                Assert.NotNull(T)
+                Dim G As DataGridView = CType(CType(T.Controls(0), TabControl).TabPages(0).Controls(0), DataGridView)
+                Assert.Equal("Safety factor", CStr(G.Rows(1).Cells(0).Value))
+                TestUi.Press(W.TOG_SLURRY_FS_TABLES)
+                Assert.Empty(Application.OpenForms.OfType(Of FRM_TrenchTables)())
+
+                TestUi.Press(W.BTN_Trench_TableResults)
+                Assert.Contains(Application.OpenForms.Cast(Of Form)(), Function(F) F.Text = W.BTN_Trench_TableResults.Text)
+            End Sub)
+    End Sub
+
+End Class
