@@ -132,7 +132,9 @@ Public Class AnalysisJobsTests
                 Assert.Empty(Application.OpenForms.OfType(Of FRM_TrenchTables)())
 
                 TestUi.Press(W.BTN_Trench_TableResults)
-                Assert.Contains(Application.OpenForms.Cast(Of Form)(), Function(F) F.Text = W.BTN_Trench_TableResults.Text)
+                Dim Table As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(F) F.Text = W.BTN_Trench_TableResults.Text)
+                Assert.NotNull(Table)
+                Table.Close()
             End Sub)
     End Sub
 
