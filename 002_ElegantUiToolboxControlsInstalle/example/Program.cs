@@ -1,6 +1,6 @@
 // Plays the host's (Visual Studio's) part for PackageToolbox and nothing more: it creates the package,
 // sites it with a service provider that offers a recording toolbox, raises ToolboxInitialized and then
-// ToolboxUpgraded (IVsPackage.ResetDefaults, as the IDE does), and prints the toolbox it ends with.
+// ToolboxUpgraded (IVsPackage.ResetDefaults, as the IDE does), and prints the toolbox after each.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -23,7 +23,7 @@ namespace ToolboxExample
         {
             Added++;
             Console.WriteLine("  add    [" + category + "] " + toolboxItem.TypeName);
-            foreach (var kv in Items) if (kv.Key == category && kv.Value.Equals(toolboxItem)) return;
+            foreach (var kv in Items) if (kv.Key == category && Same(kv.Value, toolboxItem)) return;
             Items.Add(new KeyValuePair<string, ToolboxItem>(category, toolboxItem));
         }
         public void AddToolboxItem(ToolboxItem toolboxItem) { AddToolboxItem(toolboxItem, selectedCategory); }
@@ -31,7 +31,13 @@ namespace ToolboxExample
         {
             Removed++;
             Console.WriteLine("  remove " + (category == null ? "" : "[" + category + "] ") + toolboxItem.TypeName);
-            Items.RemoveAll(kv => (category == null || kv.Key == category) && kv.Value.Equals(toolboxItem));
+            Items.RemoveAll(kv => (category == null || kv.Key == category) && Same(kv.Value, toolboxItem));
+        }
+        // The framework's ToolboxItem.Equals: same type, assembly and display names. Mono's compares the
+        // AssemblyName objects by reference, so two items made for one type never match there.
+        static bool Same(ToolboxItem a, ToolboxItem b)
+        {
+            return a.TypeName == b.TypeName && a.AssemblyName.FullName == b.AssemblyName.FullName && a.DisplayName == b.DisplayName;
         }
         public void RemoveToolboxItem(ToolboxItem toolboxItem) { RemoveToolboxItem(toolboxItem, null); }
         public ToolboxItemCollection GetToolboxItems(string category)
@@ -115,8 +121,15 @@ namespace ToolboxExample
             }
 
             bool ok = Raise(vsPackage, "ToolboxInitialized", __VSPKGRESETFLAGS.PKGRF_TOOLBOXITEMS);
+            Print(toolbox);
             ok &= Raise(vsPackage, "ToolboxUpgraded", __VSPKGRESETFLAGS.PKGRF_TOOLBOXSETUP);
+            Print(toolbox);
+            vsPackage.Close();
+            return ok ? 0 : 1;
+        }
 
+        static void Print(RecordingToolbox toolbox)
+        {
             Console.WriteLine("Toolbox (" + toolbox.Added + " adds, " + toolbox.Removed + " removes):");
             foreach (string category in toolbox.CategoryNames)
             {
@@ -124,8 +137,6 @@ namespace ToolboxExample
                 foreach (ToolboxItem item in toolbox.GetToolboxItems(category))
                     Console.WriteLine("  " + item.DisplayName + "  (" + item.TypeName + ")");
             }
-            vsPackage.Close();
-            return ok ? 0 : 1;
         }
 
         // The IDE raises the package's toolbox events through IVsPackage.ResetDefaults.
@@ -139,7 +150,8 @@ namespace ToolboxExample
             }
             catch (Exception ex)
             {
-                // Mono's System.Design does not implement ToolboxService.GetToolboxItems.
+                // Where the package's own code fails (Mono's System.Drawing.Design does not implement
+                // ToolboxService.GetToolboxItems; the stand-in copied beside this program does).
                 Console.WriteLine("  failed: " + ex.GetType().Name + ": " + ex.Message);
                 return false;
             }
