@@ -265,10 +265,6 @@ Partial Public Class DeepMainElegant
             ReDim RT_WallSections(0)
         Catch ex As Exception
         End Try
-        Try
-            DesignSections_WallsToWallSections(DesignSections, WallSections, RT_WallSections)
-        Catch ex As Exception
-        End Try
 
         'Find conversion factor
         Try
@@ -430,6 +426,10 @@ Partial Public Class DeepMainElegant
                 SetUpDefaultStages(DS(0).Stages, DS(0).Nstages, DS(0))
                 DetermineSurface(DS(0).Surfaces(0), True, DS(0).MyWall(0), DS(0).GlobalXY, DS(0).MyInfo, Borings)
             End If
+        Catch ex As Exception
+        End Try
+        Try
+            DesignSections_WallsToWallSections(DesignSections, WallSections, RT_WallSections)
         Catch ex As Exception
         End Try
         ' Repeated after the unit-dependent block so the redesign defaults use the final MyInfo.

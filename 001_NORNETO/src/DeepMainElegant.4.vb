@@ -291,7 +291,7 @@ Partial Public Class DeepMainElegant
                         LST_Sections.SelectedIndices.Add(0)
                     Else
                         'Another copy to be adjacent
-                        For i = nDesignSection To N1 - 1
+                        For i = nCur To N1 - 1
                             ' The link flag and index of the moved entry are saved before the copy
                             ' and put back after it, so each section keeps its own link even if
                             ' the copy overwrites it.
@@ -319,7 +319,7 @@ Partial Public Class DeepMainElegant
                         LST_Sections.SelectedIndices.Clear()
                         ' The new upper bound is N1 - 1, so the selection stays in range when the
                         ' deleted section was near the end.
-                        LST_Sections.SelectedIndices.Add(Math.Min(N1 - 1, nDesignSection))
+                        LST_Sections.SelectedIndices.Add(Math.Min(N1 - 1, nCur))
 
                     End If
 

@@ -78,9 +78,10 @@ Partial Public Class FRM_Wizard
     Private Sub SetUnitDefaults(ByVal MyU As Integer)
         Dim fL As Double = 1, fS As Double = 1, fK As Double = 1, nR As Integer = 1
         If MyU >= 2 Then
-            fL = UnitConvert(MyU - 1).L
-            fS = UnitConvert(MyU - 1).S
-            fK = UnitConvert(MyU - 1).F / UnitConvert(MyU - 1).Dx
+            Dim CU As UnitConversion = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyU - 1))
+            fL = CU.L
+            fS = CU.S
+            fK = CU.F / CU.Dx
             nR = 2
         End If
         TXT_Lb.Text = Math.Round(15 * fL, nR)

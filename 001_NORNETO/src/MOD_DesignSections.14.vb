@@ -432,7 +432,6 @@ Partial Module MOD_DesignSections
         Dim dim1 As Integer
         Dim Msg As String
         Dim OldEL As Double
-        Dim MoveOpt1, MoveOpt2, MoveOpt3, MoveOpt4, MoveOpt5, MoveOpt6, MoveOpt7, MoveOpt8 As Boolean
         Try
             If nW1 = 0 Then
                 dim1 = DS.Stages(0).SurfaceR.GetUpperBound(0)
@@ -485,9 +484,9 @@ Partial Module MOD_DesignSections
                     ' n1 is ByRef and now carries the message box result back to the caller. OK
                     ' returns 1 and Cancel does nothing.
                     n1 = MsgBox(Msg, MsgBoxStyle.OkCancel, "DEEP WARNING: COORDINATE READJUSTMENT")
-                    ' The MoveOpt flags are never set here, so all of them go to Move_All as
-                    ' False.
-                    If n1 = 1 Then Call ModMain.Move_All(0.0, MyEL - OldEL, DS, MoveOpt1, MoveOpt2, MoveOpt3, MoveOpt4, MoveOpt5, MoveOpt6, MoveOpt7, MoveOpt8)
+                    ' The whole model moves: limits, the section's boring, stages, walls,
+                    ' supports, loads and 3D loads (other borings stay).
+                    If n1 = 1 Then Call ModMain.Move_All(0.0, MyEL - OldEL, DS, True, True, False, True, True, True, True, True)
                 End If
             ElseIf nW1 = 1 Then
                 dim1 = DS.StagesR(0).SurfaceR.GetUpperBound(0)
@@ -531,7 +530,7 @@ Partial Module MOD_DesignSections
                     Msg = Msg & " DO YOU WANT TO PROCEED?"
                     n1 = MsgBox(Msg, MsgBoxStyle.OkCancel, "DEEP WARNING: COORDINATE READJUSTMENT")
                     ' Same as the left path: only OK moves the coordinates.
-                    If n1 = 1 Then Call ModMain.Move_All(0.0, MyEL - OldEL, DS, MoveOpt1, MoveOpt2, MoveOpt3, MoveOpt4, MoveOpt5, MoveOpt6, MoveOpt7, MoveOpt8)
+                    If n1 = 1 Then Call ModMain.Move_All(0.0, MyEL - OldEL, DS, True, True, False, True, True, True, True, True)
                 End If
             End If
         Catch ex As Exception

@@ -357,14 +357,10 @@ Partial Public Class FRM_QuickWall
         Dim X As Integer
 
 
-        c = DGR.CurrentCell.ColumnIndex
-
-        i = DGR.CurrentCell.RowIndex
-
-
-
         Try
-
+            ' Mono raises this while the grid re-binds, with no current cell yet.
+            c = DGR.CurrentCell.ColumnIndex
+            i = DGR.CurrentCell.RowIndex
 
             SS = CStr(sender.Value)
             For i = 0 To WallSections.GetUpperBound(0)

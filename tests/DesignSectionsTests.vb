@@ -1,0 +1,125 @@
+Public Class DesignSectionsTests
+
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
+    ' J9: with four sections (the last linked to the first), deleting the second from the ribbon
+    ' keeps the names and links of the other three.
+    <Fact>
+    Public Sub RibbonDeleteSection_KeepsTheOtherSections()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        For i = 1 To 3
+            TestUi.Press(W.btnDesignSectionAdd)
+        Next
+        ModMain.DesignSections(3).LinkToDesignSection = True
+        ModMain.DesignSections(3).LinkIndex = 0
+        W.LST_Sections.SelectedIndices.Clear()
+        W.LST_Sections.SelectedIndices.Add(1)
+        Application.DoEvents()
+        Answering(Sub() TestUi.Press(W.btnDeleteSection), "Yes")
+        Assert.Equal(New String() {"Base model", "New Section 2", "New Section 3"}, ModMain.DesignSections.Select(Function(S) S.Name).ToArray())
+        Assert.True(ModMain.DesignSections(2).LinkToDesignSection)
+        Assert.Equal(0, ModMain.DesignSections(2).LinkIndex)
+        Assert.Equal(3, W.TabControlDesignSection.TabPages.Count)
+    End Sub
+
+    ' J10: Move model (ribbon) to a wall top of 10 moves the wall, the soil layers of the
+    ' section's boring, the supports and the ground surfaces of every stage by 10; a wall top that
+    ' is no number is refused by the dialog.
+    <Fact>
+    Public Sub RibbonMoveModel_MovesWallSoilsSupportsAndSurfaces()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        TestUi.Press(W.BTN_Stage_Add)
+        ModMain.AddNewFixity(ModMain.DesignSections(0).Supports, False, 0.5, -2, 0, 0)
+        ModMain.AddNewFixity(ModMain.DesignSections(0).Supports, False, 0.5, -5, 0, 1)
+        Dim DS As MOD_DesignSections.DesignSection = ModMain.DesignSections(0)
+        Dim Top As Double = DS.MyWall(0).Top
+        Dim Layer As Double = ModBorings.Borings(DS.BoringIndex).EL(1)
+        Dim Ground As Double = DS.Stages(1).SurfaceL(0).Y
+        Dim Refused As String = Nothing
+        Answering(Sub() TestUi.Press(W.BTN_MoveModel), "OK",
+                  Sub(F)
+                      Dim L As FRM_LEVEL = CType(F, FRM_LEVEL)
+                      L.TXT_EL.Text = "ten"
+                      L.BTNOk.PerformClick()
+                      Refused = L.ErrorProvider1.GetError(L.TXT_EL)
+                      L.TXT_EL.Text = CStr(Top + 10)
+                      L.BTNOk.PerformClick()
+                  End Sub)
+        DS = ModMain.DesignSections(0)
+        Assert.Equal("Enter a numeric value", Refused)
+        Assert.Equal(Top + 10, DS.MyWall(0).Top, 6)
+        Assert.Equal(Layer + 10, ModBorings.Borings(DS.BoringIndex).EL(1), 6)
+        Assert.Equal(Ground + 10, DS.Stages(1).SurfaceL(0).Y, 6)
+        Assert.Equal(New Double() {8, 5}, DS.Supports.Select(Function(S) S.Z).ToArray())
+    End Sub
+
+    ' J11: a new metric project's wall (concrete panel 0.5 m) survives the wall library's OK; a
+    ' wall element added from the tree opens its editor, which refuses a bottom above the top
+    ' and stores the bottom entered; a second element gets its own index.
+    <Fact>
+    Public Sub WallLibraryOk_KeepsTheWall_AndTreeAddsWallElements()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        Answering(Sub() TestUi.Press(W.btnWalls), "OK", Sub(F) CType(F, FRM_Wall).BTNOk.PerformClick())
+        Assert.Equal(4, ModMain.DesignSections(0).MyWall(0).WallType)
+        Assert.Equal(0.5, ModMain.DesignSections(0).MyWall(0).W, 6)
+        ' The tree's Add on "Wall elements" of wall 0 (path 0, section 0, group 1, wall 0).
+        Dim TreeAdd As Reflection.MethodInfo = GetType(DeepMainElegant).GetMethod("SelectedTreeAllPath_Action", TestProject.AllInstance)
+        Dim Refused As String = Nothing
+        For Each Bottom As String In {"-8", "-6"}
+            Answering(Sub() TreeAdd.Invoke(W, New Object() {New Integer() {0, 0, 1, 0}, 0}), "OK",
+                      Sub(F)
+                          Dim Q As FRM_QuickWall = CType(F, FRM_QuickWall)
+                          Q.TXT_Bottom.Focus()
+                          Q.TXT_Bottom.Text = "5"
+                          Q.TXT_Name.Focus()
+                          If Refused Is Nothing Then Refused = Q.ErrorProvider1.GetError(Q.TXT_Bottom)
+                          Q.TXT_Bottom.Text = Bottom
+                          Q.TXT_Name.Focus()
+                          TestUi.Press(Q.BTNok)
+                      End Sub)
+        Next
+        Dim Elements = ModMain.DesignSections(0).WallElements
+        Assert.StartsWith("Bottom elevation < Top", Refused)
+        Assert.Equal(New Double() {-8, -6}, Elements.Select(Function(E) E.Bottom).ToArray())
+        Assert.Equal(New Double() {8, 6}, Elements.Select(Function(E) E.L).ToArray())
+    End Sub
+
+    ' Runs Body (a press that opens the program's dialogs) answering its message boxes with the
+    ' button named and filling each other dialog with Dialog. The message-box closer of TestUi
+    ' waits on its lock meanwhile.
+    Private Shared Sub Answering(ByVal Body As Action, ByVal Button As String, Optional ByVal Dialog As Action(Of Form) = Nothing)
+        Dim Done As Boolean = False
+        Dim Seen As New HashSet(Of Form)
+        Dim Answerer As New System.Threading.Thread(
+            Sub()
+                Do Until Done
+                    System.Threading.Thread.Sleep(20)
+                    Try
+                        For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                            If Seen.Contains(F) OrElse Not F.Visible OrElse Not F.Modal Then Continue For
+                            Seen.Add(F)
+                            Dim Box As Form = F
+                            If F.GetType().Name = "MessageBoxForm" Then
+                                Box.BeginInvoke(New MethodInvoker(Sub() Box.Controls.OfType(Of Button)().First(Function(B) B.Text.Replace("&", "") = Button).PerformClick()))
+                            ElseIf Dialog IsNot Nothing Then
+                                Box.BeginInvoke(New MethodInvoker(Sub() Dialog(Box)))
+                            End If
+                        Next
+                    Catch
+                    End Try
+                Loop
+            End Sub)
+        Answerer.IsBackground = True
+        System.Threading.Monitor.Enter(TestUi.Messages)
+        Try
+            Answerer.Start()
+            Body()
+        Finally
+            Done = True
+            System.Threading.Monitor.Exit(TestUi.Messages)
+        End Try
+    End Sub
+
+End Class
