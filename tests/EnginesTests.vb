@@ -72,4 +72,25 @@ Public Class EnginesTests
         Assert.True(MaxAbs(DS.MyWall(0).M, 2) > M6)
     End Sub
 
+    ' Concrete checker (cavr\caver.exe stand-in): CalculateALL writes the concrete wall's .CIN
+    ' and .ACT under the concrete code, runs the checker and reads every stage's ratios back from
+    ' its .RAT; bars of twice the diameter give a smaller ratio.
+    <Fact>
+    Public Sub ConcreteChecker_WallRatiosFromTheRAT_FollowTheBars()
+        TiebackModel(6)
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Assert.True(IO.File.Exists(MOD_Caver.CaverTempFilesDirectory & "0-WL0.RAT"))
+        Dim R1 As Double = MaxAbs(DS.MyWall(0).StressCheck, 2)
+        Assert.True(R1 > 0 And R1 < 100)
+
+        TiebackModel(6)
+        DS = ModMain.DesignSections(0)
+        DS.MyWall(0).Diaphragm(0).RTop(0).D *= 2
+        DS.MyWall(0).Diaphragm(0).RBot(0).D *= 2
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        DS = ModMain.DesignSections(0)
+        Assert.True(MaxAbs(DS.MyWall(0).StressCheck, 2) < R1 * 0.5)
+    End Sub
+
 End Class

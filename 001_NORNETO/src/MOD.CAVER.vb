@@ -470,7 +470,7 @@ nextind:
                     ' The solver gets the job name, the "-b 128" switch and a fixed 16-character
                     ' buffer string.
                     CaverProcess.StartInfo.Arguments = Jobname & " -b 128 " & buffer
-                    CaverProcess.StartInfo.WorkingDirectory = tempFile
+                    CaverProcess.StartInfo.WorkingDirectory = My.Computer.FileSystem.CurrentDirectory
                     CaverProcess.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                     CaverProcess.StartInfo.RedirectStandardInput = True
                     CaverProcess.StartInfo.RedirectStandardOutput = True

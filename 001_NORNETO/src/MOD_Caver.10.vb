@@ -100,7 +100,7 @@ Partial Module MOD_Caver
                     ' Only the job name is passed, without a folder, so it is resolved against
                     ' WorkingDirectory.
                     process.StartInfo.Arguments = Jobname & " -b 128 " & UNITS
-                    process.StartInfo.WorkingDirectory = tempFile
+                    process.StartInfo.WorkingDirectory = My.Computer.FileSystem.CurrentDirectory
                     process.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                     process.StartInfo.RedirectStandardInput = True
                     process.StartInfo.RedirectStandardOutput = True

@@ -500,7 +500,7 @@ Partial Module MOD_Caver
                 'caver.exe jobname -b #partition -s #serial
                 Proc.StartInfo.Arguments = Jobname & " -b 128 " & PaddedSerialNumber
 
-                Proc.StartInfo.WorkingDirectory = tempFile
+                Proc.StartInfo.WorkingDirectory = My.Computer.FileSystem.CurrentDirectory
                 Proc.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                 Proc.StartInfo.RedirectStandardInput = True
                 Proc.StartInfo.RedirectStandardOutput = True

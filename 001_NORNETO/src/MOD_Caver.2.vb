@@ -117,7 +117,7 @@ Partial Module MOD_Caver
             CaverProc.StartInfo.FileName = CaverPath
             CaverProc.StartInfo.UseShellExecute = False
             CaverProc.StartInfo.Arguments = Jobname & " -b 128 " & ss
-            CaverProc.StartInfo.WorkingDirectory = tempFile
+            CaverProc.StartInfo.WorkingDirectory = My.Computer.FileSystem.CurrentDirectory
 
             CaverProc.StartInfo.WindowStyle = ProcessWindowStyle.Normal
             CaverProc.StartInfo.RedirectStandardInput = True

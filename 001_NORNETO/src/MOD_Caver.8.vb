@@ -90,7 +90,7 @@ Partial Module MOD_Caver
                     myProcess.StartInfo.UseShellExecute = False
 
                     myProcess.StartInfo.Arguments = Jobname + " -b " + "128" + " " + arguments
-                    myProcess.StartInfo.WorkingDirectory = tempFile
+                    myProcess.StartInfo.WorkingDirectory = My.Computer.FileSystem.CurrentDirectory
                     myProcess.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                     myProcess.StartInfo.RedirectStandardInput = True
                     myProcess.StartInfo.RedirectStandardOutput = True

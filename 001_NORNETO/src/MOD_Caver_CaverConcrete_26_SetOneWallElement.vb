@@ -190,7 +190,7 @@ Partial Module MOD_Caver
                 ' UseShellExecute must be False for standard input and output to be redirected.
                 So.StartInfo.UseShellExecute = False
                 So.StartInfo.Arguments = Jobname & " -b 128 " & CaverCode
-                So.StartInfo.WorkingDirectory = tempFile
+                So.StartInfo.WorkingDirectory = My.Computer.FileSystem.CurrentDirectory
                 So.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                 So.StartInfo.RedirectStandardInput = True
                 So.StartInfo.RedirectStandardOutput = True
