@@ -93,4 +93,30 @@ Public Class EnginesTests
         Assert.True(MaxAbs(DS.MyWall(0).StressCheck, 2) < R1 * 0.5)
     End Sub
 
+    ' Steel checker (stlw\steelw.exe stand-in): CalculateALL writes the soldier pile wall's .STW
+    ' and .ACT under a steel code, runs the checker and reads every stage's ratios and moment
+    ' capacities back from its .ERT; the larger HEB400 gives a smaller ratio and a larger capacity.
+    <Fact>
+    Public Sub SteelChecker_SoldierPileRatiosFromTheERT_FollowTheSection()
+        Dim R(1), Mu(1) As Double
+        Dim Sections() As String = {"HEB300", "HEB400"}
+        For k As Integer = 0 To 1
+            TiebackModel(6)
+            Dim DS As DesignSection = ModMain.DesignSections(0)
+            DS.MyWall(0).WallType = 0
+            DS.MyWall(0).UseReinforcement = False
+            Assert.True(GetSteelBeamFromDataBaseNew(Sections(k), DS.MyWall(0).Beam, ReadMetricSteelMemberDatabase, GeneralInfo.UnitSystem, True))
+            DS.MySteelCode = 5
+            ModMain.DesignSections(0) = DS
+            ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+            DS = ModMain.DesignSections(0)
+            Assert.True(IO.File.Exists(MOD_SteelWorld.SteelWorldTempFiles & "0_WL0.ERT"))
+            R(k) = MaxAbs(DS.MyWall(0).StressCheck, 2)
+            Mu(k) = DS.MyWall(0).MultL(0, 2)
+        Next
+        Assert.True(R(0) > 0 And R(0) < 100)
+        Assert.True(R(1) < R(0) And R(1) > 0)
+        Assert.True(Mu(1) > Mu(0) And Mu(0) > 0)
+    End Sub
+
 End Class

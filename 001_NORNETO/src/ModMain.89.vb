@@ -472,7 +472,7 @@ SkipCheckForDuplicatePoints:
                             BETAX(K) = 2.0 * (LuX(K) + LatDeform1) / LuX(K)
                             tempECHO(K) = tempECHO(K) & MyECHO
                             tempECHO(K) = tempECHO(K) & "* From top of wall to excavation with cantilever portion with BetaX= 2 x (Lux+ LxBelowExcavation)/Lux= " + vbCrLf
-                            tempECHO(K) = tempECHO(K) & "* BetaX= 2 x (" & Math.Round(LuX(K), 3) & " + " & Math.Round(LatDeform1, 3) & ")/" & Math.Round(LuX(K), 3) & " = " & Math.Round(BETAX(K), 3) + vbCrLf
+                            tempECHO(K) = tempECHO(K) & "* BetaX= 2 x (" & Math.Round(LuX(K), 3) & " + " & Math.Round(LatDeform1, 3) & ")/" & Math.Round(LuX(K), 3) & " = " & Math.Round(BETAX(K), 3) & vbCrLf
                         Else
                             tempECHO(K) = tempECHO(K) + "* From top of wall to next support cantilever portion with BetaX= 2" + vbCrLf
                         End If
@@ -489,12 +489,12 @@ SkipCheckForDuplicatePoints:
                             ' Below excavation the subgrade length is taken relative to the
                             ' segment, e.g. LbSubgrade 2 over a segment 4 long gives 0.5.
                             BETAX(K) = LbSubgrade / DL
-                            tempECHO(K) = tempECHO(K) + "* Segment is below excavation grade, BetaX= LbSubgrade/Lsegment = " & Math.Round(LbSubgrade, 3) & "/" & Math.Round(DL, 3) & " = " & BETAX(K) + vbCrLf
+                            tempECHO(K) = tempECHO(K) + "* Segment is below excavation grade, BetaX= LbSubgrade/Lsegment = " & Math.Round(LbSubgrade, 3) & "/" & Math.Round(DL, 3) & " = " & BETAX(K) & vbCrLf
                         Else
                             ' A zero-length segment gets a small factor instead of a division by
                             ' zero.
                             BETAX(K) = 0.005
-                            tempECHO(K) = tempECHO(K) + "* actual LuX=0, set small BetaX=" & Math.Round(BETAX(K), 3) + vbCrLf
+                            tempECHO(K) = tempECHO(K) + "* actual LuX=0, set small BetaX=" & Math.Round(BETAX(K), 3) & vbCrLf
                         End If
                     Catch
                     End Try
@@ -508,7 +508,7 @@ SkipCheckForDuplicatePoints:
                             BETAX(K) = (LuX(K) + LatDeform1) / LuX(K)
                             tempECHO(K) = tempECHO(K) & MyECHO
                             tempECHO(K) = tempECHO(K) & "* From lowest support to excavation with with BetaX= (Lux+ LxBelowExcavation)/Lux= " + vbCrLf
-                            tempECHO(K) = tempECHO(K) & "* BetaX= (" & Math.Round(LuX(K), 3) & " + " & Math.Round(LatDeform1, 3) & ")/" & Math.Round(LuX(K), 3) & " = " & Math.Round(BETAX(K), 3) + vbCrLf
+                            tempECHO(K) = tempECHO(K) & "* BetaX= (" & Math.Round(LuX(K), 3) & " + " & Math.Round(LatDeform1, 3) & ")/" & Math.Round(LuX(K), 3) & " = " & Math.Round(BETAX(K), 3) & vbCrLf
                         Else
                             'change nothing
                         End If
@@ -519,7 +519,7 @@ SkipCheckForDuplicatePoints:
             Next K
             K = iDX 'last one is free end
             BETAX(iDX) = 0.005
-            tempECHO(K) = tempECHO(K) & "* LuX= 0, set small BetaX=" & Math.Round(BETAX(K), 3) + vbCrLf
+            tempECHO(K) = tempECHO(K) & "* LuX= 0, set small BetaX=" & Math.Round(BETAX(K), 3) & vbCrLf
         End If
         For K = 0 To iDX
             'betaT = min. code value
@@ -535,14 +535,14 @@ SkipCheckForDuplicatePoints:
                     ' e.g. LuY 2 over LuX 4 gives BetaY 0.5; BetaT starts equal to BetaY.
                     BETAY(K) = LuY(K) / LuX(K)
                     BETAT(K) = BETAY(K)
-                    tempECHO(K) = tempECHO(K) & ", BetaY = LuY/LuX =  " & Math.Round(LuY(K), 3) & "/" & Math.Round(LuX(K), 3) & "= " & Math.Round(BETAY(K), 3) + vbCrLf
+                    tempECHO(K) = tempECHO(K) & ", BetaY = LuY/LuX =  " & Math.Round(LuY(K), 3) & "/" & Math.Round(LuX(K), 3) & "= " & Math.Round(BETAY(K), 3) & vbCrLf
                 Else
                     ' LuX is zero at the last point, and for every point when the list holds a
                     ' single point.
                     BETAY(K) = 0.005
 
                     BETAT(K) = BETAY(K)
-                    tempECHO(K) = tempECHO(K) & " LuX=0, set small BetaY= " & Math.Round(BETAY(K), 3) + vbCrLf
+                    tempECHO(K) = tempECHO(K) & " LuX=0, set small BetaY= " & Math.Round(BETAY(K), 3) & vbCrLf
                 End If
                 tempECHO(K) = tempECHO(K) + "* Initial BetaT = BetaY however min. code requirements may apply. " + vbCrLf
             Catch ex As Exception
