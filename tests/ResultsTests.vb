@@ -7,13 +7,19 @@ Public Class ResultsTests
     ' A new US project through File > New (default wall, boring, one stage); Setup first sets
     ' options from the ribbon of the shown window. Then, as AnalysisTests does: conventional
     ' analysis only, no supports or structural design, stage i cut Hexc + 5 i below the wall top,
-    ' the water table far below the tip; CalculateALL.
-    Private Shared Function Analyse(ByVal Hexc As Double, Optional ByVal Setup As Action(Of DeepMainElegant) = Nothing) As DesignSection
+    ' the water table far below the tip (with Tieback, one tieback 2 ft below the top); CalculateALL.
+    Private Shared Function Analyse(ByVal Hexc As Double, Optional ByVal Setup As Action(Of DeepMainElegant) = Nothing, Optional ByVal Tieback As Boolean = False) As DesignSection
         Dim W As DeepMainElegant = TestProject.MainWindow(1)
         If Setup IsNot Nothing Then Setup(W)
         Dim DS As DesignSection = ModMain.DesignSections(0)
         DS.DoNotPerformStructuralDesign = True
         DS.Supports = Nothing
+        If Tieback Then
+            ModMain.DesignSections(0) = DS
+            ReDim ModMain.Tiebacks(0)
+            ModMain.AddNewTieback(ModMain.DesignSections(0).Supports, DS.MyWall(0).X, DS.MyWall(0).Top - 2, DS.MyWall(0).X + 10, DS.MyWall(0).Top - 6, 5, ModMain.Tiebacks(0), 0, 0, -1, 0)
+            DS = ModMain.DesignSections(0)
+        End If
         For k As Integer = 0 To DS.Stages.GetUpperBound(0)
             DS.Stages(k).UseConventional = True
             DS.Stages(k).UseSprings = False
@@ -36,23 +42,26 @@ Public Class ResultsTests
         Return m
     End Function
 
-    ' J33: earthquake switched on from the ribbon, Mononobe-Okabe, 0.2 g: the stage moment is
-    ' larger than without; a non-number for the acceleration leaves it at 0.2.
+    ' J33: earthquake switched on from the ribbon, Mononobe-Okabe, 0.2 g: the stage moment and
+    ' the tieback force are larger than without; a non-number for the acceleration leaves it at 0.2.
     <Fact>
-    Public Sub Seismic_MononobeRaisesMoment()
-        Dim M0 As Double = MaxAbs(Analyse(15).MyWall(0).M, 0)
-        Dim DS As DesignSection = Analyse(15,
+    Public Sub Seismic_MononobeRaisesMomentAndTiebackForce()
+        Dim DS As DesignSection = Analyse(15, Nothing, True)
+        Dim M0 As Double = MaxAbs(DS.MyWall(0).M, 0)
+        Dim F0 As Double = Math.Abs(DS.Supports(0).Fx(0))
+        DS = Analyse(15,
             Sub(W)
                 TestUi.Press(W.CHK_UseSeismic)
                 TestUi.Press(W.RBTM_EQ_Mononobe)
                 W.RTXT_EQ_Ax.Text = "0.2"
                 W.RTXT_EQ_Ax.Text = "x"
                 GetType(DeepMainElegant).GetMethod("RTXT_EQ_Ax_KeyDown", TestProject.AllInstance).Invoke(W, New Object() {W.RTXT_EQ_Ax, New KeyEventArgs(Keys.Enter)})
-            End Sub)
+            End Sub, True)
         Assert.True(DS.Stages(0).EQ_Use)
         Assert.Equal(5, DS.Stages(0).EQ_Method)
         Assert.Equal(0.2, DS.Stages(0).EQ_ax)
         Assert.True(MaxAbs(DS.MyWall(0).M, 0) > M0)
+        Assert.True(F0 > 0 And Math.Abs(DS.Supports(0).Fx(0)) > F0)
     End Sub
 
     ' J34: the basal and toe factors of safety are computed for the stage with the ribbon
@@ -127,6 +136,28 @@ Public Class ResultsTests
                     Assert.Equal(MaxAbs(DS.MyWall(0).M, i), Math.Abs(CDbl(Rows(i))), 2)
                 Next
                 Assert.True(MaxAbs(DS.MyWall(0).M, 1) > MaxAbs(DS.MyWall(0).M, 0))
+            End Sub)
+    End Sub
+
+    ' J46: Copy Screen of the section view's menu puts its drawing on the clipboard in place of
+    ' what was there (Mono's clipboard keeps no bitmap to read back) without an error; File >
+    ' Print goes through PrintDocument and, with no printer here, reports that the view could
+    ' not be printed.
+    <Fact>
+    Public Sub CopyAndPrint_TheSectionView()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                Dim F As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)
+                Dim Before As Integer = TestUi.Messages.Count
+                Clipboard.SetText("before")
+                F.MNU_CopyScreen.PerformClick()
+                Assert.False(Clipboard.ContainsText())
+                Assert.Equal(Before, TestUi.Messages.Count)
+                TestUi.Press(W.ButtonPrint)
+                SyncLock TestUi.Messages
+                    Assert.Contains("The view could not be printed:" & vbNewLine & "No printers are installed.", TestUi.Messages.Last())
+                End SyncLock
             End Sub)
     End Sub
 
