@@ -34,29 +34,34 @@ Public Class PlanTests
     ' corners; a second one is added after it; a single click and Enter adds none.
     <Fact>
     Public Sub Plan_AreaLoadFromFourClicks()
-        TestUi.RunSta(
-            Sub()
-                Dim W As DeepMainElegant = TestProject.MainWindow(1)
-                ' The command as the window's constructor (behind the licence check) registers it.
-                DeepCommandManager.AddCommand(New DeepCommand("PushAddUniformAreaLoad", False, W.btnAddUniformAreaLoad, Nothing))
-                MOD_Surcharges.UniformAreaSurcharges = Nothing
-                Dim X0 As Double = ModMain.DesignSections(0).MyWall(0).X
-                Dim Y0 As Double = ModMain.DesignSections(0).MyWall(0).Y
-                For n As Integer = 0 To 1
-                    Dim X() As Double = {X0 - 10 - n * 5, X0 - 2, X0 - 2, X0 - 10 - n * 5}
-                    Dim Y() As Double = {Y0 - 5, Y0 - 5, Y0 + 5, Y0 + 5}
-                    DrawArea(W, X, Y)
-                    Assert.Equal(n, MOD_Surcharges.UniformAreaSurcharges.GetUpperBound(0))
-                    Dim U As MOD_Surcharges.UniformAreaSurcharge = MOD_Surcharges.UniformAreaSurcharges(n)
-                    Assert.Equal(3, U.X.GetUpperBound(0))
-                    For i As Integer = 0 To 3
-                        Assert.True(Math.Abs(U.X(i) - X(i)) < 0.1 And Math.Abs(U.Y(i) - Y(i)) < 0.1)
-                    Next
+        Dim W As DeepMainElegant = TestProject.MainWindow(1)
+        Try
+            ' The command as the window's constructor (behind the licence check) registers it.
+            DeepCommandManager.AddCommand(New DeepCommand("PushAddUniformAreaLoad", False, W.btnAddUniformAreaLoad, Nothing))
+            MOD_Surcharges.UniformAreaSurcharges = Nothing
+            Dim X0 As Double = ModMain.DesignSections(0).MyWall(0).X
+            Dim Y0 As Double = ModMain.DesignSections(0).MyWall(0).Y
+            For n As Integer = 0 To 1
+                Dim X() As Double = {X0 - 10 - n * 5, X0 - 2, X0 - 2, X0 - 10 - n * 5}
+                Dim Y() As Double = {Y0 - 5, Y0 - 5, Y0 + 5, Y0 + 5}
+                DrawArea(W, X, Y)
+                Assert.Equal(n, MOD_Surcharges.UniformAreaSurcharges.GetUpperBound(0))
+                Dim U As MOD_Surcharges.UniformAreaSurcharge = MOD_Surcharges.UniformAreaSurcharges(n)
+                Assert.Equal(3, U.X.GetUpperBound(0))
+                For i As Integer = 0 To 3
+                    Assert.True(Math.Abs(U.X(i) - X(i)) < 0.1 And Math.Abs(U.Y(i) - Y(i)) < 0.1)
                 Next
-                DrawArea(W, {X0 - 5}, {Y0})
-                Assert.Equal(1, MOD_Surcharges.UniformAreaSurcharges.GetUpperBound(0))
-                Assert.False(DeepCommandManager.IsActive("PushAddUniformAreaLoad"))
-            End Sub)
+            Next
+            DrawArea(W, {X0 - 5}, {Y0})
+            Assert.Equal(1, MOD_Surcharges.UniformAreaSurcharges.GetUpperBound(0))
+            Assert.False(DeepCommandManager.IsActive("PushAddUniformAreaLoad"))
+        Finally
+            ' The plan tab is closed, as the user closes it, so the next tests see the section tabs only.
+            For Each P As TabPage In W.TabControlDesignSection.TabPages.Cast(Of TabPage)().Where(Function(T) T.Controls.OfType(Of FRM_DrawPlanNew)().Any()).ToList()
+                W.TabControlDesignSection.TabPages.Remove(P)
+                P.Dispose()
+            Next
+        End Try
     End Sub
 
 End Class
