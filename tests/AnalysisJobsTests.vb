@@ -34,14 +34,17 @@ Public Class AnalysisJobsTests
         Return DS
     End Function
 
-    ' J35: with Optimize supports and the toe auto-design set, the analysis
+    ' J35: with Optimize supports and the toe auto-design ticked on the ribbon, the analysis
     ' redesigns the tieback for the forces of the stages, says so in the log and checks the new tieback.
     <Fact>
     Public Sub J35_AutomaticDesign_InTheAnalysis_ChangesTiebackAndEmbedment()
         Dim W As DeepMainElegant = TestProject.MainWindow(2)
         TiebackModel(W)
-        ModMain.DesignSections(0).Auto_Redesign_Supports = True
-        ModMain.DesignSections(0).DEEP_RED(0).Use_Toe_FS = True
+        ' the toe box is read while the first stage is by the conventional method
+        ModMain.DesignSections(0).Stages(0).UseConventional = True
+        TestUi.Press(W.CHK_Optimize_Supports)
+        TestUi.Press(W.CHK_Toe_AutoDesign)
+        ModMain.DesignSections(0).Stages(0).UseConventional = False
         Assert.True(ModMain.DesignSections(0).Auto_Redesign_Supports)
         Assert.True(ModMain.DesignSections(0).DEEP_RED(0).Use_Toe_FS)
         Dim TB As Integer = ModMain.DesignSections(0).Supports(0).Index
@@ -53,6 +56,7 @@ Public Class AnalysisJobsTests
         Console.WriteLine(Log.Text)
         Console.WriteLine("strands " & Strands & " -> " & ModMain.Tiebacks(TB).Nstrands & ", L " & L0 & " -> " & DS.MyWall(0).L & " STR " & DS.Supports(0).StressCheckSTR(2))
         Assert.NotEqual(Strands, ModMain.Tiebacks(TB).Nstrands)
+        Assert.True(DS.MyWall(0).L >= L0)
         Assert.Contains("Automatic design of the supports", Log.Text)
         Assert.True(DS.Supports(0).StressCheckSTR(2) <= 1.0)
     End Sub

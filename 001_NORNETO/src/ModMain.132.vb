@@ -496,7 +496,8 @@
     ''' <summary>
     ''' Toe embedment of the left wall for the stages with no active support
     ''' (Optimize_ToeEmbedment_NoSupports, step and safety factor of DEEP_RED(0)); the deepest
-    ''' toe found is kept. True when the wall length changed.
+    ''' toe found is kept, not above the wall's toe when a stage has a support. True when a stage was optimised
+    ''' (its trials changed the wall arrays).
     ''' </summary>
     Private Function CALCALL_OptimizeToe(ByRef DS As MOD_DesignSections.DesignSection, ByVal CodeIndex As Integer, ByVal nLast As Integer, ByRef MySoils() As MODsoils.Soil,
                                          ByRef MyI As MODprojectInfo.ProjectInformation, ByRef tbStatus As TextBox, ByRef tbStatus0 As TextBox, ByRef nSec As Integer,
@@ -504,6 +505,8 @@
         Dim i, j As Integer
         Dim L0 As Double = DS.MyWall(0).L
         Dim Lmax As Double = 0
+        Dim AnySupported As Boolean = False
+        Dim Tried As Boolean = False
         Dim PBARbase As Integer = 0
         Dim tempUserCode As MOD_SoilCodes.General_SoilCode
         ReDim tempUserCode.S(0)
@@ -515,7 +518,9 @@
                 Next
             Catch ex As Exception
             End Try
+            If HasSupport Then AnySupported = True
             If Not HasSupport Then
+                Tried = True
                 Return_TempUserCode(i, DS, Math.Max(CodeIndex, 0), tempUserCode)
                 Try
                     If Optimize_ToeEmbedment_NoSupports(i, DS.MyWall(0), DS.Stages, DS.Water(0), ModBorings.Borings(DS.BoringIndex), DS.DEEP_RED(0), MyI, 0, MySoils, tempUserCode, DS, tbStatus, -1, nSec, UseCustomLineMode, tbStatus0, PBAR, PBARbase) Then
@@ -526,9 +531,10 @@
                 End Try
             End If
         Next
-        If Lmax = 0 Then Lmax = L0
+        '   a stage with a support is not analysed here, so its wall is not shortened
+        If Lmax = 0 Or AnySupported Then Lmax = Math.Max(Lmax, L0)
         DS.MyWall(0).L = Lmax
-        Return Lmax <> L0
+        Return Tried
     End Function
 
     ''' <summary>Names of the sections of the supports, as the automatic design reports them.</summary>
