@@ -64,11 +64,11 @@ Public Class DesignSectionsTests
         Answering(Sub() TestUi.Press(W.btnWalls), "OK", Sub(F) CType(F, FRM_Wall).BTNOk.PerformClick())
         Assert.Equal(4, ModMain.DesignSections(0).MyWall(0).WallType)
         Assert.Equal(0.5, ModMain.DesignSections(0).MyWall(0).W, 6)
-        ' The tree's Add on "Wall elements" of wall 0 (path 0, section 0, group 1, wall 0).
-        Dim TreeAdd As Reflection.MethodInfo = GetType(DeepMainElegant).GetMethod("SelectedTreeAllPath_Action", TestProject.AllInstance)
+        ' The tree menu's Add on wall 0 (Design sections > section 0 > Walls > wall 0).
         Dim Refused As String = Nothing
         For Each Bottom As String In {"-8", "-6"}
-            Answering(Sub() TreeAdd.Invoke(W, New Object() {New Integer() {0, 0, 1, 0}, 0}), "OK",
+            W.TREE_ALL.SelectedNode = W.TREE_ALL.Nodes(0).Nodes(0).Nodes(1).Nodes(0)
+            Answering(Sub() W.CNTM_R_Add.PerformClick(), "OK",
                       Sub(F)
                           Dim Q As FRM_QuickWall = CType(F, FRM_QuickWall)
                           Q.TXT_Bottom.Focus()
@@ -84,6 +84,34 @@ Public Class DesignSectionsTests
         Assert.StartsWith("Bottom elevation < Top", Refused)
         Assert.Equal(New Double() {-8, -6}, Elements.Select(Function(E) E.Bottom).ToArray())
         Assert.Equal(New Double() {8, 6}, Elements.Select(Function(E) E.L).ToArray())
+        ' A double click on the second element's node opens its editor on that element.
+        Dim Shown As String = Nothing
+        W.TREE_ALL.SelectedNode = W.TREE_ALL.Nodes(0).Nodes(0).Nodes(1).Nodes(0).Nodes(1)
+        Answering(Sub() GetType(Control).GetMethod("OnDoubleClick", TestProject.AllInstance).Invoke(W.TREE_ALL, New Object() {EventArgs.Empty}), "OK",
+                  Sub(F)
+                      Shown = CType(F, FRM_QuickWall).TXT_Bottom.Text
+                      F.Hide()
+                  End Sub)
+        Assert.Equal("-6", Shown)
+    End Sub
+
+    ' J9: the ribbon's Edit Section renames the second section in the list, its tab and the
+    ' tree; an empty name is refused.
+    <Fact>
+    Public Sub RibbonEditSection_RenamesListTabAndTree()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        TestUi.Press(W.btnDesignSectionAdd)
+        For Each Name As String In {"North", ""}
+            Answering(Sub() TestUi.Press(W.btnEditSection), "OK",
+                      Sub(F)
+                          CType(F, FRM_GenericInput).TXT_Value.Text = Name
+                          TestUi.Press(CType(F, FRM_GenericInput).BTNOk)
+                      End Sub)
+        Next
+        Assert.Equal("North", ModMain.DesignSections(1).Name)
+        Assert.Equal(New String() {"Base model", "North"}, W.TabControlDesignSection.TabPages.Cast(Of TabPage)().Select(Function(T) T.Text).ToArray())
+        Assert.Equal("1: North", W.LST_Sections.Items(1).Text)
+        Assert.Equal("North", W.TREE_ALL.Nodes(0).Nodes(1).Text)
     End Sub
 
     ' Runs Body (a press that opens the program's dialogs) answering its message boxes with the

@@ -67,4 +67,33 @@ Public Class StagesTests
         Assert.Equal(2, ModMain.DesignSections(0).Supports(0).IsActive.GetUpperBound(0))
     End Sub
 
+    ' J16: Edit Name of the stage-tab menu renames the stage shown when its box is left with
+    ' Enter (tab and tree follow), an empty name keeps the name; the ribbon's Copy Stage on stage
+    ' 1 and Paste Stage on stage 2 give stage 2 the ground surface of stage 1.
+    <Fact>
+    Public Sub StageRename_AndRibbonCopyPaste()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        TestUi.Press(W.BTN_Stage_Add)
+        TestUi.Press(W.BTN_Stage_Add)
+        Dim View As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)
+        View.TBC_Stages.SelectedIndex = 1
+        Application.DoEvents()
+        For Each Name As String In {"Dig", ""}
+            View.EditNameToolStripMenuItem.PerformClick()
+            View.MTXT_VAL.Text = Name
+            GetType(Control).GetMethod("OnKeyDown", TestProject.AllInstance).Invoke(View.MTXT_VAL, New Object() {New KeyEventArgs(Keys.Enter)})
+            Application.DoEvents()
+        Next
+        Assert.Equal("Dig", ModMain.DesignSections(0).Stages(1).Name)
+        Assert.Equal("Dig", View.TBC_Stages.TabPages(1).Text)
+        Assert.Equal("1: Dig", W.TREE_ALL.Nodes(0).Nodes(0).Nodes(0).Nodes(1).Text)
+        ModMain.DesignSections(0).Stages(1).SurfaceL(0).Y = -3
+        Assert.NotEqual(-3.0, ModMain.DesignSections(0).Stages(2).SurfaceL(0).Y)
+        TestUi.Press(W.BTN_Stage_Copy)
+        View.TBC_Stages.SelectedIndex = 2
+        Application.DoEvents()
+        TestUi.Press(W.BTN_Stage_Paste)
+        Assert.Equal(-3.0, ModMain.DesignSections(0).Stages(2).SurfaceL(0).Y)
+    End Sub
+
 End Class

@@ -38,6 +38,27 @@ Public Class TreeTests
         Assert.Contains("ZL= -7", W.TREE_ALL.Nodes(0).Nodes(0).Nodes(0).Nodes(2).Nodes(1).Text)
     End Sub
 
+    ' The tree: a double click on the wall node opens the wall editor on that wall, on the
+    ' tieback's node the support editor of the stage shown on that tieback, on the boring node
+    ' the boring editor on that boring.
+    <Fact>
+    Public Sub TreeNodes_OpenWallSupportAndBoringEditors()
+        Dim W As DeepMainElegant = ThreeStageWindow()
+        Dim Shown As String = Nothing
+        Dim Tm As Timer = Play(Of FRM_QuickWall)(Sub(F) Shown = F.TXT_Name.Text)
+        DoubleClick(W, W.TREE_ALL.Nodes(0).Nodes(0).Nodes(1).Nodes(0))
+        Tm.Dispose()
+        Assert.Equal(ModMain.DesignSections(0).MyWall(0).Name, Shown)
+        Tm = Play(Of FRM_ModSupport)(Sub(F) Shown = F.Text & " " & F.CBX_Index.Text)
+        DoubleClick(W, W.TREE_ALL.Nodes(0).Nodes(0).Nodes(2).Nodes(0))
+        Tm.Dispose()
+        Assert.EndsWith("Stage: 2 " & ModMain.Tiebacks(0).Name, Shown)
+        Tm = Play(Of LayerData)(Sub(F) Shown = F.TXT_Name.Text)
+        DoubleClick(W, W.TREE_ALL.Nodes(2).Nodes(0))
+        Tm.Dispose()
+        Assert.Equal(ModBorings.Borings(1).Name, Shown)
+    End Sub
+
     ' Per-stage activation from the tree: the tieback's node in the section's Supports group,
     ' Deactivate and Activate of its menu act on the stage shown only; on a soil node they change
     ' nothing.
@@ -87,11 +108,10 @@ Public Class TreeTests
         End SyncLock
     End Sub
 
-    ' The shown window of a new metric project with a tieback in stage 0 and two stages added by
+    ' The shown window of a new metric project with a tieback of the library in stage 0 and two stages added by
     ' the ribbon.
     Private Shared Function ThreeStageWindow() As DeepMainElegant
         Dim W As DeepMainElegant = TestProject.MainWindow(2)
-        ReDim ModMain.Tiebacks(0)
         Dim Wl As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
         ModMain.AddNewTieback(ModMain.DesignSections(0).Supports, Wl.X, Wl.Top - 2, Wl.X + 10, Wl.Top - 6, 5, ModMain.Tiebacks(0), 0, 0, -1, 0)
         TestUi.Press(W.BTN_Stage_Add)

@@ -185,10 +185,10 @@ Partial Public Class DeepMainElegant
                                     End If
                             End Select
                         End If
-                    Case 1 'Borings
+                    Case 1 'SoilLayers
                         If Ns.GetUpperBound(0) > 0 Then
-                            ' Tree indexes are zero-based and boring numbers one-based, so the
-                            ' first boring node (Ns(1) = 0) opens boring 1. Max keeps the number
+                            ' Tree indexes are zero-based and soil numbers one-based, so the
+                            ' first soil node (Ns(1) = 0) opens soil 1. Max keeps the number
                             ' at least 1.
                             Dim bornN As New SoilData(ModMain.nDesignSection, Max(Ns(1) + 1, 1), False)
                             bornN.ShowDialog()
@@ -202,9 +202,9 @@ Partial Public Class DeepMainElegant
                             Catch ex As Exception
                             End Try
                         End If
-                    Case 2 'SoilLayers
+                    Case 2 'Borings
                         If Ns.GetUpperBound(0) > 0 Then
-                            ' This uses the same zero- to one-based shift as for borings, without
+                            ' This uses the same zero- to one-based shift as for soils, without
                             ' the Max clamp.
                             Dim Nboring As Integer = Ns(1) + 1
                             Dim LayerForm As New LayerData(Nboring, ModMain.nDesignSection, False)
