@@ -81,7 +81,8 @@ Public Class StagesTests
         For Each Name As String In {"Dig", ""}
             View.EditNameToolStripMenuItem.PerformClick()
             View.MTXT_VAL.Text = Name
-            GetType(Control).GetMethod("OnKeyDown", TestProject.AllInstance).Invoke(View.MTXT_VAL, New Object() {New KeyEventArgs(Keys.Enter)})
+            ' The box applies the name when it loses the focus (Enter or a click elsewhere).
+            GetType(Control).GetMethod("OnLostFocus", TestProject.AllInstance).Invoke(View.MTXT_VAL, New Object() {EventArgs.Empty})
             Application.DoEvents()
         Next
         Assert.Equal("Dig", ModMain.DesignSections(0).Stages(1).Name)

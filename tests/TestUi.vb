@@ -14,21 +14,15 @@ Public Module TestUi
         Closer.Start()
     End Sub
 
-    ' Runs a WinForms scenario on an STA thread (dialogs run modally inside their constructors).
+    ' Runs a WinForms scenario whose dialogs run modally inside the calls (their timers play the
+    ' user), on the thread that holds the main window, so every window of the program shares one
+    ' message loop.
     Public Sub RunSta(ByVal Body As Action)
-        Dim Failure As Exception = Nothing
-        Dim T As New System.Threading.Thread(
-            Sub()
-                Try
-                    Body()
-                Catch ex As Exception
-                    Failure = ex
-                End Try
-            End Sub)
-        T.SetApartmentState(System.Threading.ApartmentState.STA)
-        T.Start()
-        Assert.True(T.Join(120000), "the dialog did not close")
-        If Failure IsNot Nothing Then Throw New Exception("form test failed", Failure)
+        Try
+            Body()
+        Catch ex As Exception When Not TypeOf ex Is Xunit.Sdk.XunitException
+            Throw New Exception("form test failed", ex)
+        End Try
     End Sub
 
     ''' <summary>Clicks a control as the user does (a ribbon button raises its Click).</summary>
