@@ -47,6 +47,41 @@ Public Class RibbonButtonsTests
         Return D
     End Function
 
+    ' Answers the next file and folder dialogs in order, as a user does: a folder dialog gets the
+    ' folder and OK, a file dialog the file name and Open/Save (a dialog shown again is told by
+    ' its new title).
+    Private Shared Sub AnswerDialogs(ParamArray Answers() As String)
+        Dim T As New Threading.Thread(
+            Sub()
+                Dim Done As New List(Of String)
+                For Tries As Integer = 1 To 1200
+                    If Done.Count >= Answers.Length Then Exit For
+                    Threading.Thread.Sleep(100)
+                    Try
+                        For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                            If F.GetType().Name <> "DialogForm" OrElse Not F.Visible OrElse Done.Contains(F.GetHashCode() & F.Text) Then Continue For
+                            Dim D As Object = F.GetType().GetField("owner", TestProject.AllInstance).GetValue(F)
+                            Dim Answer As String = Answers(Done.Count)
+                            Done.Add(F.GetHashCode() & F.Text)
+                            F.BeginInvoke(New MethodInvoker(
+                                Sub()
+                                    If TypeOf D Is FolderBrowserDialog Then
+                                        CType(D, FolderBrowserDialog).SelectedPath = Answer
+                                        CType(GetType(FolderBrowserDialog).GetField("okButton", TestProject.AllInstance).GetValue(D), Button).PerformClick()
+                                    Else
+                                        CType(GetType(FileDialog).GetField("fileNameComboBox", TestProject.AllInstance).GetValue(D), ComboBox).Text = Answer
+                                        GetType(FileDialog).GetMethod("OnClickOpenSaveButton", TestProject.AllInstance).Invoke(D, New Object() {Nothing, EventArgs.Empty})
+                                    End If
+                                End Sub))
+                        Next
+                    Catch
+                    End Try
+                Next
+            End Sub)
+        T.IsBackground = True
+        T.Start()
+    End Sub
+
     ' J40: two expenses on two days (a cost "abc" refused first) give the expense time line; the
     ' Time result toggle switches the stage time drawing (slot 22, Draw_StageTime).
     <Fact>
@@ -157,6 +192,105 @@ Public Class RibbonButtonsTests
                 Assert.Contains(TestUi.Messages, Function(m) m.Contains("""abc"" is not a valid value"))
                 Assert.Equal(3.0, MOD_Piles.PileSettings(0).FSallow)
                 Assert.Equal(1.5, MOD_Piles.PileSettings(0).FSeq)
+            End Sub)
+    End Sub
+
+    ' J43: two user graphs typed in the table (a value "abc" refused first), kept by File > Save
+    ' and Open.
+    <Fact>
+    Public Sub UserGraphs_ListEditedAndSaved()
+        Dim F As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c) & "\RibbonButtonsTests_Graphs.TR3D"
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                PressWithDialog(Of FRM_ItemTable)(W.BTN_UserGraphs,
+                    Sub(T)
+                        FillRows(T, New List(Of Dictionary(Of String, String)) From {
+                            Row("Name", "Inclinometer 1", "IsActive", "True", "MyZ", "0 -5 -10", "MyVAL", "0.02 0.01 0"),
+                            Row("Name", "Inclinometer 2", "IsActive", "True", "MyZ", "0 -10", "MyVAL", "abc 0")})
+                        T.BTNOk.PerformClick()
+                        Assert.True(T.Visible)
+                        T.GRD_Items.Rows(1).Cells("MyVAL").Value = "0.03 0"
+                        T.BTNOk.PerformClick()
+                    End Sub)
+                Assert.Contains(TestUi.Messages, Function(m) m.Contains("""abc 0"" is not a valid value"))
+                Try
+                    DeepMainElegant.WriteProjectFile(F)
+                    TestProject.NewProject(1)
+                    Assert.Null(MOD_CustomGraphs.CustomUserGraphs)
+                    W.OpenAFile(F)
+                    Assert.Equal(2, MOD_CustomGraphs.CustomUserGraphs.Length)
+                    Assert.Equal("Inclinometer 2", MOD_CustomGraphs.CustomUserGraphs(1).Name)
+                    Assert.Equal(New Double() {0, -5, -10}, MOD_CustomGraphs.CustomUserGraphs(0).MyZ)
+                    Assert.Equal(New Double() {0.03, 0}, MOD_CustomGraphs.CustomUserGraphs(1).MyVAL)
+                Finally
+                    IO.File.Delete(F)
+                End Try
+            End Sub)
+    End Sub
+
+    ' J50: Batch Test on an empty folder is refused; on a folder of two projects it writes one
+    ' block per project; Compare Batch Files reads it and the file of Batch Test and Save: both OK.
+    <Fact>
+    Public Sub BatchTesting_WritesTheFileCompareReads()
+        Dim Dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "RibbonButtonsTests_Batch")
+        Dim Empty As String = IO.Path.Combine(Dir, "empty")
+        If IO.Directory.Exists(Dir) Then IO.Directory.Delete(Dir, True)
+        IO.Directory.CreateDirectory(Empty)
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                Try
+                    ModMain.DesignSections(0).Name = "Pit A"
+                    DeepMainElegant.WriteProjectFile(IO.Path.Combine(Dir, "A.TR3D"))
+                    ModMain.DesignSections(0).Name = "Pit B"
+                    DeepMainElegant.WriteProjectFile(IO.Path.Combine(Dir, "B.TR3D"))
+                    AnswerDialogs(Empty, Dir)
+                    TestUi.Press(W.BTN_PerformBatchTesting)
+                    Assert.Contains(TestUi.Messages, Function(m) m.Contains("The folder holds no project files"))
+                    TestUi.Press(W.BTN_PerformBatchTesting)
+                    Dim Batch As String = IO.Directory.GetFiles(Dir, "BATCH_*.TXT").Single()
+                    Dim Text As String = IO.File.ReadAllText(Batch)
+                    Assert.Equal(2, Text.Split(New String() {"<START>"}, StringSplitOptions.None).Length - 1)
+                    Assert.Contains("Pit A" & vbTab, Text)
+                    Assert.Contains("Pit B" & vbTab, Text)
+
+                    Threading.Thread.Sleep(1100)
+                    AnswerDialogs(Dir)
+                    TestUi.Press(W.BTN_PerformBatchTestingWithSave)
+                    Dim Batch2 As String = IO.Directory.GetFiles(Dir, "BATCH_*.TXT").Single(Function(B) B <> Batch)
+                    AnswerDialogs(Batch, Batch2)
+                    TestUi.Press(W.BTN_CompareBatchFiles)
+                    Dim Compare As String = IO.File.ReadAllText(IO.Path.Combine(Dir, "BATCHCOMPARE.TXT"))
+                    Assert.Contains("Deep File 1 batch test OK", Compare)
+                    Assert.Contains("Deep File 2 batch test OK", Compare)
+                Finally
+                    IO.Directory.Delete(Dir, True)
+                End Try
+            End Sub)
+    End Sub
+
+    ' J4: Save As 2011 writes a version 8.191 project file that Open reads back.
+    <Fact>
+    Public Sub SaveAs2011_ReadBackByOpen()
+        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "RibbonButtonsTests_2011.TR3D")
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                Try
+                    ModMain.DesignSections(0).Name = "Quay 2011"
+                    ModMain.DesignSections(0).MyWall(0).L = 17.5
+                    W.SaveFileDialog2.InitialDirectory = IO.Path.GetTempPath()
+                    AnswerDialogs(F)
+                    TestUi.Press(W.BTN_SaveAsVersion2011_1)
+                    Assert.Equal(8.191, Val(IO.File.ReadLines(F).First()))
+                    TestProject.NewProject(1)
+                    W.OpenAFile(F)
+                    Assert.Equal("Quay 2011", ModMain.DesignSections(0).Name)
+                    Assert.Equal(17.5, ModMain.DesignSections(0).MyWall(0).L)
+                Finally
+                    IO.File.Delete(F)
+                End Try
             End Sub)
     End Sub
 

@@ -67,6 +67,21 @@ Partial Public Class DeepMainElegant
         f.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' User graphs (CustomUserGraphs, e.g. measured deflections): one row per graph with its design
+    ''' section, wall, stages and points (MyZ elevations, MyVAL values); the active ones are drawn
+    ''' with the deflection diagram (Draw_UserDeflections) and saved with the project.
+    ''' </summary>
+    Private Sub BTN_UserGraphs_Click(sender As Object, e As EventArgs) Handles BTN_UserGraphs.Click
+        Dim f As New FRM_ItemTable("User graphs", GetType(CustomGraph), CustomUserGraphs)
+        If f.ShowDialog(Me) = DialogResult.OK Then
+            CustomUserGraphs = f.GetItems(Of CustomGraph)()
+            If CustomUserGraphs.Length = 0 Then CustomUserGraphs = Nothing
+        End If
+        f.Dispose()
+        refreshViews()
+    End Sub
+
     Private Sub BTN_SteelStrips_Click(sender As Object, e As EventArgs) Handles BTN_SteelStrips.Click
         Dim f As New FRM_ItemTable("Steel strips", GetType(SteelStrip), SteelStrips)
         If f.ShowDialog(Me) = DialogResult.OK Then SteelStrips = f.GetItems(Of SteelStrip)()
@@ -113,8 +128,9 @@ Partial Public Class DeepMainElegant
     End Sub
 
     ''' <summary>
-    ''' The project in the file format of the 2011 releases (version 8.0, the first of the
-    ''' whole-project format, written by the project writer for that version).
+    ''' The project in the file format of the 2011 releases (version 8.191, the last 8.x format the
+    ''' project writers and readers know; the slab writer writes the layout of 8.152 on, so an
+    ''' earlier 8.x number would give a file that Open cannot read).
     ''' </summary>
     Private Sub BTN_SaveAsVersion2011_1_Click(sender As Object, e As EventArgs) Handles BTN_SaveAsVersion2011_1.Click
         SaveFileDialog2.Filter = ProjectFileFilter
@@ -126,7 +142,7 @@ Partial Public Class DeepMainElegant
         Dim nF As Integer = FreeFile()
         Try
             FileOpen(nF, SaveFileDialog2.FileName, OpenMode.Output)
-            GetMyInputToText_V8(8.0, DesignSections, GeneralInfo, False, "", Now.ToString(Globalization.CultureInfo.InvariantCulture), nF)
+            GetMyInputToText_V8(8.191, DesignSections, GeneralInfo, False, "", Now.ToString(Globalization.CultureInfo.InvariantCulture), nF)
         Catch ex As Exception
             MsgBox("The file could not be saved:" & vbNewLine & SaveFileDialog2.FileName & vbNewLine & ex.Message, MsgBoxStyle.OkOnly, "Trench: Error Saving File")
         Finally

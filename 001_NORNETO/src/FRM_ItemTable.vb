@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Table of a project list (soil reinforcement sections, pile settings, expenses): one row per
-''' item, one column per text, number, date or yes/no field of the item. Rows can be added at the
+''' item, one column per text, number, date or yes/no field of the item (a list of numbers is one
+''' cell, the numbers separated by spaces). Rows can be added at the
 ''' bottom and deleted; fields the table does not show keep their values. OK refuses a cell that
 ''' is not a value of its field (an empty number cell is 0) and keeps the table open; after OK,
 ''' Items holds the rows.
@@ -42,7 +43,7 @@ Public Class FRM_ItemTable
 
         For Each F As Reflection.FieldInfo In ItemType.GetFields()
             If F.FieldType Is GetType(String) Or F.FieldType Is GetType(Double) Or F.FieldType Is GetType(Integer) Or
-               F.FieldType Is GetType(Boolean) Or F.FieldType Is GetType(Date) Then
+               F.FieldType Is GetType(Boolean) Or F.FieldType Is GetType(Date) Or F.FieldType Is GetType(Double()) Then
                 Fields.Add(F)
                 GRD_Items.Columns.Add(F.Name, F.Name)
             End If
@@ -53,7 +54,11 @@ Public Class FRM_ItemTable
             Dim r As Integer = GRD_Items.Rows.Add()
             GRD_Items.Rows(r).Tag = It
             For i As Integer = 0 To Fields.Count - 1
-                GRD_Items.Rows(r).Cells(i).Value = CStr(Fields(i).GetValue(It))
+                If Fields(i).FieldType Is GetType(Double()) Then
+                    If Fields(i).GetValue(It) IsNot Nothing Then GRD_Items.Rows(r).Cells(i).Value = String.Join(" ", CType(Fields(i).GetValue(It), Double()))
+                Else
+                    GRD_Items.Rows(r).Cells(i).Value = CStr(Fields(i).GetValue(It))
+                End If
             Next
         Next
     End Sub
@@ -78,7 +83,9 @@ Public Class FRM_ItemTable
                 If s Is Nothing Then s = ""
                 Try
                     ' An empty cell of a number, date or yes/no field takes the field's default (0).
-                    If s.Trim = "" And Fields(i).FieldType.IsValueType Then
+                    If Fields(i).FieldType Is GetType(Double()) Then
+                        V(i) = Array.ConvertAll(s.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries), Function(x As String) CDbl(x))
+                    ElseIf s.Trim = "" And Fields(i).FieldType.IsValueType Then
                         V(i) = Activator.CreateInstance(Fields(i).FieldType)
                     Else
                         V(i) = Conversion.CTypeDynamic(s, Fields(i).FieldType)

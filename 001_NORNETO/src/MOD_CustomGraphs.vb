@@ -71,6 +71,11 @@ Module MOD_CustomGraphs
         Public MyDate As Date
 
 
+        ''' <summary>A new graph of the user graphs table, on wall 0 of DesignSections(0).</summary>
+        Sub New()
+            Me.New(0, DesignSections(0))
+        End Sub
+
         Sub New(ByRef Windex As Integer, ByRef DS As DesignSection)
             Me.Name = "Measured deflection"
             Me.Type = 0

@@ -175,11 +175,11 @@ Partial Module ModMain
         e &= W.Y & vbCrLf
         e &= W.UseReinforcement & vbCrLf
         Dim U As Integer, I As Integer
-        ' Version 8.136 and older hold a single slab. ReDim without Preserve drops any existing
-        ' slabs and writes one slab with a section length of 10.
+        ' Version 8.136 and older hold a single slab: the first slab is kept and written, with a
+        ' section length of 10.
         If MyVER <= 8.136 Then
             Try
-                ReDim W.Diaphragm(0)
+                ReDim Preserve W.Diaphragm(0)
                 ReDim W.Lslabsection(0)
                 W.Lslabsection(0) = 10
                 If W.Diaphragm(0).Name = "" Then W.Diaphragm(0).Name = " "
