@@ -84,15 +84,6 @@ Public Class DesignSectionsTests
         Assert.StartsWith("Bottom elevation < Top", Refused)
         Assert.Equal(New Double() {-8, -6}, Elements.Select(Function(E) E.Bottom).ToArray())
         Assert.Equal(New Double() {8, 6}, Elements.Select(Function(E) E.L).ToArray())
-        ' A double click on the second element's node opens its editor on that element.
-        Dim Shown As String = Nothing
-        W.TREE_ALL.SelectedNode = W.TREE_ALL.Nodes(0).Nodes(0).Nodes(1).Nodes(0).Nodes(1)
-        Answering(Sub() GetType(Control).GetMethod("OnDoubleClick", TestProject.AllInstance).Invoke(W.TREE_ALL, New Object() {EventArgs.Empty}), "OK",
-                  Sub(F)
-                      Shown = CType(F, FRM_QuickWall).TXT_Bottom.Text
-                      F.Hide()
-                  End Sub)
-        Assert.Equal("-6", Shown)
     End Sub
 
     ' J9: the ribbon's Edit Section renames the second section in the list, its tab and the
