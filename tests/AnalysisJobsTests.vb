@@ -61,13 +61,33 @@ Public Class AnalysisJobsTests
         Assert.True(DS.Supports(0).StressCheckSTR(2) <= 1.0)
     End Sub
 
-    ' J31: one line load in the section; Generate makes its two permutations (unfavorable,
-    ' favorable), Show lists them and OK keeps an edited name, CBX_LoadCombs lists them.
+    ' Max |M| of stage 0 of the left wall.
+    Private Shared Function MaxMoment(ByRef Wl As ModMain.Wall) As Double
+        Dim m As Double = 0
+        For i As Integer = 0 To Wl.M.GetUpperBound(0)
+            m = Math.Max(m, Math.Abs(Wl.M(i, 0)))
+        Next
+        Return m
+    End Function
+
+    ' J31: Generate refuses a section with no loads; with one line load it makes its two
+    ' permutations (unfavorable, favorable), Show lists them and OK keeps an edited name.
+    ' Under EC7 DA-1/1 (variable load factors 1.5 and 0), the combination chosen in
+    ' CBX_LoadCombs changes the moment of the 3 m cantilever stage.
     <Fact>
     Public Sub J31_LoadCombinations_GeneratedListedChosen_ChangeResults()
         TestUi.RunSta(
             Sub()
                 Dim W As DeepMainElegant = TestProject.MainWindow(2)
+                TestUi.Press(W.BTN_GenerateLCpermutations)
+                Assert.Null(LoadCombinations)
+                Assert.Contains(TestUi.Messages, Function(M) M.Contains("no loads to combine"))
+                Dim DS As DesignSection = ModMain.DesignSections(0)
+                For i As Integer = 0 To DS.Stages(0).SurfaceR.GetUpperBound(0)
+                    DS.Stages(0).SurfaceR(i).Y = DS.MyWall(0).Top - 3
+                Next
+                DS.Stages(0).UseSprings = False
+                ModMain.DesignSections(0) = DS
                 Dim Wl As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
                 ModMain.AddNewSurfaceLineLoad(ModMain.DesignSections(0).LineLoads, True, Wl.X - 1, Wl.Top, 50, 0, 0)
                 TestUi.Press(W.BTN_GenerateLCpermutations)
@@ -93,9 +113,22 @@ Public Class AnalysisJobsTests
                 Tm.Dispose()
                 Assert.Equal(2, Rows)
                 Assert.Equal("Favorable load", LoadCombinations(1).Name)
-
-                W.CBX_LoadCombs.SelectedIndex = 1
                 Assert.Equal("1: Favorable load", CStr(W.CBX_LoadCombs.Items(1)))
+
+                TestUi.Press(W.CHK_UseLC)
+                TestUi.Press(W.RBTM_SCODE_EUR1)
+                Dim Mmax(1) As Double
+                For c As Integer = 0 To 1
+                    ' the user picks the combination in the list
+                    W.CBX_LoadCombs.SelectedIndex = c
+                    GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(W.CBX_LoadCombs.Controls.OfType(Of ComboBox)().First(), New Object() {EventArgs.Empty})
+                    ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+                    Assert.Equal(c, ModMain.DesignSections(0).LoadCombinationIndex)
+                    Mmax(c) = MaxMoment(ModMain.DesignSections(0).MyWall(0))
+                Next
+                Console.WriteLine("max moment, unfavorable " & Mmax(0) & ", favorable " & Mmax(1))
+                Assert.True(Mmax(1) > 0)
+                Assert.True(Mmax(0) > Mmax(1) * 1.2)
             End Sub)
     End Sub
 
