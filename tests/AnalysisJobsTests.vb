@@ -35,7 +35,9 @@ Public Class AnalysisJobsTests
     End Function
 
     ' J35: with Optimize supports and the toe auto-design ticked on the ribbon, the analysis
-    ' redesigns the tieback for the forces of the stages, says so in the log and checks the new tieback.
+    ' redesigns the tieback for the forces of the stages, says so in the log and checks the new tieback;
+    ' with Optimize wall ticked too (and thickening allowed in the redesign options), the diaphragm
+    ' wall takes the required section, thicker, and the log says so.
     <Fact>
     Public Sub J35_AutomaticDesign_InTheAnalysis_ChangesTiebackAndEmbedment()
         Dim W As DeepMainElegant = TestProject.MainWindow(2)
@@ -44,12 +46,15 @@ Public Class AnalysisJobsTests
         ModMain.DesignSections(0).Stages(0).UseConventional = True
         TestUi.Press(W.CHK_Optimize_Supports)
         TestUi.Press(W.CHK_Toe_AutoDesign)
+        TestUi.Press(W.CHK_Optimize_Wall)
+        ModMain.DesignSections(0).DEEP_RED(0).WL_SLW_Increase = True
         ModMain.DesignSections(0).Stages(0).UseConventional = False
         Assert.True(ModMain.DesignSections(0).Auto_Redesign_Supports)
         Assert.True(ModMain.DesignSections(0).DEEP_RED(0).Use_Toe_FS)
         Dim TB As Integer = ModMain.DesignSections(0).Supports(0).Index
         Dim Strands As Double = ModMain.Tiebacks(TB).Nstrands
         Dim L0 As Double = ModMain.DesignSections(0).MyWall(0).L
+        Dim D0 As Double = ModMain.DesignSections(0).MyWall(0).Diaphragm(0).D
         Dim Log As New TextBox
         ModMain.CalculateALL(ModMain.DesignSections(0), Log, New TextBox, 0, New ProgressBar, 0)
         Dim DS As DesignSection = ModMain.DesignSections(0)
@@ -59,6 +64,9 @@ Public Class AnalysisJobsTests
         Assert.True(DS.MyWall(0).L >= L0)
         Assert.Contains("Automatic design of the supports", Log.Text)
         Assert.True(DS.Supports(0).StressCheckSTR(2) <= 1.0)
+        Assert.True(DS.MyWall(0).Diaphragm(0).D > D0)
+        Assert.True(ModMain.WallSections(DS.MyWallIndex(0)).Diaphragm(0).D > D0)
+        Assert.Contains("Automatic design, wall 0 redesigned to", Log.Text)
     End Sub
 
     ' Max |M| of stage 0 of the left wall.

@@ -288,6 +288,18 @@
         '9. Envelopes of the wall and of the support reactions
         DS.IsCalculated = True
         IsCalculated = True
+        '   with automatic design of the wall, the required sections replace the walls
+        '   (Redesign_AllWallSections reads the calculated sections) and are checked again
+        If DS.Auto_Redesign_Wall AndAlso Redesign_AllWallSections(DesignSections, WallSections, False, nSec) Then
+            For w = 0 To nWalls
+                Try
+                    CALCALL_Message(tbStatus, "Automatic design, wall " & w & " redesigned to: " & RETURN_WallStringSTR(DS.MyWall(w), ", ", DS.ProjectInfo.UnitSystem, DS.ProjectInfo, DS, w, True) & vbCrLf)
+                    If Not DS.DoNotPerformStructuralDesign Then Calculate_DesignSectionWallCapacities(DS, tempUserCode, nST, w, tbStatus, nSec, SoilCodeIndex1, UseCustomLineMode)
+                Catch ex As Exception
+                    MOD_ScratchWriter.MyScratch.WriteMSG("Structural checks of redesigned wall " & w & " failed: " & ex.Message)
+                End Try
+            Next
+        End If
         For w = 0 To nWalls
             Try
                 Calculate_Menvelope(DS.MyWall(w), DS)
