@@ -462,10 +462,9 @@ Public Class FRM_Surcharges_Man
 
         UpdateBitmapsNow(DesignSections, False, nSectionCur)
         ExamineAllLinks(nSectionCur, DesignSections)
-        ' Hiding the form ends the modal ShowDialog started in the constructor.
+        ' Hiding the form ends the modal ShowDialog started in the constructor; the caller
+        ' disposes it.
         Me.Hide()
-
-        Try : Me.Dispose() : Catch ex As Exception : End Try
 
     End Sub
 

@@ -76,12 +76,14 @@ Partial Public Class FormMainNew
         End If
 
         If ButtonIsLeft And DeepCommandManager.IsDrawButtonPushed() And Not DeepCommandManager.IsActive("PushSelect") Then
-            ' Same order as typing and pressing Enter in the command box: KeyDown handles the
-            ' multi-point commands (and clears the box when it used the point), KeyPress the others.
+            ' Same order as typing and pressing Enter in the command box: KeyDown places the point,
+            ' KeyPress then sees an empty box (so the point is used once) and only takes the slope
+            ' centre from the cursor. Footings and buildings read "x z y": the click is at y = 0.
             MTXT_Command.Text = Xcur.ToString(Globalization.CultureInfo.InvariantCulture) & " " & Zcur.ToString(Globalization.CultureInfo.InvariantCulture)
+            If DeepCommandManager.IsActive("PushAddFooting") Or DeepCommandManager.IsActive("PushAddBuilding") Then MTXT_Command.Text &= " 0"
             MTXT_COMMAND_KD(MTXT_Command, New KeyEventArgs(Keys.Enter))
-            Key_Press(MTXT_Command, New KeyPressEventArgs(ChrW(Keys.Enter)))
             MTXT_Command.Text = ""
+            Key_Press(MTXT_Command, New KeyPressEventArgs(ChrW(Keys.Enter)))
         End If
     End Sub
 

@@ -1597,7 +1597,6 @@ Partial Public Class FormMainNew
                 If isok2 Then
                     Xcur = MX
                     Zcur = MY
-                    ClickIs += 1
                     Try
                         ' Appends a footing. When Footings has no array yet, GetUpperBound throws
                         ' and the catch creates the array with the first footing at index 0. The
@@ -1608,13 +1607,13 @@ Partial Public Class FormMainNew
                         ReDim Preserve Footings(Section)
                         SFX = Y_Surface(Stage, Xcur, DesignSections(nWall).Stages(Stage), DesignSections(nWall).MyWall(0))
                         Default_Footing(Xcur, SFX, Footings(Section), Section, Stage, DesignSections(nWall).Stages, DesignSections(nWall).MyInfo.UnitSystem, DesignSections(nWall).MyWall(0), LastSect)
-                        Footings(Section).y = MY
+                        Footings(Section).y = MZ
                     Catch ex21 As Exception
                         ReDim Preserve Footings(0)
                         Section = 0
                         SFX = Y_Surface(Stage, Xcur, DesignSections(nWall).Stages(Stage), DesignSections(nWall).MyWall(0))
                         Default_Footing(Xcur, SFX, Footings(Section), Section, Stage, DesignSections(nWall).Stages, DesignSections(nWall).MyInfo.UnitSystem, DesignSections(nWall).MyWall(0), LastSect)
-                        Footings(Section).y = MY
+                        Footings(Section).y = MZ
 
                     End Try
 
@@ -1634,7 +1633,7 @@ Partial Public Class FormMainNew
                     Zcur = MY
                     Try
                         ' On failure the command stays active.
-                        AddNewBuilding(Xcur, MY, nWall)
+                        AddNewBuilding(Xcur, MZ, nWall)
                         DeepCommandManager.ResetAllCommand()
                     Catch ex1 As Exception
                         Exit Sub
@@ -1731,9 +1730,10 @@ Partial Public Class FormMainNew
                     Exit Sub
                 End If
 
-            ElseIf DeepCommandManager.IsActive("PushAddSoilNailGroup") Then
+            ElseIf DeepCommandManager.IsActive("PushAddSoilNailGroup") Or DeepCommandManager.IsActive("PushAddSoilNail") Then
                 myCommand = MTXT_Command.Text
                 LineName = " "
+                TEXT_ToCoordinates(myCommand, MX, MY, MZ, LineName, False)
                 Xcur = MX
                 Zcur = MY
                 SECXX = DetectWall(DesignSections(nWall), Xcur, Zcur, False, True, stage)
@@ -1748,9 +1748,17 @@ Partial Public Class FormMainNew
                     ElseIf ClickIs = 1 Then
                         PointSelectX(2) = Xcur
                         PointSelectY(2) = Zcur
+                        ' A single nail runs from the first point to the second, and its editor opens.
+                        If DeepCommandManager.IsActive("PushAddSoilNail") Then
+                            AddSoilNail(DesignSections(nWall), stage, PointSelectX(1), PointSelectY(1), PointSelectX(2), PointSelectY(2))
+                            Dim FRMNail As New FRM_SoilNail(DesignSections(nWall).SoilNails.GetUpperBound(0), stage, nWall, True)
+                            ClickIs = 0
+                            UpdateGrph = True
+                            DeepCommandManager.ResetAllCommand()
+                            Exit Sub
+                        End If
                         ' Default spacing is 1.8 in both directions, or 6.0 when the general unit
-                        ' system is 1. The point comes from MX and MY as they stand, since this
-                        ' branch does not parse the text.
+                        ' system is 1.
                         SFX2 = 1.8
                         SFY2 = 1.8
                         If MODprojectInfo.GeneralInfo.UnitSystem = 1 Then
@@ -1770,9 +1778,10 @@ Partial Public Class FormMainNew
                     Exit Sub
                 End If
 
-            ElseIf DeepCommandManager.IsActive("PushAddSoilReinforcementGroup") Then
+            ElseIf DeepCommandManager.IsActive("PushAddSoilReinforcementGroup") Or DeepCommandManager.IsActive("PushAddSoilReinforcement") Then
                 myCommand = MTXT_Command.Text
                 LineName = " "
+                TEXT_ToCoordinates(myCommand, MX, MY, MZ, LineName, False)
                 Xcur = MX
                 Zcur = MY
                 SECXX = DetectWall(DesignSections(nWall), Xcur, Zcur, True, False, stage)
@@ -1787,6 +1796,16 @@ Partial Public Class FormMainNew
                     ElseIf ClickIs = 1 Then
                         PointSelectX(2) = Xcur
                         PointSelectY(2) = Zcur
+                        ' A single reinforcement runs from the first point to the second, and its
+                        ' editor opens.
+                        If DeepCommandManager.IsActive("PushAddSoilReinforcement") Then
+                            AddSoilReinforcement(DesignSections(nWall), stage, PointSelectX(1), PointSelectY(1), PointSelectX(2), PointSelectY(2))
+                            Dim FRMReinf As New FRM_Soil_Reinforcement(DesignSections(nWall).SoilReinforcements.GetUpperBound(0), stage, nWall, True)
+                            ClickIs = 0
+                            UpdateGrph = True
+                            DeepCommandManager.ResetAllCommand()
+                            Exit Sub
+                        End If
                         SFX2 = 1.8
                         SFY2 = 1.8
                         If MODprojectInfo.GeneralInfo.UnitSystem = 1 Then
@@ -1805,6 +1824,33 @@ Partial Public Class FormMainNew
                 Else
                     MsgBox("Nail cannot be added on a wall", MsgBoxStyle.OkOnly, "Warning")
                     Exit Sub
+                End If
+
+            ElseIf DeepCommandManager.IsActive("PushAddPrescribed") Then
+                myCommand = MTXT_Command.Text
+                LineName = " "
+                isok2 = TEXT_ToCoordinates(myCommand, MX, MY, MZ, LineName, False)
+                SECXX = DetectWall(DesignSections(nWall), MX, MY, False, True, stage)
+                ' A prescribed condition sits on the centre line of the wall clicked, at the
+                ' clicked elevation, as a displacement from this stage on.
+                If isok2 And SECXX >= 0 Then
+                    MOD_PrescribedConditions.Add_PrescribedLoad(DesignSections(nWall).PrescribedLoads, 0, DesignSections(nWall).MyWall(SECXX).X + DesignSections(nWall).MyWall(SECXX).W / 2, 0, MY, SECXX, 1, stage, DesignSections(nWall).Stages.GetUpperBound(0))
+                    Dim FRMPrescribed As New FRM_Prescribed(DesignSections(nWall).PrescribedLoads.GetUpperBound(0), stage, SECXX, MY, nWall)
+                    UpdateGrph = True
+                    DeepCommandManager.ResetAllCommand()
+                End If
+
+            ElseIf DeepCommandManager.IsActive("PushAddWaleBeam") Then
+                myCommand = MTXT_Command.Text
+                LineName = " "
+                isok2 = TEXT_ToCoordinates(myCommand, MX, MY, MZ, LineName, False)
+                SECXX = DetectSupport(DesignSections(nWall), DesignSections(nSectionCur).GlobalXY, MX, MY)
+                ' The wale beam goes on the support clicked.
+                If isok2 And SECXX >= 0 Then
+                    WaleBeam_AddNew(stage, SECXX, DesignSections(nWall), MX)
+                    Dim FRMWale As New frm_Walebeam(DesignSections(nWall).WaleBeams(DesignSections(nWall).WaleBeams.GetUpperBound(0)), DesignSections(nWall).WaleBeams.GetUpperBound(0))
+                    UpdateGrph = True
+                    DeepCommandManager.ResetAllCommand()
                 End If
             Else
 

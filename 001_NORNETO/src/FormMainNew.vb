@@ -79,7 +79,7 @@ Partial Public Class FormMainNew
     ''' Stays Nothing until sized or assigned, so loops over it need a Nothing check first.
     ''' </summary>
     Dim tempSoilsNails() As SoilNail
-    Dim tempSoilR As SoilReinforcement
+    Dim tempSoilR As New SoilReinforcement(0, 0, 0, 0, 0, 0, 0, 0)
     ''' <summary>
     ''' Stays Nothing until sized or assigned, so loops over it need a Nothing check first.
     ''' </summary>

@@ -8,8 +8,7 @@ Partial Module MOD_Draw2DPlan
         Dim MyStage As Integer
         Dim MaxStage As Integer
         ' The folder name is appended directly, so ParentDirectory must already end with a
-        ' backslash. FileOpen does not create folders, so a missing Temp3Dfiles makes the function
-        ' return False.
+        ' backslash. FileOpen does not create folders, so Temp3Dfiles is created first.
         Dim outfile As String = ParentDirectory & "Temp3Dfiles\"
         Dim STR As String
         Dim myFile As String
@@ -18,6 +17,7 @@ Partial Module MOD_Draw2DPlan
         ' error when nothing is open.
         Try : FileClose(15) : Catch ex As Exception : End Try
         Try
+            IO.Directory.CreateDirectory(outfile)
             If OnlyThisStage Then
                 ' A single stage is written without the #PHASES header, so this file holds one
                 ' stage block only.

@@ -1,0 +1,214 @@
+Public Class DrawingToolsTests
+
+    Public Sub New()
+        TestUi.Start()
+    End Sub
+
+    ' J18: the strut tool by clicks: one on the wall, one in the excavation, make a level strut
+    ' from the wall face (X + W) to the second click, and its editor opens; a second strut too. A
+    ' first click off the wall places nothing.
+    <Fact>
+    Public Sub StrutTool_WallThenSecondClick_AddsStrutFromWallFace()
+        Dim Editors As List(Of String) = Draw(
+            Sub(W As DeepMainElegant, V As FormMainNew)
+                Tool(W.btnAddStrut) : ClickAt(V, 0.25, -2) : ClickAt(V, 8, -2)
+                Tool(W.btnAddStrut) : ClickAt(V, 0.25, -4) : ClickAt(V, 10, -4)
+                Tool(W.btnAddStrut) : ClickAt(V, 5, -3) : ClickAt(V, 9, -3)
+            End Sub)
+        Dim S() As ModMain.Support = ModMain.DesignSections(0).Supports
+        Assert.Equal({"FRM_ModSupport", "FRM_ModSupport"}, Editors)
+        Assert.True(S.Length = 2 And S.All(Function(P) P.Type = ModMain.SupportType.STRUT))
+        Assert.Equal({0.5, -2, 7.5, 0.5, -4, 9.5}, {S(0).X, S(0).Z, Math.Round(S(0).Lfree, 1), S(1).X, S(1).Z, Math.Round(S(1).Lfree, 1)})
+    End Sub
+
+    ' J20: the strip surcharge tool makes a strip from the first click to the second, on either
+    ' side of the wall; a second click across the wall gives the side message. The surcharge
+    ' table then lists both strips and its OK returns.
+    <Fact>
+    Public Sub SurchargeTool_TwoClicks_AddsStripBetweenThem_AndTableShowsThem()
+        Dim Editors As List(Of String) = Draw(
+            Sub(W As DeepMainElegant, V As FormMainNew)
+                Tool(W.btnToolSurcharge) : ClickAt(V, -8, 0) : ClickAt(V, -2, 0)
+                Tool(W.btnToolSurcharge) : ClickAt(V, 2, 0) : ClickAt(V, 10, 0)
+                Tool(W.btnToolSurcharge) : ClickAt(V, -4, 0) : ClickAt(V, 6, 0)
+                Escape(V)
+                TestUi.Press(W.RBTN_StripLoads_Table)
+            End Sub)
+        Dim S() As ModMain.Surcharge = ModMain.DesignSections(0).Surcharges
+        Assert.Equal({"FRM_Surcharges_Man 2"}, Editors)
+        Assert.Equal({-8.0, -2.0, 2.0, 10.0}, {Math.Round(S(0).X(0)), Math.Round(S(0).X(1)), Math.Round(S(1).X(0)), Math.Round(S(1).X(1))})
+        Assert.Equal({"NORNETO: Second surcharge point must be on left side of wall."}, Messages())
+    End Sub
+
+    ' J21: the footing and building tools take the clicked point (the click is at plan y = 0) and
+    ' open their editors; two of each.
+    <Fact>
+    Public Sub FootingAndBuildingTools_Click_AddTheirItemsAtTheClick()
+        Dim Editors As List(Of String) = Draw(
+            Sub(W As DeepMainElegant, V As FormMainNew)
+                Tool(W.btnToolAddFooting) : ClickAt(V, -6, -1)
+                Tool(W.btnToolAddFooting) : ClickAt(V, 8, -1)
+                Tool(W.btnToolAddBldg) : ClickAt(V, -12, -1)
+                Tool(W.btnToolAddBldg) : ClickAt(V, 12, -1)
+            End Sub)
+        Assert.Equal({"FRM_Footing", "FRM_Footing", "FRM_BuildingWiz", "FRM_BuildingWiz"}, Editors)
+        Assert.Equal({-6.0, 0, 8, 0}, {Math.Round(ModMain.Footings(0).x), ModMain.Footings(0).y, Math.Round(ModMain.Footings(1).x), ModMain.Footings(1).y})
+        Assert.Equal({-12.0, 12.0}, MOD_Buildings.Buildings.Select(Function(B) Math.Round(B.X0)))
+    End Sub
+
+    ' J23: the soil reinforcement tool makes one reinforcement from the first click to the second
+    ' (its editor opens), twice; the group tool fills the slope face between its two clicks; a
+    ' click on the wall gives the wall message.
+    <Fact>
+    Public Sub SoilReinforcementTools_Clicks_AddReinforcementsAndGroup()
+        Dim Editors As List(Of String) = Draw(
+            Sub(W As DeepMainElegant, V As FormMainNew)
+                Tool(W.TOG_Draw_SoilReinforcement) : ClickAt(V, -1, -2) : ClickAt(V, -7, -2)
+                Tool(W.TOG_Draw_SoilReinforcement) : ClickAt(V, -1, -4) : ClickAt(V, -7, -4)
+                Slope()
+                Tool(W.TOG_DrawSoilReinforcementGroup) : ClickAt(V, -15, -1) : ClickAt(V, -9, -5)
+                Tool(W.TOG_Draw_SoilReinforcement) : ClickAt(V, 0.25, -2)
+            End Sub)
+        Dim R() As MOD_SoilReinforcement.SoilReinforcement = ModMain.DesignSections(0).SoilReinforcements
+        Assert.Equal({"FRM_Soil_Reinforcement", "FRM_Soil_Reinforcement"}, Editors)
+        Assert.Equal({-1.0, -2, -7, -2, -1, -4, -7, -4}, {Math.Round(R(0).X), R(0).Z, Math.Round(R(0).X2), R(0).Z2, Math.Round(R(1).X), R(1).Z, Math.Round(R(1).X2), R(1).Z2})
+        Assert.True(R.Length > 2)
+        Assert.Equal({"Warning: Nail cannot be added on a wall"}, Messages())
+    End Sub
+
+    ' J24: the soil nail tool makes one nail from the first click to the second (its editor
+    ' opens), twice; the nail group tool fills the slope face between its two clicks; a click on
+    ' the wall gives the wall message.
+    <Fact>
+    Public Sub SoilNailTools_Clicks_AddNailsAndGroup()
+        Dim Editors As List(Of String) = Draw(
+            Sub(W As DeepMainElegant, V As FormMainNew)
+                Tool(W.btnAddNail) : ClickAt(V, -1, -2) : ClickAt(V, -7, -3)
+                Tool(W.btnAddNail) : ClickAt(V, -1, -4) : ClickAt(V, -7, -5)
+                Slope()
+                Tool(W.btnAddNailGroup) : ClickAt(V, -15, -1) : ClickAt(V, -9, -5)
+                Tool(W.btnAddNail) : ClickAt(V, 0.25, -2)
+            End Sub)
+        Dim N() As MOD_SlopeStabl.SoilNail = ModMain.DesignSections(0).SoilNails
+        Assert.Equal({"FRM_SoilNail", "FRM_SoilNail"}, Editors)
+        Assert.Equal({-1.0, -2, -7, -3, -1, -4, -7, -5}, {Math.Round(N(0).X), N(0).Z, Math.Round(N(0).X2), N(0).Z2, Math.Round(N(1).X), N(1).Z, Math.Round(N(1).X2), N(1).Z2})
+        Assert.True(N.Length > 2)
+        Assert.Equal({"Warning: Nail cannot be added on a wall"}, Messages())
+    End Sub
+
+    ' J25: the prescribed condition tool puts a displacement on the wall centre line at the
+    ' clicked level (its editor opens), twice, and a click off the wall places none; the wale
+    ' beam tool puts a wale on the tieback clicked, for two tiebacks drawn by clicks.
+    <Fact>
+    Public Sub PrescribedAndWaleTools_Click_AddThemOnWallAndTieback()
+        Dim Editors As List(Of String) = Draw(
+            Sub(W As DeepMainElegant, V As FormMainNew)
+                Tool(W.BTN_PrescribedConditions) : ClickAt(V, 0.25, -5)
+                Tool(W.BTN_PrescribedConditions) : ClickAt(V, 0.25, -8)
+                Tool(W.BTN_PrescribedConditions) : ClickAt(V, 5, -6)
+                Escape(V)
+                Tool(W.btnAddTieback) : ClickAt(V, 0.25, -3) : ClickAt(V, -8, -6)
+                Tool(W.btnAddTieback) : ClickAt(V, 0.25, -6) : ClickAt(V, -8, -9)
+                Tool(W.btnAddWaleBeam) : ClickAt(V, 0, -3)
+                Tool(W.btnAddWaleBeam) : ClickAt(V, 0, -6)
+            End Sub)
+        Dim DS As MOD_DesignSections.DesignSection = ModMain.DesignSections(0)
+        Assert.Equal({"FRM_Prescribed", "FRM_Prescribed", "FRM_ModSupport", "FRM_ModSupport", "frm_Walebeam", "frm_Walebeam"}, Editors)
+        Assert.Equal({0.25, -5, 1, 0.25, -8, 1}, {DS.PrescribedLoads(0).X, DS.PrescribedLoads(0).Z, DS.PrescribedLoads(0).iDIR, DS.PrescribedLoads(1).X, DS.PrescribedLoads(1).Z, DS.PrescribedLoads(1).iDIR})
+        Assert.Equal({0, 1}, DS.WaleBeams.Select(Function(B) B.Supportindex))
+        Assert.Equal({-3.0, -6.0}, DS.WaleBeams.Select(Function(B) B.z))
+    End Sub
+
+    ' The left ground of stage 0 made a slope face from (-16.67, 0) down to (-8.33, -6), level
+    ' to the wall, for the nail and reinforcement groups (their heads go on the face).
+    Private Shared Sub Slope()
+        ModMain.DesignSections(0).Stages(0).SurfaceL(2).Y = -6
+        ModMain.DesignSections(0).Stages(0).SurfaceL(3).Y = -6
+    End Sub
+
+    Private Shared Function Messages() As String()
+        SyncLock TestUi.Messages
+            Return TestUi.Messages.ToArray()
+        End SyncLock
+    End Function
+
+    ' A new metric project on the shown main window with its drawing tools registered as the
+    ' window's start registers them; Body then works the tools and the section view while a timer
+    ' presses OK on each editor the program shows (they are modal). Returns the editors in order.
+    Private Shared Function Draw(ByVal Body As Action(Of DeepMainElegant, FormMainNew)) As List(Of String)
+        Dim Shown As New List(Of String)
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(2)
+                Register("PushAddStrut", W.btnAddStrut, W.Tool_Strut)
+                Register("PushAddTieback", W.btnAddTieback, W.Tool_Tieback)
+                Register("PushAddSurcharge", W.btnToolSurcharge, W.Tool_Surcharge)
+                Register("PushAddFooting", W.btnToolAddFooting, W.Tool_Footing)
+                Register("PushAddBuilding", W.btnToolAddBldg, W.Tool_AddBldg)
+                Register("PushAddPrescribed", W.BTN_PrescribedConditions, W.Tool_DrawLine)
+                Register("PushAddWaleBeam", W.btnAddWaleBeam, Nothing)
+                Register("PushAddSoilNail", W.btnAddNail, Nothing)
+                Register("PushAddSoilNailGroup", W.btnAddNailGroup, Nothing)
+                Register("PushAddSoilReinforcement", W.TOG_Draw_SoilReinforcement, Nothing)
+                Register("PushAddSoilReinforcementGroup", W.TOG_DrawSoilReinforcementGroup, Nothing)
+                Dim View As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)
+                Escape(View)
+                SyncLock TestUi.Messages
+                    TestUi.Messages.Clear()
+                End SyncLock
+                Dim Tm As New System.Windows.Forms.Timer With {.Interval = 150}
+                AddHandler Tm.Tick,
+                    Sub()
+                        Try
+                            For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                Dim Ok As Control() = F.Controls.Find("BTNOk", True)
+                                If F.Visible AndAlso F.Modal AndAlso Ok.Length > 0 Then
+                                    Dim Grid As Control() = F.Controls.Find("DGR", True)
+                                    Shown.Add(F.GetType().Name & If(Grid.Length > 0, " " & CType(Grid(0), DataGridView).Rows.Count, ""))
+                                    TestUi.Press(Ok(0))
+                                    If F.Visible Then Shown.Add("OK refused") : TestUi.Press(F.Controls.Find("BTNCancel", True)(0))
+                                End If
+                            Next
+                        Catch
+                        End Try
+                    End Sub
+                Tm.Start()
+                Try
+                    Body(W, View)
+                Finally
+                    Tm.Dispose()
+                    DeepCommandManager.ResetAllCommand()
+                End Try
+            End Sub)
+        Return Shown
+    End Function
+
+    ' A drawing command with its ribbon toggle and tool button, as the window's start registers it.
+    Private Shared Sub Register(ByVal Name As String, ByVal Ribbon As Elegant.Ui.ToggleButton, ByVal Button As ToolStripButton)
+        DeepCommandManager.AddCommand(New DeepCommand(Name, False, Ribbon, Button))
+    End Sub
+
+    ' A ribbon drawing toggle pressed.
+    Private Shared Sub Tool(ByVal Toggle As Control)
+        TestUi.Press(Toggle)
+    End Sub
+
+    ' Escape in the command box: the command is dropped and a held point forgotten.
+    Private Shared Sub Escape(ByVal View As FormMainNew)
+        View.Key_Press(View.MTXT_Command, New KeyPressEventArgs(ChrW(Keys.Escape)))
+    End Sub
+
+    ' The left button pressed and let go on the shown section view at the model point (X, Z),
+    ' after the mouse moved there; the screen point comes from the view's own transform.
+    Private Shared Sub ClickAt(ByVal View As FormMainNew, ByVal X As Double, ByVal Z As Double)
+        Dim G As MODgraphs.GraphSetting = ModMain.DesignSections(View.nSectionCur).GlobalXY
+        Dim Xo As Integer = CInt(GetType(FormMainNew).GetField("Xo", TestProject.AllInstance).GetValue(View))
+        Dim Zo As Integer = CInt(GetType(FormMainNew).GetField("Zo", TestProject.AllInstance).GetValue(View))
+        Dim E As New MouseEventArgs(MouseButtons.Left, 1, CInt(Math.Round(Xo + (X - G.Xmin) * G.ScaleX)), CInt(Math.Round(Zo + (G.Ymax - Z) * G.ScaleY)), 0)
+        For Each Name As String In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+            GetType(Control).GetMethod(Name, TestProject.AllInstance).Invoke(View, New Object() {E})
+        Next
+        Application.DoEvents()
+    End Sub
+
+End Class
