@@ -171,6 +171,64 @@ Public Class ReportsTests
         Assert.Contains(TestUi.Messages, Function(m) m.Contains("DirectoryNotFoundException") Or m.Contains("Could not find"))
     End Sub
 
+    ' The ribbon's all-sections report (BTN_REP_Print_AllDS) opens its preview; after the
+    ' analysis its pages hold the section's own chapters: the heading with the project's name
+    ' and the stage row with the maximum moment. A section not analysed opens no preview.
+    <Fact>
+    Public Sub AllSectionsReport_PreviewHoldsStageResults()
+        Dim Window As DeepMainElegant = TestProject.MainWindow(1)
+        Reports.ReportContent.fileDir = ModMain.ParentDirectory & "Report\"
+        Reports.ReportContent.imageDir = Reports.ReportContent.fileDir & "Images\"
+        MOD_Localization.Lang.initialize()
+        Assert.Null(PreviewText(Window.BTN_REP_Print_AllDS))
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        DS.DoNotPerformStructuralDesign = True
+        DS.Stages(0).UseConventional = True
+        DS.Stages(0).UseSprings = False
+        DS.Water(0).Z(0) = DS.MyWall(0).Top - 1000
+        DS.Water(0).Zexc(0) = DS.MyWall(0).Top - 1000
+        DS.ProjectInfo.Name = "Harbour Road"
+        For i As Integer = 0 To DS.Stages(0).SurfaceR.GetUpperBound(0)
+            DS.Stages(0).SurfaceR(i).Y = DS.MyWall(0).Top - 10
+        Next
+        ModMain.DesignSections(0) = DS
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Dim M As Double = 0
+        For i As Integer = 0 To ModMain.DesignSections(0).MyWall(0).M.GetUpperBound(0)
+            M = Math.Max(M, Math.Abs(ModMain.DesignSections(0).MyWall(0).M(i, 0)))
+        Next
+
+        Dim Text As String = PreviewText(Window.BTN_REP_Print_AllDS)
+        Assert.Contains("Project: Harbour Road", Text)
+        Assert.Matches("Stage 0 \| Calculated \|[^\n]*\| " & Math.Round(M, 2).ToString() & " \|", Text)
+    End Sub
+
+    ' Presses the button and returns the text of the preview's pages (a table row's cells
+    ' joined by " | "), closing the preview; Nothing when no preview opened.
+    Private Shared Function PreviewText(ByVal Button As Object) As String
+        Dim Result As String = Nothing
+        Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler Tm.Tick,
+            Sub()
+                Dim F As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.GetType().Name = "PreviewForm")
+                If F Is Nothing OrElse Not F.Visible Then Exit Sub
+                Tm.Stop()
+                Dim Pages As IEnumerable(Of DevExpress.XtraPrinting.Page) = CType(F.GetType().GetField("pages", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(F), IEnumerable(Of DevExpress.XtraPrinting.Page))
+                Dim Sb As New Text.StringBuilder
+                For Each P As DevExpress.XtraPrinting.Page In Pages
+                    For Each Br As DevExpress.XtraPrinting.Brick In P.PageBricks.Concat(P.Bricks)
+                        Sb.Append(Br.Text & String.Join("", Br.Cells.Select(Function(c) c.Text & " | ")) & vbLf)
+                    Next
+                Next
+                Result = Sb.ToString()
+                F.Close()
+            End Sub
+        Tm.Start()
+        TestUi.Press(Button)
+        Tm.Dispose()
+        Return Result
+    End Function
+
     ' Opens the report options from the ribbon, presses Export to Word and answers the save
     ' dialog with FileName.
     Private Shared Sub ExportFromReportDialog(ByVal Window As DeepMainElegant, ByVal FileName As String)

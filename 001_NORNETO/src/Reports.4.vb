@@ -296,7 +296,8 @@ Partial Module Reports
             res.CreateDocument()
             '++++++++++++ CALL THE FUNCTION FOR ALL STAGES for OPTION 1 creates the grapgs that depend on design stage and all results
             Dim res2 As DevExpress.XtraReports.UI.XtraReport
-            res2 = createReportFromTemplate(templ, 0, True, False, OptionIncludeWallElementsB)
+            res2 = createReportFromTemplate(templ, dsi, False, True, OptionIncludeWallElementsB)
+            res2.CreateDocument()
             res.Pages.AddRange(res2.Pages)
 
             ' This picks up after the first calculated section, which is already in res. Unlike
