@@ -9,6 +9,8 @@ Public Module TestUi
 
     Public Sub Start()
         If Closer IsNot Nothing Then Exit Sub
+        ' Mono's file dialogs open in the user's Desktop folder and stop at a message where it is missing.
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         Closer = New System.Threading.Thread(AddressOf CloseMessageBoxes)
         Closer.IsBackground = True
         Closer.Start()
