@@ -11,12 +11,14 @@
 '   * axial capacity Nu = fc x Ac on the concrete area; ratio = |N|/Nu + |M|/Mu;
 '   * shear capacity Vc = 0.17 x sqrt(fc) x B x d (concrete), Vc + A x fy x 0.9 x d per metre with "pstaff";
 '     shear ratio = |V|/capacity;
-'   * actions (kN, m) from the .ACT: each ELEM of the "includi [a-b]" ranges, taking the largest
+'   * actions (kN, m, per the section's width B) from the .ACT, the shear the larger of its two
+'     shear columns: each ELEM of the "includi [a-b]" ranges, taking the largest
 '     ratios of its points.
 ' caver <job> -b 128 <code>   writes <job>.RAT (two header lines, then one block per element in
 ' the order of the "includi" ranges: 15 lines with "pstaff", 9 without; ratios in columns 17-24,
-' capacities (N) in columns 33-44) and <job>.COU (the N-M envelope, an ellipse through the axial
-' capacities in tension and compression and the bending capacity). The code is ignored.
+' capacities (N) in columns 33-44) and <job>.COU (the N-M envelope of the same rule: straight lines
+' from the axial capacities, Nu in compression and As fy in tension, to the bending capacity at
+' N = 0). The code is ignored.
 Module ConcreteChecker
     Private ReadOnly Inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
 
@@ -85,7 +87,7 @@ Module ConcreteChecker
                 Act(Elem) = New Double() {0, 0, 0, 0}
             ElseIf Elem >= 0 And L.Length >= 77 And Not L.StartsWith("*") And Not L.StartsWith("UNIT") Then
                 Dim N As Double = Num(L.Substring(5, 12).Trim())
-                Dim V As Double = Num(L.Substring(17, 12).Trim())
+                Dim V As Double = Math.Max(Math.Abs(Num(L.Substring(17, 12).Trim())), Math.Abs(Num(L.Substring(29, 12).Trim())))
                 Dim M As Double = Num(L.Substring(53, 12).Trim())
                 Dim A As Double() = Act(Elem)
                 A(0) = Math.Max(A(0), Math.Abs(N)) : A(1) = Math.Max(A(1), Math.Abs(V))
@@ -124,17 +126,19 @@ Module ConcreteChecker
         Next
         IO.File.WriteAllText(Job & ".RAT", Rat.ToString())
 
-        ' envelope: 100 points on the ellipse through -As fy (tension), Nu + As fy and +-Mu
+        ' envelope: 100 points on the lines of the ratio rule |N|/Nu + |M|/Mu = 1 (compression),
+        ' |N|/(As fy) + |M|/Mu = 1 (tension), so that at N = 0 it gives Mu
         Dim Cou As New Text.StringBuilder
         For k As Integer = 0 To 35
             Cou.Append("* CONCRETE CHECKER STAND-IN: N-M ENVELOPE OF THE SECTION (kN, kN m)" & vbCrLf)
         Next
         Dim Nt As Double = -AsAll * fy * 0.1
-        Dim Nc As Double = Nu + AsAll * fy * 0.1
         For k As Integer = 0 To 99
             Dim t As Double = 2 * Math.PI * k / 100
-            Dim Mk As Double = If(Math.Sin(t) >= 0, MuPos, MuNeg) * Math.Sin(t)
-            Cou.Append((k + 1).ToString().PadRight(6) & Fld((Nc + Nt) / 2 + (Nc - Nt) / 2 * Math.Cos(t), 13, "0.0000E+00") & " " & Fld(Mk, 13, "0.0000E+00") & vbCrLf)
+            Dim s As Double = Math.Abs(Math.Cos(t)) + Math.Abs(Math.Sin(t))
+            Dim Mk As Double = If(Math.Sin(t) >= 0, MuPos, MuNeg) * Math.Sin(t) / s
+            Dim Nk As Double = If(Math.Cos(t) >= 0, Nu, -Nt) * Math.Cos(t) / s
+            Cou.Append((k + 1).ToString().PadRight(6) & Fld(Nk, 13, "0.0000E+00") & " " & Fld(Mk, 13, "0.0000E+00") & vbCrLf)
         Next
         Cou.Append("END" & vbCrLf)
         IO.File.WriteAllText(Job & ".COU", Cou.ToString())
