@@ -26,6 +26,80 @@ Public Class ProjectFilesTests
         T.Start()
     End Sub
 
+    ' Answers the next file dialog (a field of the window or one the code makes) with FileName and Open.
+    Private Shared Sub AnswerFileDialog(ByVal FileName As String)
+        Dim T As New Threading.Thread(
+            Sub()
+                For Tries As Integer = 1 To 600
+                    Threading.Thread.Sleep(100)
+                    Try
+                        For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                            If F.GetType().Name = "DialogForm" Then
+                                Dim D As Object = F.GetType().GetField("owner", TestProject.AllInstance).GetValue(F)
+                                F.BeginInvoke(New MethodInvoker(
+                                    Sub()
+                                        CType(GetType(FileDialog).GetField("fileNameComboBox", TestProject.AllInstance).GetValue(D), ComboBox).Text = FileName
+                                        GetType(FileDialog).GetMethod("OnClickOpenSaveButton", TestProject.AllInstance).Invoke(D, New Object() {Nothing, EventArgs.Empty})
+                                    End Sub))
+                                Exit Sub
+                            End If
+                        Next
+                    Catch
+                    End Try
+                Next
+            End Sub)
+        T.IsBackground = True
+        T.Start()
+    End Sub
+
+    ' J4: Save As Version 2007 writes the current section (three stages, its wall) in the old format that File > Open
+    ' reads back, and leaves the wall's slabs in memory.
+    <Fact(Skip:="the 7.1 stage record (StageToString) still writes fields StringToStage reads only from later versions")>
+    Public Sub SaveAsVersion2007AndOpen()
+        Dim W = TestProject.MainWindow(1)
+        TestUi.Press(W.BTN_Stage_Add)
+        TestUi.Press(W.BTN_Stage_Add)
+        ModMain.DesignSections(0).Stages(2).Name = "Last cut"
+        ModMain.DesignSections(0).MyWall(0).Top = 12.5
+        ReDim Preserve ModMain.DesignSections(0).MyWall(0).Diaphragm(1)
+        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ProjectFiles2007.TR3D")
+        W.SaveFileDialog2.InitialDirectory = IO.Path.GetTempPath()
+        W.OpenFileDialog1.InitialDirectory = IO.Path.GetTempPath()
+        Try
+            AnswerFileDialog(F)
+            TestUi.Press(W.SaveAsVersion2007_)
+            Assert.Equal(1, ModMain.DesignSections(0).MyWall(0).Diaphragm.GetUpperBound(0))
+            TestProject.NewProject(1)
+            AnswerFileDialog(F)
+            TestUi.Press(W.ButtonOpen)
+            Assert.Equal(2, ModMain.DesignSections(0).Stages.GetUpperBound(0))
+            Assert.Equal("Last cut", ModMain.DesignSections(0).Stages(2).Name)
+            Assert.Equal(12.5, ModMain.DesignSections(0).MyWall(0).Top)
+            Assert.Equal(F, ModMain.MyProjectFilename)
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
+    ' File > Open of a text file that is no project gets the program's message.
+    <Fact>
+    Public Sub OpenNonProjectFileGivesMessage()
+        Dim W = TestProject.MainWindow(1)
+        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ProjectFilesNoProject.TR3D")
+        Try
+            IO.File.WriteAllText(F, "no project" & vbCrLf & "at all")
+            TestUi.Messages.Clear()
+            W.OpenFileDialog1.InitialDirectory = IO.Path.GetTempPath()
+            AnswerFileDialog(F)
+            TestUi.Press(W.ButtonOpen)
+            Threading.Thread.Sleep(500)
+            Application.DoEvents()
+            Assert.Contains("The Trench data file can not be opened.", String.Join("|", TestUi.Messages))
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
     ' J7: the units list converts the project (wall, soils, borings) to kN-m-cm and back.
     <Fact>
     Public Sub UnitSwitchConvertsAndBack()

@@ -371,7 +371,7 @@ Partial Public Class DeepMainElegant
     ''' <summary>
     ''' Older releases read one design section per file in the version-7.1 record, so the current
     ''' section (its parent when linked) is written with GetMyInputToText_V7_1. The writer renames
-    ''' the section it is given, so it gets a copy.
+    ''' the section it is given and cuts its walls to one slab, so it gets a copy of the section and its walls.
     ''' </summary>
     Private Sub SaveCurrentSectionAsOldVersion(ByVal DialogTitle As String)
         SaveFileDialog2.Filter = ProjectFileFilter
@@ -382,6 +382,7 @@ Partial Public Class DeepMainElegant
         If SaveFileDialog2.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
         Dim nDS As Integer = GetMyDSparent(DesignSections, nDesignSection)
         Dim DScopy As DesignSection = DesignSections(nDS)
+        DScopy.MyWall = CType(DScopy.MyWall.Clone(), Wall())
         Try
             IO.File.WriteAllText(SaveFileDialog2.FileName, GetMyInputToText_V7_1(7.1, DScopy))
         Catch ex As Exception

@@ -94,7 +94,7 @@ Partial Module MOD_DesignSections
         GetMyInputToText_V7_1 = GetMyInputToText_V7_1 & KMax & vbCrLf
         If KMax >= 0 Then
             For i = 0 To KMax
-                Call SlabToString(GetMyInputToText_V7_1, Slabs(i), MyChar)
+                Call SlabToString(GetMyInputToText_V7_1, Slabs(i), MyChar, InputVERSION)
             Next i
         End If
 
@@ -107,7 +107,7 @@ Partial Module MOD_DesignSections
         GetMyInputToText_V7_1 = GetMyInputToText_V7_1 & KMax & vbCrLf
         If KMax >= 0 Then
             For i = 0 To KMax
-                Call StrutToString(GetMyInputToText_V7_1, Struts(i), MyChar)
+                Call StrutToString(GetMyInputToText_V7_1, Struts(i), MyChar, InputVERSION)
             Next i
         End If
 

@@ -77,7 +77,7 @@ Partial Module MOD_DesignSections
         AA = AA & n & vbCrLf
         If n >= 0 Then
             For i = 0 To n
-                MOD_Slabs.SlabToString(AA, Slabs(i), caS)
+                MOD_Slabs.SlabToString(AA, Slabs(i), caS, InputVersion)
             Next i
 
         End If
@@ -91,7 +91,7 @@ Partial Module MOD_DesignSections
         AA = AA & n & vbCrLf
         If n >= 0 Then
             For i = 0 To n
-                MOD_Struts.StrutToString(AA, Struts(i), caS)
+                MOD_Struts.StrutToString(AA, Struts(i), caS, InputVersion)
             Next i
         End If
 

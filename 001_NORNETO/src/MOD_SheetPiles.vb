@@ -702,7 +702,7 @@ Module MOD_SheetPiles
     ''' Appends one record to e; it does not replace e. The record spans four CRLF-ended lines:
     ''' designation, shape, numbers plus text fields, and Alpha.
     ''' </summary>
-    Public Sub SheetPileToString(ByRef e As String, ByRef S As SheetPile, ByRef DIVS As String)
+    Public Sub SheetPileToString(ByRef e As String, ByRef S As SheetPile, ByRef DIVS As String, Optional ByVal MyVER As Double = Double.MaxValue)
 
 
         ' An empty text field is written as one space. S is ByRef, so the caller's structure also
@@ -755,7 +755,8 @@ Module MOD_SheetPiles
 
         e = e + S.Country + DIVS + S.Manufacturer + DIVS + S.HotRolled + DIVS + S.Interlock + vbCrLf
 
-        e = e & S.Alpha & vbCrLf
+        ' The Alpha line is read from version 8.121 on.
+        If MyVER >= 8.121 Then e = e & S.Alpha & vbCrLf
 
     End Sub
 

@@ -375,13 +375,14 @@ Module MOD_Slabs
     End Sub
 
     '----------------------------------------
-    Sub SlabToString(ByRef e As String, ByRef S As Slab, ByRef DIVS As String)
+    Sub SlabToString(ByRef e As String, ByRef S As Slab, ByRef DIVS As String, Optional ByVal MyVER As Double = Double.MaxValue)
         '--- Changes must be applied also in the loading MODULE
         Dim i As Integer
         Dim nTop, nBot As Double
         ' Record layout: name line, section line, one line of fixed fields ending with W, material
         ' indices, TreatAsSlab, layer bounds with the flag, one line per top layer, one per bottom
-        ' layer, the Rv line, then the Sh and Sv line. Layer 0 is written twice. Blank names
+        ' layer, the Rv line, then the Sh and Sv line; MyVER (a file version) leaves out the blocks that
+        ' StringToSlab reads only from later versions. Layer 0 is written twice. Blank names
         ' become a single space so no field is empty, and because S is ByRef this changes the
         ' caller's slab.
         If S.Name = "" Then S.Name = " "
@@ -423,9 +424,11 @@ Module MOD_Slabs
         e += S.Tw & DIVS
         e += S.W & vbCrLf
         '---
-        e += S.ConcMatIndex & DIVS
-        e += S.RebarMatIndex & vbCrLf
-        e += S.TreatAsSlab & vbCrLf
+        If MyVER >= 8.08 Then
+            e += S.ConcMatIndex & DIVS
+            e += S.RebarMatIndex & vbCrLf
+        End If
+        If MyVER >= 8.122 Then e += S.TreatAsSlab & vbCrLf
         '----
         nTop = S.RTop.GetUpperBound(0)
         nBot = S.RBot.GetUpperBound(0)
@@ -439,6 +442,7 @@ Module MOD_Slabs
         Else
             S.UseMultipleLayers = False
         End If
+        If MyVER < 8.151 Then GoTo RvLines
         e += nTop & DIVS & nBot & DIVS & S.UseMultipleLayers & vbCrLf
 
         For i = 0 To nTop
@@ -458,6 +462,8 @@ Module MOD_Slabs
             e += S.AsBot(i) & vbCrLf
         Next
         '--------------------------------------------
+RvLines:
+        If MyVER < 8.152 Then Exit Sub
         e += S.Rv.Ast & DIVS
         e += S.Rv.D & DIVS
         e += S.Rv.Name & vbCrLf

@@ -385,7 +385,7 @@ Module MOD_Struts
     ''' compactness flags, Fall, Fmax and the concrete fill fields are not written, so after a
     ''' reload they keep the caller's values. MyColor is reset to LightGray on reading.
     ''' </summary>
-    Public Sub StrutToString(ByRef e As String, ByRef S As Strut, ByRef DIVS As String)
+    Public Sub StrutToString(ByRef e As String, ByRef S As Strut, ByRef DIVS As String, Optional ByVal MyVER As Double = Double.MaxValue)
         e += S.Name + vbNewLine
 
         e += S.Section + vbNewLine
@@ -398,9 +398,10 @@ Module MOD_Struts
         e += S.Sxx & DIVS & S.Syy & DIVS & S.T & DIVS & S.tf & DIVS & S.tP & DIVS & S.tw & DIVS & S.W & DIVS
         e += S.Zxx & DIVS & S.Zyy & vbNewLine
 
-        e += S.ConcMatIndex & DIVS & S.SteelMatIndex & vbNewLine
+        ' These two lines are read from versions 8.08 and 8.115 on.
+        If MyVER >= 8.08 Then e += S.ConcMatIndex & DIVS & S.SteelMatIndex & vbNewLine
 
-        e += S.ModelAsElastic & vbNewLine
+        If MyVER >= 8.115 Then e += S.ModelAsElastic & vbNewLine
 
 
     End Sub

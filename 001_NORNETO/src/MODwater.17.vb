@@ -438,15 +438,19 @@ Partial Module MODwater
         For i = 0 To n
             ' Numbers and Booleans are written in the current culture's text form, and CDbl and
             ' CBool read them back the same way.
-            e = e & W.Dexc(i) & DIVS & W.Mode(i) & DIVS & W.Type(i) & DIVS & W.UseLining(i) & DIVS
-            e = e & W.UpdatePressures(i) & DIVS
+            ' Fields and lines are written only for the versions StringToWater reads them in.
+            e = e & W.Dexc(i) & DIVS & W.Mode(i) & DIVS & W.Type(i) & DIVS
+            If MyVER >= 8.117 Then e = e & W.UseLining(i) & DIVS
+            If MyVER >= 8.168 Then e = e & W.UpdatePressures(i) & DIVS
             e = e & W.Z(i) & DIVS & W.Zexc(i) & vbCrLf
-            e = e & W.UseCustomSurface(i) & vbCrLf
             If W.CustomSurface(i) Is Nothing Then W.CustomSurface(i) = New ModBorings.SurfaceLine
-            SurfText = W.CustomSurface(i).ToString(DIVS, MyVER)
-            e = e & SurfText
-            e = e & W.ConstantHead(i) & vbCrLf
-            e = e & W.UsePorePressureLines(i) & vbCrLf
+            If MyVER >= 8.17 Then
+                e = e & W.UseCustomSurface(i) & vbCrLf
+                SurfText = W.CustomSurface(i).ToString(DIVS, MyVER)
+                e = e & SurfText
+            End If
+            If MyVER >= 8.176 Then e = e & W.ConstantHead(i) & vbCrLf
+            If MyVER >= 8.177 Then e = e & W.UsePorePressureLines(i) & vbCrLf
         Next i
     End Sub
 

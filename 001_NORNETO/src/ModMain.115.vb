@@ -183,7 +183,7 @@ Partial Module ModMain
                 ReDim W.Lslabsection(0)
                 W.Lslabsection(0) = 10
                 If W.Diaphragm(0).Name = "" Then W.Diaphragm(0).Name = " "
-                SlabToString(e, W.Diaphragm(0), DIVS)
+                SlabToString(e, W.Diaphragm(0), DIVS, MyVER)
             Catch ex As Exception
                 ReDim Preserve W.Diaphragm(0)
                 W.Diaphragm(0).Name = " "
@@ -191,7 +191,7 @@ Partial Module ModMain
                 W.Diaphragm(0).Fy = W.FyRebar
                 W.Diaphragm(0).Fc = W.Fc
                 SlabResetReinforcementLayers(W.Diaphragm(0), 0, 0)
-                SlabToString(e, W.Diaphragm(0), DIVS)
+                SlabToString(e, W.Diaphragm(0), DIVS, MyVER)
             End Try
 
             e &= W.Diaphragm(0).IsSpiral & DIVS & W.Diaphragm(0).Rv.Name & DIVS & W.Diaphragm(0).Rv.Ast & DIVS & W.Diaphragm(0).Rv.D & DIVS & W.Diaphragm(0).Sh & DIVS & W.Diaphragm(0).Sv & vbCrLf
@@ -206,14 +206,14 @@ Partial Module ModMain
                 e &= CStr(W.Lslabsection(I)) & vbCrLf
                 Try
                     If W.Diaphragm(I).Name = "" Then W.Diaphragm(I).Name = " "
-                    SlabToString(e, W.Diaphragm(I), DIVS)
+                    SlabToString(e, W.Diaphragm(I), DIVS, MyVER)
                 Catch ex As Exception
                     ReDim Preserve W.Diaphragm(0)
                     W.Diaphragm(I).Name = " "
                     W.Diaphragm(I).E = W.Econc
                     W.Diaphragm(I).Fy = W.FyRebar
                     W.Diaphragm(I).Fc = W.Fc
-                    SlabToString(e, W.Diaphragm(I), DIVS)
+                    SlabToString(e, W.Diaphragm(I), DIVS, MyVER)
                 End Try
 
                 e &= W.Diaphragm(I).IsSpiral & DIVS & W.Diaphragm(I).Rv.Name & DIVS & W.Diaphragm(I).Rv.Ast & DIVS & W.Diaphragm(I).Rv.D & DIVS & W.Diaphragm(I).Sh & DIVS & W.Diaphragm(I).Sv & vbCrLf
@@ -222,7 +222,7 @@ Partial Module ModMain
         End If
 
 
-        SheetPileToString(e, W.Sheet, DIVS)
+        SheetPileToString(e, W.Sheet, DIVS, MyVER)
 
         SteelBeamToString(e, W.Beam, DIVS, MyVER)
 
@@ -241,23 +241,23 @@ Partial Module ModMain
                 ModMain.UserBeamToString(e, W.UserBeams(I), DIVS, MyVER)
             Next I
         End If
-        e &= W.SP_ClaysIgnore & DIVS & W.SP_ClaysM & vbCrLf
-        e &= W.DELTA & vbCrLf
+        ' Each version threshold adds one line, in ascending order, as StringToWall reads them.
+        If MyVER >= 7.06 Then e &= W.SP_ClaysIgnore & DIVS & W.SP_ClaysM & vbCrLf
+        If MyVER >= 8.06 Then e &= W.DELTA & vbCrLf
 
-        e &= W.gConc & DIVS & W.gSteel & vbCrLf
+        If MyVER > 8.062 Then e &= W.gConc & DIVS & W.gSteel & vbCrLf
 
 
-        e &= W.adhesionPer & vbCrLf
-        e &= W.FcTP & DIVS & W.UsePlainConcrete & vbCrLf
+        If MyVER >= 8.065 Then e &= W.adhesionPer & vbCrLf
+        If MyVER >= 8.07 Then e &= W.FcTP & DIVS & W.UsePlainConcrete & vbCrLf
 
-        e &= W.FillWConcrete & vbCrLf
-        e &= W.UsePipeThread & DIVS & W.ThreadReduce & vbCrLf
-        e &= W.SteelMatIndex & DIVS & W.ConcMatIndex & DIVS & W.ConcSteelIndex & vbCrLf
-        e &= W.FIX_ROT_bot & DIVS & W.FIX_ROT_top & DIVS & W.FIX_TR_bot & DIVS & W.FIX_TR_top & vbCrLf
-        e &= W.LagType & DIVS & W.LagPosition & DIVS & W.LagIndex_Conc & DIVS & W.LagIndex_Timber & DIVS & W.LagPositionUser & vbCrLf
-        e &= W.ConcreteEffectI & vbCrLf
-        e &= W.LxUnbraced_Subgrade & vbCrLf
-        ' Each version threshold adds one line, in ascending order.
+        If MyVER >= 8.0743 Then e &= W.FillWConcrete & vbCrLf
+        If MyVER >= 8.0744 Then e &= W.UsePipeThread & DIVS & W.ThreadReduce & vbCrLf
+        If MyVER >= 8.08 Then e &= W.SteelMatIndex & DIVS & W.ConcMatIndex & DIVS & W.ConcSteelIndex & vbCrLf
+        If MyVER >= 8.081 Then e &= W.FIX_ROT_bot & DIVS & W.FIX_ROT_top & DIVS & W.FIX_TR_bot & DIVS & W.FIX_TR_top & vbCrLf
+        If MyVER >= 8.1 Then e &= W.LagType & DIVS & W.LagPosition & DIVS & W.LagIndex_Conc & DIVS & W.LagIndex_Timber & DIVS & W.LagPositionUser & vbCrLf
+        If MyVER >= 8.119 Then e &= W.ConcreteEffectI & vbCrLf
+        If MyVER >= 8.128 Then e &= W.LxUnbraced_Subgrade & vbCrLf
         If MyVER >= 8.144 Then e &= W.UsePileOffset & DIVS & W.PileOffset & DIVS & W.PileOffsetRigidBehavior & DIVS & W.PileOffsetStiffnessFactor & vbCrLf
         If MyVER >= 8.145 Then e &= W.adhesionPerSu & vbCrLf
         If MyVER >= 8.147 Then e &= W.UseCover & vbCrLf

@@ -121,13 +121,15 @@ Partial Module ModMain
             e = e & S.PultSTR(I) & DIVS
             e = e & S.wL(I) & DIVS
             e = e & S.ResultsExist(I) & DIVS
-            ' ThermalE is not resized above. If reading it fails, "0" is written so the row keeps
-            ' its column count.
-            Try
-                e = e & S.ThermalE(I) & DIVS
-            Catch x As Exception
-                e = e & "0" & DIVS
-            End Try
+            ' ThermalE (read from version 8.132 on) is not resized above. If reading it fails, "0"
+            ' is written so the row keeps its column count.
+            If MyVER >= 8.132 Then
+                Try
+                    e = e & S.ThermalE(I) & DIVS
+                Catch x As Exception
+                    e = e & "0" & DIVS
+                End Try
+            End If
             If MyVER >= 8.185 Then
                 e = e & S.TreatSlabAsPlug(I) & DIVS
             End If
