@@ -625,9 +625,9 @@ CONTINUE_DIAGRAM_ENGLISH:
                     Dim DS2 As UnitConversion = DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
                     ' Thickness step and limit are converted to the working units so they compare
                     ' with s1.D.
-                    Dim Dst As Double = DSslab / DS2.Dx 'IN
+                    Dim Dst As Double = DSslab * DS2.Dx 'IN
 
-                    Dim Dmx As Double = Dmax / DS2.Dx 'IN
+                    Dim Dmx As Double = Dmax * DS2.Dx 'IN
                     ' Axial force and moment are scaled into working units before Sp is formed.
                     MyPup = MyPup * DS2.F
                     M = M * DS2.M
@@ -648,6 +648,8 @@ vcstart:
                         For nx = FirstBar To spf
                             'CONSTRUCT CODE AND ARRAYS TO HOLD DATA
                             s1.RBot(0) = R(nx)
+                            ' R is in the project's units, s1 in the working units.
+                            s1.RBot(0).D *= DS2.D : s1.RBot(0).Ast *= DS2.A
                             s1.AsBot(0) = s1.RBot(0).Ast * s1.Bf / BF
                             s1.NRbot(0) = s1.Bf / BF
                             I = I + 1

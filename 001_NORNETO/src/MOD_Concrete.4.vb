@@ -252,8 +252,8 @@ CHECKLEAVE17:
 
                 ' The step and the limit are converted so they compare with OU.D after
                 ' ModifyUnits_Slab.
-                Dim DS2 As Double = DSslab / RU.Dx
-                Dim Dmax1 As Double = Dmax / RU.Dx
+                Dim DS2 As Double = DSslab * RU.Dx
+                Dim Dmax1 As Double = Dmax * RU.Dx
 
                 'Convert inputs to metric
                 PP *= RU.F
@@ -275,6 +275,8 @@ CHECKLEAVE17:
                         For ib = Rnum0 To LL
                             'get the area of the bar
                             OU.RTop(0) = R(ib)
+                            ' R is in the project's units, OU in the working units.
+                            OU.RTop(0).D *= RU.D : OU.RTop(0).Ast *= RU.A
                             OU.AsTop(0) = (OU.RTop(0).Ast * OU.Bf / s1)
                             OU.NRtop(0) = OU.Bf / s1
                             rnum += 1

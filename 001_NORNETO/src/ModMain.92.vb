@@ -154,21 +154,13 @@ Partial Module ModMain
         Dim FSR As Double
         If ST(nCritR).UseWallFS Then FSR = ST(nCritR).FS_STR_Wall Else FSR = 1.0#
 
-        ' Unit system 1 uses the stored values directly. Any other system converts both the
-        ' demands and the slab with UnitConvert(0), so capacities and demands share units.
-        If MyI.UnitSystem = 1 Then
-            ' Moments are compared by magnitude, while axial load keeps its sign.
-            BL.Mx = Abs(MyW.M(iCritL, nCritL))
-            BL.P = MyW.P(iCritL, nCritL)
-            BL_FIXED.Mx = Abs(MyW.M(iCritR, nCritR))
-            BL_FIXED.P = MyW.P(iCritR, nCritR)
-        Else
-            BL.Mx = Abs(MyW.M(iCritL, nCritL)) * UnitConvert(0).M
-            BL.P = MyW.P(iCritL, nCritL) * UnitConvert(0).F
-            BL_FIXED.Mx = Abs(MyW.M(iCritR, nCritR)) * UnitConvert(0).M
-            BL_FIXED.P = MyW.P(iCritR, nCritR) * UnitConvert(0).F
-            Call ModifyUnits_Slab(MySlab, UnitConvert(0), False)
-        End If
+        ' The demands and the slab stay in the project's units: the capacity and redesign
+        ' routines below convert them from MyI.UnitSystem themselves.
+        ' Moments are compared by magnitude, while axial load keeps its sign.
+        BL.Mx = Abs(MyW.M(iCritL, nCritL))
+        BL.P = MyW.P(iCritL, nCritL)
+        BL_FIXED.Mx = Abs(MyW.M(iCritR, nCritR))
+        BL_FIXED.P = MyW.P(iCritR, nCritR)
 
         ' The member is checked about one axis only, with unit factors and no self weight. Lx
         ' carries the unbraced length.
