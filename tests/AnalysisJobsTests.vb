@@ -4,44 +4,14 @@ Public Class AnalysisJobsTests
         TestUi.Start()
     End Sub
 
-    ' The model of the engines test: two soils, the default wall, one tieback 1.5 m below the top,
-    ' three stages cut 2, 4 and 6 m by the spring method.
-    Private Shared Function TiebackModel(ByVal W As DeepMainElegant) As DesignSection
-        MOD_PARATIE.PARATIE_FOLDER = ModMain.ParentDirectory & "ParatieFiles\"
-        ExamineTemporaryFileDirectory()
-        TestUi.Press(W.BTN_Stage_Add)
-        TestUi.Press(W.BTN_Stage_Add)
-        Dim DS As DesignSection = ModMain.DesignSections(0)
-        Dim B As Boring = ModBorings.Borings(DS.BoringIndex)
-        ReDim Preserve B.EL(2), B.Layers(2), B.OCR(2), B.Ko(2), B.LayerName(2)
-        B.EL(2) = DS.MyWall(0).Top - 5
-        B.Layers(2) = 2
-        B.OCR(2) = 1
-        B.Nlayers = 2
-        ModBorings.Borings(DS.BoringIndex) = B
-        ModMain.DesignSections(0) = DS
-        AddNewTieback(ModMain.DesignSections(0).Supports, DS.MyWall(0).X, DS.MyWall(0).Top - 1.5, DS.MyWall(0).X + 10, DS.MyWall(0).Top - 5, 5, ModMain.Tiebacks(0), 0, 0, -1, 1)
-        DS = ModMain.DesignSections(0)
-        Dim Cut() As Double = {2, 4, 6}
-        For iST As Integer = 0 To 2
-            DS.Stages(iST).UseConventional = False
-            DS.Stages(iST).UseSprings = True
-            For i As Integer = 0 To DS.Stages(iST).SurfaceR.GetUpperBound(0)
-                DS.Stages(iST).SurfaceR(i).Y = DS.MyWall(0).Top - Cut(iST)
-            Next
-        Next
-        ModMain.DesignSections(0) = DS
-        Return DS
-    End Function
-
     ' J35: with Optimize supports and the toe auto-design ticked on the ribbon, the analysis
     ' redesigns the tieback for the forces of the stages, says so in the log and checks the new tieback;
     ' with Optimize wall ticked too (and thickening allowed in the redesign options), the diaphragm
     ' wall takes the required section, thicker, and the log says so.
     <Fact>
     Public Sub J35_AutomaticDesign_InTheAnalysis_ChangesTiebackAndEmbedment()
-        Dim W As DeepMainElegant = TestProject.MainWindow(2)
-        TiebackModel(W)
+        EnginesTests.TiebackModel(6)
+        Dim W As DeepMainElegant = ModMain.MyMainForm
         ' the toe box is read while the first stage is by the conventional method
         ModMain.DesignSections(0).Stages(0).UseConventional = True
         TestUi.Press(W.CHK_Optimize_Supports)

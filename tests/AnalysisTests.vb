@@ -24,7 +24,7 @@ Public Class AnalysisTests
         Return ModMain.DesignSections(0)
     End Function
 
-    Private Function MaxAbs(ByRef A(,) As Double, ByVal iST As Integer) As Double
+    Friend Shared Function MaxAbs(ByVal A(,) As Double, ByVal iST As Integer) As Double
         Dim m As Double = 0
         For i As Integer = 0 To A.GetUpperBound(0)
             m = Math.Max(m, Math.Abs(A(i, iST)))

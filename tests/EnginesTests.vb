@@ -7,7 +7,7 @@ Public Class EnginesTests
     ' A metric project from the shown main window: two soils, the default wall, one tieback
     ' 1.5 m below the top and three stages (Add Stage on the ribbon) cut 2, 4 and Hexc m on
     ' the right, all by the spring (non-linear) method.
-    Private Shared Function TiebackModel(ByVal Hexc As Double) As DesignSection
+    Friend Shared Function TiebackModel(ByVal Hexc As Double) As DesignSection
         Dim W As DeepMainElegant = TestProject.MainWindow(2)
         MOD_PARATIE.PARATIE_FOLDER = ModMain.ParentDirectory & "ParatieFiles\"
         ExamineTemporaryFileDirectory()
@@ -36,14 +36,6 @@ Public Class EnginesTests
         Return DS
     End Function
 
-    Private Shared Function MaxAbs(ByRef A(,) As Double, ByVal iST As Integer) As Double
-        Dim m As Double = 0
-        For i As Integer = 0 To A.GetUpperBound(0)
-            m = Math.Max(m, Math.Abs(A(i, iST)))
-        Next
-        Return m
-    End Function
-
     ' Spring-model engine (ParatieFiles\wgen, PMain, ppara stand-in): CalculateALL writes the
     ' .d, runs the three programs and reads the .XYE back: every stage gets wall displacements
     ' and moments, the tieback its force from the stage it is added; a deeper last cut gives a
@@ -56,12 +48,12 @@ Public Class EnginesTests
         Assert.True(IO.File.Exists(MOD_PARATIE.PARATIE_TemporaryDirectory & "DS0.XYE"))
         For iST As Integer = 0 To 2
             Assert.True(DS.Stages(iST).SpringIsCalculated)
-            Assert.True(MaxAbs(DS.MyWall(0).dx, iST) > 0)
-            Assert.True(MaxAbs(DS.MyWall(0).M, iST) > 0)
+            Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).dx, iST) > 0)
+            Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).M, iST) > 0)
         Next
         Assert.Equal(0.0, DS.Supports(0).Fx(0))
         Dim F6 As Double = Math.Abs(DS.Supports(0).Fx(2))
-        Dim M6 As Double = MaxAbs(DS.MyWall(0).M, 2)
+        Dim M6 As Double = AnalysisTests.MaxAbs(DS.MyWall(0).M, 2)
         Assert.True(F6 > Math.Abs(DS.Supports(0).Fx(1)) And Math.Abs(DS.Supports(0).Fx(1)) > 0)
 
         TiebackModel(8)
@@ -69,7 +61,7 @@ Public Class EnginesTests
         DS = ModMain.DesignSections(0)
         Assert.True(DS.Stages(2).SpringIsCalculated)
         Assert.True(Math.Abs(DS.Supports(0).Fx(2)) > F6)
-        Assert.True(MaxAbs(DS.MyWall(0).M, 2) > M6)
+        Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).M, 2) > M6)
     End Sub
 
     ' Concrete checker (cavr\caver.exe stand-in): CalculateALL writes the concrete wall's .CIN
@@ -81,7 +73,7 @@ Public Class EnginesTests
         ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
         Dim DS As DesignSection = ModMain.DesignSections(0)
         Assert.True(IO.File.Exists(MOD_Caver.CaverTempFilesDirectory & "0-WL0.RAT"))
-        Dim R1 As Double = MaxAbs(DS.MyWall(0).StressCheck, 2)
+        Dim R1 As Double = AnalysisTests.MaxAbs(DS.MyWall(0).StressCheck, 2)
         Assert.True(R1 > 0 And R1 < 100)
 
         TiebackModel(6)
@@ -90,7 +82,7 @@ Public Class EnginesTests
         DS.MyWall(0).Diaphragm(0).RBot(0).D *= 2
         ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
         DS = ModMain.DesignSections(0)
-        Assert.True(MaxAbs(DS.MyWall(0).StressCheck, 2) < R1 * 0.5)
+        Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).StressCheck, 2) < R1 * 0.5)
     End Sub
 
     ' Steel checker (stlw\steelw.exe stand-in): CalculateALL writes the soldier pile wall's .STW
@@ -111,7 +103,7 @@ Public Class EnginesTests
             ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
             DS = ModMain.DesignSections(0)
             Assert.True(IO.File.Exists(MOD_SteelWorld.SteelWorldTempFiles & "0_WL0.ERT"))
-            R(k) = MaxAbs(DS.MyWall(0).StressCheck, 2)
+            R(k) = AnalysisTests.MaxAbs(DS.MyWall(0).StressCheck, 2)
             Mu(k) = DS.MyWall(0).MultL(0, 2)
         Next
         Assert.True(R(0) > 0 And R(0) < 100)

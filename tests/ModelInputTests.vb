@@ -4,31 +4,6 @@ Public Class ModelInputTests
         TestUi.Start()
     End Sub
 
-    ' Plays the dialog of type T once it is shown (a timer on the same STA thread), then presses
-    ' Button on the main window; the dialog is closed if Play left it open.
-    Private Shared Sub PressWithDialog(Of T As Form)(ByVal Button As Control, ByVal Play As Action(Of T))
-        Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
-        Dim Ticks As Integer = 0
-        AddHandler Tm.Tick,
-            Sub()
-                Ticks += 1
-                Dim F As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                If F Is Nothing OrElse Not F.Visible Then
-                    If Ticks > 100 Then Tm.Stop()
-                    Exit Sub
-                End If
-                Tm.Stop()
-                Try
-                    Play(F)
-                Finally
-                    If F.Visible Then F.Close()
-                End Try
-            End Sub
-        Tm.Start()
-        TestUi.Press(Button)
-        Tm.Dispose()
-    End Sub
-
     ' Runs a box's Validating as the focus change does; True when the box refuses its text.
     Private Shared Function Refused(ByVal C As Control) As Boolean
         Dim e As New System.ComponentModel.CancelEventArgs
@@ -66,7 +41,7 @@ Public Class ModelInputTests
                 Dim W As DeepMainElegant = TestProject.MainWindow(1)
                 Dim nB As Integer = ModBorings.Borings.GetUpperBound(0)
                 Dim StillOpen As Boolean = False
-                PressWithDialog(Of LayerData)(W.btnBorings,
+                TestUi.PressWithDialog(Of LayerData)(W.btnBorings,
                     Sub(F)
                         TestUi.Press(F.BTN_AddBoring)
                         F.TXT_Name.Text = "B-2"
@@ -113,7 +88,7 @@ Public Class ModelInputTests
                 Dim W As DeepMainElegant = TestProject.MainWindow(1)
                 TestUi.Press(W.BTN_Stage_Add)
                 Dim NegativeRefused As Boolean = False
-                PressWithDialog(Of WaterData)(W.btnWater,
+                TestUi.PressWithDialog(Of WaterData)(W.btnWater,
                     Sub(F)
                         F.TXTgw.Text = "-62.4"
                         NegativeRefused = Refused(F.TXTgw)
@@ -140,7 +115,7 @@ Public Class ModelInputTests
                 Dim W As DeepMainElegant = TestProject.MainWindow(1)
                 Dim nS As Integer = ModMain.Slabs.GetUpperBound(0)
                 Dim EmptyRefused As Boolean = False
-                PressWithDialog(Of FRM_Slabs)(W.btnSlabs,
+                TestUi.PressWithDialog(Of FRM_Slabs)(W.btnSlabs,
                     Sub(F)
                         TestUi.Press(F.RBTN_New1)
                         F.RB_IsRect.Checked = True
@@ -170,7 +145,7 @@ Public Class ModelInputTests
                 Dim nC As Integer = ModMain.Concrete.GetUpperBound(0)
                 Dim Fc0 As Double = ModMain.Concrete(0).Fc
                 Dim NegativeRefused As Boolean = False
-                PressWithDialog(Of FRM_StructuralMaterials)(W.btnMaterialConcrete,
+                TestUi.PressWithDialog(Of FRM_StructuralMaterials)(W.btnMaterialConcrete,
                     Sub(F)
                         F.CBX_Conc.Text = "C25/30"
                         TestUi.Press(F.BTN_Add_Conc)

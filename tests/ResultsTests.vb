@@ -34,20 +34,12 @@ Public Class ResultsTests
         Return ModMain.DesignSections(0)
     End Function
 
-    Private Shared Function MaxAbs(ByVal A(,) As Double, ByVal iST As Integer) As Double
-        Dim m As Double = 0
-        For i As Integer = 0 To A.GetUpperBound(0)
-            m = Math.Max(m, Math.Abs(A(i, iST)))
-        Next
-        Return m
-    End Function
-
     ' J33: earthquake switched on from the ribbon, Mononobe-Okabe, 0.2 g: the stage moment and
     ' the tieback force are larger than without; a non-number for the acceleration leaves it at 0.2.
     <Fact>
     Public Sub Seismic_MononobeRaisesMomentAndTiebackForce()
         Dim DS As DesignSection = Analyse(15, Nothing, True)
-        Dim M0 As Double = MaxAbs(DS.MyWall(0).M, 0)
+        Dim M0 As Double = AnalysisTests.MaxAbs(DS.MyWall(0).M, 0)
         Dim F0 As Double = Math.Abs(DS.Supports(0).Fx(0))
         DS = Analyse(15,
             Sub(W)
@@ -60,7 +52,7 @@ Public Class ResultsTests
         Assert.True(DS.Stages(0).EQ_Use)
         Assert.Equal(5, DS.Stages(0).EQ_Method)
         Assert.Equal(0.2, DS.Stages(0).EQ_ax)
-        Assert.True(MaxAbs(DS.MyWall(0).M, 0) > M0)
+        Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).M, 0) > M0)
         Assert.True(F0 > 0 And Math.Abs(DS.Supports(0).Fx(0)) > F0)
     End Sub
 
@@ -99,7 +91,7 @@ Public Class ResultsTests
             For i As Integer = 0 To C.Points.Count - 1
                 Mmax = Math.Max(Mmax, Math.Abs(C.Points(i).X))
             Next
-            Assert.Equal(MaxAbs(DS.MyWall(0).M, 0), Mmax, 1)
+            Assert.Equal(AnalysisTests.MaxAbs(DS.MyWall(0).M, 0), Mmax, 1)
             Assert.Equal(DS.MyWall(0).Top, C.Points(0).Y)
         Finally
             F.Close()
@@ -133,9 +125,9 @@ Public Class ResultsTests
                 Tm.Dispose()
                 Assert.Equal(2, Rows.Count)
                 For i As Integer = 0 To 1
-                    Assert.Equal(MaxAbs(DS.MyWall(0).M, i), Math.Abs(CDbl(Rows(i))), 2)
+                    Assert.Equal(AnalysisTests.MaxAbs(DS.MyWall(0).M, i), Math.Abs(CDbl(Rows(i))), 2)
                 Next
-                Assert.True(MaxAbs(DS.MyWall(0).M, 1) > MaxAbs(DS.MyWall(0).M, 0))
+                Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).M, 1) > AnalysisTests.MaxAbs(DS.MyWall(0).M, 0))
             End Sub)
     End Sub
 

@@ -4,31 +4,6 @@ Public Class RibbonButtonsTests
         TestUi.Start()
     End Sub
 
-    ' Plays the dialog of type T once it is shown (a timer on the same STA thread), then presses
-    ' Button on the main window; the dialog is closed with Cancel if Play left it open.
-    Private Shared Sub PressWithDialog(Of T As Form)(ByVal Button As Control, ByVal Play As Action(Of T))
-        Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
-        Dim Ticks As Integer = 0
-        AddHandler Tm.Tick,
-            Sub()
-                Ticks += 1
-                Dim F As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                If F Is Nothing OrElse Not F.Visible Then
-                    If Ticks > 100 Then Tm.Stop()
-                    Exit Sub
-                End If
-                Tm.Stop()
-                Try
-                    Play(F)
-                Finally
-                    If F.Visible Then F.Close()
-                End Try
-            End Sub
-        Tm.Start()
-        TestUi.Press(Button)
-        Tm.Dispose()
-    End Sub
-
     ' Types the rows into an item table (cells by column name) and presses OK.
     Private Shared Sub FillRows(ByVal F As FRM_ItemTable, ByVal Rows As List(Of Dictionary(Of String, String)))
         For Each R As Dictionary(Of String, String) In Rows
@@ -89,7 +64,7 @@ Public Class RibbonButtonsTests
         TestUi.RunSta(
             Sub()
                 Dim W As DeepMainElegant = TestProject.MainWindow(1)
-                PressWithDialog(Of FRM_ItemTable)(W.RBTN_Expenses,
+                TestUi.PressWithDialog(Of FRM_ItemTable)(W.RBTN_Expenses,
                     Sub(F)
                         FillRows(F, New List(Of Dictionary(Of String, String)) From {
                             Row("Name", "Fence", "Edate", "2030-01-02", "Cost", "abc"),
@@ -120,7 +95,7 @@ Public Class RibbonButtonsTests
                 Dim W As DeepMainElegant = TestProject.MainWindow(1)
                 DeepMainElegant.settingsPath = IO.Path.Combine(IO.Path.GetTempPath(), "RibbonButtonsTests_Default.xml")
                 Try
-                    PressWithDialog(Of FRM_Settings)(W.btnSettings,
+                    TestUi.PressWithDialog(Of FRM_Settings)(W.btnSettings,
                         Sub(F)
                             F.TXT_Company.Text = "Acme"
                             F.TXT_UnitSystem.Text = "9"
@@ -138,7 +113,7 @@ Public Class RibbonButtonsTests
                     Assert.Equal(15, MOD_DesignSections.AutoSaveTime)
                     Assert.Equal(2, ModMain.ReadSettingsUnitSystem())
 
-                    PressWithDialog(Of FRM_ProjectInfo)(W.btnProjectInfo,
+                    TestUi.PressWithDialog(Of FRM_ProjectInfo)(W.btnProjectInfo,
                         Sub(F)
                             F.TXT_Name.Text = "Harbour pit"
                             F.BTNOk.PerformClick()
@@ -158,7 +133,7 @@ Public Class RibbonButtonsTests
             Sub()
                 Dim W As DeepMainElegant = TestProject.MainWindow(1)
                 MOD_Geogrids.GeoGrids = Nothing
-                PressWithDialog(Of FRM_ItemTable)(W.BTN_Geogrids,
+                TestUi.PressWithDialog(Of FRM_ItemTable)(W.BTN_Geogrids,
                     Sub(F)
                         FillRows(F, New List(Of Dictionary(Of String, String)) From {
                             Row("Name", "GG40", "ULS", "40"),
@@ -181,7 +156,7 @@ Public Class RibbonButtonsTests
         TestUi.RunSta(
             Sub()
                 Dim W As DeepMainElegant = TestProject.MainWindow(1)
-                PressWithDialog(Of FRM_ItemTable)(W.BTN_PileSettings,
+                TestUi.PressWithDialog(Of FRM_ItemTable)(W.BTN_PileSettings,
                     Sub(F)
                         F.GRD_Items.Rows(0).Cells("FSallow").Value = "abc"
                         F.BTNOk.PerformClick()
@@ -203,7 +178,7 @@ Public Class RibbonButtonsTests
         TestUi.RunSta(
             Sub()
                 Dim W As DeepMainElegant = TestProject.MainWindow(1)
-                PressWithDialog(Of FRM_ItemTable)(W.BTN_UserGraphs,
+                TestUi.PressWithDialog(Of FRM_ItemTable)(W.BTN_UserGraphs,
                     Sub(T)
                         FillRows(T, New List(Of Dictionary(Of String, String)) From {
                             Row("Name", "Inclinometer 1", "IsActive", "True", "MyZ", "0 -5 -10", "MyVAL", "0.02 0.01 0"),

@@ -33,6 +33,31 @@ Public Module TestUi
         Application.DoEvents()
     End Sub
 
+    ' Plays the dialog of type T once it is shown (a timer on the same thread), then presses
+    ' Button on the main window; the dialog is closed if Play left it open.
+    Public Sub PressWithDialog(Of T As Form)(ByVal Button As Control, ByVal Play As Action(Of T))
+        Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+        Dim Ticks As Integer = 0
+        AddHandler Tm.Tick,
+            Sub()
+                Ticks += 1
+                Dim F As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                If F Is Nothing OrElse Not F.Visible Then
+                    If Ticks > 100 Then Tm.Stop()
+                    Exit Sub
+                End If
+                Tm.Stop()
+                Try
+                    Play(F)
+                Finally
+                    If F.Visible Then F.Close()
+                End Try
+            End Sub
+        Tm.Start()
+        Press(Button)
+        Tm.Dispose()
+    End Sub
+
     Private Sub CloseMessageBoxes()
         Do
             System.Threading.Thread.Sleep(200)
