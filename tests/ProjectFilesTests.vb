@@ -54,26 +54,29 @@ Public Class ProjectFilesTests
 
     ' J4: Save As Version 2007 writes the current section (three stages, its wall) in the old format that File > Open
     ' reads back, and leaves the wall's slabs in memory.
-    <Fact(Skip:="the 7.1 stage record (StageToString) still writes fields StringToStage reads only from later versions")>
+    <Fact>
     Public Sub SaveAsVersion2007AndOpen()
         Dim W = TestProject.MainWindow(1)
         TestUi.Press(W.BTN_Stage_Add)
         TestUi.Press(W.BTN_Stage_Add)
-        ModMain.DesignSections(0).Stages(2).Name = "Last cut"
+        ModMain.DesignSections(0).Stages(2).Stage_Duration = 45
         ModMain.DesignSections(0).MyWall(0).Top = 12.5
         ReDim Preserve ModMain.DesignSections(0).MyWall(0).Diaphragm(1)
-        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ProjectFiles2007.TR3D")
+        Dim F As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c) & "\ProjectFiles2007.TR3D"
         W.SaveFileDialog2.InitialDirectory = IO.Path.GetTempPath()
         W.OpenFileDialog1.InitialDirectory = IO.Path.GetTempPath()
+        IO.File.Delete(F)
         Try
             AnswerFileDialog(F)
             TestUi.Press(W.SaveAsVersion2007_)
             Assert.Equal(1, ModMain.DesignSections(0).MyWall(0).Diaphragm.GetUpperBound(0))
             TestProject.NewProject(1)
+            TestUi.Messages.Clear()
             AnswerFileDialog(F)
             TestUi.Press(W.ButtonOpen)
+            Assert.Empty(TestUi.Messages)
             Assert.Equal(2, ModMain.DesignSections(0).Stages.GetUpperBound(0))
-            Assert.Equal("Last cut", ModMain.DesignSections(0).Stages(2).Name)
+            Assert.Equal(45.0, CDbl(ModMain.DesignSections(0).Stages(2).Stage_Duration))
             Assert.Equal(12.5, ModMain.DesignSections(0).MyWall(0).Top)
             Assert.Equal(F, ModMain.MyProjectFilename)
         Finally

@@ -330,7 +330,7 @@ Partial Module MOD_DesignSections
         GetMyInputToText_V7_1 = GetMyInputToText_V7_1 & KMax & vbCrLf
 
         For k = 0 To KMax
-            Call SlopeSearch_ToString(GetMyInputToText_V7_1, DS.SlopeSR(k), MyChar, MyVersion)
+            Call SlopeSearch_ToString(GetMyInputToText_V7_1, DS.SlopeSR(k), MyChar, InputVERSION)
 
         Next k
 

@@ -122,17 +122,17 @@ Partial Module MOD_SlopeStabl
         e += CStr(s.UseWallVult) & DIVS & CStr(s.VER_Ndiv) & DIVS & CStr(s.VER_Type) & DIVS
         e += CStr(s.xL) & DIVS & CStr(s.xR) & DIVS & CStr(s.yB) & DIVS & CStr(s.yT) & vbCrLf
         e += CStr(s.L3D_Type) & DIVS & CStr(s.L3D_Ymin) & DIVS & CStr(s.L3D_Yplus) & vbCrLf
-        e += CStr(s.Rotation) & DIVS & CStr(s.UseSingleCenter) & DIVS & CStr(s.UseSingleRadius) & DIVS & CStr(s.Option_IncreaseBaseShearDueToTiebacks) & DIVS & CStr(s.rSingle) & vbCrLf
-        e += CStr(s.MP_FSinitial) & DIVS & CStr(s.MP_LamdaZero) & DIVS & CStr(s.MP_mEXP) & DIVS & CStr(s.MP_vEXP) & vbCrLf
-        e += CStr(s.UseExactCoordinates) & DIVS & CStr(s.UseExactRadius) & DIVS & CStr(s.UseRadiiPoints) & vbCrLf
-        e += CStr(s.Xc) & DIVS & CStr(s.Yc) & DIVS & CStr(s.DXX) & DIVS & CStr(s.DZZ) & vbCrLf
-        e += CStr(s.R_Start) & DIVS & CStr(s.R_Fin) & DIVS & CStr(s.RPstart.X) & DIVS & CStr(s.RPstart.Y) & DIVS & CStr(s.RPfinish.X) & DIVS & CStr(s.RPfinish.Y) & vbCrLf
-        e += CStr(s.UseTensionCrack) & DIVS & CStr(s.Crack_FillWithWater) & DIVS & CStr(s.Crack_Auto) & DIVS & CStr(s.Crack_Depth) & vbCrLf
-        e += CStr(s.UseBlockAnalysis) & DIVS & CStr(s.BL_Ndiv) & DIVS & CStr(s.BL_PT1.X) & DIVS & CStr(s.BL_PT1.Y) & DIVS & CStr(s.BL_PT2.X) & DIVS & CStr(s.BL_PT2.Y) & vbCrLf
+        If myVER >= 8.155 Then e += CStr(s.Rotation) & DIVS & CStr(s.UseSingleCenter) & DIVS & CStr(s.UseSingleRadius) & DIVS & CStr(s.Option_IncreaseBaseShearDueToTiebacks) & DIVS & CStr(s.rSingle) & vbCrLf
+        If myVER >= 8.156 Then e += CStr(s.MP_FSinitial) & DIVS & CStr(s.MP_LamdaZero) & DIVS & CStr(s.MP_mEXP) & DIVS & CStr(s.MP_vEXP) & vbCrLf
+        If myVER >= 8.166 Then e += CStr(s.UseExactCoordinates) & DIVS & CStr(s.UseExactRadius) & DIVS & CStr(s.UseRadiiPoints) & vbCrLf
+        If myVER >= 8.166 Then e += CStr(s.Xc) & DIVS & CStr(s.Yc) & DIVS & CStr(s.DXX) & DIVS & CStr(s.DZZ) & vbCrLf
+        If myVER >= 8.166 Then e += CStr(s.R_Start) & DIVS & CStr(s.R_Fin) & DIVS & CStr(s.RPstart.X) & DIVS & CStr(s.RPstart.Y) & DIVS & CStr(s.RPfinish.X) & DIVS & CStr(s.RPfinish.Y) & vbCrLf
+        If myVER >= 8.173 Then e += CStr(s.UseTensionCrack) & DIVS & CStr(s.Crack_FillWithWater) & DIVS & CStr(s.Crack_Auto) & DIVS & CStr(s.Crack_Depth) & vbCrLf
+        If myVER >= 8.174 Then e += CStr(s.UseBlockAnalysis) & DIVS & CStr(s.BL_Ndiv) & DIVS & CStr(s.BL_PT1.X) & DIVS & CStr(s.BL_PT1.Y) & DIVS & CStr(s.BL_PT2.X) & DIVS & CStr(s.BL_PT2.Y) & vbCrLf
 
-        e += CStr(s.Sweep_Act) & DIVS & CStr(s.Sweep_Pas) & DIVS & CStr(s.Sweep_ActUse) & DIVS & CStr(s.Sweep_PasUse) & DIVS & CStr(s.Sweep_ActN) & DIVS & CStr(s.Sweep_PasN) & vbCrLf
+        If myVER >= 8.175 Then e += CStr(s.Sweep_Act) & DIVS & CStr(s.Sweep_Pas) & DIVS & CStr(s.Sweep_ActUse) & DIVS & CStr(s.Sweep_PasUse) & DIVS & CStr(s.Sweep_ActN) & DIVS & CStr(s.Sweep_PasN) & vbCrLf
 
-        e += CStr(s.UseUserSurface) & vbCrLf
+        If myVER >= 8.176 Then e += CStr(s.UseUserSurface) & vbCrLf
 
         ' These lines are written only when myVER is at least the version that introduced the
         ' field.

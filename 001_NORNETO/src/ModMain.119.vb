@@ -221,7 +221,7 @@ ExitOutX:
             e = e & S.Mult_Codes(K) & vbCrLf
         Next
 
-        e = e & S.mElasticLoads & vbCrLf
+        If MyVER >= 8.064 Then e = e & S.mElasticLoads & vbCrLf
 
         ' Each block below is written only when MyVER is at least its threshold, so older formats
         ' leave it out entirely. Thresholds compare as Doubles: 8.0741 is above 8.074 and below
@@ -320,9 +320,7 @@ ExitOutX:
         If MyVER >= 8.164 Then
             e = e & S.UseDifferentCenterWaterEL & vbCrLf
         End If
-        ' This line is written at every version, between the 8.164 and 8.187 blocks. Its position
-        ' must stay fixed.
-        e = e & S.OptionStoreIntermediateSlopes & vbCrLf
+        If MyVER >= 8.175 Then e = e & S.OptionStoreIntermediateSlopes & vbCrLf
 
         If MyVER >= 8.187 Then
             e = e & S.IncludeWallFrictionForClays & vbCrLf
