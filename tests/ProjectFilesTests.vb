@@ -84,6 +84,41 @@ Public Class ProjectFilesTests
         End Try
     End Sub
 
+    ' J5: "SAVE RESULTS" and "OPEN RESULTS" typed in the section view's command box write the calculated results and
+    ' read them back (the open asks whether to take results not saved at the same time: Yes).
+    <Fact>
+    Public Sub SaveAndOpenResults()
+        Dim W = TestProject.MainWindow(1)
+        MOD_PARATIE.PARATIE_FOLDER = ModMain.ParentDirectory & "ParatieFiles\"
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Assert.True(ModMain.DesignSections(0).Stages(0).IsCalculated)
+        Dim View As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)
+        Dim F As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c) & "\ProjectFilesResults.DEEPR"
+        IO.File.Delete(F)
+        Try
+            TestUi.Messages.Clear()
+            AnswerFileDialog(F)
+            TypeCommand(View, "SAVE RESULTS")
+            Assert.True(IO.File.Exists(F))
+            ModMain.DesignSections(0).Stages(0).IsCalculated = False
+            Threading.Thread.Sleep(1100) ' a later time than the results' own, so the open asks
+            AnswerFileDialog(F)
+            AnswerYes()
+            TypeCommand(View, "OPEN RESULTS")
+            Assert.True(ModMain.DesignSections(0).Stages(0).IsCalculated)
+            Assert.Equal("Note: Results Saved: Results Saved|Note: Results Retrieved: Results Retrieved", String.Join("|", TestUi.Messages))
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
+    ' Types a command in the section view's command box and presses Enter.
+    Private Shared Sub TypeCommand(ByVal View As FormMainNew, ByVal Command As String)
+        View.MTXT_Command.Text = Command
+        GetType(Control).GetMethod("OnKeyDown", TestProject.AllInstance).Invoke(View.MTXT_Command, New Object() {New KeyEventArgs(Keys.Enter)})
+        Application.DoEvents()
+    End Sub
+
     ' File > Open of a text file that is no project gets the program's message.
     <Fact>
     Public Sub OpenNonProjectFileGivesMessage()
