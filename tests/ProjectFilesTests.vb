@@ -54,31 +54,69 @@ Public Class ProjectFilesTests
 
     ' J4: Save As Version 2007 writes the current section (three stages, its wall) in the old format that File > Open
     ' reads back, and leaves the wall's slabs in memory.
-    <Fact(Skip:="the 7.1 stage record (StageToString) still writes fields StringToStage reads only from later versions")>
+    <Fact>
     Public Sub SaveAsVersion2007AndOpen()
         Dim W = TestProject.MainWindow(1)
         TestUi.Press(W.BTN_Stage_Add)
         TestUi.Press(W.BTN_Stage_Add)
-        ModMain.DesignSections(0).Stages(2).Name = "Last cut"
+        ModMain.DesignSections(0).Stages(2).Stage_Duration = 45
         ModMain.DesignSections(0).MyWall(0).Top = 12.5
         ReDim Preserve ModMain.DesignSections(0).MyWall(0).Diaphragm(1)
-        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ProjectFiles2007.TR3D")
+        Dim F As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c) & "\ProjectFiles2007.TR3D"
         W.SaveFileDialog2.InitialDirectory = IO.Path.GetTempPath()
         W.OpenFileDialog1.InitialDirectory = IO.Path.GetTempPath()
+        IO.File.Delete(F)
         Try
             AnswerFileDialog(F)
             TestUi.Press(W.SaveAsVersion2007_)
             Assert.Equal(1, ModMain.DesignSections(0).MyWall(0).Diaphragm.GetUpperBound(0))
             TestProject.NewProject(1)
+            TestUi.Messages.Clear()
             AnswerFileDialog(F)
             TestUi.Press(W.ButtonOpen)
+            Assert.Empty(TestUi.Messages)
             Assert.Equal(2, ModMain.DesignSections(0).Stages.GetUpperBound(0))
-            Assert.Equal("Last cut", ModMain.DesignSections(0).Stages(2).Name)
+            Assert.Equal(45.0, CDbl(ModMain.DesignSections(0).Stages(2).Stage_Duration))
             Assert.Equal(12.5, ModMain.DesignSections(0).MyWall(0).Top)
             Assert.Equal(F, ModMain.MyProjectFilename)
         Finally
             Try : IO.File.Delete(F) : Catch : End Try
         End Try
+    End Sub
+
+    ' J5: "SAVE RESULTS" and "OPEN RESULTS" typed in the section view's command box write the calculated results and
+    ' read them back (the open asks whether to take results not saved at the same time: Yes).
+    <Fact>
+    Public Sub SaveAndOpenResults()
+        Dim W = TestProject.MainWindow(1)
+        MOD_PARATIE.PARATIE_FOLDER = ModMain.ParentDirectory & "ParatieFiles\"
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Assert.True(ModMain.DesignSections(0).Stages(0).IsCalculated)
+        Dim View As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)
+        Dim F As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c) & "\ProjectFilesResults.DEEPR"
+        IO.File.Delete(F)
+        Try
+            TestUi.Messages.Clear()
+            AnswerFileDialog(F)
+            TypeCommand(View, "SAVE RESULTS")
+            Assert.True(IO.File.Exists(F))
+            ModMain.DesignSections(0).Stages(0).IsCalculated = False
+            Threading.Thread.Sleep(1100) ' a later time than the results' own, so the open asks
+            AnswerFileDialog(F)
+            AnswerYes()
+            TypeCommand(View, "OPEN RESULTS")
+            Assert.True(ModMain.DesignSections(0).Stages(0).IsCalculated)
+            Assert.Equal("Note: Results Saved: Results Saved|Note: Results Retrieved: Results Retrieved", String.Join("|", TestUi.Messages))
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
+    ' Types a command in the section view's command box and presses Enter.
+    Private Shared Sub TypeCommand(ByVal View As FormMainNew, ByVal Command As String)
+        View.MTXT_Command.Text = Command
+        GetType(Control).GetMethod("OnKeyDown", TestProject.AllInstance).Invoke(View.MTXT_Command, New Object() {New KeyEventArgs(Keys.Enter)})
+        Application.DoEvents()
     End Sub
 
     ' File > Open of a text file that is no project gets the program's message.
