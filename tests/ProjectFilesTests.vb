@@ -26,32 +26,6 @@ Public Class ProjectFilesTests
         T.Start()
     End Sub
 
-    ' Answers the next file dialog (a field of the window or one the code makes) with FileName and Open.
-    Private Shared Sub AnswerFileDialog(ByVal FileName As String)
-        Dim T As New Threading.Thread(
-            Sub()
-                For Tries As Integer = 1 To 600
-                    Threading.Thread.Sleep(100)
-                    Try
-                        For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                            If F.GetType().Name = "DialogForm" Then
-                                Dim D As Object = F.GetType().GetField("owner", TestProject.AllInstance).GetValue(F)
-                                F.BeginInvoke(New MethodInvoker(
-                                    Sub()
-                                        CType(GetType(FileDialog).GetField("fileNameComboBox", TestProject.AllInstance).GetValue(D), ComboBox).Text = FileName
-                                        GetType(FileDialog).GetMethod("OnClickOpenSaveButton", TestProject.AllInstance).Invoke(D, New Object() {Nothing, EventArgs.Empty})
-                                    End Sub))
-                                Exit Sub
-                            End If
-                        Next
-                    Catch
-                    End Try
-                Next
-            End Sub)
-        T.IsBackground = True
-        T.Start()
-    End Sub
-
     ' J4: Save As Version 2007 writes the current section (three stages, its wall) in the old format that File > Open
     ' reads back, and leaves the wall's slabs in memory.
     <Fact>
@@ -67,12 +41,12 @@ Public Class ProjectFilesTests
         W.OpenFileDialog1.InitialDirectory = IO.Path.GetTempPath()
         IO.File.Delete(F)
         Try
-            AnswerFileDialog(F)
+            TestUi.AnswerDialogs(F)
             TestUi.Press(W.SaveAsVersion2007_)
             Assert.Equal(1, ModMain.DesignSections(0).MyWall(0).Diaphragm.GetUpperBound(0))
             TestProject.NewProject(1)
             TestUi.Messages.Clear()
-            AnswerFileDialog(F)
+            TestUi.AnswerDialogs(F)
             TestUi.Press(W.ButtonOpen)
             Assert.Empty(TestUi.Messages)
             Assert.Equal(2, ModMain.DesignSections(0).Stages.GetUpperBound(0))
@@ -97,12 +71,12 @@ Public Class ProjectFilesTests
         IO.File.Delete(F)
         Try
             TestUi.Messages.Clear()
-            AnswerFileDialog(F)
+            TestUi.AnswerDialogs(F)
             TypeCommand(View, "SAVE RESULTS")
             Assert.True(IO.File.Exists(F))
             ModMain.DesignSections(0).Stages(0).IsCalculated = False
             Threading.Thread.Sleep(1100) ' a later time than the results' own, so the open asks
-            AnswerFileDialog(F)
+            TestUi.AnswerDialogs(F)
             AnswerYes()
             TypeCommand(View, "OPEN RESULTS")
             Assert.True(ModMain.DesignSections(0).Stages(0).IsCalculated)
@@ -128,7 +102,7 @@ Public Class ProjectFilesTests
             IO.File.WriteAllText(F, "no project" & vbCrLf & "at all")
             TestUi.Messages.Clear()
             W.OpenFileDialog1.InitialDirectory = IO.Path.GetTempPath()
-            AnswerFileDialog(F)
+            TestUi.AnswerDialogs(F)
             TestUi.Press(W.ButtonOpen)
             Threading.Thread.Sleep(500)
             Application.DoEvents()

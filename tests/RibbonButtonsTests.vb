@@ -22,41 +22,6 @@ Public Class RibbonButtonsTests
         Return D
     End Function
 
-    ' Answers the next file and folder dialogs in order, as a user does: a folder dialog gets the
-    ' folder and OK, a file dialog the file name and Open/Save (a dialog shown again is told by
-    ' its new title).
-    Private Shared Sub AnswerDialogs(ParamArray Answers() As String)
-        Dim T As New Threading.Thread(
-            Sub()
-                Dim Done As New List(Of String)
-                For Tries As Integer = 1 To 1200
-                    If Done.Count >= Answers.Length Then Exit For
-                    Threading.Thread.Sleep(100)
-                    Try
-                        For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                            If F.GetType().Name <> "DialogForm" OrElse Not F.Visible OrElse Done.Contains(F.GetHashCode() & F.Text) Then Continue For
-                            Dim D As Object = F.GetType().GetField("owner", TestProject.AllInstance).GetValue(F)
-                            Dim Answer As String = Answers(Done.Count)
-                            Done.Add(F.GetHashCode() & F.Text)
-                            F.BeginInvoke(New MethodInvoker(
-                                Sub()
-                                    If TypeOf D Is FolderBrowserDialog Then
-                                        CType(D, FolderBrowserDialog).SelectedPath = Answer
-                                        CType(GetType(FolderBrowserDialog).GetField("okButton", TestProject.AllInstance).GetValue(D), Button).PerformClick()
-                                    Else
-                                        CType(GetType(FileDialog).GetField("fileNameComboBox", TestProject.AllInstance).GetValue(D), ComboBox).Text = Answer
-                                        GetType(FileDialog).GetMethod("OnClickOpenSaveButton", TestProject.AllInstance).Invoke(D, New Object() {Nothing, EventArgs.Empty})
-                                    End If
-                                End Sub))
-                        Next
-                    Catch
-                    End Try
-                Next
-            End Sub)
-        T.IsBackground = True
-        T.Start()
-    End Sub
-
     ' J40: two expenses on two days (a cost "abc" refused first) give the expense time line; the
     ' Time result toggle switches the stage time drawing (slot 22, Draw_StageTime).
     <Fact>
@@ -220,7 +185,7 @@ Public Class RibbonButtonsTests
                     DeepMainElegant.WriteProjectFile(IO.Path.Combine(Dir, "A.TR3D"))
                     ModMain.DesignSections(0).Name = "Pit B"
                     DeepMainElegant.WriteProjectFile(IO.Path.Combine(Dir, "B.TR3D"))
-                    AnswerDialogs(Empty, Dir)
+                    TestUi.AnswerDialogs(Empty, Dir)
                     TestUi.Press(W.BTN_PerformBatchTesting)
                     Assert.Contains(TestUi.Messages, Function(m) m.Contains("The folder holds no project files"))
                     TestUi.Press(W.BTN_PerformBatchTesting)
@@ -231,10 +196,10 @@ Public Class RibbonButtonsTests
                     Assert.Contains("Pit B" & vbTab, Text)
 
                     Threading.Thread.Sleep(1100)
-                    AnswerDialogs(Dir)
+                    TestUi.AnswerDialogs(Dir)
                     TestUi.Press(W.BTN_PerformBatchTestingWithSave)
                     Dim Batch2 As String = IO.Directory.GetFiles(Dir, "BATCH_*.TXT").Single(Function(B) B <> Batch)
-                    AnswerDialogs(Batch, Batch2)
+                    TestUi.AnswerDialogs(Batch, Batch2)
                     TestUi.Press(W.BTN_CompareBatchFiles)
                     Dim Compare As String = IO.File.ReadAllText(IO.Path.Combine(Dir, "BATCHCOMPARE.TXT"))
                     Assert.Contains("Deep File 1 batch test OK", Compare)
@@ -256,7 +221,7 @@ Public Class RibbonButtonsTests
                     ModMain.DesignSections(0).Name = "Quay 2011"
                     ModMain.DesignSections(0).MyWall(0).L = 17.5
                     W.SaveFileDialog2.InitialDirectory = IO.Path.GetTempPath()
-                    AnswerDialogs(F)
+                    TestUi.AnswerDialogs(F)
                     TestUi.Press(W.BTN_SaveAsVersion2011_1)
                     Assert.Equal(8.191, Val(IO.File.ReadLines(F).First()))
                     TestProject.NewProject(1)

@@ -58,6 +58,41 @@ Public Module TestUi
         Tm.Dispose()
     End Sub
 
+    ' Answers the next file and folder dialogs in order, as a user does: a folder dialog gets the
+    ' folder and OK, a file dialog the file name and Open/Save (a dialog shown again is told by
+    ' its new title).
+    Public Sub AnswerDialogs(ParamArray Answers() As String)
+        Dim T As New Threading.Thread(
+            Sub()
+                Dim Done As New List(Of String)
+                For Tries As Integer = 1 To 1200
+                    If Done.Count >= Answers.Length Then Exit For
+                    Threading.Thread.Sleep(100)
+                    Try
+                        For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                            If F.GetType().Name <> "DialogForm" OrElse Not F.Visible OrElse Done.Contains(F.GetHashCode() & F.Text) Then Continue For
+                            Dim D As Object = F.GetType().GetField("owner", TestProject.AllInstance).GetValue(F)
+                            Dim Answer As String = Answers(Done.Count)
+                            Done.Add(F.GetHashCode() & F.Text)
+                            F.BeginInvoke(New MethodInvoker(
+                                Sub()
+                                    If TypeOf D Is FolderBrowserDialog Then
+                                        CType(D, FolderBrowserDialog).SelectedPath = Answer
+                                        CType(GetType(FolderBrowserDialog).GetField("okButton", TestProject.AllInstance).GetValue(D), Button).PerformClick()
+                                    Else
+                                        CType(GetType(FileDialog).GetField("fileNameComboBox", TestProject.AllInstance).GetValue(D), ComboBox).Text = Answer
+                                        GetType(FileDialog).GetMethod("OnClickOpenSaveButton", TestProject.AllInstance).Invoke(D, New Object() {Nothing, EventArgs.Empty})
+                                    End If
+                                End Sub))
+                        Next
+                    Catch
+                    End Try
+                Next
+            End Sub)
+        T.IsBackground = True
+        T.Start()
+    End Sub
+
     Private Sub CloseMessageBoxes()
         Do
             System.Threading.Thread.Sleep(200)
