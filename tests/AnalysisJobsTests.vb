@@ -7,7 +7,7 @@ Public Class AnalysisJobsTests
     ' J35: with Optimize supports and the toe auto-design ticked on the ribbon, the analysis
     ' redesigns the tieback for the forces of the stages, says so in the log and checks the new tieback;
     ' with Optimize wall ticked too (and thickening allowed in the redesign options), the diaphragm
-    ' wall takes the required section, thicker, and the log says so.
+    ' wall takes the required section, thicker, whose concrete check passes, and the log says so.
     <Fact>
     Public Sub J35_AutomaticDesign_InTheAnalysis_ChangesTiebackAndEmbedment()
         EnginesTests.TiebackModel(6)
@@ -37,6 +37,7 @@ Public Class AnalysisJobsTests
         Assert.True(DS.MyWall(0).Diaphragm(0).D > D0)
         Assert.True(ModMain.WallSections(DS.MyWallIndex(0)).Diaphragm(0).D > D0)
         Assert.Contains("Automatic design, wall 0 redesigned to", Log.Text)
+        Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).StressCheck, 2) <= 1.0)
     End Sub
 
     ' Max |M| of stage 0 of the left wall.

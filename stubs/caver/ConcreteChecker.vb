@@ -11,7 +11,8 @@
 '   * axial capacity Nu = fc x Ac on the concrete area; ratio = |N|/Nu + |M|/Mu;
 '   * shear capacity Vc = 0.17 x sqrt(fc) x B x d (concrete), Vc + A x fy x 0.9 x d per metre with "pstaff";
 '     shear ratio = |V|/capacity;
-'   * actions (kN, m, per the section's width B) from the .ACT, the shear the larger of its two
+'   * actions (kN, m, per the section's width B) from the .ACT, M with the program's sign (the
+'     opposite of the checker's: the program compares -M with the .COU), the shear the larger of its two
 '     shear columns: each ELEM of the "includi [a-b]" ranges, taking the largest
 '     ratios of its points.
 ' caver <job> -b 128 <code>   writes <job>.RAT (two header lines, then one block per element in
@@ -88,7 +89,9 @@ Module ConcreteChecker
             ElseIf Elem >= 0 And L.Length >= 77 And Not L.StartsWith("*") And Not L.StartsWith("UNIT") Then
                 Dim N As Double = Num(L.Substring(5, 12).Trim())
                 Dim V As Double = Math.Max(Math.Abs(Num(L.Substring(17, 12).Trim())), Math.Abs(Num(L.Substring(29, 12).Trim())))
-                Dim M As Double = Num(L.Substring(53, 12).Trim())
+                ' the .ACT carries the program's sign of M, the opposite of the checker's (the program
+                ' compares -M with the .COU envelope)
+                Dim M As Double = -Num(L.Substring(53, 12).Trim())
                 Dim A As Double() = Act(Elem)
                 A(0) = Math.Max(A(0), Math.Abs(N)) : A(1) = Math.Max(A(1), Math.Abs(V))
                 A(2) = Math.Max(A(2), M) : A(3) = Math.Max(A(3), -M)
