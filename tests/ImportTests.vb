@@ -77,13 +77,13 @@ Public Class ImportTests
         Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ImportTests_engine.txt")
         Try
             IO.File.WriteAllText(F, Refused)
-            AnswerDialogs(F, 1)
+            TestUi.AnswerDialogs(F)
             TestUi.Press(W.ButtonImport)
             Assert.Equal(2, ModMain.DesignSections(0).Nstages)
             Assert.Equal(2, ModMain.DesignSections(0).Stages.GetUpperBound(0))
 
             IO.File.WriteAllText(F, Good)
-            AnswerDialogs(F, 1)
+            TestUi.AnswerDialogs(F)
             TestUi.Press(W.ButtonImport)
             Assert.Equal(1, ModMain.DesignSections(0).Nstages)
             Assert.Equal("Dig", ModMain.DesignSections(0).Stages(1).Name)
@@ -113,8 +113,8 @@ Public Class ImportTests
         Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ImportTests.dxf")
         Try
             IO.File.WriteAllLines(F, E)
-            AnswerDialogs(F, 2)
-            TestUi.Press(W.BTN_ImportDXF)
+            TestUi.AnswerDialogs(F)
+            TestUi.PressWithDialog(Of FRM_ImportDXF)(W.BTN_ImportDXF, Sub(D) D.BTNOk.PerformClick())
             Dim DS As DesignSection = ModMain.DesignSections(0)
             Assert.Equal(0, DS.Nstages)
             Assert.Equal(0, DS.Stages.GetUpperBound(0))
@@ -126,39 +126,6 @@ Public Class ImportTests
         Finally
             Try : IO.File.Delete(F) : Catch : End Try
         End Try
-    End Sub
-
-    ' Answers the next Count dialogs as a user does: a file dialog gets FileName and Open, the DXF
-    ' placement form its OK.
-    Private Shared Sub AnswerDialogs(ByVal FileName As String, ByVal Count As Integer)
-        Dim T As New Threading.Thread(
-            Sub()
-                Dim Done As New List(Of Form)
-                For Tries As Integer = 1 To 600
-                    If Done.Count >= Count Then Exit For
-                    Threading.Thread.Sleep(100)
-                    Try
-                        For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                            If Done.Contains(F) Then Continue For
-                            If F.GetType().Name = "DialogForm" Then
-                                Dim D As Object = F.GetType().GetField("owner", TestProject.AllInstance).GetValue(F)
-                                Done.Add(F)
-                                F.BeginInvoke(New MethodInvoker(
-                                    Sub()
-                                        CType(GetType(FileDialog).GetField("fileNameComboBox", TestProject.AllInstance).GetValue(D), ComboBox).Text = FileName
-                                        GetType(FileDialog).GetMethod("OnClickOpenSaveButton", TestProject.AllInstance).Invoke(D, New Object() {Nothing, EventArgs.Empty})
-                                    End Sub))
-                            ElseIf TypeOf F Is FRM_ImportDXF AndAlso F.Visible Then
-                                Done.Add(F)
-                                F.BeginInvoke(New MethodInvoker(Sub() CType(F, FRM_ImportDXF).BTNOk.PerformClick()))
-                            End If
-                        Next
-                    Catch
-                    End Try
-                Next
-            End Sub)
-        T.IsBackground = True
-        T.Start()
     End Sub
 
 End Class

@@ -3,29 +3,6 @@
 ''' </summary>
 Public Class ProjectFilesTests
 
-    ' Answers the next Yes/No message box with Yes (the shared closer would answer it with No).
-    Private Shared Sub AnswerYes()
-        Dim T As New System.Threading.Thread(
-            Sub()
-                For k As Integer = 1 To 400
-                    System.Threading.Thread.Sleep(5)
-                    Try
-                        For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                            If F.GetType().Name = "MessageBoxForm" Then
-                                F.BeginInvoke(New MethodInvoker(Sub()
-                                                                    F.DialogResult = DialogResult.Yes
-                                                                End Sub))
-                                Exit Sub
-                            End If
-                        Next
-                    Catch
-                    End Try
-                Next
-            End Sub)
-        T.IsBackground = True
-        T.Start()
-    End Sub
-
     ' J4: Save As Version 2007 writes the current section (three stages, its wall) in the old format that File > Open
     ' reads back, and leaves the wall's slabs in memory.
     <Fact>
@@ -77,7 +54,7 @@ Public Class ProjectFilesTests
             ModMain.DesignSections(0).Stages(0).IsCalculated = False
             Threading.Thread.Sleep(1100) ' a later time than the results' own, so the open asks
             TestUi.AnswerDialogs(F)
-            AnswerYes()
+            TestUi.AnswerYes()
             TypeCommand(View, "OPEN RESULTS")
             Assert.True(ModMain.DesignSections(0).Stages(0).IsCalculated)
             Assert.Equal("Note: Results Saved: Results Saved|Note: Results Retrieved: Results Retrieved", String.Join("|", TestUi.Messages))
@@ -121,14 +98,14 @@ Public Class ProjectFilesTests
         Dim Top As Double = ModMain.DesignSections(0).MyWall(0).Top
         Dim BoringZ As Double = ModBorings.Borings(1).Z
         Dim El As Double = ModBorings.Borings(1).EL(1)
-        AnswerYes()
+        TestUi.AnswerYes()
         W.listMeasurementUnits.SelectedIndex = 1
         Application.DoEvents()
         Assert.Equal(2, ModMain.DesignSections(0).ProjectInfo.UnitSystem)
         Assert.Equal(Gt * ModMain.UnitConvert(0).g, MODsoils.Soils(0).gt, 2)
         Assert.Equal(Math.Round(Top * 0.3048, 3), ModMain.DesignSections(0).MyWall(0).Top, 3)
         Assert.Equal(Math.Round(El * 0.3048, 3), ModBorings.Borings(1).EL(1), 3)
-        AnswerYes()
+        TestUi.AnswerYes()
         W.listMeasurementUnits.SelectedIndex = 0
         Application.DoEvents()
         Assert.Equal(1, ModMain.DesignSections(0).ProjectInfo.UnitSystem)

@@ -47,15 +47,8 @@ Public Class StagesTests
         Assert.Equal(3, ModMain.DesignSections(0).Supports(0).IsActive.GetUpperBound(0))
         TestUi.Press(W.BTN_Stage_Delete)
         Assert.Equal(3, ModMain.DesignSections(0).Stages.GetUpperBound(0))
-        Dim Tm As New Timer With {.Interval = 20}
-        AddHandler Tm.Tick, Sub()
-                                For Each B As Button In Application.OpenForms.Cast(Of Form)().Where(Function(F) F.GetType().Name = "MessageBoxForm").SelectMany(Function(F) F.Controls.OfType(Of Button)()).ToList()
-                                    If B.Text.Replace("&", "") = "Yes" Then B.PerformClick()
-                                Next
-                            End Sub
-        Tm.Start()
+        TestUi.AnswerYes()
         TestUi.Press(W.BTN_Stage_Delete)
-        Tm.Dispose()
         Assert.Equal(3, View.TBC_Stages.TabPages.Count)
         Assert.Equal(2, ModMain.DesignSections(0).Supports(0).IsActive.GetUpperBound(0))
         Dim Path As String = IO.Path.Combine(IO.Path.GetTempPath(), "StagesTests3.TR3D")

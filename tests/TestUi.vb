@@ -58,6 +58,29 @@ Public Module TestUi
         Tm.Dispose()
     End Sub
 
+    ' Answers the next Yes/No message box with Yes (the shared closer would answer it with No).
+    Public Sub AnswerYes()
+        Dim T As New System.Threading.Thread(
+            Sub()
+                For k As Integer = 1 To 400
+                    System.Threading.Thread.Sleep(5)
+                    Try
+                        For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                            If F.GetType().Name = "MessageBoxForm" Then
+                                F.BeginInvoke(New MethodInvoker(Sub()
+                                                                    F.DialogResult = DialogResult.Yes
+                                                                End Sub))
+                                Exit Sub
+                            End If
+                        Next
+                    Catch
+                    End Try
+                Next
+            End Sub)
+        T.IsBackground = True
+        T.Start()
+    End Sub
+
     ' Answers the next file and folder dialogs in order, as a user does: a folder dialog gets the
     ' folder and OK, a file dialog the file name and Open/Save (a dialog shown again is told by
     ' its new title).
