@@ -29,4 +29,30 @@ Public Class DialogsTests
             F.Dispose()
         End Try
     End Sub
+
+    ' Issue 37: the level dialog ended with OK leaves the shown main window enabled, and the next ribbon button opens the bench dialog, which Cancel ends with the window enabled again.
+    <Fact>
+    Public Sub LevelOk_ThenBenchCancel_MainWindowStaysEnabled()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow()
+                Dim OkEnded As Boolean = False
+                TestUi.PressWithDialog(Of FRM_LEVEL)(W.RBTM_Surface_LeftLevel,
+                    Sub(F)
+                        F.TXT_EL.Text = "-2"
+                        TestUi.Press(F.BTNOk)
+                        OkEnded = Not F.Visible
+                    End Sub)
+                Assert.True(OkEnded)
+                Assert.True(W.Enabled)
+                Dim BenchShown As Boolean = False
+                TestUi.PressWithDialog(Of FRM_Bench)(W.RBTM_Surface_LeftBench,
+                    Sub(F)
+                        BenchShown = True
+                        TestUi.Press(F.BTNCancel)
+                    End Sub)
+                Assert.True(BenchShown)
+                Assert.True(W.Enabled)
+            End Sub)
+    End Sub
 End Class

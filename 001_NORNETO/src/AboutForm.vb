@@ -62,6 +62,7 @@ Public Class AboutForm
     End Sub
 
     Private Sub BTNOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNOk.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 

@@ -371,12 +371,14 @@ Public Class FRM_3DAnchors
 
         End Try
 
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         ' Hide, not Close: this ends ShowDialog inside New.
         Me.Hide()
 
 
     End Sub
     Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

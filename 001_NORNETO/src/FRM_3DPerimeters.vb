@@ -485,10 +485,12 @@ AB:
 
         End Try
 
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Hide()
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -377,6 +377,7 @@ Public Class FRM_3Dslabs
 
             End Try
         End If
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
     ''' <summary>
@@ -473,6 +474,7 @@ Public Class FRM_3Dslabs
         End Try
     End Sub
     Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

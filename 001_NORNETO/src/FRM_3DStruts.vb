@@ -699,6 +699,7 @@ Public Class FRM_3DStruts
             End Try
 
         End If
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
@@ -707,6 +708,7 @@ Public Class FRM_3DStruts
     ''' got one entry when the dialog opened.
     ''' </summary>
     Private Sub BTNCancel_Click(sender As System.Object, e As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
     ''' <summary>

@@ -282,11 +282,13 @@ Public Class FRM_3Dwizard
     ''' </summary>
     Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNOk.Click
         GenModelB = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
         deepMainRef.finishWizard3D(Me)
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -244,11 +244,13 @@ Public Class FRM_Bench
             Exit Sub
         End Try
         GetValues = True
-        ' Hiding ends ShowDialog, and control returns to the constructor.
+        ' Setting DialogResult and hiding end ShowDialog, and control returns to the constructor.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNcancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

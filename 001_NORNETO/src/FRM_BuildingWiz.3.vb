@@ -457,6 +457,7 @@ Partial Public Class FRM_BuildingWiz
         Call UpdateBitmapsNow(DesignSections, True, 0)
         Call ResetALLDesignSections(DesignSections)
 
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         ' Hide, not Close, so that ShowDialog returns with the controls still readable; the
         ' constructor calls GetMyForm on them after the dialog ends.
         Me.Hide()
@@ -464,6 +465,7 @@ Partial Public Class FRM_BuildingWiz
 
     Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
         ' GetVals stays False, so the constructor discards everything entered.
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -98,11 +98,13 @@ Partial Public Class FRM_COST
         ' The form is hidden rather than closed, so the caller can read GetVals and the control
         ' values afterwards.
         GetVals = True 'getting values
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BTNCancel.Click
         GetVals = False ' cancel
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

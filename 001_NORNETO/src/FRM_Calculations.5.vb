@@ -246,19 +246,23 @@ Partial Public Class FRM_Calculations
                     DesignSections(nDesignSection).Stages(nStage).IsCalculated = False
                 Next
                 GetValues = True
+                Me.DialogResult = System.Windows.Forms.DialogResult.OK
                 Me.Hide()
             Else
                 GetValues = False
+                Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
                 Me.Hide()
             End If
         Else
             GetValues = True
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Hide()
         End If
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
         GetValues = False
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

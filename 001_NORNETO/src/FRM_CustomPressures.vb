@@ -174,10 +174,12 @@ Public Class FRM_CustomPressures
 
         ' Bitmaps are refreshed on every OK press, including when the reset warning was cancelled.
         UpdateBitmapsNow(DesignSections, False, nSectionCur)
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
     Private Sub ValidatePositiveNumber(ByVal sender As Object)

@@ -299,12 +299,14 @@ Public Class FRM_CustomUpress
         End If
         ' The bitmaps are refreshed on both the confirm and decline paths.
         Call UpdateBitmapsNow(DesignSections, False, nSectionCur)
-        ' Hiding the form ends ShowDialog and returns control to the constructor.
+        ' Setting DialogResult and hiding the form end ShowDialog and return control to the constructor.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
 
     End Sub
     Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
 
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
 
     End Sub

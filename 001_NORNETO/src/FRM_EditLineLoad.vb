@@ -275,7 +275,8 @@ Public Class FRM_EditLineLoad
             Exit Sub
         End Try
         GetValues = True
-        ' Hiding ends ShowDialog, and control returns to the constructor.
+        ' Setting DialogResult and hiding end ShowDialog, and control returns to the constructor.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 

@@ -93,12 +93,14 @@ Public Class FRM_ImportDXF
         If RB_TwoWalls.Checked Then PlaceType = 3
         If TXT_Xwall1.Enabled Then Xwall1 = CDbl(TXT_Xwall1.Text)
         If TXT_Xwall2.Enabled Then Xwall2 = CDbl(TXT_Xwall2.Text)
-        ' Hiding ends ShowDialog, and control returns to the constructor.
+        ' Setting DialogResult and hiding end ShowDialog, and control returns to the constructor.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNcancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
         PlaceType = 0
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -416,12 +416,14 @@ Partial Public Class FRM_ModSupport
         End If
         ' The drawings are refreshed whether or not the warning was accepted.
         NORNETO.MOD_DesignSections.UpdateBitmapsNow(ModMain.DesignSections, False, nSectionCur)
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         ' Hide, not Close, keeps the form instance alive so the caller can still read GetValues
         ' and the fields.
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -291,6 +291,7 @@ Public Class FRM_MultipleSelect
 
     Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
 
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
 
     End Sub
@@ -302,6 +303,7 @@ Public Class FRM_MultipleSelect
         EditVal = True
         Call UpdateBitmapsNow(DesignSections, False, nSectionCur)
 
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 

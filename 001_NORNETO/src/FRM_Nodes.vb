@@ -94,11 +94,13 @@ Public Class FRM_Nodes
             DGR_Nodes_CellValidated(DGR_Nodes, New System.Windows.Forms.DataGridViewCellEventArgs(DGR_Nodes.CurrentCell.ColumnIndex, DGR_Nodes.CurrentCell.RowIndex))
         End If
         GetValues = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
         GetValues = False
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

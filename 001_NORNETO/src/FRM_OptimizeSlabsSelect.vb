@@ -39,8 +39,8 @@ Public Class FRM_OptimizeSlabsSelect
         ' tempS must hold at least one entry, otherwise setting index 0 throws.
         LST.SelectedIndex = 0
 
-        ' ShowDialog blocks inside the constructor. Both buttons only hide the form, which ends
-        ' the modal loop, so the caller reads MyVAL once New returns.
+        ' ShowDialog blocks inside the constructor. Both buttons set DialogResult and hide the form,
+        ' which ends the modal loop, so the caller reads MyVAL once New returns.
         ShowDialog()
         If GetValsB = True Then
             MyVAL = LST.SelectedIndex
@@ -98,12 +98,14 @@ Public Class FRM_OptimizeSlabsSelect
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 
     Private Sub BTNOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNOk.Click
         ' Set before hiding so the check after ShowDialog sees the confirmation.
         GetValsB = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
