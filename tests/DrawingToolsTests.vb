@@ -140,17 +140,23 @@ Public Class DrawingToolsTests
         TestUi.RunSta(
             Sub()
                 Dim W As DeepMainElegant = TestProject.MainWindow(2)
-                Register("PushAddStrut", W.btnAddStrut, W.Tool_Strut)
-                Register("PushAddTieback", W.btnAddTieback, W.Tool_Tieback)
-                Register("PushAddSurcharge", W.btnToolSurcharge, W.Tool_Surcharge)
-                Register("PushAddFooting", W.btnToolAddFooting, W.Tool_Footing)
-                Register("PushAddBuilding", W.btnToolAddBldg, W.Tool_AddBldg)
-                Register("PushAddPrescribed", W.BTN_PrescribedConditions, W.Tool_DrawLine)
-                Register("PushAddWaleBeam", W.btnAddWaleBeam, Nothing)
-                Register("PushAddSoilNail", W.btnAddNail, Nothing)
-                Register("PushAddSoilNailGroup", W.btnAddNailGroup, Nothing)
-                Register("PushAddSoilReinforcement", W.TOG_Draw_SoilReinforcement, Nothing)
-                Register("PushAddSoilReinforcementGroup", W.TOG_DrawSoilReinforcementGroup, Nothing)
+                ' Once per window, as its start does: a button's click handlers are not doubled.
+                If Registered IsNot W Then
+                    Registered = W
+                    Register("PushAddStrut", W.btnAddStrut, W.Tool_Strut)
+                    Register("PushAddTieback", W.btnAddTieback, W.Tool_Tieback)
+                    Register("PushAddSurcharge", W.btnToolSurcharge, W.Tool_Surcharge)
+                    Register("PushAddPointLoad", W.btnToolPointLoad, W.Tool_PointLoad)
+                    Register("PushAddWallSurcharge", W.btnAddWallSurcharge, W.Tool_AddWallSurcharge)
+                    Register("PushAddFooting", W.btnToolAddFooting, W.Tool_Footing)
+                    Register("PushAddBuilding", W.btnToolAddBldg, W.Tool_AddBldg)
+                    Register("PushAddPrescribed", W.BTN_PrescribedConditions, W.Tool_DrawLine)
+                    Register("PushAddWaleBeam", W.btnAddWaleBeam, Nothing)
+                    Register("PushAddSoilNail", W.btnAddNail, Nothing)
+                    Register("PushAddSoilNailGroup", W.btnAddNailGroup, Nothing)
+                    Register("PushAddSoilReinforcement", W.TOG_Draw_SoilReinforcement, Nothing)
+                    Register("PushAddSoilReinforcementGroup", W.TOG_DrawSoilReinforcementGroup, Nothing)
+                End If
                 Dim View As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)
                 Escape(View)
                 SyncLock TestUi.Messages
@@ -183,6 +189,8 @@ Public Class DrawingToolsTests
         Return Shown
     End Function
 
+    Private Shared Registered As DeepMainElegant
+
     ' A drawing command with its ribbon toggle and tool button, as the window's start registers it.
     Private Shared Sub Register(ByVal Name As String, ByVal Ribbon As Elegant.Ui.ToggleButton, ByVal Button As ToolStripButton)
         DeepCommandManager.AddCommand(New DeepCommand(Name, False, Ribbon, Button))
@@ -209,6 +217,28 @@ Public Class DrawingToolsTests
             GetType(Control).GetMethod(Name, TestProject.AllInstance).Invoke(View, New Object() {E})
         Next
         Application.DoEvents()
+    End Sub
+
+    ' J17/J24 through the drawing tool strip: a pressed tool button stays checked and its clicks
+    ' place a tieback; a strip refused across the wall holds no click for the next tools, so the
+    ' wall surcharge and the point load are placed by their own clicks.
+    <Fact>
+    Public Sub ToolStrip_TiebackThenLoads_AfterRefusedStrip()
+        Dim Checked As Boolean
+        Dim Editors As List(Of String) = Draw(
+            Sub(W As DeepMainElegant, V As FormMainNew)
+                W.Tool_Tieback.PerformClick() : Checked = W.Tool_Tieback.Checked
+                ClickAt(V, 0.25, -3) : ClickAt(V, -8, -6)
+                W.Tool_Surcharge.PerformClick() : ClickAt(V, -4, 0) : ClickAt(V, 6, 0)
+                W.Tool_AddWallSurcharge.PerformClick() : ClickAt(V, 0.25, -1) : ClickAt(V, 0.25, -4)
+                W.Tool_PointLoad.PerformClick() : ClickAt(V, -6, 0)
+            End Sub)
+        Dim DS As MOD_DesignSections.DesignSection = ModMain.DesignSections(0)
+        Assert.True(Checked)
+        Assert.Equal({"FRM_ModSupport"}, Editors)
+        Assert.Equal({0.5, -3}, {DS.Supports(0).X, DS.Supports(0).Z})
+        Assert.Equal({-1.0, -4}, {DS.Surcharges.Single().Z(0, 0), DS.Surcharges.Single().Z(1, 0)})
+        Assert.Equal(-6.0, Math.Round(DS.LineLoads.Single().X))
     End Sub
 
 End Class

@@ -71,7 +71,8 @@ Public Module DeepCommandManager
     End Function
 
     ''' <summary>
-    ''' Presses or releases the named command. Pressing it releases every other command first.
+    ''' Presses or releases the named command. Pressing it releases every other command first
+    ''' and starts the clicks of the section views afresh.
     ''' </summary>
     Public Sub PushButton(ByVal CommandName As String, ByVal Pressed As Boolean)
         Dim C As DeepCommand = Nothing
@@ -80,6 +81,11 @@ Public Module DeepCommandManager
             For Each other As DeepCommand In Commands.Values
                 If other IsNot C AndAlso other.IsActive Then other.SetState(False)
             Next
+            If MyMainForm IsNot Nothing Then
+                For Each View As FormMainNew In MyMainForm.tabFormHash.Values
+                    View.ClickIs = 0
+                Next
+            End If
         End If
         C.SetState(Pressed)
     End Sub

@@ -507,12 +507,9 @@ Public Class FRM_LineLoads_Man
         Call ExamineAllLinks(nSectionCur, DesignSections)
         Call ResetALLDesignSections(DesignSections)
 
-        ' Hiding ends ShowDialog, which lets the constructor return.
+        ' Hiding ends ShowDialog, which lets the constructor return; the caller disposes it.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
-        Try
-            Me.Dispose()
-        Catch
-        End Try
 
 
     End Sub

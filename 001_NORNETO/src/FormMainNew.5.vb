@@ -326,6 +326,8 @@ Partial Public Class FormMainNew
                         End If
                         TBC_Stages.TabPages(IS_).Text = IS_.ToString
                     Next
+                    UpdateGenTreeNow = True
+                    Me.ParentForm.Invalidate()
                 End If
                 If myCommand = "RENAME STAGES" Then
                     LIMIT = DesignSections(DESPROJ).Stages.GetUpperBound(0)
@@ -339,6 +341,8 @@ Partial Public Class FormMainNew
                         End If
                         TBC_Stages.TabPages(IS_).Text = "Stage " & CStr(IS_)
                     Next
+                    UpdateGenTreeNow = True
+                    Me.ParentForm.Invalidate()
                 End If
             Catch ex2 As Exception
             End Try

@@ -20,7 +20,7 @@ Partial Public Class FormMainNew
     ''' <summary>
     ''' Starts at 0 and the button flags start False until the first mouse event sets them.
     ''' </summary>
-    Private ClickIs As Integer
+    Friend ClickIs As Integer
     Private ButtonIsLeft As Boolean
     Private ButtonIsRight As Boolean
     Private UserDoubleClick As Boolean
