@@ -105,6 +105,26 @@ Public Class DesignSectionsTests
         Assert.Equal("North", W.TREE_ALL.Nodes(0).Nodes(1).Text)
     End Sub
 
+    ' J9: Up and Down swap two sections and each tab then shows the name of the section its view
+    ' holds, so Edit Section on the first tab after the move renames the section of that tab.
+    <Fact>
+    Public Sub RibbonMoveSection_TabsShowTheMovedSections()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        TestUi.Press(W.btnDesignSectionAdd)
+        Answering(Sub() TestUi.Press(W.btnMoveUp), "Yes")
+        W.TabControlDesignSection.SelectedIndex = 0
+        Application.DoEvents()
+        Answering(Sub() TestUi.Press(W.btnEditSection), "OK",
+                  Sub(F)
+                      CType(F, FRM_GenericInput).TXT_Value.Text = "North"
+                      TestUi.Press(CType(F, FRM_GenericInput).BTNOk)
+                  End Sub)
+        Assert.Equal(New String() {"North", "Base model"}, ModMain.DesignSections.Select(Function(S) S.Name).ToArray())
+        Assert.Equal(New String() {"North", "Base model"}, W.TabControlDesignSection.TabPages.Cast(Of TabPage)().Select(Function(T) T.Text).ToArray())
+        Answering(Sub() TestUi.Press(W.btnMoveDown), "Yes")
+        Assert.Equal(New String() {"Base model", "North"}, W.TabControlDesignSection.TabPages.Cast(Of TabPage)().Select(Function(T) T.Text).ToArray())
+    End Sub
+
     ' Runs Body (a press that opens the program's dialogs) answering its message boxes with the
     ' button named and filling each other dialog with Dialog. The message-box closer of TestUi
     ' waits on its lock meanwhile.

@@ -83,8 +83,8 @@ Partial Public Class DeepMainElegant
 
     ''' <summary>
     ''' Enables the tree menu items for the selected node before the menu is used: nothing without
-    ''' a node; add and delete for the groups SelectedTreeAllPath_Action acts on (wall options 0
-    ''' and borings 2); activate and deactivate only for the wall options. The model is not
+    ''' a node; add and delete for the groups SelectedTreeAllPath_Action acts on (all but soils 1
+    ''' and materials 3); activate and deactivate only for the wall options. The model is not
     ''' touched.
     ''' </summary>
     Private Sub CNTM_Right_GotFocus(sender As Object, e As EventArgs) Handles CNTM_Right.GotFocus
@@ -95,7 +95,7 @@ Partial Public Class DeepMainElegant
             If Not TREE_ALL.SelectedNode Is Nothing Then
                 SelectedTreeAllPath(Ns, False)
                 If Not Ns Is Nothing Then
-                    bAdd = (Ns(0) = 0 Or Ns(0) = 2)
+                    bAdd = (Ns(0) <> 1 And Ns(0) <> 3)
                     bAct = (Ns(0) = 0)
                 End If
             End If

@@ -300,8 +300,8 @@ Module MOD_SoilReinforcement
             Lfix = CalcLtotal()
             Lfix = Math.Round(Lfix, 3)
             Lfree = 0.0#
-            ' SetAngle needs Lfix in place first. With equal end points both are 0 and Angle
-            ' becomes NaN, which FromString later overwrites.
+            ' With equal end points the length is 0 and Angle becomes NaN, which FromString later
+            ' overwrites.
             SetAngle()
             Type = MyType
             Select Case Type
@@ -579,12 +579,12 @@ Module MOD_SoilReinforcement
             UseCustomCap(MyN2) = UseCustomCap(MyN1)
         End Sub
         ''' <summary>
-        ''' Lfix must already hold the head-to-anchor length. Acos returns 0 to 180 degrees, so a Z
-        ''' offset changes only the length, not the sign. For example, X - X2 = 4 and Lfix = 5 give
-        ''' 36.87.
+        ''' The head-to-anchor length is taken unrounded, so a level reinforcement gives 0 or 180.
+        ''' Acos returns 0 to 180 degrees, so a Z offset changes only the length, not the sign. For
+        ''' example, X - X2 = 4 and a length of 5 give 36.87.
         ''' </summary>
         Public Sub SetAngle()
-            Angle = Math.Acos((X - X2) / Lfix)
+            Angle = Math.Acos((X - X2) / CalcLtotal())
             Angle = Angle * (180 / Math.PI)
             Angle = Math.Round(Angle, 3)
         End Sub
