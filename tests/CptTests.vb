@@ -7,8 +7,8 @@ Public Class CptTests
     ' J49: the import folder holds two raw CPT files (3 and 2 one-metre samples) and one with a
     ' line that is not a number. The CPT button converts them through geologismiki.dll and keeps
     ' the two logs (the refused file gives none); "CPT to borings" adds two borings at the wall,
-    ' their layers from the wall top down, and one soil per sample; all come back after Save and
-    ' Open.
+    ' their layers from the wall top down, and one soil per sample, all listed in the model tree;
+    ' they come back after Save and Open.
     <Fact>
     Public Sub ImportCpt_TwoFilesAndARefusedOne_GivesTwoLogsAndTwoBoringsKeptInTheProject()
         Dim W As DeepMainElegant = TestProject.MainWindow(2)
@@ -38,6 +38,7 @@ Public Class CptTests
             Assert.Equal(DS.MyWall(0).Top - 1.0, ModBorings.Borings(NB + 1).EL(2), 6)
             Assert.True(MODsoils.Soils(NS + 1).IsClay)
             Assert.True(MODsoils.Soils(NS + 4).IsSand)
+            Assert.Equal({NB + 2, NS + 5}, {W.TREE_ALL.Nodes(2).Nodes.Count, W.TREE_ALL.Nodes(1).Nodes.Count})
 
             ModMain.MyProjectFilename = F
             W.SaveProject()

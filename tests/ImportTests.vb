@@ -62,7 +62,7 @@ Public Class ImportTests
 
     ' J47 from File > Import on a three-stage project: a file whose right wall stands left of its
     ' left wall is refused and leaves the project as it was; the engine project with two steps
-    ' then replaces it with the file's two stages.
+    ' then replaces it with the file's two stages, in one view.
     <Fact>
     Public Sub FileImport_RefusedFileKeepsTheProject_GoodFileGivesItsStages()
         Dim W As DeepMainElegant = TestProject.MainWindow(2)
@@ -88,6 +88,7 @@ Public Class ImportTests
             Assert.Equal(1, ModMain.DesignSections(0).Nstages)
             Assert.Equal("Dig", ModMain.DesignSections(0).Stages(1).Name)
             Assert.Equal(-5.0, ModMain.DesignSections(0).Stages(1).SurfaceR(0).Y, 6)
+            Assert.Equal(1, W.TabControlDesignSection.TabPages.Count)
         Finally
             Try : IO.File.Delete(F) : Catch : End Try
         End Try

@@ -157,7 +157,8 @@ Partial Public Class DeepMainElegant
             Next
             Nsoils = Soils.GetUpperBound(0)
             Nborings = Borings.GetUpperBound(0)
-            Update_TreeALL(TREE_ALL, False, 0, True)
+            Update_TreeALL(TREE_ALL, False, 1, True)
+            Update_TreeALL(TREE_ALL, False, 2, True)
         Catch ex As Exception
         End Try
         refreshViews()

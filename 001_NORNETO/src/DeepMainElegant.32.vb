@@ -56,6 +56,8 @@ Partial Public Class DeepMainElegant
         Catch ex As Exception
         End Try
         nDesignSection = 0
+        ' the view CreateNewProject opened shows the section before the import
+        CloseAllSectionViews()
         newDesignSectionView(0)
         ' section list, boring list, wall list, tree and views, as after opening a file
         UpdateMainWindowAfterLoad()

@@ -164,6 +164,8 @@
                 '   support deepen the wall until the toe safety factor is reached, and all stages
                 '   are analysed again with the new length
                 If DS.DEEP_RED(0).Use_Toe_FS AndAlso CALCALL_OptimizeToe(DS, CodeList(iCode), nLast, tempSoils, tempInfo, tbStatus, tbStatus0, nSec, ProgressBar1, UseCustomLineMode) Then
+                    '   the trials left their toe as the active wall bottom of the stages
+                    SetStageWallActivations(DS)
                     CALCALL_SetUpWalls(DS, tempSoils, nWalls, UseCustomLineMode)
                     PBARbase = 0
                     CALCALL_RunStages(DS, CodeList(iCode), nLast, nWalls, tempSoils, tempInfo, tbStatus, tbStatus0, nSec, ProgressBar1, PBARbase, UseCustomLineMode, MySpaceS)
@@ -254,6 +256,12 @@
                 Dim OldSections As String = CALCALL_SupportSections(DS)
                 Support_Redesign(DS.DEEP_RED(0), DS.Stages, DS.Supports, DS.MyWall(0), ModBorings.Borings(DS.BoringIndex), DS.Water(0), DS.ProjectInfo, tempSoils, tempUserCode, DesignSections, nSec, UseCustomLineMode)
                 CALCALL_Message(tbStatus, "Automatic design of the supports: " & OldSections & " redesigned to " & CALCALL_SupportSections(DS) & vbCrLf)
+                '   capacities and checks of the redesigned supports, as the stages give them
+                For i = 0 To nLast
+                    Return_TempUserCode(i, DS, SoilCodeIndex1, tempUserCode)
+                    Update_SupportDesign(i, DS.Supports, DS.MyWall(0), ModBorings.Borings(DS.BoringIndex), tempInfo.UnitSystem, tempSoils, tempUserCode, DS, nSec, UseCustomLineMode, False, "", MySpaceS)
+                Next
+                Return_TempUserCode(0, DS, SoilCodeIndex1, tempUserCode)
             Catch ex As Exception
                 CALCALL_Message(tbStatus, "Automatic design of the supports failed: " & ex.Message & vbCrLf)
             End Try
