@@ -89,7 +89,7 @@ Public Class ProjectFilesTests
         End Try
     End Sub
 
-    ' J7: the units list converts the project (wall, soils, borings) to kN-m-cm and back.
+    ' J7: the units list converts the project (wall, soils, borings) and its unit labels to kN-m-cm and back.
     <Fact>
     Public Sub UnitSwitchConvertsAndBack()
         Dim W = TestProject.MainWindow(1)
@@ -102,6 +102,7 @@ Public Class ProjectFilesTests
         W.listMeasurementUnits.SelectedIndex = 1
         Application.DoEvents()
         Assert.Equal(2, ModMain.DesignSections(0).ProjectInfo.UnitSystem)
+        Assert.Equal("m", MODprojectInfo.GeneralInfo.UnitL)
         Assert.Equal(Gt * ModMain.UnitConvert(0).g, MODsoils.Soils(0).gt, 2)
         Assert.Equal(Math.Round(Top * 0.3048, 3), ModMain.DesignSections(0).MyWall(0).Top, 3)
         Assert.Equal(Math.Round(El * 0.3048, 3), ModBorings.Borings(1).EL(1), 3)

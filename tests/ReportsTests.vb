@@ -173,7 +173,8 @@ Public Class ReportsTests
 
     ' The ribbon's all-sections report (BTN_REP_Print_AllDS) opens its preview; after the
     ' analysis its pages hold the section's own chapters: the heading with the project's name
-    ' and the stage row with the maximum moment. A section not analysed opens no preview.
+    ' and the stage row with the maximum moment (also the stage-0 row of the moment-per-stage
+    ' table). A section not analysed opens no preview.
     <Fact>
     Public Sub AllSectionsReport_PreviewHoldsStageResults()
         Dim Window As DeepMainElegant = TestProject.MainWindow(1)
@@ -201,6 +202,7 @@ Public Class ReportsTests
         Dim Text As String = PreviewText(Window.BTN_REP_Print_AllDS)
         Assert.Contains("Project: Harbour Road", Text)
         Assert.Matches("Stage 0 \| Calculated \|[^\n]*\| " & Math.Round(M, 2).ToString() & " \|", Text)
+        Assert.Matches("M stg0 \([^)]*\) \| -?" & Math.Round(M, 2).ToString() & " \|", Text)
     End Sub
 
     ' Presses the button and returns the text of the preview's pages (a table row's cells

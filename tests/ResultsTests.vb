@@ -131,10 +131,10 @@ Public Class ResultsTests
             End Sub)
     End Sub
 
-    ' J46: Copy Screen of the section view's menu puts its drawing on the clipboard in place of
-    ' what was there (Mono's clipboard keeps no bitmap to read back) without an error; File >
-    ' Print goes through PrintDocument and, with no printer here, reports that the view could
-    ' not be printed.
+    ' J46: Copy Screen of the section view's menu and the ribbon's Copy item list (Wall) put their
+    ' drawing on the clipboard in place of what was there (Mono's clipboard keeps no bitmap to
+    ' read back) without an error; File > Print goes through PrintDocument and, with no printer
+    ' here, reports that the view could not be printed.
     <Fact>
     Public Sub CopyAndPrint_TheSectionView()
         TestUi.RunSta(
@@ -144,6 +144,9 @@ Public Class ResultsTests
                 Dim Before As Integer = TestUi.Messages.Count
                 Clipboard.SetText("before")
                 F.MNU_CopyScreen.PerformClick()
+                Assert.False(Clipboard.ContainsText())
+                Clipboard.SetText("before")
+                W.CBX_DrawItemToGraphics.SelectedIndex = 0
                 Assert.False(Clipboard.ContainsText())
                 Assert.Equal(Before, TestUi.Messages.Count)
                 TestUi.Press(W.ButtonPrint)

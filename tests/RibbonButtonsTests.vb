@@ -52,7 +52,7 @@ Public Class RibbonButtonsTests
     End Sub
 
     ' J6: the settings dialog refuses unit system 9, then writes Default.xml, which the settings
-    ' reader reads back; the project information dialog renames the project.
+    ' reader reads back, and sets the autosave timer; the project information dialog renames the project.
     <Fact>
     Public Sub Settings_WrittenAndReadBack()
         TestUi.RunSta(
@@ -71,6 +71,7 @@ Public Class RibbonButtonsTests
                             F.BTNOk.PerformClick()
                         End Sub)
                     Assert.Contains(TestUi.Messages, Function(m) m.Contains("unit system must be a number from 1 to 6"))
+                    Assert.Equal(15 * 60 * 1000, W.autosaveTimer.Interval)
                     ModMain.DefaultCompany = ""
                     MOD_DesignSections.AutoSaveTime = 10
                     ModMain.ReadSettingsFromFile(False)

@@ -8937,6 +8937,7 @@ Partial Public Class DeepMainElegant
         'CBX_DrawItemToGraphics
         '
         Me.CBX_DrawItemToGraphics.Id = "CBX_DrawItemToGraphics"
+        Me.CBX_DrawItemToGraphics.Items.AddRange(New Object() {"Wall", "Support", "Line load", "Soil layers", "Surface point", "Surface line", "Boring", "Water table", "Footing", "Surcharge"})
         Me.CBX_DrawItemToGraphics.Location = New System.Drawing.Point(4, 28)
         Me.CBX_DrawItemToGraphics.Name = "CBX_DrawItemToGraphics"
         Me.CBX_DrawItemToGraphics.Size = New System.Drawing.Size(150, 22)

@@ -186,7 +186,7 @@ Partial Public Class DeepMainElegant
             End If
 
             ModifyUnitsNew(nOld - 1, nNew - 1, UnitConvert, True, DesignSections)
-            MODprojectInfo.GeneralInfo.UnitSystem = nNew
+            ResetProjectInfo(MODprojectInfo.GeneralInfo, nNew)
             ResetCalculatedDesignSection(DesignSections)
             Dim [iS] As Integer = DesignSections(nDesignSection).StageCur
             UpdateNewGUIdesignSection(DesignSections(nDesignSection), DesignSections(nDesignSection).Stages([iS]))

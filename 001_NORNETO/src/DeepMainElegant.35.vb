@@ -63,7 +63,11 @@ Partial Public Class DeepMainElegant
     ''' <summary>Program settings; OK writes TXTdata\Default.xml (FRM_Settings).</summary>
     Private Sub btnSettings_Click(sender As Object, e As EventArgs) Handles btnSettings.Click
         Dim f As New FRM_Settings()
-        f.ShowDialog(Me)
+        If f.ShowDialog(Me) = DialogResult.OK Then
+            ' The autosave setting acts at once, as the start-up sets the timer.
+            autosaveTimer.Interval = AutoSaveTime * 60 * 1000
+            autosaveTimer.Enabled = AutoSave
+        End If
         f.Dispose()
     End Sub
 

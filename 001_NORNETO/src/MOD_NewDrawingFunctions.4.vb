@@ -299,7 +299,7 @@ Partial Module MOD_NewDrawingFunctions
         Dim I As Integer
         Dim N As Integer
         Dim MaxX As Integer, MaxY As Integer
-        Dim SelectionBox As DetectionPath
+        Dim SelectionBox As New DetectionPath(nDesignSection)
         Dim Bmp As New Bitmap(1000, 1000)
         Dim ActualX1 As Double, ActualY1 As Double
         Dim ActualX2 As Double, ActualY2 As Double

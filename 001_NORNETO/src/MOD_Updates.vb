@@ -204,7 +204,7 @@ Module MOD_Updates
                 fileFROM = "http://" & wwwAD
                 '' get file name 
                 ind = wwwAD.LastIndexOf("/")
-                fileTO = wwwAD.Substring(ind + 1, wwwAD.Length - ind - 2)
+                fileTO = wwwAD.Substring(ind + 1, wwwAD.Length - ind - 1)
                 SF.FileName = fileTO
                 SF.Title = "Save Update file"
                 If SF.ShowDialog() = DialogResult.OK Then

@@ -338,16 +338,16 @@ Partial Module Reports
                     Call MOD_DesignSections.CreateSummaryTableWallMvsStage(ModMain.DesignSections, 0, -1, tableData1, 0)
                     colCount = tableData1.GetUpperBound(0)
                     ReDim Preserve tableWidth(colCount)
+                    Utils.addHeaderRow(tableData1)
                     For n = 0 To colCount
                         tableWidth(n) = 120
                         If n >= 1 Then
                             ' Column n shows design section n-1, for example column 1 is "DS: 0".
-                            ' The label goes into row 0 before the header row is added.
+                            ' The label goes into the header row added above; the stage rows follow it.
                             tableData1(n, 0) = "DS: " & (n - 1)
                         End If
                     Next
                     tableWidth(0) = 220
-                    Utils.addHeaderRow(tableData1)
                     tableData1(0, 0) = ""
                     tableData1(1, 0) = lstr(475)
                     repBuild.addSpace(2)
@@ -361,6 +361,7 @@ Partial Module Reports
                     Call MOD_DesignSections.CreateSummaryTableWallVvsStage(ModMain.DesignSections, 0, -1, tableData1, 0, True)
                     colCount = tableData1.GetUpperBound(0)
                     ReDim Preserve tableWidth(colCount)
+                    Utils.addHeaderRow(tableData1)
                     For n = 0 To colCount
                         tableWidth(n) = 130
                         If n >= 1 Then
@@ -368,7 +369,6 @@ Partial Module Reports
                         End If
                     Next
                     tableWidth(0) = 200
-                    Utils.addHeaderRow(tableData1)
                     tableData1(0, 0) = ""
                     tableData1(1, 0) = lstr(475)
                     repBuild.addSpace(2)
@@ -384,6 +384,7 @@ Partial Module Reports
                     Call MOD_DesignSections.CreateSummaryTableSupportRLvsStage(ModMain.DesignSections, -1, tableData1, 0)
                     colCount = tableData1.GetUpperBound(0)
                     ReDim Preserve tableWidth(colCount)
+                    Utils.addHeaderRow(tableData1)
                     For n = 0 To colCount
                         tableWidth(n) = 120
                         If n >= 1 Then
@@ -392,7 +393,6 @@ Partial Module Reports
                     Next
                     ' Needs at least two columns.
                     tableWidth(0) = 280 : tableWidth(1) = 100
-                    Utils.addHeaderRow(tableData1)
                     tableData1(0, 0) = ""
                     tableData1(1, 0) = lstr(475)
                     repBuild.addSpace(10)

@@ -165,6 +165,9 @@ Namespace Elegant.Ui
         End Sub
 
         Protected Overrides Sub Dispose(disposing As Boolean)
+            ' At exit the runtime finalizes the drop-down's host, which disposes this menu after the X
+            ' connection is closed: nothing of the window system is left to free then.
+            If Environment.HasShutdownStarted Then Return
             If disposing AndAlso _dropDown IsNot Nothing Then
                 ' The host disposes the control it hosts (this menu), so the fields are cleared first.
                 Dim DropDown As WF.ToolStripDropDown = _dropDown
