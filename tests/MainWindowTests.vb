@@ -63,6 +63,7 @@ Public Class MainWindowTests
     ' toggle and the tool button of both follow the command state.
     <Fact>
     Public Sub PushButton_PressesOneCommandAndReleasesTheOther()
+        TestProject.MainWindow()
         Dim RibbonA As New Elegant.Ui.ToggleButton
         Dim ToolA As New ToolStripButton
         Dim RibbonB As New Elegant.Ui.ToggleButton

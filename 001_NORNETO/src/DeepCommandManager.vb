@@ -81,11 +81,9 @@ Public Module DeepCommandManager
             For Each other As DeepCommand In Commands.Values
                 If other IsNot C AndAlso other.IsActive Then other.SetState(False)
             Next
-            If MyMainForm IsNot Nothing Then
-                For Each View As FormMainNew In MyMainForm.tabFormHash.Values
-                    View.ClickIs = 0
-                Next
-            End If
+            For Each View As FormMainNew In MyMainForm.tabFormHash.Values
+                View.ClickIs = 0
+            Next
         End If
         C.SetState(Pressed)
     End Sub
