@@ -24,22 +24,26 @@ Partial Public Class FRM_QuickCalcOptions
                     DesignSections(nDesignSection).Stages(nStage).IsCalculated = False
                 Next
                 GetValues = True
-                ' Hide ends a modal ShowDialog but keeps the controls alive, so the caller can
+                ' DialogResult ends the modal ShowDialog; Hide keeps the controls alive, so the caller can
                 ' still read the chosen options.
+                Me.DialogResult = System.Windows.Forms.DialogResult.OK
                 Me.Hide()
             Else
                 GetValues = False
+                Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
                 Me.Hide()
             End If
 
         Else
             GetValues = True
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Hide()
         End If
 
     End Sub
 
     Private Sub RBTN_Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBTN_Cancel_.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -371,11 +371,13 @@ Partial Public Class FRM_QuickWall
 EXITNow:
         ' Hide, not Close, so ShowDialog returns to the constructor with the controls still
         ' readable.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
 
     End Sub
 
     Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BTNcancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

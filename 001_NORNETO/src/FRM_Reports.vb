@@ -244,6 +244,7 @@ Partial Public Class FRM_Reports
         MyT.showBldWallDetails = LST_Buildings.GetItemChecked(4)
         defaultTemplate = MyT
         getValues = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
@@ -261,6 +262,7 @@ Partial Public Class FRM_Reports
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

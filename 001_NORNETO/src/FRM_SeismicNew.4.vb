@@ -294,10 +294,12 @@ Partial Public Class FRM_SeismicNew
         ' The form is hidden rather than closed so the caller can still read the boxes. GetValues
         ' is set only on OK, which lets the caller tell OK from Cancel.
         GetValues = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTN_cancel_Click(sender As Object, e As System.EventArgs) Handles BTN_cancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

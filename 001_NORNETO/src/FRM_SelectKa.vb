@@ -200,11 +200,13 @@ Public Class FRM_SelectKa
         If Not Me.ValidateChildren() Then Exit Sub
         Calculate()
         GetValsB = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
         GetValsB = False
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -208,12 +208,14 @@ Partial Public Class FRM_Slabs
         Else
             getValues = True
         End If
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
         Return
 
     End Sub
     Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
         ' Leaves getValues unchanged, so the caller can tell a cancel from a confirm.
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
     Private Sub BTNNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBTN_New1.Click

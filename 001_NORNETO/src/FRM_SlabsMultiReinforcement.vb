@@ -91,10 +91,12 @@ Public Class FRM_SlabsMultiReinforcement
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
         ' GetVals is set only here. Cancel and closing the window leave it False.
         GetVals = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

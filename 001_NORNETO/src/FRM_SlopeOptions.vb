@@ -229,11 +229,13 @@ Public Class FRM_SlopeOptions
             Exit Sub
         End If
         getmyvals = True
-        ' Hiding ends ShowDialog, and control returns to the constructor.
+        ' DialogResult ends ShowDialog and enables the owner again; control returns to the constructor.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNcancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -174,11 +174,13 @@ Public Class FRM_SoilCodeSummary
         DGR.EndEdit()
         If Not AllValuesValid() Then Exit Sub
         GetValues = True
-        ' Hiding ends ShowDialog, and control returns to the constructor.
+        ' DialogResult ends ShowDialog and enables the owner again; control returns to the constructor.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNcancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

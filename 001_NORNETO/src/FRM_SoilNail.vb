@@ -288,11 +288,13 @@ Public Class FRM_SoilNail
         End Try
         If Not DGR_Stages.EndEdit() Then Exit Sub
         GetValues = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
         GetValues = False
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -151,11 +151,13 @@ Public Class FRM_SoilNailFacing
         End If
         If Not DGR_Stages.EndEdit() Then Exit Sub
         GetVals = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
         GetVals = False
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -285,14 +285,16 @@ Partial Public Class FRM_StructuralMaterials
 
     End Sub
     Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNOk.Click
-        ' Hiding a modal form ends ShowDialog, which returns control to the constructor.
+        ' DialogResult ends ShowDialog and enables the owner again; control returns to the constructor.
         GetVals = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
     ''' <summary>
     ''' Cancel leaves GetVals False, so the working copies are discarded.
     ''' </summary>
     Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -268,6 +268,7 @@ Partial Public Class FRM_SummaryPage
     ''' Hiding keeps the form and its selections for the next time it is shown.
     ''' </summary>
     Private Sub BTN1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
 
     End Sub

@@ -462,8 +462,9 @@ Public Class FRM_Surcharges_Man
 
         UpdateBitmapsNow(DesignSections, False, nSectionCur)
         ExamineAllLinks(nSectionCur, DesignSections)
-        ' Hiding the form ends the modal ShowDialog started in the constructor; the caller
+        ' DialogResult ends the modal ShowDialog started in the constructor; the caller
         ' disposes it.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
 
     End Sub

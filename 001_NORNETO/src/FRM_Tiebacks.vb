@@ -373,12 +373,14 @@ Public Class FRM_Tiebacks
             MyTB1(CurTB).Manufacturer = TXT_Manufacturer.Text
         End If
         GetValues = True
-        ' Hiding ends ShowDialog, and control returns to the constructor.
+        ' DialogResult ends ShowDialog and enables the owner again; control returns to the constructor.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
         GetValues = False
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

@@ -494,8 +494,9 @@ Public Class FRM_WaleSegments
             MOD_Draw2DPlan.Examine3D_Items(MOD_Draw2DPlan.NODES, MOD_Draw2DPlan.NODES_VAR, iOriginal, iOriginalV, iPerOriginal, iWallPerOriginal, iSurOriginal, iWalesOriginal, MOD_Draw2DPlan.Perimeters3D, MOD_Draw2DPlan.Surfaces3D, MOD_Draw2DPlan.Struts3D, MOD_Draw2DPlan.WallPerimeters, MOD_Draw2DPlan.WaleSegments)
         Catch ex As Exception
         End Try
-        ' Hiding ends ShowDialog and returns control to the constructor, which disposes the form.
+        ' DialogResult ends ShowDialog and returns control to the constructor, which disposes the form.
         ' Cancel writes nothing back.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
@@ -609,6 +610,7 @@ Public Class FRM_WaleSegments
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTNCancel.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 

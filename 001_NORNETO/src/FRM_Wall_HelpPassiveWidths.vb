@@ -27,6 +27,7 @@ Public Class FRM_Wall_HelpPassiveWidths
     End Sub
 
     Private Sub BTNOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNOk.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 

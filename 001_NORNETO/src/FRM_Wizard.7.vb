@@ -197,6 +197,7 @@ Partial Public Class FRM_Wizard
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "DEEP: Wizard")
         End Try
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 

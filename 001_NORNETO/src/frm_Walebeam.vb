@@ -191,11 +191,13 @@ Public Class frm_Walebeam
         ' Ends the edit of a ticked stage cell so its value is in the grid.
         DGR_Stages.EndEdit()
         getvals = True
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
         getvals = False
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
 
