@@ -165,8 +165,8 @@ Public Class FRM_Soil_Reinforcement
         Try
             Dim x1 As Double = CDbl(TXT_X.Text), z1 As Double = CDbl(TXT_Z.Text)
             Dim x2 As Double = CDbl(TXT_X2.Text), z2 As Double = CDbl(TXT_Z2.Text)
-            Dim L As Double = Math.Round(Math.Sqrt((x1 - x2) ^ 2 + (z1 - z2) ^ 2), 3)
-            TXT_Lfix.Text = L
+            Dim L As Double = Math.Sqrt((x1 - x2) ^ 2 + (z1 - z2) ^ 2)
+            TXT_Lfix.Text = Math.Round(L, 3)
             If L > 0 Then TXT_Angle.Text = Math.Round(Math.Acos((x1 - x2) / L) * 180 / Math.PI, 3)
         Catch ex As Exception
         End Try
