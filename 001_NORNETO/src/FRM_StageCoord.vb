@@ -260,10 +260,11 @@ Public Class FRM_StageCoord
     End Sub
 
     Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNOk.Click
-        ' Redraws and re-checks links for the section before Hide, which lets the blocked
-        ' ShowDialog in the constructor return.
+        ' Redraws and re-checks links for the section before DialogResult and Hide, which let the
+        ' blocked ShowDialog in the constructor return.
         UpdateBitmapsNow(DesignSections, False, nSectionCur)
         ExamineAllLinks(nSectionCur, DesignSections)
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Hide()
     End Sub
     Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
