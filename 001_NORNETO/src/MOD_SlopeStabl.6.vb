@@ -233,7 +233,7 @@ Partial Module MOD_SlopeStabl
         'Top= 0 ft, Bottom= -162 ft, Vertical Intervals= 15
 
         tS = tS & "Left= " & CStr(S.xL) & " " & u & ", Right= " & CStr(S.xR) & " " & u & ", Horizontal Intervals= " & CStr(S.nX) & vbCrLf
-        tS = tS & "Top= " & CStr(S.yT) & " " & u & ", Bottom= " & CStr(S.yB) & " " & u & ", Vertical Intervals= " & CStr(S.nX) & vbCrLf
+        tS = tS & "Top= " & CStr(S.yT) & " " & u & ", Bottom= " & CStr(S.yB) & " " & u & ", Vertical Intervals= " & CStr(S.nY) & vbCrLf
 
         Dim Ts2 As String
         Select Case S.R_StartType
@@ -263,7 +263,7 @@ Partial Module MOD_SlopeStabl
         End If
         tS = tS & Ts2 & vbCrLf
         If S.IncludePas Then
-            Ts2 = "Passive angle limit of " & CStr(S.A_act) & " deg from vertical is used/"
+            Ts2 = "Passive angle limit of " & CStr(S.A_pas) & " deg from vertical is used/"
         Else
             Ts2 = "Passive angle limit is not used."
         End If

@@ -101,7 +101,7 @@ Partial Module Reports
 					cellstr(0, r + 2) = IIf(load.IsTandem(r), headAxleType, headAxleTypeN)
 					cellstr(1, r + 2) = load.AxleLoad(r)
 					cellstr(2, r + 2) = load.AxleWidth(r)
-					cellstr(3, r + 2) = load.AxleLoad(r)
+					cellstr(3, r + 2) = load.AxleOffset(r)
 				Next
 				' The row count passed here must match the second dimension of cellstr, which is
 				' two heading rows plus one row per axle.

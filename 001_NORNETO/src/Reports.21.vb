@@ -37,7 +37,7 @@ Partial Module Reports
                     builder.addLine(0, lstr(405), SECTION_TEXT_FONT)
 
                     builder.addLine(0, lstr(406) & ds.SlopeSR(0).xL & " " & uL & ", " & lstr(407) & ds.SlopeSR(0).xR & " " & uL & ", " & lstr(410) & ds.SlopeSR(0).nX, SECTION_TEXT_FONT)
-                    builder.addLine(0, lstr(408) & ds.SlopeSR(0).yT & " " & uL & ", " & lstr(409) & ds.SlopeSR(0).yB & " " & uL & ", " & lstr(411) & ds.SlopeSR(0).nX, SECTION_TEXT_FONT)
+                    builder.addLine(0, lstr(408) & ds.SlopeSR(0).yT & " " & uL & ", " & lstr(409) & ds.SlopeSR(0).yB & " " & uL & ", " & lstr(411) & ds.SlopeSR(0).nY, SECTION_TEXT_FONT)
 
                     ' R_StartType 0 prints the distance from the bottom. Every other value prints
                     ' the distance from the subgrade.
@@ -70,7 +70,7 @@ Partial Module Reports
                     End If
 
                     If ds.SlopeSR(0).IncludePas Then
-                        builder.addLine(0, lstr(421) & ds.SlopeSR(0).A_act & lstr(422), SECTION_TEXT_FONT)
+                        builder.addLine(0, lstr(421) & ds.SlopeSR(0).A_pas & lstr(422), SECTION_TEXT_FONT)
                     Else
                         builder.addLine(0, lstr(423), SECTION_TEXT_FONT)
                     End If

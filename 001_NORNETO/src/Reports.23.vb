@@ -66,7 +66,7 @@ Partial Module Reports
 
                 ' The index is printed as passed in, so the first building shows as 0.
                 rb.addLine(16, strings.SelectSingleNode("Str290").InnerText & index & ": " & load.Name, TABLE_TITLE_FONT)
-                rb.addLine(0, strings.SelectSingleNode("Str291").InnerText & "X = " & load.X0 & " " & GeneralInfo.UnitL & ", Y = " & load.Y0 & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str292").InnerText & load.Xwidth & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str293").InnerText & " " & GeneralInfo.UnitL, SECTION_TEXT_FONT)
+                rb.addLine(0, strings.SelectSingleNode("Str291").InnerText & "X = " & load.X0 & " " & GeneralInfo.UnitL & ", Y = " & load.Y0 & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str292").InnerText & load.Xwidth & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str293").InnerText & load.Ywidth & " " & GeneralInfo.UnitL, SECTION_TEXT_FONT)
                 rb.addLine(0, strings.SelectSingleNode("Str294").InnerText & load.nFloors & ", " & strings.SelectSingleNode("Str295").InnerText & load.nBasement, SECTION_TEXT_FONT)
                 rb.addLine(0, strings.SelectSingleNode("Str296").InnerText & load.H & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str297").InnerText & load.Hb & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str298").InnerText & load.GradeEL & " " & GeneralInfo.UnitL, SECTION_TEXT_FONT)
                 rb.addLine(0, strings.SelectSingleNode("Str299").InnerText & load.LL & " " & GeneralInfo.UnitF & ", " & strings.SelectSingleNode("Str300").InnerText & load.DL & " " & GeneralInfo.UnitF & ", " & strings.SelectSingleNode("Str301").InnerText & load.LLB & " " & GeneralInfo.UnitF & ", " & strings.SelectSingleNode("Str302").InnerText & load.DLB & " " & GeneralInfo.UnitF, SECTION_TEXT_FONT)
@@ -78,7 +78,7 @@ Partial Module Reports
                 End If
                 ' IIf evaluates both branches, so both section texts are built whatever IsCircular
                 ' is.
-                rb.addLine(0, strings.SelectSingleNode("Str309").InnerText & load.ColDENS & " " & GeneralInfo.UnitDS & ", " & strings.SelectSingleNode("Str310").InnerText & IIf(load.ColSec.IsCircular, strings.SelectSingleNode("Str311").InnerText & load.ColSec.r & " " & GeneralInfo.UnitL, strings.SelectSingleNode("Str312").InnerText & load.ColSec.bx & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str313").InnerText & load.ColSec.bx & " " & GeneralInfo.UnitL), SECTION_TEXT_FONT)
+                rb.addLine(0, strings.SelectSingleNode("Str309").InnerText & load.ColDENS & " " & GeneralInfo.UnitDS & ", " & strings.SelectSingleNode("Str310").InnerText & IIf(load.ColSec.IsCircular, strings.SelectSingleNode("Str311").InnerText & load.ColSec.r & " " & GeneralInfo.UnitL, strings.SelectSingleNode("Str312").InnerText & load.ColSec.bx & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str313").InnerText & load.ColSec.by & " " & GeneralInfo.UnitL), SECTION_TEXT_FONT)
 
                 If load.HasBeams Then
                     rb.addLine(0, strings.SelectSingleNode("Str305").InnerText & load.FootBx & " " & GeneralInfo.UnitL & ", " & _

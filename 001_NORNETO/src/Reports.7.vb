@@ -91,7 +91,7 @@ Partial Module Reports
 
                     Utils.addHeaderRow(tableData1, 2)
 
-                    tableData1(1, 0) = "" : tableData1(1, 1) = ""
+                    tableData1(0, 0) = "" : tableData1(0, 1) = ""
 
                     ' Row 0 holds each column's name and row 1 its unit.
                     tableData1(1, 0) = lstr(505) : tableData1(1, 1) = "(" & GeneralInfo.UnitM & "/" & GeneralInfo.UnitL & ")"

@@ -54,6 +54,7 @@ Partial Module Reports
         ' A missing language file throws to the caller. It is not caught here.
         doc.Load(path & "\Language\" & CurrentLanguage.name & "Report.xml")
         strings = doc.SelectSingleNode("Language").SelectSingleNode("ReportStrings")
+        sectionsStrings = doc.SelectSingleNode("Language").SelectSingleNode("SectionStrings")
     End Sub
     Public logoImage As New Bitmap(New FRM_Reports().imgReportLogo.Image)
     Public useInfoRectInSketches As Boolean = True
