@@ -181,6 +181,11 @@ Public Class ReportsTests
         Reports.ReportContent.fileDir = ModMain.ParentDirectory & "Report\"
         Reports.ReportContent.imageDir = Reports.ReportContent.fileDir & "Images\"
         MOD_Localization.Lang.initialize()
+        ' The report texts of the build's Language folder (the program reads them beside its
+        ' executable, here the test runner).
+        Dim Doc As New Xml.XmlDocument
+        Doc.Load(IO.Path.Combine(ModMain.ParentDirectory, "Language", "EnglishReport.xml"))
+        Reports.strings = Doc.SelectSingleNode("Language/ReportStrings")
         Assert.Null(PreviewText(Window.BTN_REP_Print_AllDS))
         Dim DS As DesignSection = ModMain.DesignSections(0)
         DS.DoNotPerformStructuralDesign = True
@@ -203,6 +208,12 @@ Public Class ReportsTests
         Assert.Contains("Project: Harbour Road", Text)
         Assert.Matches("Stage 0 \| Calculated \|[^\n]*\| " & Math.Round(M, 2).ToString() & " \|", Text)
         Assert.Matches("M stg0 \([^)]*\) \| -?" & Math.Round(M, 2).ToString() & " \|", Text)
+        ' Each per-stage table of all sections: its title, the table, its header row (the stage
+        ' column's label, "DS: 0" over design section 0's column), then its stage-0 row.
+        Assert.DoesNotContain("", {Reports.lstr(472), Reports.lstr(503), Reports.lstr(474), Reports.lstr(475)})
+        Assert.Contains(vbLf & Reports.lstr(472) & vbLf & vbLf & Reports.lstr(475) & " | DS: 0 | " & vbLf & "M stg0 (", Text)
+        Assert.Contains(vbLf & Reports.lstr(503) & vbLf & vbLf & Reports.lstr(475) & " | DS: 0 | " & vbLf & "V stg0 (", Text)
+        Assert.Contains(vbLf & Reports.lstr(474) & vbLf & vbLf & Reports.lstr(475) & " | DS: 0 | " & vbLf & "Rmax Stage 0 (", Text)
     End Sub
 
     ' Presses the button and returns the text of the preview's pages (a table row's cells

@@ -348,8 +348,7 @@ Partial Module Reports
                         End If
                     Next
                     tableWidth(0) = 220
-                    tableData1(0, 0) = ""
-                    tableData1(1, 0) = lstr(475)
+                    tableData1(0, 0) = lstr(475)
                     repBuild.addSpace(2)
                     repBuild.addLine(16, lstr(472), TABLE_TITLE_FONT)
                     repBuild.addTable(0, tableWidth, tableData1, _
@@ -369,8 +368,7 @@ Partial Module Reports
                         End If
                     Next
                     tableWidth(0) = 200
-                    tableData1(0, 0) = ""
-                    tableData1(1, 0) = lstr(475)
+                    tableData1(0, 0) = lstr(475)
                     repBuild.addSpace(2)
                     repBuild.addLine(16, lstr(503), TABLE_TITLE_FONT)
                     repBuild.addTable(0, tableWidth, tableData1, _
@@ -393,8 +391,7 @@ Partial Module Reports
                     Next
                     ' Needs at least two columns.
                     tableWidth(0) = 280 : tableWidth(1) = 100
-                    tableData1(0, 0) = ""
-                    tableData1(1, 0) = lstr(475)
+                    tableData1(0, 0) = lstr(475)
                     repBuild.addSpace(10)
                     repBuild.addLine(16, lstr(474), TABLE_TITLE_FONT) 'max support forces
                     repBuild.addTable(0, tableWidth, tableData1, _
