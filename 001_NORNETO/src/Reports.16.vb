@@ -176,7 +176,7 @@ Partial Module Reports
                                 End If
                                 If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(1) Then
                                     'Erddruck
-                                    diagram.addGraphs(diagram.graph, lstr(2300), "Pressures: Soil", 1.0, dsIndex, stage_i, 0)
+                                    diagram.addGraphs(diagram.graph, lstr(2300), lstr(2311), 1.0, dsIndex, stage_i, 0)
                                     If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
                                 End If
                                 If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(2) Then
@@ -312,7 +312,7 @@ Partial Module Reports
                                     End If
                                     If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(1) Then
                                         'Erddruck
-                                        diagram.addGraphs(diagram.graph, lstr(2300), "Pressures: Soil", 1.0, dsIndex, stage_i, 1)
+                                        diagram.addGraphs(diagram.graph, lstr(2300), lstr(2311), 1.0, dsIndex, stage_i, 1)
                                         If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
                                     End If
                                     If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(2) Then
