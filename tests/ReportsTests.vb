@@ -181,11 +181,6 @@ Public Class ReportsTests
         Reports.ReportContent.fileDir = ModMain.ParentDirectory & "Report\"
         Reports.ReportContent.imageDir = Reports.ReportContent.fileDir & "Images\"
         MOD_Localization.Lang.initialize()
-        ' The report texts of the build's Language folder (the program reads them beside its
-        ' executable, here the test runner).
-        Dim Doc As New Xml.XmlDocument
-        Doc.Load(IO.Path.Combine(ModMain.ParentDirectory, "Language", "EnglishReport.xml"))
-        Reports.strings = Doc.SelectSingleNode("Language/ReportStrings")
         Assert.Null(PreviewText(Window.BTN_REP_Print_AllDS))
         Dim DS As DesignSection = ModMain.DesignSections(0)
         DS.DoNotPerformStructuralDesign = True

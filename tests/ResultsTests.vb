@@ -98,28 +98,15 @@ Public Class ResultsTests
         End Try
     End Sub
 
-    ' J43: with the report strings read as at start-up (English chosen in the language list), the
-    ' diagram window opened from the ribbon offers its six diagram groups by name; Stability and
+    ' J43: the diagram window opened from the ribbon offers its six diagram groups by name; Stability and
     ' its type "Toe FS: minimum" chosen by name draw the minimum toe factor of each stage (two
     ' stages), not the first type's (hydraulic heave) curve.
     <Fact>
     Public Sub DiagramWindow_DrawsTheDiagramChosenByName()
         Dim DS As DesignSection = Analyse(15, Sub(W) TestUi.Press(W.BTN_Stage_Add))
         Dim Main As DeepMainElegant = ModMain.MyMainForm
-        Dim Folder As String = IO.Path.Combine(Application.StartupPath, "Language")
-        Dim Made As Boolean = Not IO.Directory.Exists(Folder)
         Dim F As FRM_Diagrams = Nothing
         Try
-            IO.Directory.CreateDirectory(Folder)
-            For Each N As String In IO.Directory.GetFiles(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(TestProject).Assembly.Location), "Language"))
-                IO.File.Copy(N, IO.Path.Combine(Folder, IO.Path.GetFileName(N)), True)
-            Next
-            Main.listLanguages.Items.Clear()
-            MOD_Localization.Lang.initialize()
-            For Each L As MOD_Localization.Lang.Language In MOD_Localization.Lang.GetLangaugesOrderedById()
-                Main.listLanguages.Items.Add(L)
-            Next
-            Main.listLanguages.SelectedIndex = 0
             TestUi.Press(Main.RBTN_ShowDiagrams)
             F = Application.OpenForms.OfType(Of FRM_Diagrams)().Single()
             Assert.Equal(New String() {"Wall", "Wall elements", "Ground surface", "Stability", "Supports", "Clough 1989"}, F.boxDiagram.Items.Cast(Of String)().ToArray())
@@ -136,7 +123,6 @@ Public Class ResultsTests
             Assert.NotEqual(DS.Stages(0).ToeFS, DS.Stages(1).ToeFS)
         Finally
             If F IsNot Nothing Then F.Close()
-            If Made Then IO.Directory.Delete(Folder, True)
         End Try
     End Sub
 

@@ -33,6 +33,14 @@ Public Module TestProject
             GCM.SetDefault(MOD_SoilCodes.GeneralCodeModes)
             FRM_Reports.defaultTemplate = New ReportTemplate
             SetDefaultConcreteCodes()
+            ' The user's temporary files folder, made at start-up (reports write their pieces there).
+            Window.CheckFirstTime()
+            ' The report texts that the start-up reads beside the program (Reports.initializeStrings),
+            ' here from the build's Language folder.
+            Dim Doc As New Xml.XmlDocument
+            Doc.Load(IO.Path.Combine(Dir, "Language", "EnglishReport.xml"))
+            Reports.strings = Doc.SelectSingleNode("Language/ReportStrings")
+            Reports.sectionsStrings = Doc.SelectSingleNode("Language/SectionStrings")
             NewProject(UnitSystem)
             Window.Show()
             Application.DoEvents()
