@@ -81,7 +81,7 @@ Partial Public Class FRM_Reports
                                                        "Bending moment", "Shear", "Displacement", "(not used)", "Moment capacity", "Shear capacity"}
     Private Shared ReadOnly GraphNames() As String = {"Total pressure", "Soil pressure", "Effective pressure", "Passive pressure",
                                                       "Displacement (extreme)", "Displacement", "Moments", "Water pressure",
-                                                      "Wall result 2352", "Wall result 2353"}
+                                                      "Moment capacity", "Shear capacity"}
     Private Shared ReadOnly BuildingNames() As String = {"General wall details", "Floor details", "Column details", "Footing details", "Wall details"}
 
     ''' <summary>
