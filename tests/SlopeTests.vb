@@ -35,9 +35,23 @@ Public Class SlopeTests
     ' The search keeps the lowest FS of its trial surfaces (also held by the critical centre), and
     ' that FS belongs to the critical surface: Bishop's routine run again on the kept slices and
     ' moments gives the same value within its iteration tolerance. A soil with 10 degrees more
-    ' friction gives a higher critical FS.
+    ' friction gives a higher critical FS. J38: after File > New, OK of the ribbon's slope options
+    ' is accepted (Block divisions is greyed out), and the window then takes the next button.
     <Fact>
     Public Sub SimpleSlope_CriticalSurfaceFS_AndStrongerSoilIsSafer()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        Dim Accepted As Boolean
+        ' The shared window as a user finds it: a dialog of an earlier test may have left it disabled.
+        W.Enabled = True
+        TestUi.PressWithDialog(Of FRM_SlopeOptions)(W.RBTN_Slope_Options, Sub(F)
+                                                                             TestUi.Press(F.BTNOk)
+                                                                             Accepted = Not F.Visible
+                                                                             If F.Visible Then TestUi.Press(F.BTNCancel)
+                                                                         End Sub)
+        Assert.True(Accepted And W.Enabled)
+        TestUi.Press(W.BTN_Stage_Add)
+        Assert.Equal(1, ModMain.DesignSections(0).Stages.GetUpperBound(0))
+
         Dim DS As DesignSection = SimpleSlope()
         Dim FS1 As Double = CriticalFS(DS)
         Assert.True(FS1 > 0)

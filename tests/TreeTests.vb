@@ -86,6 +86,38 @@ Public Class TreeTests
         Assert.Equal({True, True, False}, ModMain.DesignSections(0).Supports(0).IsActive)
     End Sub
 
+    ' J25/J28 in the trench-only edition: after File > New the tree menu's Add on Footings and on
+    ' Surcharges > Area surcharges lists the footing and the area load in those groups (Materials
+    ' keeps its own entries), a double click on each opens its editor on it, and Delete removes the
+    ' area load.
+    <Fact>
+    Public Sub TreeMenu_FootingAndAreaLoad_InTheirGroups()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        Dim Shown As New List(Of String)
+        Dim Tm As Timer = Play(Of FRM_Footing)(Sub(F) Shown.Add(F.TXT_Name.Text))
+        W.TREE_ALL.SelectedNode = W.TREE_ALL.Nodes(6)
+        W.CNTM_R_Add.PerformClick()
+        Tm.Dispose()
+        Tm = Play(Of FRM_AreaSurcharge)(Sub(F) Shown.Add(F.TXT_Name.Text))
+        W.TREE_ALL.SelectedNode = W.TREE_ALL.Nodes(8).Nodes(0)
+        W.CNTM_R_Add.PerformClick()
+        Tm.Dispose()
+        Assert.Equal("0: " & ModMain.Footings(0).Name, W.TREE_ALL.Nodes(6).Nodes(0).Text)
+        Assert.Equal("0: " & MOD_Surcharges.UniformAreaSurcharges(0).Name, W.TREE_ALL.Nodes(8).Nodes(0).Nodes(0).Text)
+        Assert.Equal(5, W.TREE_ALL.Nodes(3).Nodes.Count)
+        Tm = Play(Of FRM_Footing)(Sub(F) Shown.Add(F.TXT_Name.Text))
+        DoubleClick(W, W.TREE_ALL.Nodes(6).Nodes(0))
+        Tm.Dispose()
+        Tm = Play(Of FRM_AreaSurcharge)(Sub(F) Shown.Add(F.TXT_Name.Text))
+        DoubleClick(W, W.TREE_ALL.Nodes(8).Nodes(0).Nodes(0))
+        Tm.Dispose()
+        Dim Names As String() = {ModMain.Footings(0).Name, MOD_Surcharges.UniformAreaSurcharges(0).Name}
+        Assert.Equal({Names(0), Names(1), Names(0), Names(1)}, Shown)
+        W.TREE_ALL.SelectedNode = W.TREE_ALL.Nodes(8).Nodes(0).Nodes(0)
+        W.CNTM_R_Del.PerformClick()
+        Assert.Empty(W.TREE_ALL.Nodes(8).Nodes(0).Nodes)
+    End Sub
+
     ' J15 from the ribbon: OK of the water editor opened by the Water button on stage 2 stores
     ' the level with no "Water Table Error" message.
     <Fact>

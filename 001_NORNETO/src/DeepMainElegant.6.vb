@@ -73,10 +73,9 @@ Partial Public Class DeepMainElegant
         Catch ex As Exception
         End Try
         Dim ColN As Integer
-        ' In trench-only mode ColN is 3, and otherwise it stays 0. This moves the footing,
-        ' building, 3D load and 3D section branches from root indexes 6 to 9 down to 3 to 6. In
-        ' normal mode, root indexes 3 to 5 have no branch.
-        If MOD_SlurryTrench.EnableOnlyTrench Then ColN = 3 'in the column minus trench design parameters
+        ' ColN stays 0 in every edition, so the footing, building, 3D load and 3D section
+        ' branches are root indexes 6 to 9, as in the tree shown. Root indexes 3 to 5 have no
+        ' branch.
         ' With FollowActionB False, only Ns is filled and nothing is opened or refreshed. The flag
         ' itself is never changed here, although it is ByRef.
         If FollowActionB = True Then

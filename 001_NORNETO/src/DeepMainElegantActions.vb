@@ -1045,10 +1045,9 @@ Partial Public Class DeepMainElegant
                                     Catch
                                     End Try
                             End Select
-                        ' Although the case is labelled edit, this path deletes the item at Ns(2)
-                        ' when Ns has exactly three entries. No confirmation dialog is shown.
-                        Case 1
-                            ' Edit
+                        ' Delete: the item at Ns(2) when Ns has exactly three entries. No
+                        ' confirmation dialog is shown.
+                        Case 2
                             If Ns.GetUpperBound(0) = 2 Then
                                 ' Delete
                                 Select Case Ns(1)

@@ -207,7 +207,7 @@ Public Class FRM_SlopeOptions
     Private Sub BTNok_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNOk.Click
         Dim T As System.Windows.Forms.TextBox
         For Each T In AllBoxes()
-            If Not CheckBox1(T) Then
+            If T.Enabled AndAlso Not CheckBox1(T) Then
                 ' The page holding the faulty box is brought to the front.
                 Dim P As System.Windows.Forms.Control = T.Parent
                 While P IsNot Nothing AndAlso Not TypeOf P Is System.Windows.Forms.TabPage

@@ -152,7 +152,7 @@ Public Class FRM_SoilNail
             Dim L As Double = Math.Round(Math.Sqrt((x1 - x2) ^ 2 + (z1 - z2) ^ 2), 3)
             TXT_Ltotal.Text = L
             TXT_Lfix.Text = L - CDbl(TXT_Lfree.Text)
-            If L > 0 Then TXT_Angle.Text = Math.Round(Math.Acos((x1 - x2) / L) * 180 / Math.PI, 3)
+            If L > 0 Then TXT_Angle.Text = Math.Round(Math.Acos((x1 - x2) / Math.Sqrt((x1 - x2) ^ 2 + (z1 - z2) ^ 2)) * 180 / Math.PI, 3)
         Catch ex As Exception
         End Try
     End Sub

@@ -185,10 +185,10 @@ Partial Module MOD_SlopeStabl
         End Function
 
         Public Sub SetAngle()
-            ' Acos returns 0..180 degrees, so the sign of Z - Z2 does not affect the angle. Ltotal
-            ' must be nonzero and at least |X - X2|, otherwise the result is NaN. With X - X2 = 3
-            ' and Ltotal = 5 the angle is 53.130.
-            Angle = Math.Acos((X - X2) / Ltotal)
+            ' Acos returns 0..180 degrees, so the sign of Z - Z2 does not affect the angle. The
+            ' length is taken unrounded (not Ltotal), so a level nail gives 0 or 180; equal end
+            ' points give NaN. With X - X2 = 3 and a length of 5 the angle is 53.130.
+            Angle = Math.Acos((X - X2) / CalcLtotal())
             Angle *= (180 / Math.PI)
             Angle = Math.Round(Angle, 3)
         End Sub

@@ -632,12 +632,10 @@ Partial Module ModMain
         End If
         'ADD ACTIVE FOOTING
         n_pl = 0
-        If EnableOnlyTrench Then n_pl = 3 'trench only
 
         Try
-            ' In trench-only mode the code skips top nodes 3, 4 and 5 and addresses every later
-            ' group 3 lower. Footings move from node 6 to 3, buildings from 7 to 4, surcharges
-            ' from 8 to 5 and plan items from 9 to 6.
+            ' n_pl stays 0 in every edition, so footings are top node 6, buildings 7, surcharges 8
+            ' and plan items 9, as in the tree shown.
             j = 6 - n_pl
             If UpdateALL Or UpdateItem1 = 7 Then
 
