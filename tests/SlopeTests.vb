@@ -41,8 +41,6 @@ Public Class SlopeTests
     Public Sub SimpleSlope_CriticalSurfaceFS_AndStrongerSoilIsSafer()
         Dim W As DeepMainElegant = TestProject.MainWindow(2)
         Dim Accepted As Boolean
-        ' The shared window as a user finds it: a dialog of an earlier test may have left it disabled.
-        W.Enabled = True
         TestUi.PressWithDialog(Of FRM_SlopeOptions)(W.RBTN_Slope_Options, Sub(F)
                                                                              TestUi.Press(F.BTNOk)
                                                                              Accepted = Not F.Visible

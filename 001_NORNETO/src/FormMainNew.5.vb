@@ -1627,6 +1627,9 @@ Partial Public Class FormMainNew
 
                     End Try
                     DeepCommandManager.ResetAllCommand()
+                    UpdateTreeAll = False
+                    UpdateTreeItem = 7
+                    UpdateGenTreeNow = True
                 End If
             ElseIf DeepCommandManager.IsActive("PushAddBuilding") Then
                 myCommand = MTXT_Command.Text
@@ -1639,6 +1642,9 @@ Partial Public Class FormMainNew
                         ' On failure the command stays active.
                         AddNewBuilding(Xcur, MZ, nWall)
                         DeepCommandManager.ResetAllCommand()
+                        UpdateTreeAll = False
+                        UpdateTreeItem = 8
+                        UpdateGenTreeNow = True
                     Catch ex1 As Exception
                         Exit Sub
                     End Try
