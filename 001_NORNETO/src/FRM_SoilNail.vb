@@ -149,10 +149,11 @@ Public Class FRM_SoilNail
         Try
             Dim x1 As Double = CDbl(TXT_X.Text), z1 As Double = CDbl(TXT_Z.Text)
             Dim x2 As Double = CDbl(TXT_X2.Text), z2 As Double = CDbl(TXT_Z2.Text)
-            Dim L As Double = Math.Round(Math.Sqrt((x1 - x2) ^ 2 + (z1 - z2) ^ 2), 3)
+            Dim Lexact As Double = Math.Sqrt((x1 - x2) ^ 2 + (z1 - z2) ^ 2)
+            Dim L As Double = Math.Round(Lexact, 3)
             TXT_Ltotal.Text = L
             TXT_Lfix.Text = L - CDbl(TXT_Lfree.Text)
-            If L > 0 Then TXT_Angle.Text = Math.Round(Math.Acos((x1 - x2) / Math.Sqrt((x1 - x2) ^ 2 + (z1 - z2) ^ 2)) * 180 / Math.PI, 3)
+            If L > 0 Then TXT_Angle.Text = Math.Round(Math.Acos((x1 - x2) / Lexact) * 180 / Math.PI, 3)
         Catch ex As Exception
         End Try
     End Sub
