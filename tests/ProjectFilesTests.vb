@@ -51,6 +51,7 @@ Public Class ProjectFilesTests
             TestUi.AnswerDialogs(F)
             TypeCommand(View, "SAVE RESULTS")
             Assert.True(IO.File.Exists(F))
+            Assert.Contains("* Results file for " & ModMain.DesignSections.Length & " design sections", IO.File.ReadAllText(F))
             ModMain.DesignSections(0).Stages(0).IsCalculated = False
             Threading.Thread.Sleep(1100) ' a later time than the results' own, so the open asks
             TestUi.AnswerDialogs(F)
@@ -146,7 +147,8 @@ Public Class ProjectFilesTests
         End Try
     End Sub
 
-    ' J52: Help > Check for Updates against the local update list: newer version, same version, no server.
+    ' J52: Help > Check for Updates against the local update list (9.1): new edition (8.158 to 9.1 is the step of
+    ' 9.058 to 10.0), newer version, same version, no server.
     <Fact>
     Public Sub CheckForUpdates()
         Dim W = TestProject.MainWindow(1)
@@ -175,16 +177,18 @@ Public Class ProjectFilesTests
             ModMain.ReadSettingsFromFile(False)
             Threading.Thread.Sleep(1500)
             TestUi.Messages.Clear()
-            TestUi.Press(W.Button2)
-            ModMain.MyVersion = 9.1
-            TestUi.Press(W.Button2)
+            For Each V As Double In {8.158, 9.058, 9.1}
+                ModMain.MyVersion = V
+                TestUi.Press(W.Button2)
+            Next
             Server.Kill()
             Server.WaitForExit()
             TestUi.Press(W.Button2)
             Threading.Thread.Sleep(500)
             Application.DoEvents()
             Dim M As String = String.Join("|", TestUi.Messages)
-            Assert.Contains("New Version Exists", M)
+            Assert.Contains("New Edition Exists: A new edition 9.1 of Trench", M)
+            Assert.Contains("New Version Exists: A new version 9.1", M)
             Assert.Contains("9.1 of Trench is the latest version", M)
             Assert.Contains("could not be read from 127.0.0.1:" & Port, M)
         Finally

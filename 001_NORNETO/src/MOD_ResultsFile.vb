@@ -182,8 +182,7 @@ CloseAndContinue:
             PG.Refresh()
 
             i = DS.GetUpperBound(0)
-            ' i is the upper bound, so three sections are reported as 2.
-            MyLN = MyLN & "* Results file for " & i & _
+            MyLN = MyLN & "* Results file for " & (i + 1) & _
                         " design sections (Version " & My.Application.Info.Version.ToString() & ")" & vbCrLf
             ' OpenFile matches this line exactly against "* Version:" & D & MyVersion, so any
             ' change to its format stops every file from loading.

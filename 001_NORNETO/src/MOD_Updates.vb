@@ -74,7 +74,7 @@ Module MOD_Updates
                     wwwAD = webAddress
 
 
-                    If difF >= 1 And Cdiff > 0 Then
+                    If Cdiff > 0 Then
                         MSG = "A new edition " & versionValue & " of " & myS & " that can be purchased exists." & vbCrLf
                         MSG = MSG & "Please visit www.vendor.example"
                         MsgBox(MSG, , "DEEP: New Edition Exists")
