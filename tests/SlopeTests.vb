@@ -49,6 +49,29 @@ Public Class SlopeTests
         Assert.True(Accepted And W.Enabled)
         TestUi.Press(W.BTN_Stage_Add)
         Assert.Equal(1, ModMain.DesignSections(0).Stages.GetUpperBound(0))
+        ' The slope module switched on in the section view's command box, Slope stability ticked on
+        ' the ribbon in both stages and the ribbon's Calculate All: once the stage 0 tab is picked, the
+        ' section list shows the lowest critical FS of the stages (the slope runs before the envelopes).
+        Dim View As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)
+        View.MTXT_Command.Text = "ENABLE SLOPE ITEMS"
+        GetType(Control).GetMethod("OnKeyDown", TestProject.AllInstance).Invoke(View.MTXT_Command, New Object() {New KeyEventArgs(Keys.Enter)})
+        For St As Integer = 0 To 1
+            View.TBC_Stages.SelectedIndex = St
+            Application.DoEvents()
+            TestUi.Press(W.CHK_Slope_Use)
+        Next
+        ModMain.Calc_Message = ""
+        TestUi.Press(W.btnCalcAll)
+        Dim Limit As Date = Now.AddMinutes(3)
+        While Not ModMain.Calc_Message.Contains("END DESIGN SECTION") And Now < Limit
+            Threading.Thread.Sleep(50)
+            Application.DoEvents()
+        End While
+        View.TBC_Stages.SelectedIndex = 0
+        Application.DoEvents()
+        Dim St0 As Stage = ModMain.DesignSections(0).Stages(0), St1 As Stage = ModMain.DesignSections(0).Stages(1)
+        Assert.True(St0.SlopeStabIsCalculated And St1.SlopeStabIsCalculated)
+        Assert.Equal(CStr(Math.Round(Math.Min(St0.SLPcrit.FSrot, St1.SLPcrit.FSrot), 3)), W.LST_Sections.Items(0).SubItems(3).Text)
 
         Dim DS As DesignSection = SimpleSlope()
         Dim FS1 As Double = CriticalFS(DS)

@@ -7,8 +7,8 @@
     ''' surcharge and footing stresses, the driving and resisting pressures, the wall and support
     ''' solution and the toe and basal safety factors (CalculateStage), the interaction of two
     ''' walls, the non-linear spring engine where the section asks for it, the structural checks of
-    ''' wall and supports, Clough displacements and settlements, the envelopes, slope and trench
-    ''' stability, cost, statistics and the post-analysis warnings.
+    ''' wall and supports, Clough displacements and settlements, slope stability, the envelopes,
+    ''' trench stability, cost, statistics and the post-analysis warnings.
     ''' tbStatus collects the log (newest text first, as the routines below write it) and tbStatus0
     ''' receives the start/end line of every stage. STR_ConnectionID is not used by the analysis.
     ''' </summary>
@@ -293,7 +293,7 @@
         '8. Clough displacements and settlements (one soil code: after the spring solution)
         If CodeList.Count = 1 Then CALCALL_CloughAndSettlements(DS, nWalls, tempSoils, tempUserCode, UseCustomLineMode, MySpaceS)
 
-        '9. Envelopes of the wall and of the support reactions
+        '9. Global (slope) stability and the envelopes of the wall and of the support reactions
         DS.IsCalculated = True
         IsCalculated = True
         '   with automatic design of the wall, the required sections replace the walls
@@ -308,6 +308,20 @@
                 End Try
             Next
         End If
+        '   global (slope) stability of the stages that ask for it, before the envelopes: they
+        '   take the section's FS slope, the lowest of the stages, from the critical surfaces
+        Dim Slope As New MOD_SlopeStabl.SlidingSurface
+        For i = 0 To nLast
+            If DS.Stages(i).AnalyzeSlopeStability And EnableSlopeItems Then
+                Try
+                    CALCALL_Message(tbStatus, "Slope stability, stage " & i & vbCrLf)
+                    Slope.CalculateForOneStage(i, DS, tbStatus)
+                Catch ex As Exception
+                    DS.Stages(i).SlopeStabIsCalculated = False
+                    MOD_ScratchWriter.MyScratch.WriteMSG("Slope stability of stage " & i & " failed: " & ex.Message)
+                End Try
+            End If
+        Next
         For w = 0 To nWalls
             Try
                 Calculate_Menvelope(DS.MyWall(w), DS)
@@ -328,21 +342,7 @@
         Catch ex As Exception
         End Try
 
-        '10. Global (slope) stability of the stages that ask for it
-        Dim Slope As New MOD_SlopeStabl.SlidingSurface
-        For i = 0 To nLast
-            If DS.Stages(i).AnalyzeSlopeStability And EnableSlopeItems Then
-                Try
-                    CALCALL_Message(tbStatus, "Slope stability, stage " & i & vbCrLf)
-                    Slope.CalculateForOneStage(i, DS, tbStatus)
-                Catch ex As Exception
-                    DS.Stages(i).SlopeStabIsCalculated = False
-                    MOD_ScratchWriter.MyScratch.WriteMSG("Slope stability of stage " & i & " failed: " & ex.Message)
-                End Try
-            End If
-        Next
-
-        '11. Trench (slurry panel) stability of the combinations set on this section
+        '10. Trench (slurry panel) stability of the combinations set on this section
         If MOD_SlurryTrench.EnableTrench Then
             Try
                 Dim AnyComb As Boolean = False
@@ -357,7 +357,7 @@
             End Try
         End If
 
-        '12. Cost estimate and construction schedule
+        '11. Cost estimate and construction schedule
         For i = 0 To nLast
             If DS.Stages(i).UseCost Then
                 Try
@@ -380,7 +380,7 @@
             End Try
         End If
 
-        '13. Statistics: confidence levels of the statistical runs
+        '12. Statistics: confidence levels of the statistical runs
         If DS.STAT_Use And UseConventional Then
             Try
                 CALC_ConfidenceLevels(DS.Stages, DS.MyWall(0), DS.Supports, DS.STAT_Confidence, DS)
@@ -388,7 +388,7 @@
             End Try
         End If
 
-        '14. Summary of all sections and the warnings of this one
+        '13. Summary of all sections and the warnings of this one
         Try
             GlobalResultSummary.Reset(GlobalResultSummary, GeneralInfo)
             GlobalResultSummary.ExamineDesignSections(GlobalResultSummary, DesignSections, GeneralInfo)
