@@ -116,9 +116,10 @@ Public Class ReportsTests
         Assert.Contains("North pit", Text)
     End Sub
 
-    ' Issue 27: two design sections analysed; the report dialog's Export to Word (file chosen in
-    ' its save dialog) writes one document: the cover with the project's name, each section's
-    ' heading and pieces with its maximum moment, page breaks between. A folder that does not
+    ' Issue 27: File > New, a second design section added (Add), both analysed; the report
+    ' dialog's Export to Word (file chosen in its save dialog) writes one document: the cover with
+    ' the project's name, each section's heading and chapters with its maximum moment, page
+    ' breaks between (J45: a section the program makes is in the report). A folder that does not
     ' exist gives the program's error message and no file.
     <Fact>
     Public Sub ReportDialog_ExportToWord_TwoSections()
@@ -135,8 +136,7 @@ Public Class ReportsTests
         DS.Water(0).Zexc(0) = DS.MyWall(0).Top - 1000
         DS.ProjectInfo.Name = "Harbour Road"
         ModMain.DesignSections(0) = DS
-        ReDim Preserve ModMain.DesignSections(1)
-        MOD_DesignSections.Copy_DesignSection(ModMain.DesignSections(0), ModMain.DesignSections(1), True, True, True, True, True, True, True, True, True, True)
+        TestUi.Press(Window.btnDesignSectionAdd)
         Dim Names() As String = {"North pit", "South pit"}
         Dim Cuts() As Double = {10, 15}
         For k As Integer = 0 To 1
@@ -155,6 +155,12 @@ Public Class ReportsTests
         Assert.StartsWith("{\rtf1", Text)
         Assert.Contains("Harbour Road", Text)
         Assert.True(Text.IndexOf("North pit") < Text.IndexOf("South pit") And Text.IndexOf("North pit") > 0)
+        ' Each section's heading (the report texts' heading block), then its own chapters.
+        Dim At As Integer = 0
+        For k As Integer = 0 To 1
+            At = Text.IndexOf("Design section " & k & ": " & Names(k), At + 1)
+            Assert.True(At > 0 And Text.IndexOf(Reports.lstr(378), At + 1) > At)
+        Next
         Assert.True(System.Text.RegularExpressions.Regex.Matches(Text, "\\page\b").Count >= 2)
         For k As Integer = 0 To 1
             Dim M As Double = 0
@@ -209,6 +215,11 @@ Public Class ReportsTests
         Assert.Contains(vbLf & Reports.lstr(472) & vbLf & vbLf & Reports.lstr(475) & " | DS: 0 | " & vbLf & "M stg0 (", Text)
         Assert.Contains(vbLf & Reports.lstr(503) & vbLf & vbLf & Reports.lstr(475) & " | DS: 0 | " & vbLf & "V stg0 (", Text)
         Assert.Contains(vbLf & Reports.lstr(474) & vbLf & vbLf & Reports.lstr(475) & " | DS: 0 | " & vbLf & "Rmax Stage 0 (", Text)
+        ' The section's chapters once each (J45: its detail band laid out once): stage and slope
+        ' assumptions.
+        For Each Title As String In {Reports.lstr(378), Reports.lstr(19)}
+            Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(Text, "^" & System.Text.RegularExpressions.Regex.Escape(Title) & "$", System.Text.RegularExpressions.RegexOptions.Multiline).Count)
+        Next
     End Sub
 
     ' Presses the button and returns the text of the preview's pages (a table row's cells

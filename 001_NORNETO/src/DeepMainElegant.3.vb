@@ -110,6 +110,7 @@ Partial Public Class DeepMainElegant
         DS(0).PARATIE_Iterations = 40
         DS(0).DoNotPerformStructuralDesign = False
         DS(0).ExamineHighSeismicReinfRequire = False
+        DS(0).IncludeInReport = True
         'Reset Everything Else
         Try
             DS(0).Supports = Nothing

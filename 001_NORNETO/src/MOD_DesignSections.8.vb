@@ -56,6 +56,7 @@ Partial Module MOD_DesignSections
             DS2.CopyParatieDirectory = DS1.CopyParatieDirectory
             DS2.DoNotPerformStructuralDesign = DS1.DoNotPerformStructuralDesign
             DS2.ExamineHighSeismicReinfRequire = DS1.ExamineHighSeismicReinfRequire
+            DS2.IncludeInReport = DS1.IncludeInReport
 
             ' Load combination choice is copied only on request, so the target can keep its own.
             If CopyLoadCombinationsB Then

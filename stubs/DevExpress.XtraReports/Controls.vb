@@ -336,6 +336,8 @@ Namespace DevExpress.XtraReports.UI
             Me.owner = owner
         End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As Band)
+            ' As in the real library, a band the report already holds is not added again.
+            If item IsNot Nothing AndAlso Contains(item) Then Exit Sub
             If item IsNot Nothing Then item.Owner = owner
             MyBase.InsertItem(index, item)
         End Sub
