@@ -155,11 +155,12 @@ Public Class ReportsTests
         Assert.StartsWith("{\rtf1", Text)
         Assert.Contains("Harbour Road", Text)
         Assert.True(Text.IndexOf("North pit") < Text.IndexOf("South pit") And Text.IndexOf("North pit") > 0)
-        ' Each section's heading (the report texts' heading block), then its own chapters.
+        ' Each section's heading (the report texts' heading block), then its own chapters and stage tables.
         Dim At As Integer = 0
         For k As Integer = 0 To 1
             At = Text.IndexOf("Design section " & k & ": " & Names(k), At + 1)
             Assert.True(At > 0 And Text.IndexOf(Reports.lstr(378), At + 1) > At)
+            Assert.True(Text.IndexOf(ModMain.DesignSections(k).MyWall(0).Name & " Stage: 0", At + 1) > At)
         Next
         Assert.True(System.Text.RegularExpressions.Regex.Matches(Text, "\\page\b").Count >= 2)
         For k As Integer = 0 To 1

@@ -229,6 +229,7 @@ Partial Module MOD_DesignSections
                 End Try
                 CopyStage_Surfaces(DS1.Stages(I), DS2.Stages(I), False)
                 CopyStage_Methods(DS1.Stages(I), DS2.Stages(I), CopySoilCodeOptionsB, True, True)
+                DS2.Stages(I).IncludeInReport = DS1.Stages(I).IncludeInReport
             Next
 
             ' Right-side stages are copied only when the right wall is used and more than one wall
