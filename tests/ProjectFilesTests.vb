@@ -49,26 +49,19 @@ Public Class ProjectFilesTests
         Try
             TestUi.Messages.Clear()
             TestUi.AnswerDialogs(F)
-            TypeCommand(View, "SAVE RESULTS")
+            TestUi.TypeCommand(View, "SAVE RESULTS")
             Assert.True(IO.File.Exists(F))
             Assert.Contains("* Results file for " & ModMain.DesignSections.Length & " design sections", IO.File.ReadAllText(F))
             ModMain.DesignSections(0).Stages(0).IsCalculated = False
             Threading.Thread.Sleep(1100) ' a later time than the results' own, so the open asks
             TestUi.AnswerDialogs(F)
             TestUi.AnswerYes()
-            TypeCommand(View, "OPEN RESULTS")
+            TestUi.TypeCommand(View, "OPEN RESULTS")
             Assert.True(ModMain.DesignSections(0).Stages(0).IsCalculated)
             Assert.Equal("Note: Results Saved: Results Saved|Note: Results Retrieved: Results Retrieved", String.Join("|", TestUi.Messages))
         Finally
             Try : IO.File.Delete(F) : Catch : End Try
         End Try
-    End Sub
-
-    ' Types a command in the section view's command box and presses Enter.
-    Private Shared Sub TypeCommand(ByVal View As FormMainNew, ByVal Command As String)
-        View.MTXT_Command.Text = Command
-        GetType(Control).GetMethod("OnKeyDown", TestProject.AllInstance).Invoke(View.MTXT_Command, New Object() {New KeyEventArgs(Keys.Enter)})
-        Application.DoEvents()
     End Sub
 
     ' File > Open of a text file that is no project gets the program's message.

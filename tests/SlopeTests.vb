@@ -53,8 +53,7 @@ Public Class SlopeTests
         ' the ribbon in both stages and the ribbon's Calculate All: once the stage 0 tab is picked, the
         ' section list shows the lowest critical FS of the stages (the slope runs before the envelopes).
         Dim View As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)
-        View.MTXT_Command.Text = "ENABLE SLOPE ITEMS"
-        GetType(Control).GetMethod("OnKeyDown", TestProject.AllInstance).Invoke(View.MTXT_Command, New Object() {New KeyEventArgs(Keys.Enter)})
+        TestUi.TypeCommand(View, "ENABLE SLOPE ITEMS")
         For St As Integer = 0 To 1
             View.TBC_Stages.SelectedIndex = St
             Application.DoEvents()

@@ -33,6 +33,13 @@ Public Module TestUi
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Types a command in the section view's command box and presses Enter.</summary>
+    Public Sub TypeCommand(ByVal View As FormMainNew, ByVal Command As String)
+        View.MTXT_Command.Text = Command
+        GetType(Control).GetMethod("OnKeyDown", TestProject.AllInstance).Invoke(View.MTXT_Command, New Object() {New KeyEventArgs(Keys.Enter)})
+        Application.DoEvents()
+    End Sub
+
     ' Plays the dialog of type T once it is shown (a timer on the same thread), then presses
     ' Button on the main window; the dialog is closed if Play left it open.
     Public Sub PressWithDialog(Of T As Form)(ByVal Button As Control, ByVal Play As Action(Of T))
