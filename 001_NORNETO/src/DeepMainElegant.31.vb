@@ -47,14 +47,21 @@
             Dim response = MsgBox(sMessage, MsgBoxStyle.YesNo, sTitle)
             If response = vbYes Then
                 MoveDesignSection(DesignSections, iCur, iDown)
-                ' Each view keeps its section index, so its tab takes the name of the section now there.
-                For Each T As TabPage In TabControlDesignSection.TabPages
-                    If tabFormHash.ContainsKey(T) Then T.Text = DesignSections(tabFormHash(T).nSectionCur).Name
-                Next
+                RenameSectionTabs()
                 UpdateGenTreeNow = True
                 Me.Invalidate()
             End If
         End If
+    End Sub
+
+    ''' <summary>
+    ''' After a section has moved: each view keeps its section index, so its tab takes the name
+    ''' of the section now there.
+    ''' </summary>
+    Private Sub RenameSectionTabs()
+        For Each T As TabPage In TabControlDesignSection.TabPages
+            If tabFormHash.ContainsKey(T) Then T.Text = DesignSections(tabFormHash(T).nSectionCur).Name
+        Next
     End Sub
 
     ''' <summary>

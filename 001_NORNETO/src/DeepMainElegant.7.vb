@@ -392,10 +392,7 @@ Partial Public Class DeepMainElegant
             Dim response = MsgBox(sMessage, MsgBoxStyle.YesNo, sTitle)
             If response = vbYes Then
                 MoveDesignSection(DesignSections, iCur, iUp)
-                ' Each view keeps its section index, so its tab takes the name of the section now there.
-                For Each T As TabPage In TabControlDesignSection.TabPages
-                    If tabFormHash.ContainsKey(T) Then T.Text = DesignSections(tabFormHash(T).nSectionCur).Name
-                Next
+                RenameSectionTabs()
                 UpdateGenTreeNow = True
                 Me.Invalidate()
             End If
