@@ -37,12 +37,14 @@ Public Class EnginesTests
     End Function
 
     ' Spring-model engine (ParatieFiles\wgen, PMain, ppara stand-in): CalculateALL writes the
-    ' .d, runs the three programs and reads the .XYE back: every stage gets wall displacements
+    ' .d (US units: the wall from 100 down to 40 ft at X 0; the tieback not modelled as a wire),
+    ' runs the three programs and reads the .XYE back: every stage gets wall displacements
     ' and moments, the tieback its force from the stage it is added; a deeper last cut gives a
     ' larger tieback force and moment in that stage.
     <Fact>
     Public Sub SpringModel_ThreeStagesWithTieback_ResultsFromTheEngine_FollowTheCut()
-        TiebackModel(6)
+        TiebackModel(6, 1)
+        ModMain.Tiebacks(0).UseWire = False
         ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
         Dim DS As DesignSection = ModMain.DesignSections(0)
         Assert.True(IO.File.Exists(MOD_PARATIE.PARATIE_TemporaryDirectory & "DS0.XYE"))
@@ -56,7 +58,8 @@ Public Class EnginesTests
         Dim M6 As Double = AnalysisTests.MaxAbs(DS.MyWall(0).M, 2)
         Assert.True(F6 > Math.Abs(DS.Supports(0).Fx(1)) And Math.Abs(DS.Supports(0).Fx(1)) > 0)
 
-        TiebackModel(8)
+        TiebackModel(8, 1)
+        ModMain.Tiebacks(0).UseWire = False
         ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
         DS = ModMain.DesignSections(0)
         Assert.True(DS.Stages(2).SpringIsCalculated)

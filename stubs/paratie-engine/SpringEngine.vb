@@ -2,12 +2,14 @@
 ' ParatieFiles\wgen.exe, PMain.exe and ppara.exe; the build copies this one program under the
 ' three names and it acts by the name it was started as. It does NOT solve what the real engine
 ' solves (no soil springs, no elasto-plastic iterations, no water, loads or soil changes): it
-' only reads the .d the program writes and gives every number by this simple rule:
-'   * nodes every "delta" from the wall top to its bottom ("wall" line);
-'   * load: earth pressure at rest on the side of the higher ground of the step ("geom zL zR"),
+' only reads the .d the program writes, of it only the wall Leftwall (its "wall" and "BEAM"
+' lines and the "geom" lines after "setwall Leftwall"), and gives every number by this rule:
+'   * nodes every "delta" from the wall top to its bottom ("wall Leftwall X bottom top side");
+'   * load: earth pressure at rest on the side of the higher ground of the step ("geom": the two
+'     grounds, the left first when the wall line's side is 1, the right first when it is -1),
 '     p(z) = K0 x sigma_v(z), sigma_v from the first unit weight of each layer ("Ldata",
 '     "weight", "atrest"), acting from that ground down to the lower ground (the excavation);
-'   * each support added so far ("ADD SPL_n"; elevation = 4th word of its "SPL_n" line) takes
+'   * each support added so far ("ADD SPL_n"; elevation = 4th word of its first "SPL_n" line) takes
 '     the load between the mid-points to its neighbours (the top one from the higher ground,
 '     the lowest one down to the excavation);
 '   * moment and shear by statics from the top down to the excavation; below it the moment
@@ -77,6 +79,7 @@ Module SpringEngine
 
     Private Function Solve(ByVal Lines() As String) As String
         Dim Top, Bot, Delta, E, T As Double
+        Dim LeftFirst As Boolean = True, OnLeft As Boolean = True
         Delta = 0.5 : E = 1 : T = 1
         Dim LayerTop As New List(Of Double), LayerW As New List(Of Double), LayerK0 As New List(Of Double)
         Dim Mats As New Dictionary(Of String, Double)(StringComparer.OrdinalIgnoreCase)
@@ -87,18 +90,19 @@ Module SpringEngine
             If w.Length = 0 Then Continue For
             Select Case w(0).ToLowerInvariant()
                 Case "delta" : Delta = Num(w(1))
-                Case "wall" : Top = Num(w(2)) : Bot = Num(w(3))
+                Case "wall" : If w(1) = "Leftwall" Then Top = Num(w(4)) : Bot = Num(w(3)) : LeftFirst = Num(w(5)) > 0
+                Case "setwall" : OnLeft = w(1) = "Leftwall"
                 Case "ldata" : LayerTop.Add(Num(w(2))) : LayerW.Add(0) : LayerK0.Add(0.5)
                 Case "weight" : LayerW(LayerW.Count - 1) = Num(w(1))
                 Case "atrest" : LayerK0(LayerK0.Count - 1) = Num(w(1))
                 Case "material", "mate" : If w.Length > 2 Then Mats(w(1)) = Num(w(2))
-                Case "beam" : If Mats.ContainsKey(w(5)) Then E = Mats(w(5))
-                    T = Num(w(6))
+                Case "beam" : If w(2) = "Leftwall" And Mats.ContainsKey(w(5)) Then E = Mats(w(5))
+                    If w(2) = "Leftwall" Then T = Num(w(6))
                 Case "step" : StepGeom.Add(New Double() {Top, Top}) : StepAdd.Add(New List(Of String))
-                Case "geom" : If StepGeom.Count > 0 Then StepGeom(StepGeom.Count - 1) = New Double() {Num(w(1)), Num(w(2))}
+                Case "geom" : If StepGeom.Count > 0 And OnLeft Then StepGeom(StepGeom.Count - 1) = If(LeftFirst, New Double() {Num(w(1)), Num(w(2))}, New Double() {Num(w(2)), Num(w(1))})
                 Case "add" : If StepAdd.Count > 0 Then StepAdd(StepAdd.Count - 1).Add(w(1).ToUpperInvariant())
                 Case Else
-                    If w.Length > 3 AndAlso w(1).ToUpperInvariant().StartsWith("SPL_") Then SupName.Add(w(1).ToUpperInvariant()) : SupZ.Add(Num(w(3)))
+                    If w.Length > 3 AndAlso w(1).ToUpperInvariant().StartsWith("SPL_") AndAlso Not SupName.Contains(w(1).ToUpperInvariant()) Then SupName.Add(w(1).ToUpperInvariant()) : SupZ.Add(Num(w(3)))
             End Select
         Next
         Dim EI As Double = E * T * T * T / 12
