@@ -66,15 +66,20 @@ Public Class EnginesTests
 
     ' Concrete checker (cavr\caver.exe stand-in): CalculateALL writes the concrete wall's .CIN
     ' and .ACT under the concrete code, runs the checker and reads every stage's ratios back from
-    ' its .RAT; bars of twice the diameter give a smaller ratio.
+    ' its .RAT; bars of twice the diameter give a smaller ratio. With the wall's axial load on (all
+    ' stages), its .COU envelope gives the wall below the tieback, in compression, nearly the moment
+    ' capacity of the unloaded top.
     <Fact>
     Public Sub ConcreteChecker_WallRatiosFromTheRAT_FollowTheBars()
         TiebackModel(6)
+        TestUi.AnswerYes()
+        TestUi.Press(ModMain.MyMainForm.CHK_IncludeAxial)
         ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
         Dim DS As DesignSection = ModMain.DesignSections(0)
         Assert.True(IO.File.Exists(MOD_Caver.CaverTempFilesDirectory & "0-WL0.RAT"))
         Dim R1 As Double = AnalysisTests.MaxAbs(DS.MyWall(0).StressCheck, 2)
         Assert.True(R1 > 0 And R1 < 100)
+        Assert.True(DS.MyWall(0).MultL(20, 2) > 0.98 * DS.MyWall(0).MultL(0, 2))
 
         TiebackModel(6)
         DS = ModMain.DesignSections(0)

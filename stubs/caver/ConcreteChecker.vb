@@ -17,8 +17,9 @@
 '     ratios of its points.
 ' caver <job> -b 128 <code>   writes <job>.RAT (two header lines, then one block per element in
 ' the order of the "includi" ranges: 15 lines with "pstaff", 9 without; ratios in columns 17-24,
-' capacities (N) in columns 33-44) and <job>.COU (the N-M envelope of the same rule: straight lines
-' from the axial capacities, Nu in compression and As fy in tension, to the bending capacity at
+' capacities (N) in columns 33-44, those of lines 3-5 of a circle's 15 in columns 20-31) and
+' <job>.COU (the N-M envelope of the same rule: straight lines from the axial capacities, Nu in
+' compression (negative N, as in the .ACT) and As fy in tension, to the bending capacity at
 ' N = 0). The code is ignored.
 Module ConcreteChecker
     Private ReadOnly Inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
@@ -31,8 +32,8 @@ Module ConcreteChecker
         Return d.ToString(Format, Inv).PadLeft(Width)
     End Function
 
-    Private Function Line(ByVal Label As String, ByVal Ratio As Double, ByVal Capacity As Double) As String
-        Return Label.PadRight(16).Substring(0, 16) & Fld(Math.Min(Ratio, 999), 8, "0.0000") & "        " & Fld(Capacity, 12, "0.000E+00")
+    Private Function Line(ByVal Label As String, ByVal Ratio As Double, ByVal Capacity As Double, Optional ByVal Circle As Boolean = False) As String
+        Return (Label.PadRight(16).Substring(0, 16) & Fld(Math.Min(Ratio, 999), 8, "0.0000") & "        ").Substring(0, If(Circle, 19, 32)) & Fld(Capacity, 12, "0.000E+00")
     End Function
 
     Function Main(ByVal Args() As String) As Integer
@@ -109,9 +110,9 @@ Module ConcreteChecker
                 Rat.Append(Line("ELEM " & e, 0, 0) & vbCrLf)
                 If HasShear Then
                     Rat.Append(Line("N M V", A(0), A(1) * 1000) & vbCrLf)
-                    Rat.Append(Line("VRD CONCRETE", 0, Vc) & vbCrLf)
-                    Rat.Append(Line("VRD STIRRUPS I", 0, Vu) & vbCrLf)
-                    Rat.Append(Line("VRD STIRRUPS J", 0, Vu) & vbCrLf)
+                    Rat.Append(Line("VRD CONCRETE", 0, Vc, IsCircle) & vbCrLf)
+                    Rat.Append(Line("VRD STIRRUPS I", 0, Vu, IsCircle) & vbCrLf)
+                    Rat.Append(Line("VRD STIRRUPS J", 0, Vu, IsCircle) & vbCrLf)
                     Rat.Append(Line("RATIO SHEAR", RatioV, 0) & vbCrLf)
                     Rat.Append(Line("RATIO N M", RatioM, 0).Substring(0, 32) & Fld(Ashear, 8, "0.00000") & vbCrLf)
                     For k As Integer = 1 To 8
@@ -140,7 +141,7 @@ Module ConcreteChecker
             Dim t As Double = 2 * Math.PI * k / 100
             Dim s As Double = Math.Abs(Math.Cos(t)) + Math.Abs(Math.Sin(t))
             Dim Mk As Double = If(Math.Sin(t) >= 0, MuPos, MuNeg) * Math.Sin(t) / s
-            Dim Nk As Double = If(Math.Cos(t) >= 0, Nu, -Nt) * Math.Cos(t) / s
+            Dim Nk As Double = If(Math.Cos(t) >= 0, -Nt, Nu) * Math.Cos(t) / s
             Cou.Append((k + 1).ToString().PadRight(6) & Fld(Nk, 13, "0.0000E+00") & " " & Fld(Mk, 13, "0.0000E+00") & vbCrLf)
         Next
         Cou.Append("END" & vbCrLf)
