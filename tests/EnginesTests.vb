@@ -87,13 +87,14 @@ Public Class EnginesTests
 
     ' Steel checker (stlw\steelw.exe stand-in): CalculateALL writes the soldier pile wall's .STW
     ' and .ACT under a steel code, runs the checker and reads every stage's ratios and moment
-    ' capacities back from its .ERT; the larger HEB400 gives a smaller ratio and a larger capacity.
+    ' capacities back from its .ERT; the larger HEB400 gives a smaller ratio and a larger capacity,
+    ' and a US project gets the HEB300's moment capacity in kip ft.
     <Fact>
     Public Sub SteelChecker_SoldierPileRatiosFromTheERT_FollowTheSection()
-        Dim R(1), Mu(1) As Double
-        Dim Sections() As String = {"HEB300", "HEB400"}
-        For k As Integer = 0 To 1
-            TiebackModel(6)
+        Dim R(2), Mu(2) As Double
+        Dim Sections() As String = {"HEB300", "HEB400", "HEB300"}
+        For k As Integer = 0 To 2
+            TiebackModel(6, If(k = 2, 1, 2))
             Dim DS As DesignSection = ModMain.DesignSections(0)
             DS.MyWall(0).WallType = 0
             DS.MyWall(0).UseReinforcement = False
@@ -109,6 +110,7 @@ Public Class EnginesTests
         Assert.True(R(0) > 0 And R(0) < 100)
         Assert.True(R(1) < R(0) And R(1) > 0)
         Assert.True(Mu(1) > Mu(0) And Mu(0) > 0)
+        Assert.True(Math.Abs(Mu(2) * 1.356 / Mu(0) - 1) < 0.01)
     End Sub
 
 End Class

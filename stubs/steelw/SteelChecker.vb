@@ -16,9 +16,9 @@
 ' starts with a line HEAD, five header lines, then for each pair of action points (the I and J
 ' positions of one wall node) two records of five lines: the data line (point number at columns
 ' 17-24, M and N in 8-character fields from column 33), a blank line, the line with the shear
-' ratio at columns 25-32 and the ratio at columns 41-48, the moment capacity x 1,000,000 and the
-' shear capacity x 1,000 at columns 29-48; the block ends with ENDCHECK (no zone records). The
-' .ACT is the one named by "FILE ACTIONS=", in the current folder the caller sets.
+' ratio at columns 25-32 and the ratio at columns 41-48, the moment capacity in kN m x 1,000,000
+' and the shear capacity in kN x 1,000 at columns 29-48; the block ends with ENDCHECK (no zone
+' records). The .ACT is the one named by "FILE ACTIONS=", in the current folder the caller sets.
 ' The code argument is ignored.
 Module SteelChecker
     Private ReadOnly Inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
@@ -39,7 +39,7 @@ Module SteelChecker
     Function Main(ByVal Args() As String) As Integer
         If Args.Length < 1 Then Return 1
         Dim Job As String = Args(0).Replace("\"c, IO.Path.DirectorySeparatorChar)
-        Dim FyUnit As Double = 1000 ' kN/m2 per MPa
+        Dim FyUnit As Double = 1000, MUnit As Double = 1, FUnit As Double = 1 ' kN/m2 per MPa; kN m and kN per capacity unit
         Dim ActFile As String = Job & ".ACT"
         Dim Shapes As New Dictionary(Of String, Dictionary(Of String, Double))
         Dim ShapeType As New Dictionary(Of String, String)
@@ -60,7 +60,7 @@ Module SteelChecker
         For Each L As String In StwLines
             Dim U As String = L.ToUpperInvariant()
             If U.StartsWith("UNITS") And U.Contains("KIP") Then
-                FyUnit = 20.885 ' kip/ft2 per MPa
+                FyUnit = 20.885 : MUnit = 1.3558 : FUnit = 4.4482 ' kip/ft2 per MPa; kN m per kip ft, kN per kip
             ElseIf U.StartsWith("FILE ACTIONS=") Then
                 ActFile = L.Substring(13).Trim() ' in the current folder, set by the caller
             ElseIf U.StartsWith("SHAPE ") Then
@@ -135,8 +135,8 @@ Module SteelChecker
                 Ert.Append("POINT".PadRight(16) & Fld(k + 1, 8, "0") & "        " & Fld(M, 8, "0.00") & Fld(M, 8, "0.00") & Fld(M, 8, "0.00") & Fld(N, 8, "0.00") & Fld(N, 8, "0.00") & Fld(N, 8, "0.00") & vbCrLf)
                 Ert.Append(" " & vbCrLf)
                 Ert.Append("RATIOS".PadRight(24) & Fld(Math.Min(RatioV, 999), 8, "0.0000") & "        " & Fld(Math.Min(Ratio, 999), 8, "0.0000") & vbCrLf)
-                Ert.Append("MP x 1000000".PadRight(28) & Fld(Math.Round(Mp * 1000000), 20, "0") & vbCrLf)
-                Ert.Append("VP x 1000".PadRight(28) & Fld(Math.Round(Vp * 1000), 20, "0") & vbCrLf)
+                Ert.Append("MP x 1000000".PadRight(28) & Fld(Math.Round(Mp * MUnit * 1000000), 20, "0") & vbCrLf)
+                Ert.Append("VP x 1000".PadRight(28) & Fld(Math.Round(Vp * FUnit * 1000), 20, "0") & vbCrLf)
             Next
             Ert.Append("ENDCHECK " & E(0) & vbCrLf)
         Next
