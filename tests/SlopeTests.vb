@@ -47,11 +47,14 @@ Public Class SlopeTests
                                                                              If F.Visible Then TestUi.Press(F.BTNCancel)
                                                                          End Sub)
         Assert.True(Accepted And W.Enabled)
+        Dim Wl As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
+        ModMain.AddNewTieback(ModMain.DesignSections(0).Supports, Wl.X, Wl.Top - 2, Wl.X + 10, Wl.Top - 6, 5, ModMain.Tiebacks(0), 0, 0, -1, 0)
         TestUi.Press(W.BTN_Stage_Add)
         Assert.Equal(1, ModMain.DesignSections(0).Stages.GetUpperBound(0))
         ' The slope module switched on in the section view's command box, Slope stability ticked on
         ' the ribbon in both stages and the ribbon's Calculate All: once the stage 0 tab is picked, the
-        ' section list shows the lowest critical FS of the stages (the slope runs before the envelopes).
+        ' section list shows the lowest critical FS of the stages (the slope runs before the envelopes)
+        ' and, J36, the tieback's largest |R| / S of this run (the support envelopes run before the wall's).
         Dim View As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)
         TestUi.TypeCommand(View, "ENABLE SLOPE ITEMS")
         For St As Integer = 0 To 1
@@ -71,6 +74,8 @@ Public Class SlopeTests
         Dim St0 As Stage = ModMain.DesignSections(0).Stages(0), St1 As Stage = ModMain.DesignSections(0).Stages(1)
         Assert.True(St0.SlopeStabIsCalculated And St1.SlopeStabIsCalculated)
         Assert.Equal(CStr(Math.Round(Math.Min(St0.SLPcrit.FSrot, St1.SLPcrit.FSrot), 3)), W.LST_Sections.Items(0).SubItems(3).Text)
+        Dim SP As Support = ModMain.DesignSections(0).Supports(0)
+        Assert.Equal(CStr(Math.Round(Math.Max(Math.Abs(SP.Fx(0)), Math.Abs(SP.Fx(1))) / SP.S, 1)), W.LST_Sections.Items(0).SubItems(2).Text)
 
         Dim DS As DesignSection = SimpleSlope()
         Dim FS1 As Double = CriticalFS(DS)

@@ -293,7 +293,7 @@
         '8. Clough displacements and settlements (one soil code: after the spring solution)
         If CodeList.Count = 1 Then CALCALL_CloughAndSettlements(DS, nWalls, tempSoils, tempUserCode, UseCustomLineMode, MySpaceS)
 
-        '9. Global (slope) stability and the envelopes of the wall and of the support reactions
+        '9. Global (slope) stability and the envelopes of the support reactions and of the wall
         DS.IsCalculated = True
         IsCalculated = True
         '   with automatic design of the wall, the required sections replace the walls
@@ -322,6 +322,11 @@
                 End Try
             End If
         Next
+        Try
+            ResetSupportInactiveReactions(DS)
+            If nSP >= 0 Then Calculate_RsupportEnvelopes(DS.Supports, DS)
+        Catch ex As Exception
+        End Try
         For w = 0 To nWalls
             Try
                 Calculate_Menvelope(DS.MyWall(w), DS)
@@ -332,11 +337,6 @@
             Catch ex As Exception
             End Try
         Next
-        Try
-            ResetSupportInactiveReactions(DS)
-            If nSP >= 0 Then Calculate_RsupportEnvelopes(DS.Supports, DS)
-        Catch ex As Exception
-        End Try
         Try
             If DS.WallElements IsNot Nothing Then DS.WallElements(0).SetEnvelopes(DS.WallElements, DS)
         Catch ex As Exception
