@@ -10,18 +10,23 @@ Public Class MainEventsTests
         GetType(DeepMainElegant).GetMethod(Name, TestProject.AllInstance).Invoke(W, New Object() {Sender, E})
     End Sub
 
-    ' Issue 18: a result toggle switches its DrawMyResults slot (moments, 8), an analysis-option
-    ' toggle writes its design-section flag (Auto_SoikKo_Paratie), and Enter in a number box
-    ' stores the typed value (allowable long-term crack width).
+    ' Issue 18: a result toggle switches its DrawMyResults slot (moments, 8; J42: Global, 18, the
+    ' slot of the critical slip surface the section view draws), an analysis-option toggle writes
+    ' its design-section flag (Auto_SoikKo_Paratie), and Enter in a number box stores the typed
+    ' value (allowable long-term crack width).
     <Fact>
     Public Sub RibbonControls_WriteTheFlagOrFieldTheyShow()
         Dim W As DeepMainElegant = TestProject.MainWindow(1)
-        Dim OldSlot As Boolean = ModMain.DrawMyResults(8)
+        Dim OldSlot As Boolean = ModMain.DrawMyResults(8), OldSlope As Boolean = ModMain.DrawMyResults(18)
         Try
             ModMain.DrawMyResults(8) = False
             W.RBTN_Results_WallM.Pressed = True
             Raise(W, "RBTN_Results_WallM_Click", W.RBTN_Results_WallM, EventArgs.Empty)
             Assert.True(ModMain.DrawMyResults(8))
+            ModMain.DrawMyResults(18) = False
+            W.RBTN_Results_Global.Pressed = True
+            Raise(W, "RBTN_Results_Global_Click", W.RBTN_Results_Global, EventArgs.Empty)
+            Assert.True(ModMain.DrawMyResults(18))
 
             ModMain.DesignSections(0).Auto_SoikKo_Paratie = False
             W.TOG_AdjustKoWithFR.Pressed = True
@@ -34,6 +39,7 @@ Public Class MainEventsTests
             Assert.Equal(0.35, ModMain.DesignSections(0).Crack_AllowWidth_LongTerm)
         Finally
             ModMain.DrawMyResults(8) = OldSlot
+            ModMain.DrawMyResults(18) = OldSlope
         End Try
     End Sub
 

@@ -17,7 +17,8 @@ Partial Public Class DeepMainElegant
     ''' drawing code reads (FormMainNew.3.vb, MODwater.2.vb): 11 total head, 12 pore pressure,
     ''' 15 FS on total vertical stress, 16 FS on effective vertical stress, 17 uplift FS; the
     ''' stage time (start, end, duration) is slot 22 (ModMain.24.vb, Draw_StageTime). The
-    ''' global-result and global-contour switches use the free slots 33 and 34.
+    ''' global-result and global-contour switches use the slope slots (ModMain.24.vb, ModMain.112.vb):
+    ''' 18 critical slip surface and its FS, 19 FS shading and grid over all trial centres.
     ''' </summary>
     Public Enum ResultType As Integer
         Head = 11
@@ -26,8 +27,8 @@ Partial Public Class DeepMainElegant
         SVsurfE = 16
         FS = 17
         ShowCostTime = 22
-        ShowGlobalResults = 33
-        ShowGlobalContours = 34
+        ShowGlobalResults = 18
+        ShowGlobalContours = 19
     End Enum
 
     ''' <summary>Option pages of FRM_QuickCalcOptions (its OptionSelect argument).</summary>
