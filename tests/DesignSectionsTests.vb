@@ -106,7 +106,8 @@ Public Class DesignSectionsTests
     End Sub
 
     ' J9: Up and Down swap two sections and each tab then shows the name of the section its view
-    ' holds, so Edit Section on the first tab after the move renames the section of that tab.
+    ' holds, so Edit Section on the first tab after the move renames the section of that tab;
+    ' MOVE DS 0 TO 2, typed in the section view's command box with three sections, likewise.
     <Fact>
     Public Sub RibbonMoveSection_TabsShowTheMovedSections()
         Dim W As DeepMainElegant = TestProject.MainWindow(2)
@@ -123,6 +124,9 @@ Public Class DesignSectionsTests
         Assert.Equal(New String() {"North", "Base model"}, W.TabControlDesignSection.TabPages.Cast(Of TabPage)().Select(Function(T) T.Text).ToArray())
         Answering(Sub() TestUi.Press(W.btnMoveDown), "Yes")
         Assert.Equal(New String() {"Base model", "North"}, W.TabControlDesignSection.TabPages.Cast(Of TabPage)().Select(Function(T) T.Text).ToArray())
+        TestUi.Press(W.btnDesignSectionAdd)
+        TestUi.TypeCommand(W.tabFormHash(W.TabControlDesignSection.SelectedTab), "MOVE DS 0 TO 2")
+        Assert.Equal(New String() {"New Section 2", "North", "Base model"}, W.TabControlDesignSection.TabPages.Cast(Of TabPage)().Select(Function(T) T.Text).ToArray())
     End Sub
 
     ' Runs Body (a press that opens the program's dialogs) answering its message boxes with the

@@ -58,7 +58,7 @@
     ''' After a section has moved: each view keeps its section index, so its tab takes the name
     ''' of the section now there.
     ''' </summary>
-    Private Sub RenameSectionTabs()
+    Friend Sub RenameSectionTabs()
         For Each T As TabPage In TabControlDesignSection.TabPages
             If tabFormHash.ContainsKey(T) Then T.Text = DesignSections(tabFormHash(T).nSectionCur).Name
         Next

@@ -571,6 +571,7 @@ Partial Public Class FormMainNew
                     LineName = myCommand.Substring(nLineIs + 2, myCommand.Length - nLineIs - 2)
                     Stage = CInt(LineName)
                     MoveDesignSection(DesignSections, Section, Stage)
+                    MyMainForm.RenameSectionTabs()
                     UpdateGenTreeNow = True
                     ' DESPROJ follows the two sections involved: with 2 and 5 as above, a DESPROJ
                     ' of 2 becomes 5 and a DESPROJ of 5 becomes 2.
