@@ -217,8 +217,8 @@ Public Class ReportsTests
         Assert.Contains(vbLf & Reports.lstr(503) & vbLf & vbLf & Reports.lstr(475) & " | DS: 0 | " & vbLf & "V stg0 (", Text)
         Assert.Contains(vbLf & Reports.lstr(474) & vbLf & vbLf & Reports.lstr(475) & " | DS: 0 | " & vbLf & "Rmax Stage 0 (", Text)
         ' The section's chapters once each (J45: its detail band laid out once): stage and slope
-        ' assumptions.
-        For Each Title As String In {Reports.lstr(378), Reports.lstr(19)}
+        ' assumptions, and the two titles of the basics-and-units chapter.
+        For Each Title As String In {Reports.lstr(378), Reports.lstr(19), Reports.ReportContent.getBlock("BasicUnits", "title_1"), Reports.ReportContent.getBlock("BasicUnits", "title_2")}
             Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(Text, "^" & System.Text.RegularExpressions.Regex.Escape(Title) & "$", System.Text.RegularExpressions.RegexOptions.Multiline).Count)
         Next
     End Sub
