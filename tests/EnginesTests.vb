@@ -9,8 +9,6 @@ Public Class EnginesTests
     ' the right, all by the spring (non-linear) method.
     Friend Shared Function TiebackModel(ByVal Hexc As Double, Optional ByVal UnitSystem As Integer = 2) As DesignSection
         Dim W As DeepMainElegant = TestProject.MainWindow(UnitSystem)
-        MOD_PARATIE.PARATIE_FOLDER = ModMain.ParentDirectory & "ParatieFiles\"
-        ExamineTemporaryFileDirectory()
         TestUi.Press(W.BTN_Stage_Add)
         TestUi.Press(W.BTN_Stage_Add)
         Dim DS As DesignSection = ModMain.DesignSections(0)

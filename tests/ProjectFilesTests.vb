@@ -40,7 +40,6 @@ Public Class ProjectFilesTests
     <Fact>
     Public Sub SaveAndOpenResults()
         Dim W = TestProject.MainWindow(1)
-        MOD_PARATIE.PARATIE_FOLDER = ModMain.ParentDirectory & "ParatieFiles\"
         ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
         Assert.True(ModMain.DesignSections(0).Stages(0).IsCalculated)
         Dim View As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)

@@ -28,6 +28,9 @@ Public Module TestProject
             Dim Dir As String = IO.Path.GetDirectoryName(GetType(TestProject).Assembly.Location)
             If Not Dir.EndsWith("\") Then Dir = Dir & "\"
             ModMain.ParentDirectory = Dir
+            ' The spring-model engine's folder beside the program, and the temporary files folders.
+            MOD_PARATIE.PARATIE_FOLDER = Dir & "ParatieFiles\"
+            ExamineTemporaryFileDirectory()
             ReDim Preserve MOD_SoilCodes.GeneralCodeModes(3)
             Dim GCM As New GeneralCodeMode
             GCM.SetDefault(MOD_SoilCodes.GeneralCodeModes)
