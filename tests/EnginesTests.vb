@@ -4,9 +4,9 @@ Public Class EnginesTests
         TestUi.Start()
     End Sub
 
-    ' A project from the shown main window (metric, or US in ft when asked): two soils, the default wall, one tieback
-    ' 1.5 m below the top and three stages (Add Stage on the ribbon) cut 2, 4 and Hexc m on
-    ' the right, all by the spring (non-linear) method.
+    ' A project from the shown main window (metric, or US in ft when asked): two soils, the
+    ' default wall, one tieback 1.5 m below the top and three stages (Add Stage on the ribbon)
+    ' cut 2, 4 and Hexc m on the right, all by the spring (non-linear) method.
     Friend Shared Function TiebackModel(ByVal Hexc As Double, Optional ByVal UnitSystem As Integer = 2) As DesignSection
         Dim W As DeepMainElegant = TestProject.MainWindow(UnitSystem)
         TestUi.Press(W.BTN_Stage_Add)
