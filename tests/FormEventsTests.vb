@@ -96,4 +96,36 @@ Public Class FormEventsTests
             End Sub)
     End Sub
 
+    ' J27, issue 54: the ribbon's Wizard on the shown window. A click on a wall type keeps it
+    ' checked and its group's other unchecked, and enables the soldier-pile list; Finish with no
+    ' section is refused; the section picked goes into the wall with its name and the wall's steel.
+    <Fact>
+    Public Sub J27_Wizard_SoldierPileSection_GivesTheWallItsSteel()
+        RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(2)
+                Dim Clicked As Boolean = False, Refused As Boolean = False
+                TestUi.PressWithDialog(Of FRM_Wizard)(W.RBTN_Wizard,
+                    Sub(F)
+                        TestUi.Press(F.RB_SheetPile)
+                        TestUi.Press(F.RB_SoldierPile)
+                        Clicked = F.RB_SoldierPile.Checked And Not F.RB_SheetPile.Checked And F.CBX_SoldierPile1.Enabled
+                        F.CBX_SoldierPile1.Text = ""
+                        For i As Integer = 0 To F.TBC_Wizard.TabCount
+                            TestUi.Press(F.BTN_Next)
+                        Next
+                        Refused = F.Visible
+                        F.CBX_SoldierPile1.SelectedIndex = F.CBX_SoldierPile1.FindStringExact("HEB300")
+                        TestUi.Press(F.BTN_Next)
+                    End Sub)
+                Assert.True(Clicked)
+                Assert.True(Refused)
+                Assert.True(W.Enabled)
+                Dim MyW As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
+                Assert.Equal("HEB300", MyW.Beam.Section)
+                Assert.Equal(MyW.FySteel, MyW.Beam.Fy)
+                Assert.Equal(MyW.Esteel, MyW.Beam.E)
+            End Sub)
+    End Sub
+
 End Class

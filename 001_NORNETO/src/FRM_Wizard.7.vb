@@ -302,6 +302,10 @@ Partial Public Class FRM_Wizard
         Try
             Dim MyBM As SteelBeam
             If GetSteelBeamFromDataBaseNew(MyDES, MyBM, ModMain.ReadMetricSteelMemberDatabase, GeneralInfo.UnitSystem, True) Then
+                ' As the wall dialog: the section's name and the wall's steel strength and modulus
+                MyBM.Section = MyBM.DES
+                MyBM.Fy = MyW1.FySteel
+                MyBM.E = MyW1.Esteel
                 MyW1.Beam = MyBM
             End If
         Catch ex As Exception

@@ -367,7 +367,10 @@ Namespace Elegant.Ui
 
         Protected Overrides Sub OnClick(e As EventArgs)
             If Not Checked Then Checked = True
+            ' Mono's base OnClick turns Checked over when AutoCheck is off: with it on, a checked button stays checked
+            AutoCheck = True
             MyBase.OnClick(e)
+            AutoCheck = False
         End Sub
 
         Protected Overrides Sub OnCheckedChanged(e As EventArgs)
