@@ -91,6 +91,7 @@ Partial Module Reports
                 ' rows read below map directly onto this bitmap and the wall lines up with the
                 ' elevation axis.
                 g.DrawImage(CriticalAngleBmp, 250, 0)
+                CriticalAngleBmp.Dispose()
 
                 'Display wall graphics
 
@@ -148,13 +149,16 @@ Partial Module Reports
                 'BUILD THE XTRA REPORT
                 With builder
                     ' This appends a 60 px title block below the composed bitmap.
-                    .addImage(0, Utils.insertInfoRectangle(src, "Critical wedge angles vs. elevation graph", GeneralInfo.Engineer, GeneralInfo.Company, Utils.infoRectOwner, Utils.infoRectVersion, MyProjectFilename, Date.Now.ToShortDateString))
+                    .addImage(0, Utils.insertInfoRectangle(src, "Critical wedge angles vs. elevation graph", GeneralInfo.Engineer, GeneralInfo.Company, Utils.infoRectOwner, Utils.infoRectVersion, MyProjectFilename, DrawDate.ToShortDateString))
                 End With
                 Return builder.getReport()
             Catch exc As Exception
                 ' Any drawing failure returns Nothing. addSubreport skips Nothing, so the section
                 ' simply drops out.
                 Return Nothing
+            Finally
+                g.Dispose()
+                criticalAngleGraph.Dispose()
             End Try
             
         End Function
@@ -388,12 +392,12 @@ Partial Module Reports
         End Function
 
         Public Shared Sub writeImageToXML(ByRef bmp As Bitmap, ByRef xml As Xml.XmlTextWriter)
-            Dim img As Image = Image.FromHbitmap(bmp.GetHbitmap)
             Dim ms As New System.IO.MemoryStream
             ' Saved as uncompressed BMP before Base64 encoding.
-            img.Save(ms, System.Drawing.Imaging.ImageFormat.Bmp)
-            Dim byteArr As Byte() = ms.GetBuffer
+            bmp.Save(ms, System.Drawing.Imaging.ImageFormat.Bmp)
+            Dim byteArr As Byte() = ms.ToArray
             xml.WriteBase64(byteArr, 0, byteArr.Length)
+            ms.Dispose()
         End Sub
 
         Public Shared Function insertInfoRectangle(ByRef bmp As Bitmap, ByRef title As String, ByRef author As String, ByRef company As String, ByRef owner As String, ByRef version As String, ByRef fileName As String, ByRef time As String) As Bitmap
@@ -454,6 +458,11 @@ Partial Module Reports
             ' The title is centred between x = rw and x = w - rh, e.g. at x 375 for a 700 px
             ' image.
             g.DrawString(title, ft, Brushes.Black, CInt((rw + (w - rh)) / 2) - CInt(g.MeasureString(title, ft).Width / 2), h - bh + 8)
+            ft.Dispose()
+            fs.Dispose()
+            f.Dispose()
+            pen.Dispose()
+            g.Dispose()
 
             Return b
         End Function
