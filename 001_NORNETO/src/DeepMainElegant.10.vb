@@ -136,11 +136,9 @@ Partial Public Class DeepMainElegant
         On Error Resume Next
         ' Stage 0's UseSprings picks which calculated flag counts, for every stage.
         If DS.Stages(0).UseSprings Then
-            If DS.Stages(iST).SpringIsCalculated = True Then
-                tempBconventional = True
-            End If
+            tempBconventional = (DS.Stages(iST).SpringIsCalculated = True)
         Else
-            If DS.Stages(iST).IsCalculated Then tempBconventional = True
+            tempBconventional = (DS.Stages(iST).IsCalculated = True)
         End If
         ' Seepage results need the stage's Water(0).Mode to be 3, the conventional result present,
         ' and a calculated flow net.
