@@ -54,7 +54,7 @@ Partial Public Class DeepMainElegant
                 FutureStages = True
             End If
             If CHK_UseWall.Items.Count > 1 Then
-                If CHK_UseWall.GetItemCheckState(0) = CheckState.Checked And CHK_UseWall.GetItemCheckState(0) = CheckState.Checked Then
+                If CHK_UseWall.GetItemCheckState(0) = CheckState.Checked And CHK_UseWall.GetItemCheckState(1) = CheckState.Checked Then
                     CurWall = 2
                 End If
             End If
@@ -123,7 +123,7 @@ Partial Public Class DeepMainElegant
                 FutureStages = True
             End If
             If CHK_UseWall.Items.Count > 1 Then
-                If CHK_UseWall.GetItemCheckState(0) = CheckState.Checked And CHK_UseWall.GetItemCheckState(0) = CheckState.Checked Then
+                If CHK_UseWall.GetItemCheckState(0) = CheckState.Checked And CHK_UseWall.GetItemCheckState(1) = CheckState.Checked Then
                     CurWall = 2
                 End If
             End If
@@ -175,7 +175,7 @@ Partial Public Class DeepMainElegant
                 FutureStages = True
             End If
             If CHK_UseWall.Items.Count > 1 Then
-                If CHK_UseWall.GetItemCheckState(0) = CheckState.Checked And CHK_UseWall.GetItemCheckState(0) = CheckState.Checked Then
+                If CHK_UseWall.GetItemCheckState(0) = CheckState.Checked And CHK_UseWall.GetItemCheckState(1) = CheckState.Checked Then
                     CurWall = 2
                 End If
             End If
