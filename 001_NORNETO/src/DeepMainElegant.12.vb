@@ -453,7 +453,7 @@ Partial Public Class DeepMainElegant
                 Count = Count + 1
             End If
         Next
-        If Count >= 0 Then
+        If Count > 0 Then
             Dim FrmDiagram As New FRM_ResultDiagram_new(15, nDesignSection, DesignSections(nDesignSection).StageCur, nWINDEX)
             FrmDiagram.Show()
         Else
@@ -479,7 +479,7 @@ Partial Public Class DeepMainElegant
                 Count = Count + 1
             End If
         Next
-        If Count >= 0 Then
+        If Count > 0 Then
             Dim FrmDiagram As New FRM_ResultDiagram_new(16, nDesignSection, DesignSections(nDesignSection).StageCur, nWINDEX)
             FrmDiagram.Show()
         Else
