@@ -215,8 +215,13 @@ Partial Public Class DeepMainElegant
         Try
 
             ' The current stage is passed both as the start stage and as the last argument, and
-            ' the last Stages index bounds the range. This form is not disposed here.
+            ' the last Stages index bounds the range. This form is disposed right after it is built.
             Dim myForm As FRM_StageCoord = New FRM_StageCoord(nStage, nMyParentIndex, DesignSections(nMyParentIndex).Stages.GetUpperBound(0), nStage)
+            Try
+                myForm.Dispose()
+            Catch ex As Exception
+
+            End Try
 
         Catch ex As Exception
 
