@@ -130,10 +130,11 @@ Partial Public Class DeepMainElegant
     End Sub
 
     ''' <summary>
-    ''' PressedChanged fires on both press and release, and this handler applies method 6 in either
-    ''' case.
+    ''' PressedChanged fires on both press and release, and this handler applies method 6 only on
+    ''' press.
     ''' </summary>
     Private Sub RBTM_EQ_WoodManual_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RBTM_EQ_WoodManual.PressedChanged
+        If Not RBTM_EQ_WoodManual.Pressed Then Exit Sub
         TLST_EQMethod_Select(6, RBTM_EQ_WoodManual.Name.ToString)
         Dim myText As String
         If LangNumber = 1 Then
