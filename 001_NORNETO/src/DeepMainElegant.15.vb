@@ -51,8 +51,8 @@ Partial Public Class DeepMainElegant
         bForceReset = False
 
         'strange/crazy joke of the centurie... (needed for Elegant.Ui environment)
-        RibbonDrop_SCODE.SmallImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, RBTM_SCODE_ITA3.SmallImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
-        RibbonDrop_SCODE.LargeImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, RBTM_SCODE_ITA3.LargeImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
+        RibbonDrop_SCODE.SmallImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, RBTM_SCODE_ITA5.SmallImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
+        RibbonDrop_SCODE.LargeImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, RBTM_SCODE_ITA5.LargeImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
 
         '--------------------------------
         'CALL UPPER PROTOCOL OF ANALYSIS
