@@ -216,7 +216,7 @@ Partial Public Class DeepMainElegant
 
     ''' <summary>
     ''' AddDisable and tb go straight to Enabled. Code mode enables group 29 and disables group 54;
-    ''' without it the reverse holds. The add items follow AllowUserToDeleteAddDS only in code mode,
+    ''' without it both are enabled. The add items follow AllowUserToDeleteAddDS only in code mode,
     ''' and delete always stays enabled.
     ''' </summary>
     Private Sub EnableSetCodeModeItems(ByVal UseCodeMode As Object, ByVal CodeModeIndex As Object)
@@ -228,10 +228,10 @@ Partial Public Class DeepMainElegant
         ' If the lookup throws, both groups end up disabled and the add items stay enabled.
         Try
             If UseCodeMode = True Then
-                AddDisable = False
 
                 tb = False
                 DeleteDisable = GeneralCodeModes(CodeModeIndex).AllowUserToDeleteAddDS
+                AddDisable = True
             Else
                 AddDisable = True
                 tb = True
