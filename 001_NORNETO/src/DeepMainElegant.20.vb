@@ -214,7 +214,7 @@ Partial Public Class DeepMainElegant
             hOLD = TXT_mElastic.Text
             ' The value has a lower limit of 1, so typing 0.4 or -3 stores 1.
             hOLD = Math.Max(hOLD, 1)
-            If hOLD = DesignSections(uc1).Stages(i).mElasticLoads Then
+            If hOLD = DesignSections(uc1).Stages(SrcStep).mElasticLoads Then
                 ' This early return also skips ExamineAllLinks and the redraw.
                 Exit Sub
             End If
