@@ -51,7 +51,7 @@ Partial Public Class DeepMainElegant
 
 
             Me.BTN_SLP_RAD_OPT.DefaultLargeImage = sender.DefaultLargeImage        ' updates button's large view picture to selected image in group
-            Me.BTN_SLP_RAD_OPT.DefaultSmallImage = sender.DefaultLargeImage        ' updates button's small group view picture to selected image
+            Me.BTN_SLP_RAD_OPT.DefaultSmallImage = sender.DefaultSmallImage        ' updates button's small group view picture to selected image
 
         Catch ex As Exception
 
