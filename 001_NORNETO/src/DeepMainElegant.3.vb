@@ -362,12 +362,13 @@ Partial Public Class DeepMainElegant
                     DS(0).Stages(0).SurfaceR(k).Y = 0
                 Next
 
+                Dim ZrefSurface As Double = DS(0).Surfaces(0).Pz(0)
                 For k = 0 To DS(0).Surfaces.GetUpperBound(0)
 
                     ' The loop bound comes from Px while only Pz is written, so every surface
                     ' needs Pz at least as long as Px.
                     For nt = 0 To DS(0).Surfaces(k).Px.GetUpperBound(0)
-                        DS(0).Surfaces(k).Pz(nt) += -DS(0).Surfaces(0).Pz(0)
+                        DS(0).Surfaces(k).Pz(nt) += -ZrefSurface
                     Next
                 Next
 
