@@ -90,6 +90,7 @@ Partial Public Class DeepMainElegant
                 Catch ex As Exception
                 End Try
             End If
+            FRM.Dispose()
 
         Catch ex As Exception
         End Try
@@ -314,6 +315,11 @@ Partial Public Class DeepMainElegant
                                 DesignSections(i).LinkIndex = 0
                             End If
 
+                        Next
+                        For i = 0 To nCur - 1
+                            If DesignSections(i).LinkIndex > nCur Then
+                                DesignSections(i).LinkIndex -= 1
+                            End If
                         Next
                         ReDim Preserve DesignSections(0 To N1 - 1)
                         LST_Sections.SelectedIndices.Clear()
