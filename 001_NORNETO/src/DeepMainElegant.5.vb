@@ -102,6 +102,8 @@ Partial Public Class DeepMainElegant
         Dim imIndex As Integer
         Try
             Dim TT As String = TreeElType.ToUpper
+            Typ_Str = TR.SelectedNode.Text
+            imIndex = TR.SelectedNode.ImageIndex
             Select Case TT
 
                 Case "ST"
