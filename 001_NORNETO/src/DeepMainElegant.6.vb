@@ -234,6 +234,7 @@ Partial Public Class DeepMainElegant
                         If Ns.GetUpperBound(0) > 0 And Footings.GetUpperBound(0) >= 0 Then
                             Dim FOOTING As New FRM_Footing(1, Ns(1), MODprojectInfo.GeneralInfo.UnitSystem, ModMain.DesignSections(ModMain.nDesignSection).StageCur, False, 0, 0, 0, ModMain.nDesignSection)
                             Try
+                                FOOTING.Dispose()
                             Catch ex As Exception
                             End Try
 
