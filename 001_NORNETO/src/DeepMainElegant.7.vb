@@ -80,6 +80,8 @@ Partial Public Class DeepMainElegant
                         DesignSections(nCurDS).MyInfo = DesignSections(nCurDS).ProjectInfo
                     Catch ex As Exception
                     End Try
+                Else
+                    MNU_UseRightWall.Pressed = True
                 End If
 
             End If
@@ -178,6 +180,7 @@ Partial Public Class DeepMainElegant
             ' bHasItems starts False. The update loop below acts only if it is True after the wall
             ' form is built.
             FRM_DataInput = New FRM_Wall(False, 0, bHasItems)
+            Try : FRM_DataInput.Dispose() : Catch ex As Exception : End Try
 
             Try
                 For i = 0 To DesignSections.GetUpperBound(0)
@@ -218,26 +221,31 @@ Partial Public Class DeepMainElegant
     End Sub
     Private Sub btnMaterials_Click(sender As Object, e As EventArgs) Handles btnMaterialConcrete.Click, SPLT_Materials.ButtonClick
         Dim FRM_DataInput As New FRM_StructuralMaterials(0, 1, False)
+        Try : FRM_DataInput.Dispose() : Catch ex As Exception : End Try
         Try : Update_TreeALL(TREE_ALL, True, 24, True) : Catch ex As Exception : End Try
         Me.Invalidate()
     End Sub
     Private Sub btnReinforcementSteel_Click(sender As Object, e As EventArgs) Handles btnReinforcementSteel.Click
         Dim FRM_DataInput As New FRM_StructuralMaterials(0, 2, False)
+        Try : FRM_DataInput.Dispose() : Catch ex As Exception : End Try
         Try : Update_TreeALL(TREE_ALL, True, 24, True) : Catch ex As Exception : End Try
         Me.Invalidate()
     End Sub
     Private Sub btnSteel_Click(sender As Object, e As EventArgs) Handles btnSteel.Click
         Dim FRM_DataInput As New FRM_StructuralMaterials(0, 0, False)
+        Try : FRM_DataInput.Dispose() : Catch ex As Exception : End Try
         Try : Update_TreeALL(TREE_ALL, True, 24, True) : Catch ex As Exception : End Try
         Me.Invalidate()
     End Sub
     Private Sub btnTimber_Click(sender As Object, e As EventArgs) Handles btnMaterialTimber.Click
         Dim FRM_DataInput As New FRM_StructuralMaterials(0, 4, False)
+        Try : FRM_DataInput.Dispose() : Catch ex As Exception : End Try
         Try : Update_TreeALL(TREE_ALL, True, 24, True) : Catch ex As Exception : End Try
         Me.Invalidate()
     End Sub
     Private Sub btnUserMat_Click(sender As Object, e As EventArgs) Handles btnMaterialUser.Click
         Dim FRM_DataInput As New FRM_StructuralMaterials(0, 3, False)
+        Try : FRM_DataInput.Dispose() : Catch ex As Exception : End Try
         Try : Update_TreeALL(TREE_ALL, True, 24, True) : Catch ex As Exception : End Try
         Me.Invalidate()
     End Sub
@@ -265,6 +273,7 @@ Partial Public Class DeepMainElegant
         Dim bHasItems As Boolean, nCurDS As Integer
         ' Wall index 0 is the first wall.
         Dim FRM_DataInput As New FRM_QuickWall(nDesignSection, 0, bHasItems, False)
+        Try : FRM_DataInput.Dispose() : Catch ex As Exception : End Try
         nCurDS = nDesignSection
         nCurDS = GetMyDSparent(DesignSections, nCurDS)
         ' The checks run in order: stages, stage points, support lengths, then surface and layers.
