@@ -192,8 +192,9 @@ Partial Public Class DeepMainElegant
             RBTN_Results_Tables.Pressed = False
 
             frmResults.ShowDialog()
+            frmResults.Dispose()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
