@@ -502,7 +502,9 @@ Public Class FRM_3DAnchors
                 Select Case STR3D(N).N1
                     Case N1 : CBX_WS1_N.SelectedIndex = 0
                     Case N2 : CBX_WS1_N.SelectedIndex = 1
-                    Case Else : CBX_WS1_N.SelectedIndex = 0
+                    Case Else
+                        CBX_WS1_N.SelectedIndex = 0
+                        If STR3D(N).UseWale1 Then STR3D(N).N1 = N1
                 End Select
                 IsUpdating = False
 
@@ -572,7 +574,9 @@ Public Class FRM_3DAnchors
                 Select Case STR3D(N).N2
                     Case N1 : CBX_WS2_N.SelectedIndex = 0
                     Case N2 : CBX_WS2_N.SelectedIndex = 1
-                    Case Else : CBX_WS2_N.SelectedIndex = 0
+                    Case Else
+                        CBX_WS2_N.SelectedIndex = 0
+                        If STR3D(N).UseWale2 Then STR3D(N).N2 = N1
                 End Select
                 IsUpdating = False
                 ' The end-point segment is stored as soon as it changes, not only on validation.
@@ -740,13 +744,17 @@ Public Class FRM_3DAnchors
 
         End Try
     End Sub
-    Private Sub TXT_CoffVAL(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_Coff1.Validated
+    Private Sub TXT_CoffVAL(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_Coff1.Validated, TXT_Coff2.Validated
         Dim T As Double
         Dim N As Integer
         ErrorProvider1.SetError(sender, "")
         Try
             N = LST_TB.SelectedIndex
-            STR3D(N).Xoff1 = sender.text
+            If sender Is TXT_Coff2 Then
+                STR3D(N).Xoff2 = sender.text
+            Else
+                STR3D(N).Xoff1 = sender.text
+            End If
 
         Catch ex As Exception
 
