@@ -125,6 +125,7 @@ Public Class FRM_3DPerimeters
                 'in validated update TB for comboColumn items (by rows)
                 '++++++++++++++++++++++++++++++++++++++++++++++++++++++++
                 DGR.Rows.Clear()
+                .DGR.Enabled = True
 
                 .CHK_IsOpen.Checked = WP.IsOpen
 
@@ -136,7 +137,7 @@ Public Class FRM_3DPerimeters
 
                         Catch ex As Exception
                             '*********************************************************
-                            .DGR.Item(0, j).Value = "V: " & NODES(0).Name
+                            .DGR.Item(0, j).Value = "F: " & NODES(0).Name
                         End Try
 
                     Else
