@@ -234,15 +234,17 @@ Public Class FRM_3Dslabs
         Dim S As String
         Dim N As Integer
         Dim NMax As Integer
+        CBX_SUP.Items.Clear()
         Try
             NS = DS.Supports.GetUpperBound(0)
             CBX_SUP.Enabled = True
             NMax = NS
             For N = 0 To NMax
                 S = N & ": EL= " & Math.Round(DS.Supports(N).Z, 2)
+                CBX_SUP.Items.Add(S)
             Next
         Catch ex As Exception
-            CBX_SUR.Enabled = False
+            CBX_SUP.Enabled = False
         End Try
     End Sub
     Private Sub update_Slablist(ByRef S() As Slab3D)
@@ -438,13 +440,13 @@ Public Class FRM_3Dslabs
                     UpdateSupList(DesignSections(NS))
                     Try
                         N = DesignSections(NS).Supports.GetUpperBound(0)
-                        If S3D(nS3).SUR_Index > N Then
-                            S3D(nS3).SUR_Index = 0
+                        If S3D(nS3).SP_Index > N Then
+                            S3D(nS3).SP_Index = 0
                             CBX_SUP.SelectedIndex = 0
                         Else
-                            CBX_SUP.SelectedIndex = S3D(nS3).SUR_Index
+                            CBX_SUP.SelectedIndex = S3D(nS3).SP_Index
                         End If
-                        CBX_SUP.Enabled = False
+                        CBX_SUP.Enabled = True
                     Catch ex As Exception
                         CBX_SUP.Items.Clear()
                         CBX_SUP.Enabled = False
@@ -464,8 +466,8 @@ Public Class FRM_3Dslabs
         Try
             N = LST.SelectedIndex
             If N >= 0 Then
-                N1 = CBX_SUP.SelectedIndex
-                If CBX_SUP.Enabled Then S3D(N).SUR_Index = N1 Else S3D(N).SUR_Index = -1
+                N1 = CBX_SUR.SelectedIndex
+                If CBX_SUR.Enabled Then S3D(N).SUR_Index = N1 Else S3D(N).SUR_Index = -1
             End If
             CBX_SUP.Enabled = True
         Catch ex As Exception
