@@ -176,7 +176,11 @@ Public Class FRM_3DStruts
             CBX_WS1.Enabled = False
             TXT_Coff1.Enabled = False
             CBX_GNode1.Enabled = True
-            CBX_GNode1.SelectedIndex = S.N1
+            Try
+                CBX_GNode1.SelectedIndex = S.N1
+            Catch ex As Exception
+                CBX_GNode1.SelectedIndex = -1
+            End Try
         End If
         Try
             S.WL2_Index = Math.Max(S.WL2_Index, 0)
@@ -221,7 +225,11 @@ Public Class FRM_3DStruts
             CBX_WS2.Enabled = False
             TXT_Coff2.Enabled = False
             CBX_GNode2.Enabled = True
-            CBX_GNode2.SelectedIndex = S.N2
+            Try
+                CBX_GNode2.SelectedIndex = S.N2
+            Catch ex As Exception
+                CBX_GNode2.SelectedIndex = -1
+            End Try
         End If
         ' Multiple struts are offered only when both ends sit on wales.
         If S.UseWaleN1 And S.UseWaleN2 Then
@@ -422,7 +430,7 @@ Public Class FRM_3DStruts
                 GRB_Mult.Enabled = True
             Else
                 GRB_Mult.Enabled = False
-                STR3D(n).GenMultiple = False
+                If n >= 0 Then STR3D(n).GenMultiple = False
                 CHK_GenMult.Checked = False
             End If
 
@@ -447,7 +455,7 @@ Public Class FRM_3DStruts
                 CBX_GNode1.SelectedIndex = n1
             Catch ex As Exception
                 CBX_GNode1.SelectedIndex = 0
-                STR3D(n).N1 = 0
+                If n >= 0 Then STR3D(n).N1 = 0
             End Try
             CBX_WS1.Enabled = False
             CBX_WS1_N.Enabled = False
@@ -523,7 +531,7 @@ Public Class FRM_3DStruts
                 GRB_Mult.Enabled = True
             Else
                 GRB_Mult.Enabled = False
-                STR3D(n).GenMultiple = False
+                If n >= 0 Then STR3D(n).GenMultiple = False
                 CHK_GenMult.Checked = False
             End If
 
@@ -548,7 +556,7 @@ Public Class FRM_3DStruts
                 CBX_GNode2.SelectedIndex = n1
             Catch ex As Exception
                 CBX_GNode2.SelectedIndex = 0
-                STR3D(n).N2 = 0
+                If n >= 0 Then STR3D(n).N2 = 0
             End Try
 
 
@@ -607,7 +615,7 @@ Public Class FRM_3DStruts
         End Try
 
     End Sub
-    Private Sub Get_Strut(ByVal S As Strut3D)
+    Private Sub Get_Strut(ByRef S As Strut3D)
         Dim Ind1, Ind2, uI As Integer
         Try
             S.Name = TXT_Name.Text
@@ -621,6 +629,7 @@ Public Class FRM_3DStruts
             S.UseWaleN1 = False
             Ind1 = CBX_GNode1.SelectedIndex
             Ind1 = Math.Max(Ind1, 0)
+            S.N1 = Ind1
         Else
             S.UseWaleN1 = True
             uI = S.WL1_Index
@@ -636,13 +645,14 @@ Public Class FRM_3DStruts
         If RB_GenNode2.Checked Then
             S.UseWaleN2 = False
             Ind2 = CBX_GNode2.SelectedIndex
-            Ind2 = Math.Max(Ind1, 0)
+            Ind2 = Math.Max(Ind2, 0)
+            S.N2 = Ind2
         Else
             S.UseWaleN2 = True
             uI = S.WL2_Index
             uI = Math.Max(uI, 0)
-            S.N2 = WaleSegments(uI).N2
-            If CBX_WS1_N.SelectedIndex = 1 Then
+            S.N2 = WaleSegments(uI).N1
+            If CBX_WS2_N.SelectedIndex = 1 Then
                 S.N2 = WaleSegments(uI).N2
             End If
         End If
