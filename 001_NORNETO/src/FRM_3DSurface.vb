@@ -341,8 +341,10 @@ Public Class FRM_3DSurface
         Dim NW As Integer
         NW = S.WP_Index
         If NW < 0 Then NW = 0
-        If NW > WallPerimeters.GetUpperBound(0) Then NW = WallPerimeters.GetUpperBound(0)
-        CBX_WP_Index.SelectedIndex = NW
+        If WallPerimeters IsNot Nothing Then
+            If NW > WallPerimeters.GetUpperBound(0) Then NW = WallPerimeters.GetUpperBound(0)
+            CBX_WP_Index.SelectedIndex = NW
+        End If
         CHK_UseWallOffset.Checked = S.UseWallOffset
 
     End Sub
@@ -450,7 +452,7 @@ Public Class FRM_3DSurface
                         ReDim Preserve S3D(nt - 1)
                         LST.Items.RemoveAt(nP)
                         '
-                        Array_RemoveItem(iSurOriginal, nt - 1)
+                        Array_RemoveItem(iSurOriginal, nP)
                         '
                     Else
                         For i = nP To nt - 1
@@ -481,7 +483,7 @@ Public Class FRM_3DSurface
         f.Color = BTNColor.BackColor
         f.ShowDialog()
         BTNColor.BackColor = f.Color
-        S3D(nS).MyColor = BTNColor.BackColor
+        If nS >= 0 Then S3D(nS).MyColor = BTNColor.BackColor
 
     End Sub
     ''' <summary>
@@ -952,7 +954,7 @@ Public Class FRM_3DSurface
         If CHK_UseWallOffset.Checked Then
             CBX_WP_Index.Enabled = True
         Else
-            CBX_WP_Index.Enabled = True
+            CBX_WP_Index.Enabled = False
         End If
     End Sub
     Private Sub CBX_PEROnly_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_WP_Index.Validated
