@@ -42,7 +42,7 @@ Public Class FRM_3Dwizard
             CBX_Per.Enabled = True
         Catch ex As Exception
             CBX_Per.Enabled = False
-            BTNOk.Enabled = True
+            BTNOk.Enabled = False
             MsgBox("You need to have at least one perimeter available in order to generate a model", , "DEEP: Warning")
         End Try
 
@@ -321,9 +321,9 @@ Public Class FRM_3Dwizard
 
         Try
             per1 = CBX_Per.SelectedIndex
-            ' Index 0 never copies its first node into the reference point, so the default
-            ' coordinates remain.
-            If per1 >= 1 Then
+            ' Any selected perimeter, index 0 included, copies its first node into the reference
+            ' point.
+            If per1 >= 0 Then
                 ' IsVAR(0) picks the node table for the first node; variable nodes hold several
                 ' elevations and only Z(0) is used.
                 If Perimeters3D(per1).IsVAR(0) = False Then
@@ -371,11 +371,11 @@ Public Class FRM_3Dwizard
     End Sub
 
     ''' <summary>
-    ''' Throws with a message that the caller shows through ErrorProvider1. CLng rounds first, so
-    ''' "-0.4" becomes 0 and is accepted as positive.
+    ''' Throws with a message that the caller shows through ErrorProvider1. CDbl keeps the sign, so
+    ''' "-0.4" is rejected.
     ''' </summary>
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
-        Dim Test As Long
+        Dim Test As Double
         If sender.Text.Length = 0 Then
             Throw New Exception("This is a required field")
         End If
@@ -384,7 +384,7 @@ Public Class FRM_3Dwizard
             Throw New Exception("Enter a numeric value")
         End If
         If IsNumeric(tmp_string) = True Then
-            Test = CLng(sender.Text)
+            Test = CDbl(sender.Text)
             If Test < 0 Then
                 Throw New Exception("Enter a positive value")
             End If
