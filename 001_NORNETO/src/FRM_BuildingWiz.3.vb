@@ -399,7 +399,7 @@ Partial Public Class FRM_BuildingWiz
                 For nreal = 0 To DesignSections.GetUpperBound(0)
 
 
-                    nMaxSTages = Math.Max(DesignSections.GetUpperBound(0), nMaxSTages)
+                    nMaxSTages = Math.Max(DesignSections(nreal).Stages.GetUpperBound(0), nMaxSTages)
                 Next
 
                 ReDim B.IsActive(nMaxSTages)
@@ -437,7 +437,7 @@ Partial Public Class FRM_BuildingWiz
             Msg = "This action will reset current results." & vbCrLf
             Msg = Msg & "Do you want to proceed?"
 
-            Response = MsgBox(Msg, MsgBoxStyle.OkOnly, "DEEP: Results will be lost")
+            Response = MsgBox(Msg, MsgBoxStyle.OkCancel, "DEEP: Results will be lost")
 
             If Response = vbOK Then
                 Dim nStage As Integer
@@ -448,6 +448,8 @@ Partial Public Class FRM_BuildingWiz
                     IsCalculated = False
                 Next
                 GetVals = True
+            Else
+                Exit Sub
             End If
         Else
             GetVals = True
@@ -500,9 +502,8 @@ Partial Public Class FRM_BuildingWiz
         Me.BTN_WI_Color.BackColor = Me.ColorDialog1.Color
     End Sub
     ''' <summary>
-    ''' Empty, non-numeric and negative entries throw. The value is converted to Long, so fractions
-    ''' round first: "-0.4" becomes 0 and passes. A numeric string beyond the Long range, such as
-    ''' "1e30", throws an overflow error.
+    ''' Empty, non-numeric and negative entries throw. The value is converted to Double, so a
+    ''' negative fraction such as "-0.4" keeps its sign and is rejected.
     ''' </summary>
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
         If sender.Text.Length = 0 Then
@@ -516,7 +517,7 @@ Partial Public Class FRM_BuildingWiz
 
         End If
         If isnum Then
-            Dim v As Long = sender.Text
+            Dim v As Double = sender.Text
             If v < 0 Then
                 Throw New Exception("Enter a positive value")
 
