@@ -356,7 +356,7 @@ Partial Public Class FRM_COST
         C.C_WTR.Wells_INST = CDbl(TXT_Well_INST.Text)
         C.C_WTR.Wells_MAT = CDbl(TXT_Well_MAT.Text)
         C.C_WTR.Pumps_INST = CDbl(TXT_Pump_INST.Text)
-        TXT_Wells_ST_D.Text = CStr(C.C_WTR.Wells_ST_D)
+        C.C_WTR.Wells_ST_D = CDbl(TXT_Wells_ST_D.Text)
         C.C_WTR.Include_Pumps = CHK_Include_Pumps.Checked
         C.C_WTR.Include_wells = CHK_Dewater_Wells.Checked
 
@@ -397,8 +397,7 @@ Partial Public Class FRM_COST
     End Sub
 
     ''' <summary>
-    ''' Empty text throws. "0" is accepted. CLng rounds, so "-0.4" becomes 0 and passes. Text beyond
-    ''' the Long range makes CLng throw, and that message is shown instead.
+    ''' Empty text throws. "0" is accepted. Any value below zero, such as "-0.4", is rejected.
     ''' </summary>
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
         Dim S As String
@@ -410,7 +409,7 @@ Partial Public Class FRM_COST
         If Not ok Then
             Throw New Exception("Enter a numeric value")
         Else
-            Dim tot As Long = CLng(sender.Text)
+            Dim tot As Double = CDbl(sender.Text)
             If tot < 0 Then Throw New Exception("Enter a positive value")
         End If
     End Sub
