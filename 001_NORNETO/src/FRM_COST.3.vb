@@ -236,7 +236,7 @@ Partial Public Class FRM_COST
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub TXT_COSTS_WTR3_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Pumps_N.Validating
+    Private Sub TXT_COSTS_WTR3_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Pumps_Nwell.Validating
         Dim D As Double
         Try
             ValidatePositiveNumber(sender)
@@ -408,7 +408,7 @@ Partial Public Class FRM_COST
         Call Get_Cost_Data(Ctemp)
 
         Dim pppFN As String
-        Dim optionsDiv As String
+        Dim optionsDiv As String = DIVchar
 
         Try
             pppFN = ModMain.ParentDirectory + "TXTdata\DEFAULT_COST_OPTIONS.txt"
