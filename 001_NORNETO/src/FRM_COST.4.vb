@@ -71,7 +71,7 @@ Partial Public Class FRM_COST
 
     Private Sub BTN_TB_DATABASE_Click(sender As System.Object, e As System.EventArgs) Handles BTN_TB_DATABASE.Click
         Dim bOKPressed As Boolean
-        Dim frm As New FRM_Crews(0, 0, bOKPressed, nSectionCur)
+        Dim frm As New FRM_Crews(2, 0, bOKPressed, nSectionCur)
         Try
             If bOKPressed = True Then
 
