@@ -28,6 +28,7 @@ Partial Public Class FRM_COST
         MOD_COST.UpdateCurrencyListFromDB(CuRRs, MyCur_File)
 
         NN = CuRRs.GetUpperBound(0)
+        LST_Currencies.Items.Clear()
         For I = 0 To NN
             LST_Currencies.Items.Add(CuRRs(I).DES)
         Next I
@@ -359,7 +360,7 @@ Partial Public Class FRM_COST
         Me.CHK_GlobalCostMult.Checked = C.Include_MGlobal
         Me.CHK_Contigency.Checked = C.Include_Cont
         Me.CHK_ReportForLength.Checked = C.Use_Length
-        Me.CHK_UseHeader.CausesValidation = C.C_TB.Use_Header
+        Me.CHK_UseHeader.Checked = C.C_TB.Use_Header
         Select Case C.TimeType
             Case 0 : Me.RB_Time_0.Checked = True
             Case 1 : Me.RB_Time_1.Checked = True
