@@ -159,6 +159,7 @@ Partial Public Class FRM_Calculations
             i = 1
         End If
         Dim FRM As New FRM_CustomPressures(DesignSections(nDesignSection).StageCur, nDesignSection, i)
+        FRM.Dispose()
     End Sub
 
     Private Sub CBX_SoilCode_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_SoilCode.SelectedIndexChanged
