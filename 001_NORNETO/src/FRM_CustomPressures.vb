@@ -184,15 +184,14 @@ Public Class FRM_CustomPressures
     End Sub
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
         Dim ValS As String
-        Dim ValD As Long
+        Dim ValD As Double
         If sender.Text.Length = 0 Then Throw New Exception( _
         "This is a required field")
         ValS = sender.Text
         Dim IsNum As Boolean = IsNumeric(ValS)
         If (IsNum = False) Then Throw New Exception("Enter a numeric value")
         If IsNum = True Then
-            ' Assigning the text to a Long rounds any fraction before the sign test, and zero is
-            ' accepted.
+            ' The sign test uses the unrounded value, and zero is accepted.
             ValD = sender.Text
             If ValD < 0 Then Throw New Exception("Enter a positive value")
         End If
@@ -220,9 +219,8 @@ Public Class FRM_CustomPressures
             sender.text = v
             Dim s As String
             Dim Stm As Integer = TXT_Pr2.Text
-            ' The upper limit is the larger of the To box and Nstages, so From may exceed To at
-            ' this point.
-            Stm = System.Math.Max(Stm, DesignSections(nSectionCur).Nstages)
+            ' The upper limit is the smaller of the To box and Nstages, so From cannot exceed To.
+            Stm = System.Math.Min(Stm, DesignSections(nSectionCur).Nstages)
             Dim Stmin As Integer = 0
             If v < Stmin Or v > Stm Then
                 s = "Enter a stage between " & Stmin & " and " & Stm
@@ -285,10 +283,10 @@ Public Class FRM_CustomPressures
         'get only filled rows
         For i = 0 To m
             Try
-                ' Reading the cell into a String throws when it cannot be converted, so only
-                ' readable rows are counted. Rows 0 to nFilled are then copied, which assumes any
-                ' unreadable rows come last.
+                ' Reading the cells into a String throws when one cannot be converted, so only
+                ' readable rows are counted, and only those rows are copied below.
                 s = DGR.Item(i, 0)
+                s = DGR.Item(i, 1)
                 nFilled = nFilled + 1
             Catch
             End Try
@@ -308,9 +306,16 @@ Public Class FRM_CustomPressures
             ReDim yy(m)
             ReDim Pp(m)
 
-            For i = 0 To m
-                yy(i) = DGR.Item(i, 0)
-                Pp(i) = DGR.Item(i, 1)
+            Dim k As Integer = 0
+            For i = 0 To SLDATA.Rows.Count - 1
+                Try
+                    s = DGR.Item(i, 0)
+                    s = DGR.Item(i, 1)
+                    yy(k) = DGR.Item(i, 0)
+                    Pp(k) = DGR.Item(i, 1)
+                    k = k + 1
+                Catch
+                End Try
             Next i
             ' Exchange sort into descending elevation that swaps each pressure with its elevation
             ' so the pairs stay together; for example elevations 3, 10, 7 end as 10, 7, 3.
