@@ -144,8 +144,8 @@ Public Class FRM_CustomUpress
                 If nL < 0 Then
                     ReDim DesignSections(nSectionCur).StagesR(MyN1).UPRESSL.Y(1)
                     ReDim DesignSections(nSectionCur).StagesR(MyN1).UPRESSL.P(1)
-                    DesignSections(nSectionCur).StagesR(MyN1).UPRESSL.Y(0) = DesignSections(nSectionCur).MyWall(0).Top
-                    DesignSections(nSectionCur).StagesR(MyN1).UPRESSL.Y(1) = DesignSections(nSectionCur).MyWall(0).Top - DesignSections(nSectionCur).MyWall(0).L
+                    DesignSections(nSectionCur).StagesR(MyN1).UPRESSL.Y(0) = DesignSections(nSectionCur).MyWall(1).Top
+                    DesignSections(nSectionCur).StagesR(MyN1).UPRESSL.Y(1) = DesignSections(nSectionCur).MyWall(1).Top - DesignSections(nSectionCur).MyWall(1).L
                 End If
             Catch ex As Exception
             End Try
@@ -212,8 +212,8 @@ Public Class FRM_CustomUpress
                 If nL < 0 Then
                     ReDim DesignSections(nSectionCur).StagesR(MyN1).UPRESSR.Y(1)
                     ReDim DesignSections(nSectionCur).StagesR(MyN1).UPRESSR.P(1)
-                    DesignSections(nSectionCur).StagesR(MyN1).UPRESSR.Y(0) = DesignSections(nSectionCur).MyWall(0).Top
-                    DesignSections(nSectionCur).StagesR(MyN1).UPRESSR.Y(1) = DesignSections(nSectionCur).MyWall(0).Top - DesignSections(nSectionCur).MyWall(0).L
+                    DesignSections(nSectionCur).StagesR(MyN1).UPRESSR.Y(0) = DesignSections(nSectionCur).MyWall(1).Top
+                    DesignSections(nSectionCur).StagesR(MyN1).UPRESSR.Y(1) = DesignSections(nSectionCur).MyWall(1).Top - DesignSections(nSectionCur).MyWall(1).L
                 End If
             Catch ex As Exception
             End Try
@@ -314,8 +314,7 @@ Public Class FRM_CustomUpress
 
 #Region "My Code for Validation"
     ''' <summary>
-    ''' An empty field throws. The text is converted to Long, so "2.7" is checked as 3, and zero
-    ''' passes.
+    ''' An empty field throws. The text is converted to Double without rounding, and zero passes.
     ''' </summary>
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
         'if a required field is missing then throw an exception
@@ -323,7 +322,7 @@ Public Class FRM_CustomUpress
             Throw New Exception("This is a required field")
         End If
 
-        Dim Result As Long
+        Dim Result As Double
         Dim txt As String
         Dim bIsNumeric As Boolean
 
@@ -485,12 +484,13 @@ Public Class FRM_CustomUpress
 
         NrowL = SLDATA.Rows.Count - 1
         j = -1
-        ' This counts the rows whose Z cell converts to a String; an empty cell holds DBNull and
-        ' throws. The count sets the array size, and rows are then read from index 0.
+        ' This counts the rows whose Z and pressure cells convert to a String; an empty cell holds
+        ' DBNull and throws. The count sets the array size, and only those rows are then read.
         For jj = 0 To NrowL
             Dim str As String
             Try
                 str = DGR.Item(jj, 0)
+                str = DGR.Item(jj, 1)
                 j = j + 1
             Catch ex As Exception
             End Try
@@ -505,9 +505,14 @@ Public Class FRM_CustomUpress
             YL(1) = DesignSections(nSectionCur).MyWall(i0).Top - DesignSections(nSectionCur).MyWall(i0).L
         Else
             ReDim YL(NrowL), PL(NrowL)
-            For k = 0 To NrowL
-                YL(k) = DGR.Item(k, 0)
-                PL(k) = DGR.Item(k, 1)
+            k = 0
+            For jj = 0 To SLDATA.Rows.Count - 1
+                Try
+                    YL(k) = DGR.Item(jj, 0)
+                    PL(k) = DGR.Item(jj, 1)
+                    k = k + 1
+                Catch ex As Exception
+                End Try
             Next
             ' Exchange sort into descending elevation, moving each pressure with its elevation.
             ' Example: Z 10, 20, 5 with P 1, 2, 0 becomes Z 20, 10, 5 with P 2, 1, 0.
@@ -531,6 +536,7 @@ Public Class FRM_CustomUpress
             Dim str As String
             Try
                 str = DGR2.Item(jj, 0)
+                str = DGR2.Item(jj, 1)
                 j = j + 1
             Catch ex As Exception
             End Try
@@ -545,9 +551,14 @@ Public Class FRM_CustomUpress
             YR(1) = DesignSections(nSectionCur).MyWall(i0).Top - DesignSections(nSectionCur).MyWall(i0).L
         Else
             ReDim YR(NrowR), PR(NrowR)
-            For k = 0 To NrowR
-                YR(k) = DGR2.Item(k, 0)
-                PR(k) = DGR2.Item(k, 1)
+            k = 0
+            For jj = 0 To SRDATA.Rows.Count - 1
+                Try
+                    YR(k) = DGR2.Item(jj, 0)
+                    PR(k) = DGR2.Item(jj, 1)
+                    k = k + 1
+                Catch ex As Exception
+                End Try
             Next
             For k = 0 To NrowR - 1
                 For m = k + 1 To NrowR
