@@ -2453,14 +2453,14 @@ Partial Public Class FRM_Diagrams
 
                                 ElseIf type = lstr(2315) Then 'all pressures ---------------------------------------------------------
                                     ' Four nested calls, one per pressure type, all with diag
-                                    ' lstr(2300) and widthFactor 1. Each one re-reads the current
-                                    ' selections, walks every selected section, stage and element
-                                    ' itself, and adds its own extreme labels. This branch runs
-                                    ' once for every stage/element pair that reaches it.
-                                    addGraphs(gr, lstr(2300), lstr(2311), 1)
-                                    addGraphs(gr, lstr(2300), lstr(2312), 1)
-                                    addGraphs(gr, lstr(2300), lstr(2313), 1)
-                                    addGraphs(gr, lstr(2300), lstr(2314), 1)
+                                    ' lstr(2300) and widthFactor 1. Each one is limited to the
+                                    ' current section, stage and element, and adds its own
+                                    ' extreme labels. This branch runs once for every
+                                    ' stage/element pair that reaches it.
+                                    addGraphs(gr, lstr(2300), lstr(2311), 1, d, ix, el)
+                                    addGraphs(gr, lstr(2300), lstr(2312), 1, d, ix, el)
+                                    addGraphs(gr, lstr(2300), lstr(2313), 1, d, ix, el)
+                                    addGraphs(gr, lstr(2300), lstr(2314), 1, d, ix, el)
 
                                     ' These titles are set after the nested calls so they replace
                                     ' the titles those calls left behind.
