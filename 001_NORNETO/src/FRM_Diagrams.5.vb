@@ -96,7 +96,7 @@ Partial Public Class FRM_Diagrams
         For k = 0 To ST.GetUpperBound(0)
 
             coun = ST(k).SurfaceL.GetUpperBound(0)
-            H = Max(H, Abs(ST(k).SurfaceL(i).Y - ST(k).SurfaceR(0).Y))
+            H = Max(H, Abs(ST(k).SurfaceL(coun).Y - ST(k).SurfaceR(0).Y))
         Next
 
         Cnt = -1
@@ -179,14 +179,14 @@ Partial Public Class FRM_Diagrams
                         GR1.MajorGridY = 1
                         GR1.MinorGridY = 0.25
                         If maxD > 10 Then
-                            GR1.MajorGridX = 5
-                            GR1.MinorGridX = 1
+                            GR1.MajorGridY = 5
+                            GR1.MinorGridY = 1
                         End If
 
                     Case Is >= 2
                         GR1.Ytitle = "dx" & " (" & MyI.UnitD & ")"
-                        GR1.MajorGridX = 2
-                        GR1.MinorGridX = 0.5
+                        GR1.MajorGridY = 2
+                        GR1.MinorGridY = 0.5
                         If maxD > 20 Then
                             GR1.MajorGridY = 10
                             GR1.MinorGridY = 2
