@@ -4,7 +4,7 @@ Imports System.Drawing
 
 Partial Public Class FRM_Diagrams
     ''' <summary>
-    ''' Holds indexes 0 to 10, so stage flags cover at most eleven stages.
+    ''' Starts with indexes 0 to 10; selectStage grows it when more stages are needed.
     ''' </summary>
     Dim stCheck(10) As Boolean
     Public initialized As Boolean = False
@@ -77,6 +77,8 @@ Partial Public Class FRM_Diagrams
     ''' </summary>
     Public Sub selectStage(ByVal stIndex As Integer)
         Try
+            Dim needed As Integer = Math.Max(listStages.Items.Count - 1, stIndex)
+            If needed > stCheck.GetUpperBound(0) Then ReDim Preserve stCheck(needed)
             For index = 0 To listStages.Items.Count - 1
                 stCheck(index) = False
             Next
