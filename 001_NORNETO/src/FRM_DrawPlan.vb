@@ -154,14 +154,15 @@ Public Class FRM_DrawPlan
         MyWidth = Me.Width - MyXo - MyXsp
         MyHeight = Me.Height - MyYo - MyYsp
         currentContext = BufferedGraphicsManager.Current
-        Dim g1 As BufferedGraphics = currentContext.Allocate(Me.CreateGraphics, Me.DisplayRectangle)
+        Dim formG As Graphics = Me.CreateGraphics
+        Dim g1 As BufferedGraphics = currentContext.Allocate(formG, Me.DisplayRectangle)
         Dim G As Graphics = g1.Graphics
         G.Clear(Color.White)
         If Not IsProjectPlan Then
             Try
                 ' A failing draw is swallowed, so the buffer still renders the white cleared area.
                 DrawPlan(G, myG, iStage, DesignSections(nSectionCur).MyWall(0),
-                         Buildings, Footings, DesignSections(nSectionCur).Stages(DesignSections(nSectionCur).StageCur),
+                         Buildings, Footings, DesignSections(nSectionCur).Stages(iStage),
                          DesignSections(nSectionCur).Water(0), DesignSections(nSectionCur).Supports, MyXc, MyYc, SCLP, SCL,
                          DesignSections(nSectionCur).ProjectInfo, MyXo, MyYo, MyWidth, MyHeight, ShowLetters, ShowLetters, DesignSections(nSectionCur))
             Catch ex As Exception
@@ -177,8 +178,11 @@ Public Class FRM_DrawPlan
         ' The frame is rendered both to the buffer's own target and to a fresh Graphics of the
         ' form.
         g1.Render()
-        g1.Render(Me.CreateGraphics)
+        Dim renderG As Graphics = Me.CreateGraphics
+        g1.Render(renderG)
+        renderG.Dispose()
         g1.Dispose()
+        formG.Dispose()
     End Sub
 #End Region
 
@@ -271,6 +275,10 @@ Public Class FRM_DrawPlan
                 ' replaced by the clicked plan Y.
                 Footings(nStagesCur).y = Y1
             Catch ex As Exception
+                If Footings IsNot Nothing Then
+                    ReDim Preserve Footings(nStagesCur - 1)
+                    Return
+                End If
                 ReDim Preserve Footings(0)
                 nStagesCur = 0
                 Dim TempY As Double = Y_Surface(DesignSections(nSectionCur).StageCur, X1, DesignSections(nSectionCur).Stages(DesignSections(nSectionCur).StageCur), DesignSections(nSectionCur).MyWall(0))
@@ -433,6 +441,7 @@ NXT_FOOTING:
                 '-BUILDINGS
                 Try
                     Buildings(SEL_N).Foot(SEL_i, Sel_j).IsActive(DesignSections(nSectionCur).StageCur) = True
+                    Buildings(SEL_N).ShortVersion = False
                 Catch
                 End Try
             Case 1
@@ -638,6 +647,9 @@ NXT_FOOTING:
                             Beep()
                             I = MsgBox(MyMessage, 4, "DEEP: WARNING")
                             If (I <> 6) Then 'Cancel!
+                                Object_Dragging = False
+                                PictureBox1.Visible = False
+                                SEL_T = -1
                                 Return
                             Else
                                 IsCalculated = False
