@@ -150,14 +150,16 @@ Public Class FRM_DrawPlanNew
         currentContext = BufferedGraphicsManager.Current
 
         ' Get a new drawing surface between graphics and screen
-        Dim newBufferedGraphics As BufferedGraphics = currentContext.Allocate(Me.CreateGraphics(), Me.DisplayRectangle)
+        Dim screenGraphics As Graphics = Me.CreateGraphics()
+        Dim newBufferedGraphics As BufferedGraphics = currentContext.Allocate(screenGraphics, Me.DisplayRectangle)
         Dim g1 As Graphics = newBufferedGraphics.Graphics
+        Try
         g1.Clear(Color.White)
 
         If Not IsProjectPlan Then
             Try
                 DrawPlan(g1, myG, iStage, DesignSections(nSectionCur).MyWall(0), Buildings, _
-                        Footings, DesignSections(nSectionCur).Stages(DesignSections(nSectionCur).StageCur), _
+                        Footings, DesignSections(nSectionCur).Stages(iStage), _
                              DesignSections(nSectionCur).Water(0), DesignSections(nSectionCur).Supports, _
                             MyXc, MyYc, SCLP, SCL, DesignSections(nSectionCur).ProjectInfo, MyXo, MyYo, MyWidth, MyHeight, _
                              ShowLetters, ShowLetters, DesignSections(nSectionCur))
@@ -179,8 +181,11 @@ Public Class FRM_DrawPlanNew
 
         ' make displayImage visible by rendering it on CreateGraphics()
         newBufferedGraphics.Render()
-        newBufferedGraphics.Render(Me.CreateGraphics())
+        newBufferedGraphics.Render(screenGraphics)
+        Finally
         newBufferedGraphics.Dispose()
+        screenGraphics.Dispose()
+        End Try
 
     End Sub
 
@@ -280,6 +285,10 @@ Public Class FRM_DrawPlanNew
                 Default_Footing(mouseX, Y, Footings(i), i, DesignSections(nSectionCur).StageCur, DesignSections(nSectionCur).Stages, DesignSections(nSectionCur).MyInfo.UnitSystem, DesignSections(nSectionCur).MyWall(0), MaxNoOfStages)
                 Footings(i).y = mouseY
             Catch ex As Exception
+                If Footings IsNot Nothing Then
+                    ReDim Preserve Footings(i - 1)
+                    Exit Sub
+                End If
                 ReDim Preserve Footings(0)
                 i = 0
                 Dim Y As Double 'Y elevation on stage
@@ -526,6 +535,7 @@ a222:
 
                 Try
                     Buildings(SEL_N).Foot(SEL_i, Sel_j).IsActive(DesignSections(nSectionCur).StageCur) = True
+                    Buildings(SEL_N).ShortVersion = False
 
                 Catch ex As Exception
                 End Try
@@ -681,14 +691,19 @@ a222:
                         c = Buildings(SEL_N).Foot(SEL_i, Sel_j).x
                         d = Buildings(SEL_N).Foot(SEL_i, Sel_j).y
 
-                        ' Answering No leaves the footing where it was and returns before the drag
-                        ' state below is cleared.
+                        ' Answering No leaves the footing where it was, clears the drag state and
+                        ' returns.
                         If IsCalculated Then
                             defPatern = "This action will reset all calculation results." & vbNewLine
                             defPatern += "Do you want to proceed?"
                             Beep()
                             i = MsgBox(defPatern, MsgBoxStyle.YesNo, "DEEP: WARNING")
-                            If i <> vbYes Then Exit Sub
+                            If i <> vbYes Then
+                                Object_Dragging = False
+                                PictureBox1.Visible = False
+                                SEL_T = -1
+                                Exit Sub
+                            End If
                             IsCalculated = False
                             ResetCalculated(DesignSections(nSectionCur).Stages, 0, True)
                             Buildings(SEL_N).Foot(SEL_i, Sel_j).x = mouseX
@@ -745,7 +760,12 @@ a222:
                             defPatern += "Do you want to proceed?"
                             Beep()
                             i = MsgBox(defPatern, MsgBoxStyle.YesNo, "DEEP: WARNING")
-                            If i <> vbYes Then Exit Sub
+                            If i <> vbYes Then
+                                Object_Dragging = False
+                                PictureBox1.Visible = False
+                                SEL_T = -1
+                                Exit Sub
+                            End If
                             IsCalculated = False
                             ResetCalculated(DesignSections(nSectionCur).Stages, 0, True)
                         End If
