@@ -349,17 +349,19 @@ Public Class FRM_LineLoads_Man
                             If nx > DesignSections(nSectionCur).MyWall(0).X And nx < DesignSections(nSectionCur).MyWall(0).X + DesignSections(nSectionCur).MyWall(0).W Then
                                 Throw New Exception
                             End If
-                            ' At this point the load still holds its previous X. nx is stored only
-                            ' afterwards, so AdjustSurfaceLineLoad sees the old position.
+                            ' At this point the load still holds its previous X. nx is stored
+                            ' before AdjustSurfaceLineLoad runs, so it sees the new position.
                             If DesignSections(nSectionCur).LineLoads(r).X <= DesignSections(nSectionCur).MyWall(0).X And nx > DesignSections(nSectionCur).MyWall(0).X Then
                                 'goes from left surface to inside
                                 If DesignSections(nSectionCur).LineLoads(r).IsSurface Then
+                                    DesignSections(nSectionCur).LineLoads(r).X = nx
                                     Call AdjustSurfaceLineLoad(DesignSections(nSectionCur).LineLoads(r), DesignSections(nSectionCur).Stages, DesignSections(nSectionCur).StagesR, DesignSections(nSectionCur).MyWall, DesignSections(nSectionCur))
                                 End If
                             Else
                                 If DesignSections(nSectionCur).LineLoads(r).X >= DesignSections(nSectionCur).MyWall(0).X + DesignSections(nSectionCur).MyWall(0).W And nx <= DesignSections(nSectionCur).MyWall(0).X Then
                                     'goes inside to left surface
                                     If DesignSections(nSectionCur).LineLoads(r).IsSurface Then
+                                        DesignSections(nSectionCur).LineLoads(r).X = nx
                                         Call AdjustSurfaceLineLoad(DesignSections(nSectionCur).LineLoads(r), DesignSections(nSectionCur).Stages, DesignSections(nSectionCur).StagesR, DesignSections(nSectionCur).MyWall, DesignSections(nSectionCur))
                                     End If
                                 End If
