@@ -96,7 +96,7 @@ Partial Public Class FRM_ModSupport
         End Try
 
         UpdateSupportForm(Me.MySP, MyStage)
-        UpdateResults(DesignSections(nSectionCur1).Supports(MyCurrentSP), MyStage)
+        UpdateResults(DesignSections(Me.nSectionCur).Supports(MyCurrentSP), MyStage)
         MySPIndex = Me.MySP.Index
 
         DisableNotApplicableItemsForTwoWalls(Me.MySP.Type, Me.MySP)
