@@ -184,6 +184,7 @@ Partial Public Class FRM_ModSupport
         Try
             Me.TXT_ThermalE.Text = MySPT.ThermalE(CurStage)
         Catch ex As Exception
+            Me.TXT_ThermalE.Text = "0"
         End Try
 
         Me.SLAB_EffectI.Value = MySP.MomentEffective
@@ -440,7 +441,7 @@ Partial Public Class FRM_ModSupport
         End If
 
         If bSuccess = True Then
-            Dim isValid As Long = sender.Text
+            Dim isValid As Double = sender.Text
             If isValid < 0 Then
                 Throw New Exception("Enter a positive value")
             End If
