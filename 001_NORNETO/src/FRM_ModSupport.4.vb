@@ -146,8 +146,8 @@ Partial Public Class FRM_ModSupport
             ' A non-numeric end stage makes CInt throw here, which also keeps focus on this box.
             Dim minSP As Integer = CInt(TXT_Pr2.Text)
             ' minSP ends up as the upper limit and MaxSP as the lower one. Example: end stage 3
-            ' and Nstages 6 accept 0 to 6.
-            minSP = Math.Max(minSP, DesignSections(nSectionCur).Nstages)
+            ' and Nstages 6 accept 0 to 3.
+            minSP = Math.Min(minSP, DesignSections(nSectionCur).Nstages)
 
             Dim MaxSP As Integer = 0
             If (val < MaxSP) Or (val > minSP) Then
