@@ -54,7 +54,7 @@ Partial Public Class FRM_ModSupport
                 DisableNotApplicableItemsForTwoWalls(2, MySP)
                 CHK_AutoLength.Visible = False
             Catch ex As Exception
-                Me.RB_Strut.Checked = False
+                Me.RB_Raker.Checked = False
 
             End Try
 
@@ -264,8 +264,8 @@ Partial Public Class FRM_ModSupport
             End Try
             TXT_Angle.Enabled = True
             TXT_S.Enabled = True
-            GRB_PrestressOptions.Enabled = True
-            Me.GRB_PrestressOptions.Enabled = True
+            GRB_PrestressOptions.Enabled = CHK_NonLinear.Checked
+            Me.GRB_PrestressOptions.Enabled = CHK_NonLinear.Checked
             DisableNotApplicableItemsForTwoWalls(5, MySP)
 
         Else
