@@ -228,15 +228,15 @@ Partial Public Class FRM_ModSupport
                 Try
                     MySPT.wL(i) = TXT_LLslab.Text
 
-                    MySPT.ThermalE(MyN) = TXT_ThermalE.Text
-                    MySPT.TreatSlabAsPlug(MyN) = CHK_TreatAsBaseSlab.Checked
+                    MySPT.ThermalE(i) = TXT_ThermalE.Text
+                    MySPT.TreatSlabAsPlug(i) = CHK_TreatAsBaseSlab.Checked
                 Catch ex As Exception
                     ReDim Preserve MySPT.wL(DesignSections(nSectionCur).Nstages)
                     ReDim Preserve MySPT.ThermalE(DesignSections(nSectionCur).Nstages)
 
-                    MySPT.wL(MyN) = TXT_LLslab.Text
-                    MySPT.ThermalE(MyN) = TXT_ThermalE.Text
-                    MySPT.TreatSlabAsPlug(MyN) = CHK_TreatAsBaseSlab.Checked
+                    MySPT.wL(i) = TXT_LLslab.Text
+                    MySPT.ThermalE(i) = TXT_ThermalE.Text
+                    MySPT.TreatSlabAsPlug(i) = CHK_TreatAsBaseSlab.Checked
                 End Try
             Next
 
@@ -658,9 +658,10 @@ Partial Public Class FRM_ModSupport
                 Dim ShearE(), ShearP(), Moment(), FSG(), FSS(), FST() As Double
                 DetermineSlabSupportCombinations(MySP, MyStage1, ShearE, ShearP, Moment, FSG, FSS, FST, 1, 1)
 
-                DGV_SLabs.Columns(0).HeaderText += " (" & GeneralInfo.UnitF & ")"
-                DGV_SLabs.Columns(1).HeaderText += " (" & GeneralInfo.UnitM & ")"
-                DGV_SLabs.Columns(2).HeaderText += " (" & GeneralInfo.UnitF & ")"
+                If Not DGV_SLabs.Columns(0).HeaderText.EndsWith(" (" & GeneralInfo.UnitF & ")") Then DGV_SLabs.Columns(0).HeaderText += " (" & GeneralInfo.UnitF & ")"
+                If Not DGV_SLabs.Columns(1).HeaderText.EndsWith(" (" & GeneralInfo.UnitM & ")") Then DGV_SLabs.Columns(1).HeaderText += " (" & GeneralInfo.UnitM & ")"
+                If Not DGV_SLabs.Columns(2).HeaderText.EndsWith(" (" & GeneralInfo.UnitF & ")") Then DGV_SLabs.Columns(2).HeaderText += " (" & GeneralInfo.UnitF & ")"
+                DGV_SLabs.Rows.Clear()
                 Dim tempConcrete As New CaverConcrete
 
                 N = ShearE.GetUpperBound(0)
