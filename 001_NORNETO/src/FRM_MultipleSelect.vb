@@ -124,7 +124,7 @@ Public Class FRM_MultipleSelect
         ' The whole dialog runs inside this constructor: it blocks here until BTNOk or BTNCancel
         ' hides the form, then acts on EditVal and disposes itself.
         Me.ShowDialog()
-        If (PushErase = False) Or (IsActive("PushErase") = False) Then
+        If (PushErase = False) And (IsActive("PushErase") = False) Then
             If EditVal = True Then Call LaunchEditOptions()
 
         ElseIf (PushErase = True And EditVal = True) Or (IsActive("PushErase") = True And EditVal = True) Then
@@ -442,7 +442,7 @@ Public Class FRM_MultipleSelect
 
         ElseIf RB_LineLoads.Checked = True Then
             Call Erase_LineLoad(L(I), DesignSections(nSectionCur).LineLoads)
-            Call ResetCalculated(DesignSections(nSectionCur).Stages, L(I), True)
+            Call ResetCalculated(DesignSections(nSectionCur).Stages, DesignSections(nSectionCur).StageCur, True)
 
         ElseIf RB_Supports.Checked = True Then
             Call Erase_Support(SP(I), DesignSections(nSectionCur).Supports, DesignSections(nSectionCur), True)
