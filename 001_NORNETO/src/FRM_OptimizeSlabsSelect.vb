@@ -27,6 +27,7 @@ Public Class FRM_OptimizeSlabsSelect
         ' Chiamata richiesta da Progettazione Windows Form.
         InitializeComponent()
         ' Aggiungere le istruzioni di inizializzazione dopo la chiamata a InitializeComponent().
+        InitFormLocale()
 
         Dim MySec As Integer
         MySec = nDesignSection
@@ -55,6 +56,7 @@ Public Class FRM_OptimizeSlabsSelect
         ' Chiamata richiesta da Progettazione Windows Form.
         InitializeComponent()
         ' Aggiungere le istruzioni di inizializzazione dopo la chiamata a InitializeComponent().
+        InitFormLocale()
 
         Dim MySec As Integer
         MySec = nDesignSection
