@@ -39,7 +39,6 @@ Partial Public Class FRM_QuickCalcOptions
         If LangNumber = 1 Then '1=Italian, 2=Engish, 3=German,4=French
             CBX_ProblemType.Items.Clear()
             CBX_ProblemType.Items.Add("Paratie affacciate (scavo tra le due)")
-            CBX_ProblemType.Items.Add("Paratie affacciate (scavo tra le due)")
             CBX_ProblemType.Items.Add("Cofferdam (scavo esterno alle paratie)")
             CBX_ProblemType.Items.Add("Scavo a sinistra")
             CBX_ProblemType.Items.Add("Scavo a destra")
