@@ -536,7 +536,7 @@ Partial Public Class FRM_QuickCalcOptions
         If (sender.Text.Length = 0) Then
             Throw New Exception("This is a required field")
         Else
-            Dim Result As Long
+            Dim Result As Double
             Dim Value As String = sender.Text
             Dim isnum As Boolean = IsNumeric(Value)
             If Not isnum Then
@@ -544,10 +544,9 @@ Partial Public Class FRM_QuickCalcOptions
             Else
                 If isnum Then
 
-                    ' CLng rounds to a whole Long before the sign test (halves go to even, e.g.
-                    ' "2.5" becomes 2). Text beyond the Long range raises an overflow instead of
-                    ' these messages.
-                    Result = CLng(sender.Text)
+                    ' CDbl converts the text without rounding, so any value below zero fails the
+                    ' sign test.
+                    Result = CDbl(sender.Text)
                     If Result < 0 Then
                         Throw New Exception("Enter a positive value")
                     End If
