@@ -21,9 +21,9 @@ Partial Public Class FRM_QuickCalcOptions
             ' If TXT_Pr2 is empty or not numeric, this conversion throws and this field is
             ' refused.
             Dim dMax As Integer = TXT_Pr2.Text
-            ' The upper limit is the larger of TXT_Pr2 and the last stage index. With TXT_Pr2 at 3
-            ' and stages up to index 5, any start stage from 0 to 5 is accepted.
-            dMax = Math.Max(dMax, DesignSections(nDesignSection).Stages.GetUpperBound(0))
+            ' The upper limit is the smaller of TXT_Pr2 and the last stage index. With TXT_Pr2 at 3
+            ' and stages up to index 5, any start stage from 0 to 3 is accepted.
+            dMax = Math.Min(dMax, DesignSections(nDesignSection).Stages.GetUpperBound(0))
 
             Dim dMin As Integer = 0
             If (dValue < dMin) Or (dValue > dMax) Then
