@@ -24,11 +24,11 @@ Partial Public Class FRM_QuickCalcOptions
                 msg &= "Would you like to use 20?"
                 ans = MsgBox(msg, MsgBoxStyle.YesNo, _
                 "Note: Recommended min value")
-                If ans = MsgBoxResult.Yes Then TXT_Paratie_Niter.Text = 20
+                If ans = MsgBoxResult.Yes Then TXT_Paratie_Niter.Text = 20 : UserVal = 20
             End If
 
 
-            ' Ranges are checked on the typed value, so 1 itself is rejected: only 2 to 400 pass.
+            ' Ranges are checked on the value in use, so 1 itself is rejected: only 2 to 400 pass.
             If UserVal <= minn Or UserVal > maxn Then
                 msg = "NOTE: Maximum number of iterations must be between " & minn & " and " & maxn
 
@@ -81,10 +81,12 @@ Partial Public Class FRM_QuickCalcOptions
 
             End If
 
+            ErrorProvider1.SetError(sender, "")
 
         Catch ex As Exception
-            ' This keeps focus in the box but sets no error icon.
+            ' This keeps focus in the box and shows the message beside it.
             e.Cancel = True
+            ErrorProvider1.SetError(sender, ex.Message)
         End Try
     End Sub
 
