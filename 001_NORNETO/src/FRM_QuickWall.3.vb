@@ -131,7 +131,7 @@ Partial Public Class FRM_QuickWall
                             nW1 = 0
                         End If
                         OtherSec = ModMain.DesignSections(iDS).MyWallIndex(nW1)
-                        ModMain.CopyWall(ModMain.WallSections(OtherSec), ModMain.DesignSections(iDS).MyWall(nW1), nST, False, False, False, False, False, ModMain.DesignSections(iDS), False, -1, False, False, False, nW1, False)
+                        If Not ModMain.DesignSections(iDS).UseRT_Wall(nW1) Then ModMain.CopyWall(ModMain.WallSections(OtherSec), ModMain.DesignSections(iDS).MyWall(nW1), nST, False, False, False, False, False, ModMain.DesignSections(iDS), False, -1, False, False, False, nW1, False)
                         MOD_DesignSections.ExamineWallItems(ModMain.DesignSections(iDS).MyWall(nW1), nW1, iDS, ModMain.DesignSections(iDS).MyWall(nW1).X, False, True)
                     End If
 
@@ -339,6 +339,11 @@ Partial Public Class FRM_QuickWall
 
         Dim ANS2 As Integer
 
+        If Not OptionEditWallElementB Then
+            If CBX_Wall.SelectedIndex < 0 AndAlso Not CBX_Wall.Items.Contains(CBX_Wall.Text) Then Beep() : Exit Sub
+            If Not (IsNumeric(TXT_Lwall.Text) And IsNumeric(TXT_Wnd.Text) And IsNumeric(TXT_Top.Text) And IsNumeric(TXT_Y.Text) And IsNumeric(TXT_Xwall.Text) And IsNumeric(TXT_Delta.Text)) Then Beep() : Exit Sub
+        End If
+
         ' If the user cancels the reset prompt, Getvalues is not set and the form is only hidden,
         ' so nothing is stored.
         If ModMain.IsCalculated = True Then
@@ -423,14 +428,14 @@ EXITNow:
 
         If Not CHK_UseRT.Checked Then
             ModMain.CopyWall(ModMain.WallSections(SecIndex), W1, nST, False, False, False, False, False, DS, False, -1, False, False, False, nW, False)
-            DS.UseRT_Wall(nW) = False
+            If GetDSdata Then DS.UseRT_Wall(nW) = False
         Else
             ' In RT mode the base wall is copied from WallSections(0), and the RT section is
             ' copied from the selected index; WallType is then forced to 7.
             ModMain.CopyWall(ModMain.WallSections(0), W1, nST, False, False, False, False, False, DS, False, -1, False, False, False, nW, False)
             MOD_RT_WALL.Copy_RT_Wall(ModMain.RT_WallSections(SecIndex), RT1)
             MOD_RT_WALL.Set_RT_WallPath(RT1, DS.MyWall(nW), DS.ProjectInfo)
-            DS.UseRT_Wall(nW) = True
+            If GetDSdata Then DS.UseRT_Wall(nW) = True
             W1.WallType = 7
         End If
 
