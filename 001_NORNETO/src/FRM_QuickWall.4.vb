@@ -52,6 +52,7 @@ Partial Public Class FRM_QuickWall
         ' selection changes.
         myG = Me.PIC_Draw1.CreateGraphics()
         myG.Clear(Me.PIC_Draw1.BackColor)
+        myG.Dispose()
         Me.CBX_Wall.SelectedIndex = Me.CBX_Wall.SelectedIndex
         Invalidate()
 
@@ -99,6 +100,7 @@ Partial Public Class FRM_QuickWall
         Dim myG As Graphics
         myG = Me.PIC_Draw1.CreateGraphics()
         myG.Clear(Me.PIC_Draw1.BackColor)
+        myG.Dispose()
         Me.CBX_Wall.ValueMember = sel_item
         Me.CBX_Wall.Text = sel_item
         Invalidate()
@@ -251,7 +253,7 @@ Partial Public Class FRM_QuickWall
         Dim mytxt As String = sender.text
         Wtemp.DELTA = sender.Text
     End Sub
-    Private Sub TXT_DELTA_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Wnd.Validating
+    Private Sub TXT_DELTA_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Delta.Validating
         Dim Myv As Double
         Dim pwarning As String
 
@@ -506,6 +508,7 @@ Partial Public Class FRM_QuickWall
         ' screen.
         myG = Me.PIC_Draw1.CreateGraphics()
         myG.Clear(Me.PIC_Draw1.BackColor)
+        myG.Dispose()
         Try
             UpdateWallList(CHK_UseRT.Checked)
         Catch ex As Exception
