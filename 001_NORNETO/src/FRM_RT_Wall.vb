@@ -81,8 +81,8 @@ Public Class FRM_RT_Wall
                     For nw = 0 To DesignSections(ns).MyWall.GetUpperBound(0)
                         If DesignSections(ns).UseRT_Wall(nw) Then
                             If DesignSections(ns).MyRT_WallIndex(nw) = nSectionCur Then
-                                MOD_RT_WALL.Copy_RT_Wall(RT_WallSections(nSectionCur), DesignSections(nSectionCur).RT_Wal(Windex1))
-                                MOD_RT_WALL.Set_RT_WallPath(DesignSections(ns).RT_Wal(Windex1), DesignSections(ns).MyWall(Windex1), DesignSections(nSectionCur).ProjectInfo)
+                                MOD_RT_WALL.Copy_RT_Wall(RT_WallSections(nSectionCur), DesignSections(ns).RT_Wal(nw))
+                                MOD_RT_WALL.Set_RT_WallPath(DesignSections(ns).RT_Wal(nw), DesignSections(ns).MyWall(nw), DesignSections(ns).ProjectInfo)
                             End If
                         End If
                     Next
@@ -338,6 +338,7 @@ Public Class FRM_RT_Wall
         Catch ex As Exception
 
         End Try
+        myg.Dispose()
 
     End Sub
     ''' <summary>
@@ -369,7 +370,7 @@ Public Class FRM_RT_Wall
         Me.Invalidate()
     End Sub
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
-        Dim num As Long
+        Dim num As Double
         Dim that As Boolean
         Dim value As String
         If sender.Text.Length = 0 Then
@@ -381,8 +382,8 @@ Public Class FRM_RT_Wall
             Throw New System.Exception("Enter a numeric value")
         End If
         If that Then
-            ' Assigning the text to a Long rounds it first. "-0.4" becomes 0 and passes, while
-            ' "-0.6" becomes -1 and fails.
+            ' The text is converted to a Double without rounding, so any negative value such as
+            ' "-0.4" fails.
             num = sender.Text
             If num < 0 Then
                 Throw New System.Exception("Enter a positive value")
@@ -756,7 +757,9 @@ Public Class FRM_RT_Wall
         R.ConcSteelIndex = Me.CBX_RebarMat.SelectedIndex
         ' Type is the selected list index, which matches the image index used for the preview
         ' picture.
-        R.Type = Math.Max(Me.ListViewType.SelectedIndices(0), 0)
+        If Me.ListViewType.SelectedIndices.Count > 0 Then
+            R.Type = Math.Max(Me.ListViewType.SelectedIndices(0), 0)
+        End If
     End Sub
 
     Private Sub CHK_UseKey_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CHK_UseKey.CheckedChanged
