@@ -98,6 +98,7 @@ Partial Public Class FRM_ResultDiagram
                 End Try
                 ' Cases 8 and 10 leave here. Every other type except 15 and 16 falls through to
                 ' the result graph pass at the end and draws it after the table or chart.
+                g.Dispose() : MyFontInfoBold.Dispose() : MyFontInfo.Dispose()
                 Exit Sub
             Case 10
                 Try
@@ -106,6 +107,7 @@ Partial Public Class FRM_ResultDiagram
                     End If
                 Catch ex As Exception
                 End Try
+                g.Dispose() : MyFontInfoBold.Dispose() : MyFontInfo.Dispose()
                 Exit Sub
             Case 11
                 Try
@@ -155,6 +157,7 @@ Partial Public Class FRM_ResultDiagram
                         Draw_Clough(gg, IXX, IYU, NewWidth, NewHeight, DesignSections(nSectionCur).StagesR, DesignSections(nSectionCur).ProjectInfo, True, , False, System.Drawing.Color.Blue, DesignSections(nSectionCur).MyInfo, MyFontInfoBold, MyFontInfo)
                         Me.Height = NewHeight : Me.Width = NewWidth
                     End If
+                    gg.Dispose()
                 Catch ex As Exception
                 End Try
             Case 16
@@ -171,6 +174,7 @@ Partial Public Class FRM_ResultDiagram
                         Draw_Clough(gg, IXX, IYU, NewWidth, NewHeight, DesignSections(nSectionCur).StagesR, DesignSections(nSectionCur).ProjectInfo, False, , False, System.Drawing.Color.Blue, DesignSections(nSectionCur).MyInfo, MyFontInfoBold, MyFontInfo)
                         Me.Height = NewHeight : Me.Width = NewWidth
                     End If
+                    gg.Dispose()
                 Catch ex As Exception
                 End Try
             Case 17
@@ -184,6 +188,7 @@ Partial Public Class FRM_ResultDiagram
                 If DesignSections(nSectionCur).UseRightWall And nWINDEX = 1 Then
                     DRAW_StatisticalSummaryTable(gg, DesignSections(nSectionCur).StagesR, False, GeneralInfo.UnitSystem, 40, 20, "For Wall: " + DesignSections(nSectionCur).MyWall(1).Name, DesignSections(nSectionCur), MyFontInfoBold, MyFontInfo)
                 End If
+                gg.Dispose()
             Case 18
                 Dim gg As System.Drawing.Graphics = Me.CreateGraphics
                 If nWINDEX = 0 Then
@@ -192,6 +197,7 @@ Partial Public Class FRM_ResultDiagram
                 If DesignSections(nSectionCur).UseRightWall And nWINDEX = 1 Then
                     DRAW_StatisticalSummaryTableStage(nStage, gg, DesignSections(nSectionCur).StagesR, False, GeneralInfo.UnitSystem, 40, 20, "For Wall: " + DesignSections(nSectionCur).MyWall(1).Name, DesignSections(nSectionCur), MyFontInfoBold, MyFontInfo)
                 End If
+                gg.Dispose()
         End Select
 
         ' This draws the wall result graph with MyGR for every type that did not exit above.
@@ -209,6 +215,7 @@ Partial Public Class FRM_ResultDiagram
             Catch ex As Exception
             End Try
         End If
+        g.Dispose() : MyFontInfoBold.Dispose() : MyFontInfo.Dispose()
     End Sub
 
 
@@ -268,7 +275,7 @@ Partial Public Class FRM_ResultDiagram
                 End Try
             Case 15
                 Try
-                    Dim gg As System.Drawing.Graphics = Me.CreateGraphics
+                    Dim gg As System.Drawing.Graphics = g
                     Dim IXX, IYU, NewWidth, NewHeight As Integer
                     IXX = 60 : IYU = 40
                     NewWidth = 600 : NewHeight = 800
@@ -283,7 +290,7 @@ Partial Public Class FRM_ResultDiagram
                 End Try
             Case 16
                 Try
-                    Dim gg As System.Drawing.Graphics = Me.CreateGraphics
+                    Dim gg As System.Drawing.Graphics = g
                     Dim IXX, IYU, NewWidth, NewHeight As Integer
                     IXX = 60 : IYU = 40
                     NewWidth = 600 : NewHeight = 800
@@ -297,7 +304,7 @@ Partial Public Class FRM_ResultDiagram
                 Catch ex As Exception
                 End Try
             Case 17
-                Dim gg As System.Drawing.Graphics = Me.CreateGraphics
+                Dim gg As System.Drawing.Graphics = g
                 If nWINDEX = 0 Then
                     DRAW_StatisticalSummaryTable(gg, DesignSections(nSectionCur).Stages, False, GeneralInfo.UnitSystem, 60, 40, "For Wall: " + DesignSections(nSectionCur).MyWall(0).Name, DesignSections(nSectionCur), MyFontInfoBold, MyFontInfo)
                 End If
@@ -305,7 +312,7 @@ Partial Public Class FRM_ResultDiagram
                     DRAW_StatisticalSummaryTable(gg, DesignSections(nSectionCur).StagesR, False, GeneralInfo.UnitSystem, 60, 40, "For Wall: " + DesignSections(nSectionCur).MyWall(1).Name, DesignSections(nSectionCur), MyFontInfoBold, MyFontInfo)
                 End If
             Case 18
-                Dim gg As System.Drawing.Graphics = Me.CreateGraphics
+                Dim gg As System.Drawing.Graphics = g
                 If nWINDEX = 0 Then
                     DRAW_StatisticalSummaryTableStage(nStage, gg, DesignSections(nSectionCur).Stages, False, GeneralInfo.UnitSystem, 60, 40, "For Wall: " + DesignSections(nSectionCur).MyWall(0).Name, DesignSections(nSectionCur), MyFontInfoBold, MyFontInfo)
                 End If
@@ -374,6 +381,7 @@ Partial Public Class FRM_ResultDiagram
         MyString = Now
         ' The whole diagram fits on one page, so no further pages are asked for.
         ev.HasMorePages = False
+        redBrush.Dispose() : myFont.Dispose() : myColor.Dispose() : MyFont1.Dispose()
     End Sub
     ''' <summary>
     ''' Menu items are not form controls, so each top-level item is localized separately under this
