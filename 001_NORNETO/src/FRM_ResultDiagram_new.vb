@@ -42,11 +42,11 @@ Public Class FRM_ResultDiagram_new
         ' Type 15 needs no standard graph, because Draw_Clough_new draws onto Graph itself.
         If n <> 15 Then
             Try
-                ' An exception here is caught and ignored. MyGR then keeps whatever value it had
+                ' An exception here is caught and its message shown. MyGR then keeps whatever value it had
                 ' before.
                 SetStandardGraph(n, stageNo, MyGR, DesignSections(nSectionCur).MyWall(wallNo))
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message)
             End Try
 
         End If
@@ -101,7 +101,7 @@ Public Class FRM_ResultDiagram_new
 
                 SetStandardGraph(n, DesignSections(nSectionCur).StageCur, MyGR, DesignSections(nSectionCur).MyWall(nWallIndex))
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message)
             End Try
 
         End If
@@ -117,8 +117,7 @@ Public Class FRM_ResultDiagram_new
     ''' 30 then adds the slice force polygon.
     ''' </summary>
     Private Sub Call_routines123(ByRef graph As correlationControl.CorrelationValuePicker, ByVal stageNo As Integer, ByVal wallNo As Integer, Optional ByRef Index As Integer = -1)
-        Dim graph1 As Graphics
-        graph1 = Me.CreateGraphics
+        Using graph1 As Graphics = Me.CreateGraphics
         graph1.Clear(Color.White)
 
         Dim YU As Integer = 40
@@ -189,6 +188,7 @@ Public Class FRM_ResultDiagram_new
             Try
                 Dim graph2 As Graphics
                 graph2 = Me.CreateGraphics
+                graph2.Dispose()
                 Draw_Clough_new(graph, 60, 40, Me.Width, Me.Height, DesignSections(nSectionCur).Stages, DesignSections(nSectionCur).ProjectInfo, True, x, True, Color.Red, DesignSections(nSectionCur).myInfo)
                 ' The right wall's stages are drawn over the left wall's. The left is drawn in
                 ' red, the right in blue, and the boolean before the colour tells them apart.
@@ -206,6 +206,7 @@ Public Class FRM_ResultDiagram_new
                 If DesignSections(nSectionCur).UseRightWall Then
                     Draw_Clough(graph2, 60, 40, Me.Width, Me.Height, DesignSections(nSectionCur).StagesR, DesignSections(nSectionCur).ProjectInfo, False, x, False, Color.Blue, DesignSections(nSectionCur).myInfo, MyFontTitle, MyFontCells)
                 End If
+                graph2.Dispose()
             Catch ex As Exception
 
             End Try
@@ -220,6 +221,7 @@ Public Class FRM_ResultDiagram_new
             If DesignSections(nSectionCur).UseRightWall And nWINDEX = 1 Then
                 DRAW_StatisticalSummaryTable(graph2, DesignSections(nSectionCur).StagesR, False, GeneralInfo.UnitSystem, 40, 20, "For Wall: " & DesignSections(nSectionCur).MyWall(1).Name, DesignSections(nSectionCur), MyFontTitle, MyFontCells)
             End If
+            graph2.Dispose()
         ElseIf MyGRtype = 18 Then
             Dim graph2 As Graphics
             graph2 = Me.CreateGraphics
@@ -229,6 +231,7 @@ Public Class FRM_ResultDiagram_new
             If DesignSections(nSectionCur).UseRightWall And nWINDEX = 1 Then
                 DRAW_StatisticalSummaryTableStage(t, graph2, DesignSections(nSectionCur).StagesR, False, GeneralInfo.UnitSystem, 40, 20, "For Wall: " & DesignSections(nSectionCur).MyWall(1).Name, DesignSections(nSectionCur), MyFontTitle, MyFontCells)
             End If
+            graph2.Dispose()
         End If
 
 
@@ -261,6 +264,7 @@ Public Class FRM_ResultDiagram_new
         End If
 
 
+        End Using
     End Sub
     Private Sub InitFormLocale()
         Call MOD_Localization.InitFormLocale(Me)
