@@ -43,9 +43,9 @@ Partial Public Class FRM_SeismicNew
                 Me.Text = Me.Text + " for Both Walls"
             End If
 
-            TXT_Hwall.Text = CStr(DesignSections(MypDS).MyWall(0).L)
+            If Not CHK_ItaManual.Checked Then TXT_Hwall.Text = CStr(DesignSections(MypDS).MyWall(0).L)
         Else
-            TXT_Hwall.Text = CStr(DesignSections(MypDS).MyWall(0).L)
+            If Not CHK_ItaManual.Checked Then TXT_Hwall.Text = CStr(DesignSections(MypDS).MyWall(0).L)
             If EditRight = True Then
 
                 If LangNumber = 1 Then
@@ -53,7 +53,7 @@ Partial Public Class FRM_SeismicNew
                 Else
                     Me.Text = Me.Text + " for 2nd Wall ONLY"
                 End If
-                TXT_Hwall.Text = CStr(DesignSections(MypDS).MyWall(1).L)
+                If Not CHK_ItaManual.Checked Then TXT_Hwall.Text = CStr(DesignSections(MypDS).MyWall(1).L)
 
             End If
             If DesignSections(MypDS).UseRightWall = True And EditRight = False Then
@@ -221,7 +221,7 @@ Partial Public Class FRM_SeismicNew
         Catch ex As Exception
         End Try
         ' A stored custom height replaces the wall length only in this step. The wall-length
-        ' assignments run after Update_CalcForm.
+        ' assignments after Update_CalcForm are skipped when a custom height is used.
         Try
             If MyST.EQ_UseCustomHwall Then
                 TXT_Hwall.Text = MyST.EQ_Hwall
@@ -421,7 +421,7 @@ Partial Public Class FRM_SeismicNew
             RB_EQ_Impervious.Visible = True
             RB_EQ_Pervious.Enabled = True
             RB_EQ_Impervious.Enabled = True
-            RB_EQ_Pervious.Enabled = True
+            RB_EQ_Pervious.Visible = True
             TXT_EQ_Ru.Enabled = PARATIE_OKB
             Me.LAB_EQ_ExcessRu.Visible = PARATIE_OKB
 
@@ -454,7 +454,7 @@ Partial Public Class FRM_SeismicNew
             RB_EQ_Impervious.Visible = True
             RB_EQ_Pervious.Enabled = True
             RB_EQ_Impervious.Enabled = True
-            RB_EQ_Pervious.Enabled = True
+            RB_EQ_Pervious.Visible = True
             ' For user values the Ru entry is disabled and its label hidden, even when springs are
             ' used.
             TXT_EQ_Ru.Enabled = False
