@@ -66,6 +66,7 @@ Partial Public Class FRM_SeismicNew
             ' R is the unreduced acceleration over the reduced one, so before rounding it equals
             ' 1/max(b·a, 0.2). The 0.2 floor therefore caps R at 5.
             Try : S_R = Math.Round(A_0 * S * S_h * I / EQ_Value, 3) : Catch jj As Exception : S_R = 1 : End Try
+            If EQ_Value = 0 Then S_R = 1
             TXT_EQ_R.Text = S_R
             '=================================================
             ' Correct and round R and s.f.
@@ -83,6 +84,8 @@ Partial Public Class FRM_SeismicNew
         Catch ex As Exception
             If ErrorNumber = 1 Then
                 TXT_ITA_Us.Focus()
+            Else
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Warning")
             End If
         End Try
 
@@ -151,6 +154,7 @@ Partial Public Class FRM_SeismicNew
                 End If
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Warning")
         End Try
 
     End Sub
@@ -265,12 +269,20 @@ Partial Public Class FRM_SeismicNew
 
     Private Sub S_CatOtherOptions_Click(sender As Object, e As System.EventArgs) Handles S_CatOtherOptions.Click
 
-        ' Ax and Fo are converted outside the Try, so non-numeric text in either box throws out of
-        ' this handler. This handler is also called directly from the soil-class change with e =
-        ' Nothing.
+        ' Ax and Fo are converted in their own Try, and errors are reported to the user. When e is
+        ' Nothing, errors are passed back to the caller instead. This handler is also called
+        ' directly from the soil-class change with e = Nothing.
         If CHK_EQ_UseCodeAx.Checked Then
-            Dim Ax As Double = TXT_AxBase.Text
-            Dim Fo As Double = TXT_EQ_Fo.Text
+            Dim Ax As Double
+            Dim Fo As Double
+            Try
+                Ax = TXT_AxBase.Text
+                Fo = TXT_EQ_Fo.Text
+            Catch ex As Exception
+                If e Is Nothing Then Throw
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Warning")
+                Exit Sub
+            End Try
 
             Dim EQcode As Integer = LST_EQ_Code.SelectedIndex
 
@@ -283,6 +295,8 @@ Partial Public Class FRM_SeismicNew
                         Sitefacto = MOD_Seismic.DM08_EQ_SsFactor(Soilclass, Fo, Ax)
                         TXT_EQ_S.Text = Math.Round(Sitefacto, 3)
                     Catch ex As Exception
+                        If e Is Nothing Then Throw
+                        MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Warning")
                     End Try
             End Select
 
