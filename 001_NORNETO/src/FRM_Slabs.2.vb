@@ -179,6 +179,7 @@ Partial Public Class FRM_Slabs
 
         Dim K As Integer
         K = LST_Slabs.SelectedIndex
+        If K < 0 Then Exit Sub
         UpdateSlabForm(MySL1(K))
     End Sub
     Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNOk.Click
@@ -285,7 +286,7 @@ Partial Public Class FRM_Slabs
     End Sub
 
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
-        Dim l As Long
+        Dim l As Double
         Dim msg As String
         Dim bDataIsNumeric As Boolean
 
@@ -301,9 +302,8 @@ Partial Public Class FRM_Slabs
         If bDataIsNumeric = False Then
             Throw New Exception("Enter a numeric value")
         Else
-            ' CLng rounds to a whole number before the sign test, so -0.4 becomes 0 and passes.
-            ' Values outside the Long range throw, and the caller shows that as the field error.
-            l = CLng(sender.Text)
+            ' The sign test uses the unrounded value, so -0.4 fails, and zero is accepted.
+            l = CDbl(sender.Text)
             If l < 0 Then
                 Throw New Exception("Enter a positive value")
             End If
