@@ -177,7 +177,7 @@ Partial Public Class FRM_Slabs
             NN = SLB.Menv.GetUpperBound(0)
             If NN > 0 Then
                 hasBeams = True
-                GraphName = "Slab: " & i & ": " & SLB.Name
+                GraphName = "Slab: " & iSLB & ": " & SLB.Name
                 CorrelationValuePicker1.addCurve(New correlationControl.GraphCurve(GraphName, Color.Red, SLB.Menv, SLB.Nenv))
             End If
         Catch ex As Exception
