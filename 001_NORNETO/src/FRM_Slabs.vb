@@ -95,8 +95,8 @@ Partial Public Class FRM_Slabs
 
                 CopySlab(ConcreteLaggingSections(i).MySlab, MySL1(i))
 
-                MySL1(i).Fc = Slabs(i).Fc
-                MySL1(i).Fy = Slabs(i).Fy
+                MySL1(i).Fc = ConcreteLaggingSections(i).MySlab.Fc
+                MySL1(i).Fy = ConcreteLaggingSections(i).MySlab.Fy
                 LST_Slabs.Items.Add(MySL1(i).Name)
             Next
 
@@ -122,8 +122,8 @@ Partial Public Class FRM_Slabs
 
         Dim Conc As Boolean = False
 
-        ' The labels switch to fck/fyk for every size standard except Eurocode2.
-        If DesignSections(0).SizeStandard <> rebarStandards.Eurocode2 Then
+        ' The labels switch to fck/fyk for the Eurocode2 size standard.
+        If DesignSections(0).SizeStandard = rebarStandards.Eurocode2 Then
             Conc = True
         End If
 
