@@ -163,7 +163,18 @@ Public Class FRM_SlabsMultiReinforcement
             End Select
             Me.Invalidate()
         Catch ex As Exception
-
+            ' A row already removed from the slab (while deleting a layer) is left as before.
+            If R <= SL.Ctop.GetUpperBound(0) Then
+                MsgBox(ex.Message)
+                Select Case C
+                    Case 0
+                        DGV_TOP.Item(0, R).Value = SL.Ctop(R).ToString
+                    Case 2
+                        DGV_TOP.Item(2, R).Value = SL.NRtop(R).ToString
+                    Case 3
+                        DGV_TOP.Item(3, R).Value = SL.AsTop(R).ToString
+                End Select
+            End If
         End Try
     End Sub
     Private Sub DGR_DataError(ByVal sender As Object, e As DataGridViewDataErrorEventArgs) Handles DGV_TOP.DataError, DGV_BOT.DataError
@@ -218,7 +229,18 @@ Public Class FRM_SlabsMultiReinforcement
             End Select
             Me.Invalidate()
         Catch ex As Exception
-
+            ' A row already removed from the slab (while deleting a layer) is left as before.
+            If R <= SL.Cbot.GetUpperBound(0) Then
+                MsgBox(ex.Message)
+                Select Case C
+                    Case 0
+                        DGV_BOT.Item(0, R).Value = SL.Cbot(R).ToString
+                    Case 2
+                        DGV_BOT.Item(2, R).Value = SL.NRbot(R).ToString
+                    Case 3
+                        DGV_BOT.Item(3, R).Value = SL.AsBot(R).ToString
+                End Select
+            End If
         End Try
     End Sub
 
@@ -398,6 +420,12 @@ Public Class FRM_SlabsMultiReinforcement
             End If
         Catch ex As Exception
 
+        Finally
+            MyFont2.Dispose()
+            MyFont1.Dispose()
+            MyFont.Dispose()
+            MyPen.Dispose()
+            G.Dispose()
         End Try
     End Sub
     'Used to draw out the section 
