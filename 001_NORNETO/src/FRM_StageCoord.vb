@@ -368,9 +368,11 @@ Public Class FRM_StageCoord
             X = DGR_L.Item(col, row).Value
             If col = 0 Then
                 If row = 0 Then
-                    DGR_L.Item(col, row).Value = DesignSections(nSectionCur).ProjectInfo.Left
+                    X = DesignSections(nSectionCur).ProjectInfo.Left
+                    DGR_L.Item(col, row).Value = X
                 ElseIf row = nr Then
-                    DGR_L.Item(col, row).Value = DesignSections(nSectionCur).MyWall(0).X
+                    X = DesignSections(nSectionCur).MyWall(0).X
+                    DGR_L.Item(col, row).Value = X
                 Else
                     lvalue1 = DGR_L.Item(col, row - 1).Value
                     lvalue2 = DGR_L.Item(col, row + 1).Value
@@ -478,6 +480,7 @@ Public Class FRM_StageCoord
                         DGR_R.Item(col, row).Value = X
                     End If
                 End If
+                X = DGR_R.Item(col, row).Value
                 DesignSections(nSectionCur).Stages(n).SurfaceR(row).X = X
                 ' With a right wall, the ground between the two walls is stored twice: as SurfaceR
                 ' of Stages(n) and as SurfaceL of StagesR(n). After every X edit the second copy
@@ -516,8 +519,7 @@ Public Class FRM_StageCoord
     End Sub
     ''' <summary>
     ''' Point n is removed from the right side of Stages. With a right wall, the mirrored copy in
-    ''' StagesR is removed at index nr - n, counted back from the upper bound of the left surface.
-    ''' For example, nr = 5 and n = 2 gives index 3. Errors in that second erase are ignored.
+    ''' StagesR is removed at the same index n. Errors in that second erase are ignored.
     ''' </summary>
     Private Sub DGR_R_UserDeletingRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowCancelEventArgs) Handles DGR_R.UserDeletingRow
         Dim k As Integer
@@ -542,7 +544,7 @@ Public Class FRM_StageCoord
 
             If DesignSections(nSectionCur).UseRightWall Then
                 Try
-                    Erase_SurfacePoint(DesignSections(nSectionCur).StagesR(LST_ST.SelectedIndex), nr - n, True)
+                    Erase_SurfacePoint(DesignSections(nSectionCur).StagesR(LST_ST.SelectedIndex), n, True)
                 Catch ex As Exception 'do nothing 
                 End Try
             End If
@@ -625,6 +627,7 @@ Public Class FRM_StageCoord
                         DGRRR.Item(col, row).Value = X
                     End If
                 End If
+                X = DGRRR.Item(col, row).Value
                 DesignSections(nSectionCur).StagesR(n).SurfaceR(row).X = X
             Else
                 DesignSections(nSectionCur).StagesR(n).SurfaceR(row).Y = X
@@ -646,7 +649,7 @@ Public Class FRM_StageCoord
     End Sub
     ''' <summary>
     ''' This removes a point only from StagesR, and only when a right wall is used. Its index is
-    ''' also nr - n, with nr taken from the left surface of Stages.
+    ''' the grid row n.
     ''' </summary>
     Private Sub DGR_RR_UserDeletingRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowCancelEventArgs) Handles DGRRR.UserDeletingRow
         Dim k As Integer
@@ -670,7 +673,7 @@ Public Class FRM_StageCoord
 
             If DesignSections(nSectionCur).UseRightWall Then
                 Try
-                    Erase_SurfacePoint(DesignSections(nSectionCur).StagesR(LST_ST.SelectedIndex), nr - n, False)
+                    Erase_SurfacePoint(DesignSections(nSectionCur).StagesR(LST_ST.SelectedIndex), n, False)
                 Catch ex As Exception 'do nothing 
                 End Try
             End If
@@ -721,8 +724,9 @@ Public Class FRM_StageCoord
                 nST = LST_ST.SelectedIndex
                 X = 0.5 * (DGR_L.Item(0, row - 1).Value + DGR_L.Item(0, row).Value)
                 Y = 0.5 * (DGR_L.Item(1, row - 1).Value + DGR_L.Item(1, row).Value)
+                Dim nDim As Integer = DesignSections(nSectionCur).Stages(nST).SurfaceL.GetUpperBound(0)
                 Split_StageLine(nST, X, DesignSections(nSectionCur).Stages(nST), row - 1, True, DesignSections(nSectionCur).MyWall(0))
-                Add_PT_ToDGR(X, Y, row, DTB_L, DGR_L)
+                If DesignSections(nSectionCur).Stages(nST).SurfaceL.GetUpperBound(0) > nDim Then Add_PT_ToDGR(X, Y, row, DTB_L, DGR_L)
 
             End If
         Catch ex As Exception
@@ -744,8 +748,9 @@ Public Class FRM_StageCoord
                 X = 0.5 * (DGR_R.Item(0, row - 1).Value + DGR_R.Item(0, row).Value)
                 Y = 0.5 * (DGR_R.Item(1, row - 1).Value + DGR_R.Item(1, row).Value)
                 nST = LST_ST.SelectedIndex
+                Dim nDim As Integer = DesignSections(nSectionCur).Stages(nST).SurfaceR.GetUpperBound(0)
                 Split_StageLine(nST, X, DesignSections(nSectionCur).Stages(nST), row - 1, False, DesignSections(nSectionCur).MyWall(0))
-                Add_PT_ToDGR(X, Y, row, DTB_R, DGR_R)
+                If DesignSections(nSectionCur).Stages(nST).SurfaceR.GetUpperBound(0) > nDim Then Add_PT_ToDGR(X, Y, row, DTB_R, DGR_R)
 
             End If
         Catch ex As Exception
@@ -767,8 +772,9 @@ Public Class FRM_StageCoord
                 X = 0.5 * (DGRRR.Item(0, row - 1).Value + DGRRR.Item(0, row).Value)
                 Y = 0.5 * (DGRRR.Item(1, row - 1).Value + DGRRR.Item(1, row).Value)
                 nST = LST_ST.SelectedIndex
+                Dim nDim As Integer = DesignSections(nSectionCur).StagesR(nST).SurfaceR.GetUpperBound(0)
                 Split_StageLine(nST, X, DesignSections(nSectionCur).StagesR(nST), row - 1, False, DesignSections(nSectionCur).MyWall(1))
-                Add_PT_ToDGR(X, Y, row, DTB_RR, DGRRR)
+                If DesignSections(nSectionCur).StagesR(nST).SurfaceR.GetUpperBound(0) > nDim Then Add_PT_ToDGR(X, Y, row, DTB_RR, DGRRR)
 
             End If
         Catch ex As Exception
@@ -784,7 +790,7 @@ Public Class FRM_StageCoord
 
         Dim x1, z1 As Double
         Dim n, nc As Integer
-        nc = DT.Rows.Count - 1
+        nc = DGR.Rows.Count - 1
         x1 = DGR.Item(0, nc).Value
         z1 = DGR.Item(1, nc).Value
         Add_Row(DT, x1, z1)
@@ -834,9 +840,10 @@ Public Class FRM_StageCoord
             Next
             ST.SurfaceR(ns).X = X
             ST.SurfaceR(ns).Y = Y
-            ' The mirrored copy in StagesR gets the inserted point too, by resizing it and copying
-            ' the whole right surface, which keeps the two arrays the same length.
-            If DesignSections(nSectionCur).UseRightWall Then
+            ' When ST holds the center ground, the mirrored copy in StagesR gets the inserted point
+            ' too, by resizing it and copying the whole right surface, which keeps the two arrays
+            ' the same length.
+            If DesignSections(nSectionCur).UseRightWall AndAlso MyW.X <> DesignSections(nSectionCur).MyWall(1).X Then
                 ReDim Preserve DesignSections(nSectionCur).StagesR(LST_ST.SelectedIndex).SurfaceL(nDim + 1)
                 For i = 0 To nDim + 1
                     DesignSections(nSectionCur).StagesR(LST_ST.SelectedIndex).SurfaceL(i) = ST.SurfaceR(i)
@@ -885,7 +892,7 @@ Public Class FRM_StageCoord
         Try
             If nST >= 1 Then
                 msg = "WARNING: THIS ACTION WILL DELETE THE CURRENT STAGE." & vbCrLf
-                msg = msg & "Do you want to delete the current stage " & StageCur & " ?"
+                msg = msg & "Do you want to delete the current stage " & i & " ?"
                 nAns = MsgBox(msg, vbYesNoCancel, "DEEP WARNING: STAGE TO DELETE")
 
 
@@ -893,6 +900,8 @@ Public Class FRM_StageCoord
                     IsCalculated = False
                     DeleteStage(DesignSections(nSectionCur).Stages, i, DesignSections(nSectionCur))
                     DesignSections(nSectionCur).Nstages = DesignSections(nSectionCur).Stages.GetUpperBound(0)
+                    LST_ST.Items.Clear()
+                    UpdateStageList(Math.Min(i, DesignSections(nSectionCur).Stages.GetUpperBound(0)))
                 End If
             Else
                 msg = msg & "Can not delete stage " & i
@@ -912,6 +921,8 @@ Public Class FRM_StageCoord
         i = LST_ST.SelectedIndex
         Try
             InsertStage(DesignSections(nSectionCur).Stages, i, DesignSections(nSectionCur))
+            LST_ST.Items.Clear()
+            UpdateStageList(i)
         Catch ex As Exception
 
         End Try
