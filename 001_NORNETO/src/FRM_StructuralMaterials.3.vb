@@ -27,12 +27,13 @@ Partial Public Class FRM_StructuralMaterials
                                                        GeneralInfo, Mrebar(i))
 
         Catch ex As Exception
-
+            MsgBox(ex.ToString, 0, "ERROR: IMPORTING Rebar material from database")
+            Exit Sub
         End Try
         'update the panel
         Try
-            ' Each step has its own Try. If the import fails, the panel refresh and the list
-            ' renaming still run with whatever Mrebar(i) holds.
+            ' Each step has its own Try. The panel refresh and the list renaming run only
+            ' after a successful import.
             Call Update_REB_Panel(Mrebar(i))
         Catch ex As Exception
 
@@ -62,7 +63,8 @@ Partial Public Class FRM_StructuralMaterials
                                                        GeneralInfo, Mconc(i))
 
         Catch ex As Exception
-
+            MsgBox(ex.ToString, 0, "ERROR: IMPORTING Concrete material from database")
+            Exit Sub
         End Try
         'update the panel
         Try
@@ -228,7 +230,7 @@ Partial Public Class FRM_StructuralMaterials
             Case 1
                 indexDel = LST_CONC.SelectedIndex
                 ArrSize = Mconc.GetUpperBound(0)
-                If ArrSize > 0 Then
+                If ArrSize > 0 AndAlso indexDel >= 0 Then
                     Call Delete_Material(Mconc, indexDel)
                     ' The index array is shortened with the same position as the material array so
                     ' both stay aligned with the list rows.
@@ -241,7 +243,7 @@ Partial Public Class FRM_StructuralMaterials
             Case 2
                 indexDel = LST_REB.SelectedIndex
                 ArrSize = Mrebar.GetUpperBound(0)
-                If ArrSize > 0 Then
+                If ArrSize > 0 AndAlso indexDel >= 0 Then
                     Call Delete_Material(Mrebar, indexDel)
                     Call Array_RemoveItem(MRindex, indexDel)
                     LST_REB.Items.RemoveAt(indexDel)
@@ -250,7 +252,7 @@ Partial Public Class FRM_StructuralMaterials
             Case 0
                 indexDel = LST_STL.SelectedIndex
                 ArrSize = Msteel.GetUpperBound(0)
-                If ArrSize > 0 Then
+                If ArrSize > 0 AndAlso indexDel >= 0 Then
                     Call Delete_Material(Msteel, indexDel)
                     Call Array_RemoveItem(MSindex, indexDel)
                     LST_STL.Items.RemoveAt(indexDel)
@@ -259,7 +261,7 @@ Partial Public Class FRM_StructuralMaterials
             Case 3
                 indexDel = LST_User.SelectedIndex
                 ArrSize = Muser.GetUpperBound(0)
-                If ArrSize > 0 Then
+                If ArrSize > 0 AndAlso indexDel >= 0 Then
                     Call Delete_Material(Muser, indexDel)
                     Call Array_RemoveItem(MUindex, indexDel)
                     LST_User.Items.RemoveAt(indexDel)
@@ -268,7 +270,7 @@ Partial Public Class FRM_StructuralMaterials
             Case 4
                 indexDel = LST_WOOD.SelectedIndex
                 ArrSize = Mwood.GetUpperBound(0)
-                If ArrSize > 0 Then
+                If ArrSize > 0 AndAlso indexDel >= 0 Then
                     Call Delete_Material(Mwood, indexDel)
                     Call Array_RemoveItem(MWindex, indexDel)
                     LST_WOOD.Items.RemoveAt(indexDel)
