@@ -25,6 +25,7 @@ Partial Public Class FRM_Struts
                 Dim strutValue As Double = Struts(Index).J
                 Dim senderValue As Double = CDbl(sender.text)
                 If strutValue <> senderValue Then
+                    nCalcState = MSG_ResetCalculation(IsCalculated)
                     If nCalcState = False Then
                         e.Cancel = True
                     Else
@@ -63,6 +64,7 @@ Partial Public Class FRM_Struts
                 Dim strutValue As Double = Struts(Index).W
                 Dim senderValue As Double = CDbl(sender.text)
                 If strutValue <> senderValue Then
+                    nCalcState = MSG_ResetCalculation(IsCalculated)
                     If nCalcState = False Then
                         e.Cancel = True
                     Else
@@ -424,13 +426,12 @@ Partial Public Class FRM_Struts
             Dim Index As Integer = LST_Struts.SelectedIndex
             Dim Selection As String = CBX_SteelSection.SelectedItem
 
-            BeamSectionEnterNew(Selection)
-
             If IsCalculated = True Then
                 Dim SelIndex As Integer = LST_Struts.SelectedIndex
 
                 'DEEP current value for strut section
                 If StrComp(Struts(SelIndex).Section.ToUpper, Selection.ToUpper, CompareMethod.Text) <> 0 Then
+                    bCancel = MSG_ResetCalculation(IsCalculated)
                     If bCancel = False Then
                         ' The combo box is put back to the section stored in Struts, and the list
                         ' entry and name are not touched.
@@ -443,6 +444,8 @@ Partial Public Class FRM_Struts
                     End If
                 End If
             End If
+
+            BeamSectionEnterNew(Selection)
 
             ' Without a selected strut there is no list entry to rename.
             If Index < 0 Then Exit Sub
@@ -475,6 +478,7 @@ Partial Public Class FRM_Struts
         ' from the database.
         If e.KeyChar = Chr(13) Then
             Index = LST_Struts.SelectedIndex
+            If Index < 0 Then Exit Sub
             MyST1(Index).Section = Oznaka
             MyST1(Index).Name = Oznaka
             CBX_SteelSection.Text = Oznaka
@@ -580,6 +584,7 @@ Partial Public Class FRM_Struts
         End If
         If e.KeyChar = Chr(13) Then
             Index = LST_Struts.SelectedIndex
+            If Index < 0 Then Exit Sub
             MyST1(Index).Section = Oznaka
             MyST1(Index).Name = Oznaka
             CBX_Pipe.Text = Oznaka
