@@ -244,6 +244,8 @@ Partial Public Class FRM_SummaryPage
 
         Catch ex As Exception
 
+        Finally
+            g1.Dispose()
         End Try
 
     End Sub
@@ -258,6 +260,8 @@ Partial Public Class FRM_SummaryPage
             MOD_Reports.Print_GenSummaryTableAllDS_GR(g, 20, 20, DesignSections, MyFontTitle, MyFontCells)
         Catch ex As Exception
 
+        Finally
+            g.Dispose()
         End Try
     End Sub
 #End Region
