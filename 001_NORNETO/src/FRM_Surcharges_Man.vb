@@ -409,12 +409,12 @@ Public Class FRM_Surcharges_Man
     End Sub
     ''' <summary>
     ''' Only the model entry is erased here; the grid removes its own row after this event unless it
-    ''' is cancelled. The erased index is the current cell's row.
+    ''' is cancelled. The erased index is the row being deleted.
     ''' </summary>
     Private Sub DGR_UserDeletingRow(sender As Object, e As DataGridViewRowCancelEventArgs) Handles DGR.UserDeletingRow
         Dim u As Integer, m1 As Integer
         Try
-            u = DGR.CurrentCell.RowIndex
+            u = e.Row.Index
             m1 = DGR.Rows.Count - 1
             Erase_Surcharge(u, DesignSections(nSectionCur).Surcharges)
         Catch ex As Exception
