@@ -83,6 +83,9 @@ Public Class FRM_TableResults
             ' wall and stage lists from the combo selections and rebuilds every table, replacing
             ' what the call above produced.
             CBX_DS.SelectedIndex = nDS
+            ' Selecting the wall and stage afterwards rebuilds the tables for the requested ones.
+            CBX_Wall.SelectedIndex = nW
+            CBX_StageN.SelectedIndex = iST
         Catch ex As Exception
         End Try
 
@@ -187,6 +190,7 @@ Public Class FRM_TableResults
 
         ''''PERFORM ENVELOPE
         Try
+            text = Nothing
             Call GenerateWallResultsEnvelopeTable(DS.MyWall(nW), iST, text, DS.ProjectInfo, CHK_PerUL.Checked, True, True)
         Catch ex As Exception
         End Try
@@ -667,6 +671,11 @@ ER1:
 
         R1 = Find_iAtEL(DesignSections(iDS).MyWall(iW), i1)
         R2 = Find_iAtEL(DesignSections(iDS).MyWall(iW), i2)
+        If iW = 0 Then
+            fact = DesignSections(iDS).Stages(idStage).WallBottomActive
+        Else
+            fact = DesignSections(iDS).StagesR(idStage).WallBottomActive
+        End If
 
         'stage loose on the right
         Me.Txt_Soil2.Text = "N/C"
@@ -674,8 +683,8 @@ ER1:
         Me.Txt_Water2.Text = "N/C"
         Me.Txt_EQ2.Text = "N/C"
 
-        ' The sixth argument 1 selects the right side. fact is never assigned in this handler, so
-        ' 0 is passed where the left side passes the active wall bottom.
+        ' The sixth argument 1 selects the right side, and fact is the active wall bottom, as on
+        ' the left side.
         Me.Txt_Soil2.Text = Math.Round(SoilForceOnWallSide(DesignSections(iDS).MyWall(iW), idStage, R1, R2, False, 1, False, fact),
                             2)
         Me.Txt_Surch2.Text = Math.Round(SurchargeForceOnWallSide(DesignSections(iDS).MyWall(iW), idStage,
