@@ -128,6 +128,7 @@ Partial Public Class FRM_Wizard
 
 
                 Case 3
+                    RB_Metric1.Checked = True
                     If DesignSections.GetUpperBound(0) > 0 Then
                         RB_English.Enabled = False
                         RB_Metric.Enabled = False
@@ -136,6 +137,7 @@ Partial Public Class FRM_Wizard
                         RB_Metric4.Enabled = False
                     End If
                 Case 6
+                    RB_Metric4.Checked = True
                     If DesignSections.GetUpperBound(0) > 0 Then
                         RB_English.Enabled = False
                         RB_Metric.Enabled = False
