@@ -158,10 +158,10 @@ Public Class FRM_WaleSegments
             iCol = DGR.CurrentCell.ColumnIndex
             iRow = DGR.CurrentCell.RowIndex
             y = y + iRow * 22
-            ' Snaps the floating combo to the 22-pixel row pitch from the mouse position. For
-            ' example, a mouse Y of 300 with the form top at 100 gives round(100 / 22) = 5, so y =
-            ' 58 + 110 = 168.
-            yMouse = CInt(58 + Math.Round((Control.MousePosition.Y - Location.Y - 100) / 22, 0) * 22)
+            ' Snaps the floating combo to the 22-pixel row pitch at the current row, counted from
+            ' the first displayed row. For example, row 5 with row 0 at the top gives y = 58 + 110
+            ' = 168.
+            yMouse = CInt(58 + (iRow - DGR.FirstDisplayedScrollingRowIndex) * 22)
             x = DGR.RowHeadersWidth
             y = yMouse
             ' The combo's left edge is the row header width plus the widths of columns 0 to 5,
@@ -268,6 +268,7 @@ Public Class FRM_WaleSegments
             ' The cell receives the full "index: name" text, which GetWaleSegs parses back to
             ' WS_Index.
             If Not iRow < 0 Then DGR(6, iRow).Value = CBX_Seg.Text
+            If Not iRow < 0 And CBX_Seg.SelectedIndex >= 0 Then WLS(iRow).WS_Index = CBX_Seg.SelectedIndex
         Catch ex As Exception
         End Try
         CBX_Seg.Hide()
@@ -283,8 +284,9 @@ Public Class FRM_WaleSegments
             If Not iRow < 0 Then DGR(7, iRow).Value = CBX_SUP.Text
             If Not iRow < 0 Then
                 ' With AutoZ set, Z is taken from the chosen support's elevation in the
-                ' perimeter's design section. AutoZ and WP_Index are read from WLS, not from the
-                ' grid.
+                ' perimeter's design section. AutoZ and WP_Index are read from WLS after they are
+                ' refreshed from the grid.
+                SyncRowFromGrid(iRow)
                 If WLS(iRow).AutoZ Then
                     iPer = WLS(iRow).WP_Index
                     Dim iDS As Integer = MOD_Draw2DPlan.WallPerimeters(iPer).DS_Index
@@ -310,6 +312,7 @@ Public Class FRM_WaleSegments
                 ' Only this Validated handler stores SP_Index in WLS. SelectedIndexChanged updates
                 ' just the grid cell and Z.
                 WLS(iRow).SP_Index = iSel
+                SyncRowFromGrid(iRow)
                 If WLS(iRow).AutoZ And iSel >= 0 Then
                     iPer = WLS(iRow).WP_Index
                     iDS = MOD_Draw2DPlan.WallPerimeters(iPer).DS_Index
@@ -357,20 +360,24 @@ Public Class FRM_WaleSegments
                     ReDim Preserve WLS(k).IsActive(0)
                 End Try
                 WLS(n) = WLS(k)
-                WLS(n).Name = "New wale" & CStr(iNew)
+                WLS(n).Name = "New wale" & CStr(n)
                 WLS(n).N1 = 0
                 WLS(n).N2 = 0
             Else
                 ' For the first row k is still 0, so this gives the only wale a one-stage IsActive
                 ' array.
                 ReDim Preserve WLS(k).IsActive(0)
-                WLS(n).Name = "New wale" & CStr(iNew)
+                WLS(n).Name = "New wale" & CStr(n)
                 WLS(n).N1 = 0
                 WLS(n).N2 = 0
             End If
             iNew = n
             DGR(0, iNew).Value = WLS(iNew).Name
-            DGR(1, iNew).Value = WLS(iNew).WL_Index
+            Try
+                DGR(1, iNew).Value = CStr(WLS(iNew).WL_Index) & ": " & MOD_Wales.WaleSections(WLS(iNew).WL_Index).Name
+            Catch ex As Exception
+                DGR(1, iNew).Value = WLS(iNew).WL_Index
+            End Try
             DGR(2, iNew).Value = MOD_Draw2DPlan.NODES(WLS(iNew).N1).Name
             DGR(3, iNew).Value = MOD_Draw2DPlan.NODES(WLS(iNew).N2).Name
             DGR(4, iNew).Value = WLS(iNew).Z
@@ -452,7 +459,11 @@ Public Class FRM_WaleSegments
             For i = 0 To WP.GetUpperBound(0)
                 DG.Rows.Add(dr)
                 DG(0, i).Value = WP(i).Name
-                DG(1, i).Value = WP(i).WL_Index
+                Try
+                    DG(1, i).Value = CStr(WP(i).WL_Index) & ": " & MOD_Wales.WaleSections(WP(i).WL_Index).Name
+                Catch ex As Exception
+                    DG(1, i).Value = WP(i).WL_Index
+                End Try
                 DG(2, i).Value = MOD_Draw2DPlan.NODES(WP(i).N1).Name
                 DG(3, i).Value = MOD_Draw2DPlan.NODES(WP(i).N2).Name
                 DG(4, i).Value = WP(i).Z
@@ -655,6 +666,15 @@ Public Class FRM_WaleSegments
 
     Private Sub InitFormLocale()
         MOD_Localization.InitFormLocale(Me)
+    End Sub
+
+    Private Sub SyncRowFromGrid(ByVal iRow As Integer)
+        Try
+            Dim s As String = CStr(DGR(5, iRow).Value)
+            WLS(iRow).WP_Index = CInt(s.Substring(0, s.IndexOf(":", 0)))
+            WLS(iRow).AutoZ = CBool(DGR(8, iRow).Value)
+        Catch ex As Exception
+        End Try
     End Sub
 
 End Class
