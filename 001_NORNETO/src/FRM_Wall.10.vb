@@ -77,11 +77,12 @@ Partial Public Class FRM_Wall
                     ' aligned.
                     Delete_WallArray(MyW1, nLST)
                     Array_RemoveItem(InWindex, nLST)
+                    Dim nDel As Integer = nLST
                     LST.Items.RemoveAt(nLST)
                     ' The selection moves to the wall that took the deleted one's place, or to the
                     ' new last wall. Example: deleting index 2 of 3 leaves 2 items, so index 1 is
                     ' selected.
-                    nLST = Min(nLST, LST.Items.Count - 1)
+                    nLST = Min(nDel, LST.Items.Count - 1)
                     nLST = Max(nLST, 0)
                     LST.SelectedIndex = nLST
                 End If
@@ -104,6 +105,7 @@ Partial Public Class FRM_Wall
         ' A copied index may point past the end after later deletes, so it is limited to the last
         ' wall. Example: index 4 with 3 items left becomes 2.
         CopyIndex1 = Min(LST.Items.Count - 1, CopyIndex1)
+        If CopyIndex1 < 0 Then Exit Sub
 
         Msg = "This action will replace wall properties for" & vbNewLine
         Msg = Msg & "Wall " & CStr(nLST) & ": " & MyW1(nLST).Name & " with properties from" & vbNewLine
@@ -409,6 +411,12 @@ Partial Public Class FRM_Wall
             DrawPlan_WallALL(GR, MyW, GS, ppx, ppy, 0, 0, PIC_Draw.BackColor, MyPI, 0, Y0, 0, 0, False, 0, 0, MyfontM)
 
         Catch ex As Exception
+        Finally
+            GR.Dispose()
+            DP.Dispose()
+            MyfontS.Dispose()
+            MyfontM.Dispose()
+            Myfont.Dispose()
         End Try
     End Sub
 
