@@ -284,9 +284,10 @@ Partial Public Class FRM_Wall
         Catch ex As Exception
 
         End Try
-        ' A failed check throws into the empty Catch. The zone then keeps its previous value,
-        ' while the cell keeps the typed text.
+        ' A failed check is caught and shown as the cell's error text. The zone then keeps its
+        ' previous value, while the cell keeps the typed text.
         Try
+            DGV_MultipleReinforcement.Item(col, row).ErrorText = ""
             Select Case col
                 Case 0
                     ValidatePositiveNumber(sc)
@@ -397,7 +398,7 @@ Partial Public Class FRM_Wall
             End Select
 
         Catch ex As Exception
-
+            DGV_MultipleReinforcement.Item(col, row).ErrorText = ex.Message
         End Try
     End Sub
 
@@ -410,6 +411,7 @@ Partial Public Class FRM_Wall
     End Sub
     Private Sub DGR_MultiR_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles DGV_MultipleReinforcement.Validated
         nLST = LST.SelectedIndex
+        nLST = Math.Max(nLST, 0)
         ' Zone 0 is the base reinforcement. The single-reinforcement controls are reloaded from it
         ' after grid edits.
         TXT_AsBot.Text = MyW1(nLST).Diaphragm(0).AsBot(0)
