@@ -205,7 +205,7 @@ Partial Public Class FRM_Wall
         Try
             Dim CHKval As Boolean = False
             Dim CHK_IsBeam1 As Boolean = False
-            If MyW1(LST.SelectedIndex).Beam.IsChannel Then
+            If CHK_IsChannel.Checked Then
                 CHKval = True
                 CHK_IsBeam1 = False
             Else
@@ -481,7 +481,7 @@ Partial Public Class FRM_Wall
             temp = MyW1(nLST).Beam.bf * GeneralInfo.ConvDX
             If MyW1(nLST).Beam.IsPipe Then temp = MyW1(nLST).Beam.D * GeneralInfo.ConvDX
             If MyW1(nLST).Beam.IsChannel Then
-                temp = MyW1(nLST).Beam.bf
+                temp = MyW1(nLST).Beam.bf * GeneralInfo.ConvDX
                 If MyW1(nLST).UseDoubleChannel Then temp = (2 * MyW1(nLST).Beam.bf + MyW1(nLST).ChannelOffset) * GeneralInfo.ConvDX
 
             End If
