@@ -582,7 +582,7 @@ Partial Class FRM_Wall
         '
         Me.Spassive20BfSwallToolStripMenuItem.Name = "Spassive20BfSwallToolStripMenuItem"
         Me.Spassive20BfSwallToolStripMenuItem.Size = New System.Drawing.Size(207, 22)
-        Me.Spassive20BfSwallToolStripMenuItem.Tag = "1.5"
+        Me.Spassive20BfSwallToolStripMenuItem.Tag = "2.0"
         Me.Spassive20BfSwallToolStripMenuItem.Text = "Spassive = 2.0 Bf<=Swall"
         '
         'Spassive10BfSwallToolStripMenuItem
