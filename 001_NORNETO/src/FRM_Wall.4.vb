@@ -344,9 +344,10 @@ Partial Public Class FRM_Wall
 
                     ' The stored index is clamped to the last user material.
                     W1.UserBeams(i).UserMatIndex = Math.Min(k, UserMat.GetUpperBound(0))
-                    W1.UserBeams(i).E = UserMat(k).E
+                    W1.UserBeams(i).E = UserMat(W1.UserBeams(i).UserMatIndex).E
                     W1.UserBeams(i).I = DGR1.Item(2, i).Value
                     ' End release codes: None = 0, Shear = 1, Moment = 2, All = 3.
+                    k = 0
                     Select Case DGR1.Item(3, i).Value
                         Case Is = "None"
                             k = 0
