@@ -125,10 +125,11 @@ Partial Public Class FRM_Wall
                 If MyTmp = "" Then
                     MyTmp = " "
                 End If
-                GetSteelBeamFromDataBaseNew(MyTmp, MyBM, ReadMetricSteelMemberDatabase, GeneralInfo.UnitSystem, True)
+                If GetSteelBeamFromDataBaseNew(MyTmp, MyBM, ReadMetricSteelMemberDatabase, GeneralInfo.UnitSystem, True) Then
 
-                UpdateSoldierPileForm(MyBM)
-                MyW1(nLST).Beam = MyBM
+                    UpdateSoldierPileForm(MyBM)
+                    MyW1(nLST).Beam = MyBM
+                End If
             End If
             UpdateMyWallForm(MyW1(nLST))
         End If
@@ -240,8 +241,8 @@ Partial Public Class FRM_Wall
         ' current area.
         If SelInd >= 0 And kstr <> MyW1(nLST).Diaphragm(MyInd).RTop(0).Name Then
             MyW1(nLST).Diaphragm(MyInd).RTop(0) = RebarFrom(Rebars, kstr)
-            ' The bar count is converted from the text box and must hold a number.
-            MyW1(nLST).Diaphragm(MyInd).NRtop(0) = TXT_NRtop.Text
+            ' The bar count is converted from the text box when it holds a number.
+            If IsNumeric(TXT_NRtop.Text) Then MyW1(nLST).Diaphragm(MyInd).NRtop(0) = TXT_NRtop.Text
             ' Area is bar area times bar count, rounded to RoundA digits. For example, Ast 0.31
             ' with 4 bars gives 1.24.
             MyW1(nLST).Diaphragm(MyInd).AsTop(0) = Math.Round(MyW1(nLST).Diaphragm(MyInd).RTop(0).Ast * MyW1(nLST).Diaphragm(MyInd).NRtop(0), GeneralInfo.RoundA)
