@@ -26,8 +26,8 @@ Partial Public Class FRM_Wall
         End If
 
 
-        ' UnitSystem 1 is English and 2 or more is metric. Any other value skips both blocks. Only
-        ' the English block enables GRB_KeepSame.
+        ' UnitSystem 1 is English and 2 or more is metric. Any other value skips both blocks. Both
+        ' blocks enable GRB_KeepSame.
         If DesignSections(nSectionCur).MyInfo.UnitSystem = 1 Then   ' ENGLISH UNITS
 
             If sender.checked = True Then
@@ -57,6 +57,7 @@ Partial Public Class FRM_Wall
                 PBX_WallType.Visible = True
                 PBX_WallType.Show()
                 CBX_SoldierPile1.Enabled = True
+                GRB_KeepSame.Enabled = True
                 CBX_SheetPile1.Enabled = False
                 If Not CHK_UseReinf.Checked Then : CBX_SoldierPile1.Enabled = True
                 End If
@@ -640,9 +641,7 @@ Partial Public Class FRM_Wall
                 End If
             Else    ' DIAPHRAGM WALL
                 If HasMultipleR Then
-                    If Not TabControl2.TabPages.Contains(TabPageMultipleReinforcement) Then
-                        bolShowMR = True
-                    End If
+                    bolShowMR = True
                 Else
                 End If
             End If
