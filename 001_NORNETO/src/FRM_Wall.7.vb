@@ -206,6 +206,7 @@ Partial Public Class FRM_Wall
                     If MyW.S < 0.3 Then MyW.S = Math.Min(1.5, Math.Round(3 * MyW.W, 2))
                     MyW.Spass = MyW.S
                     MyW.Sact = MyW.S
+                    MyW.Swater = MyW.S
                 Case 7
                     MyW.S = 1
                     MyW.Sact = 1
@@ -302,10 +303,8 @@ UpdateStools:
         ElseIf Not IsNumeric(sender) Then
             Throw New Exception("Enter a numeric value")
         Else
-            ' CLng rounds before the sign test, so "-0.4" becomes 0 and passes, and zero is
-            ' accepted. Values beyond the Long range throw, and the calling Try shows that as the
-            ' error.
-            If CLng(sender) < 0 Then
+            ' The sign test uses the unrounded value, and zero is accepted.
+            If CDbl(sender) < 0 Then
                 Throw New Exception("Enter a positive value")
             End If
         End If
@@ -410,7 +409,7 @@ UpdateStools:
         MyW1(nLST).DELTA = sender.Text
     End Sub
 
-    Private Sub TXT_DELTA_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Wnd.Validating
+    Private Sub TXT_DELTA_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Delta.Validating
         Try
             ValidatePositiveNumber(sender.text)
 
