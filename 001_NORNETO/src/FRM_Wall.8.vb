@@ -148,7 +148,7 @@ Partial Public Class FRM_Wall
 
                         If MsgBox(Msg, MsgBoxStyle.YesNo, Title) = MsgBoxResult.Yes Then
                             ' If any of the three fields fails to convert, the pipe update is
-                            ' skipped and no message is shown.
+                            ' skipped and the error message is shown.
                             Try
                                 Dim DoutSP As Double = CDbl(Me.TXT_Dsp.Text)
                                 Dim TwSP As Double = CDbl(Me.TXT_TwSP.Text)
@@ -156,6 +156,7 @@ Partial Public Class FRM_Wall
 
                                 Call UpdateMyPipeProp(DoutSP, TwSP, CHK_FillConc.Checked, coff)
                             Catch ex As Exception
+                                MsgBox(ex.Message, MsgBoxStyle.OkOnly, Title)
                             End Try
 
                         End If
