@@ -184,13 +184,13 @@ Partial Public Class FRM_Wall
             If FillWConcrete Then .Beam.A += B2
             If FillWConcrete Then .Beam.A = Math.Round(.Beam.A, 2)
 
-            .Beam.rX = Math.Round(Radius_Gyration(.Beam.Ixx * R + CB.Ixx, .Beam.A), GeneralInfo.RoundDX)
-            .Beam.rY = Math.Round(Radius_Gyration(.Beam.Iyy * R + CB.Iyy, .Beam.A), GeneralInfo.RoundDX)
+            .Beam.rX = Math.Round(Radius_Gyration((.Beam.Ixx - CB.Ixx) * R + CB.Ixx, .Beam.A), GeneralInfo.RoundDX)
+            .Beam.rY = Math.Round(Radius_Gyration((.Beam.Iyy - CB.Iyy) * R + CB.Iyy, .Beam.A), GeneralInfo.RoundDX)
             .Beam.Zxx = Math.Round((PipeZ(D1, T1, GeneralInfo.RoundDX) * R + CB.Zxx), GeneralInfo.RoundSX)
             .Beam.Zyy = Math.Round(PipeZ(D1, T1, GeneralInfo.RoundDX) * R + CB.Zyy, GeneralInfo.RoundSX)
             .Beam.J = PipeJ(D1, T1, GeneralInfo.RoundIX + 1) * R + CB.J
             .Beam.Cw = 1.0 + CB.Cw
-            .Beam.W = .Beam.A / 144 * 450
+            .Beam.W = .Beam.A / 144 * 490
             If DesignSections(nDesignSection).MyInfo.UnitSystem >= 2 Then
                 .Beam.W = .Beam.W * UnitConvert(1).W
                 .Beam.W = Math.Round(.Beam.W, UnitConvert(1).rW)
@@ -426,7 +426,8 @@ SetSection:
 
         End If
 
-        UpdateMyPipeProp(D1, T1, CHK_FillConc.Checked, MyW1(nLST).ConcreteEffectI)
+        UpdateMyPipeProp(D1, T1, FillConcB, MyW1(nLST).ConcreteEffectI)
+        SB = MyW1(nLST).Beam
         UpdateSoldierPileForm(SB)
 
 SetSection:
