@@ -305,7 +305,7 @@ HEREIAM2:
                 myStr = DGR.Item(3, I).Value
                 ' The toe option is read from the leading digit of the combo text, e.g. "1: Same
                 ' Toe EL" gives 1.
-                myStr = myStr.Substring(0, 1)
+                If Not String.IsNullOrEmpty(myStr) Then myStr = myStr.Substring(0, 1)
                 Select Case (myStr)
                     Case "0" : WPS(nIndex).SEGS(I).ToeType = 0
                     Case "1" : WPS(nIndex).SEGS(I).ToeType = 1
@@ -393,6 +393,8 @@ HEREIAM2:
                 WP(I).SEGS(SG_A).ToeType = WPS(I).SEGS(SG_A).ToeType
                 WP(I).SEGS(SG_A).N1 = WPS(I).SEGS(SG_A).N1
                 WP(I).SEGS(SG_A).N2 = WPS(I).SEGS(SG_A).N2
+                WP(I).SEGS(SG_A).IsVar1 = WPS(I).SEGS(SG_A).IsVar1
+                WP(I).SEGS(SG_A).IsVar2 = WPS(I).SEGS(SG_A).IsVar2
             Next SG_A
             ' Update properties of stages
             WP(I).UserActive = WPS(I).UserActive '20170119
@@ -598,6 +600,7 @@ HEREIAM2:
                     ' unchanged.
                     WPS(k).SEGS(i2).L1 = WPS(k).SEGS(iRow).L1
                     WPS(k).SEGS(i2).L2 = WPS(k).SEGS(iRow).L2
+                    WPS(k).SEGS(i2).IsVar1 = False
                     If Perimeters3D(j).IsVAR(I) = False Then
                         WPS(k).SEGS(i2).N1 = Perimeters3D(j).N1(I)
                     Else
@@ -605,11 +608,12 @@ HEREIAM2:
                         WPS(k).SEGS(i2).N1 = JD
                     End If
                 Next I
-                JD = i1
+                JD = i1 + If(Perimeters3D(j).IsVAR(0), 1, 0)
                 ' End nodes start at perimeter node 1, so segment i2 ends where segment i2 + 1
                 ' starts.
                 For I = 1 To Perimeters3D(j).N1.GetUpperBound(0)
                     i2 = I + iRow - 1
+                    WPS(k).SEGS(i2).IsVar2 = False
                     If Perimeters3D(j).IsVAR(I) = False Then
                         WPS(k).SEGS(i2).N2 = Perimeters3D(j).N1(I)
                     Else
@@ -625,7 +629,9 @@ HEREIAM2:
                     WPS(k).SEGS(iLast).L1 = WPS(k).SEGS(iRow).L1
                     WPS(k).SEGS(iLast).L2 = WPS(k).SEGS(iRow).L2
                     WPS(k).SEGS(iLast).N2 = WPS(k).SEGS(iRow).N1
+                    WPS(k).SEGS(iLast).IsVar2 = WPS(k).SEGS(iRow).IsVar1
                     WPS(k).SEGS(iLast).N1 = WPS(k).SEGS(iLast - 1).N2
+                    WPS(k).SEGS(iLast).IsVar1 = WPS(k).SEGS(iLast - 1).IsVar2
                 End If
                 Update_WPform(WPS(k))
             End If
