@@ -440,10 +440,11 @@ Partial Public Class FormMainNew
                                 Txt = Txt & "Would you like to edit the wall?"
                                 If MsgBox(Txt, MsgBoxStyle.YesNo, "Two items at same coordinates") = MsgBoxResult.Yes Then
                                     iAns = tmpWi
+                                    Txt = "Wall ID: " & iAns & ", " & DesignSections(nSection).MyWall(iAns).Name
                                     ' Yes jumps into the wall's right-click block at
                                     ' MsgBoxOptionFor2sameWLcoor, with iAns now holding the wall
-                                    ' index. The wall menu then opens without the wall's status
-                                    ' text being built.
+                                    ' index. The wall menu then opens with the wall's status
+                                    ' text built without the moment.
                                     GoTo MsgBoxOptionFor2sameWLcoor
                                 End If
                             End If
@@ -640,7 +641,7 @@ Partial Public Class FormMainNew
                                             If Txt = "" Then Txt = " "
                                         End If
                                         Dim newslicediag As FRM_ResultDiagram_new = New FRM_ResultDiagram_new(30, nSection, nStage, 0, iAns)
-                                        newslicediag.ShowDialog()
+                                        newslicediag.ShowDialog() : newslicediag.Dispose()
                                         UpdateGenTreeNow = True
                                         UserDoubleClick = False
                                     End If
@@ -676,8 +677,8 @@ GoEditWall:
                         Catch ex As Exception
                         End Try
                         If ButtonIsRight Then
-' Also entered from the wall element prompt above. In that case the wall text was never built, and
-' Txt still holds the prompt text when it reaches the status bar.
+' Also entered from the wall element prompt above. In that case the wall text holds only the wall
+' ID and name, without the moment.
 MsgBoxOptionFor2sameWLcoor:
                             ' CurrentWall is set before the menu opens so the menu commands act on
                             ' this wall.
