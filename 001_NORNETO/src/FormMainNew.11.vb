@@ -227,12 +227,12 @@ Partial Public Class FormMainNew
                                  ByRef LST_PRES() As Integer) As Boolean
 
         Dim i As Integer = -1
-        Dim n1 As Integer
-        Dim n2 As Integer
-        Dim n3 As Integer
-        Dim n4 As Integer
-        Dim nPL As Integer
-        Dim nPR As Integer
+        Dim n1 As Integer = -1
+        Dim n2 As Integer = -1
+        Dim n3 As Integer = -1
+        Dim n4 As Integer = -1
+        Dim nPL As Integer = -1
+        Dim nPR As Integer = -1
         Dim MultipleItems As Boolean = False
         Dim nCur As Integer
 
@@ -248,7 +248,7 @@ Partial Public Class FormMainNew
         Call DetectMultiplePrescribedLoads(LST_PRES)
 
         ' GetUpperBound on an array that is still Nothing throws; the empty Catch then leaves the
-        ' count at its default of 0, the same value as a list with exactly one hit.
+        ' upper bound at -1, one less than its number of hits, like any other list.
         Try
             n1 = LST_SP.GetUpperBound(0)
         Catch ex As Exception
@@ -285,14 +285,13 @@ Partial Public Class FormMainNew
 
         End Try
 
-        ' Each term is an upper bound, and an empty list counts as 0, so the sum reaches 1 only
-        ' when one list holds two or more hits. One support plus one line load gives 0 + 0 = 0 and
-        ' returns False; two supports give 1 and return True. LST_ML and LST_PRES are filled for
-        ' the caller but do not count here.
-        i = n1 + n2 + n3 + n4 + nPL + nPR
+        ' Each term is an upper bound, so adding one per list gives the total number of hits.
+        ' One support plus one line load gives 2 and returns True, as do two supports.
+        ' LST_ML and LST_PRES are filled for the caller but do not count here.
+        i = n1 + n2 + n3 + n4 + nPL + nPR + 6
 
 
-        If i < 1 Then
+        If i < 2 Then
             MultipleItems = False
         Else
             MultipleItems = True
@@ -355,8 +354,8 @@ Partial Public Class FormMainNew
             ZL = z2 - Lfree * Math.Sin(Angrad)
 
             ' This resets the tolerance for every support, so each Type case below starts from
-            ' 0.5.
-            DeltaY = 0.5
+            ' the tolerance of the unit system.
+            DeltaY = If(DesignSections(nSectionCur).MyInfo.UnitSystem >= 2, 0.15, 0.5)
             Select Case DesignSections(nSectionCur).Supports(i).Type
                 Case Is = 3
                     DeltaY = 4 / SCy
