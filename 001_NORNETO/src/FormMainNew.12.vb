@@ -31,10 +31,12 @@ Partial Public Class FormMainNew
         nWall2 = DetectStagePointL(DesignSections(nSec).Stages(StageTemp), Xcur, Zcur, DesignSections(nSec))
         If nWall2 >= 0 Then
             OutInfo = "Surface point L:" & CStr(nWall2)
+            IsActive = True
         Else
             nWall2 = DetectStagePointR(DesignSections(nSec).Stages(StageTemp), Xcur, Zcur, DesignSections(nSec))
             If nWall2 >= 0 Then
                 OutInfo = "Surface point R:" & CStr(nWall2)
+                IsActive = True
             Else
                 'Detect Main Wall
                 If DesignSections(nSec).UseRightWall And DesignSections(nSec).MyWall.GetUpperBound(0) > 0 Then
@@ -284,6 +286,7 @@ Partial Public Class FormMainNew
     Private Sub DeactivateBeforeStage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeactivateBeforeStage.Click
         Dim oNumber As Integer = GetMyDSparent(DesignSections, nSectionCur)
         ActivateSupportForStages(DesignSections(oNumber).Supports(CurrentSupport), False, False, 0, DesignSections(nSectionCur).StageCur, DesignSections(oNumber).Nstages)
+        IsCalculated = False
         ExamineAllLinks(oNumber, DesignSections)
         UpdateGenTreeNow = True
         UpdateTreeAll = True
