@@ -10,13 +10,13 @@ Partial Public Class FormMainNew
         ' The surcharge list belongs to the parent section, but the stage comes from the current
         ' section's StageCur.
         Dim nparent As Integer = MOD_DesignSections.GetMyDSparent(DesignSections, nSectionCur)
-        ' Any error is swallowed, including a bad index. The links check and the redraw below
+        ' Any error, including a bad index, is reported. The links check and the redraw below
         ' still run even if nothing was changed.
         Try
             ' This covers stages 0 through the current stage, both ends passed as given.
             ActivateSurcharge(DesignSections(nparent).Surcharges(CurrentSurcharge), False, 0, DesignSections(nSectionCur).StageCur)
         Catch ex As Exception
-
+            MsgBox(ex.ToString)
         End Try
 
         UpdateGenTreeNow = True
@@ -72,7 +72,7 @@ Partial Public Class FormMainNew
             ActivateFootings(Footings(CurrentFooting), True, DesignSections(nSectionCur).StageCur,
                              DesignSections(nSectionCur).StageCur)
         Catch ex As Exception
-
+            MsgBox(ex.ToString)
         End Try
 
         UpdateGenTreeNow = True
@@ -418,6 +418,8 @@ Partial Public Class FormMainNew
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+        Finally
+            g.Dispose()
         End Try
     End Sub
 
@@ -426,8 +428,11 @@ Partial Public Class FormMainNew
         ' HasMorePages is never set, so exactly one page is printed before Dispose.
         Dim pd As New PrintDocument
         AddHandler pd.PrintPage, AddressOf Me.PrintMyStage1
-        pd.Print()
-        pd.Dispose()
+        Try
+            pd.Print()
+        Finally
+            pd.Dispose()
+        End Try
     End Sub
 
     Sub PrintMyStage1(ByVal sender As Object, ByVal ev As PrintPageEventArgs)
@@ -520,6 +525,7 @@ Partial Public Class FormMainNew
             Recheck_Stages(DesignSections(np).Stages, DesignSections(np).MyWall, DesignSections(np).ProjectInfo,
                            DesignSections(np))
         Catch ex As Exception
+            MsgBox(ex.ToString)
         End Try
 
         ' Links are re-examined only for the parent section.
