@@ -648,8 +648,8 @@ Partial Public Class FormMainNew
         Dim ConfRMin As Double
         nSupport = CurrentSupport
         For StageCount = 0 To DesignSections(nSectionCur).Stages.GetUpperBound(0)
-            ConfRMax = DesignSections(nSectionCur).Stages(StageCount).STAT_ConfidenceParameters.Rmax(nSupport)
-            ConfRMin = DesignSections(nSectionCur).Stages(StageCount).STAT_ConfidenceParameters.Rmin(nSupport)
+            ConfRMax = Math.Max(ConfRMax, Math.Abs(DesignSections(nSectionCur).Stages(StageCount).STAT_ConfidenceParameters.Rmax(nSupport)))
+            ConfRMin = If(StageCount = 0, DesignSections(nSectionCur).Stages(StageCount).STAT_ConfidenceParameters.Rmin(nSupport), Math.Min(ConfRMin, DesignSections(nSectionCur).Stages(StageCount).STAT_ConfidenceParameters.Rmin(nSupport)))
         Next
         If Not (DesignSections(nSectionCur).Stages(DesignSections(nSectionCur).StageCur).STAT_ConfidenceParameters.SpringHasFailed) Then
             HaveConfParameters = True
