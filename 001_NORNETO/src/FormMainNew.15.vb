@@ -65,6 +65,10 @@ Partial Public Class FormMainNew
                         nFail2 += 1
                     End If
                 Next
+                If nFail < 0 Then
+                    MsgBox("Model failure in all iterations." & vbCrLf & "Statistical results can not be generated.", , "Trench: Warning")
+                    Exit Sub
+                End If
             End If
             'For stage:
             If nFail2 > 0 Then
@@ -225,7 +229,7 @@ clear_done:
             ' A user pick updates StageCur and redraws only when it really changes the stage.
             ' During a file open the event is ignored.
             If (UpdateTabStagesNow = False And FileIsBeingOpened = False) Then
-                If n <> DesignSections(nSectionCur).StageCur Then
+                If n >= 0 AndAlso n <> DesignSections(nSectionCur).StageCur Then
                     UpdateGenTreeNow = False 'VB6 BASED
                     UpdateTabViewsNow = True
                     DesignSections(nSectionCur).StageCur = n
