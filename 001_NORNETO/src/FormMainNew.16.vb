@@ -50,8 +50,9 @@ Partial Public Class FormMainNew
                                         strTemp = " "
                                     End If
                                 End If
-                                Dim FormResults As New FRM_ResultDiagram_new(30, nDES, iST, 0, DetectSlope)
-                                FormResults.ShowDialog()
+                                Using FormResults As New FRM_ResultDiagram_new(30, nDES, iST, 0, DetectSlope)
+                                    FormResults.ShowDialog()
+                                End Using
                                 ' Flags the general tree for refresh once the modal dialog has
                                 ' closed.
                                 ModMain.UpdateGenTreeNow = True
