@@ -40,13 +40,18 @@ Partial Public Class FormMainNew
 
     End Sub
 
+    Private myBufferTarget As Graphics
+
     Private Sub DrawRoutines123()
 
 
         currentContext = BufferedGraphicsManager.Current
         ' The whole scene is drawn into an off-screen buffer and shown by the single Render call
         ' at the end, so partial drawing never reaches the screen.
-        myBuffer = currentContext.Allocate(Me.CreateGraphics, Me.DisplayRectangle)
+        If myBuffer IsNot Nothing Then myBuffer.Dispose()
+        If myBufferTarget IsNot Nothing Then myBufferTarget.Dispose()
+        myBufferTarget = Me.CreateGraphics
+        myBuffer = currentContext.Allocate(myBufferTarget, Me.DisplayRectangle)
         Dim Grx As Graphics = myBuffer.Graphics
 
 
@@ -95,6 +100,7 @@ Partial Public Class FormMainNew
 
 
         Catch ex As Exception
+            Exit Sub
         End Try
 
         If Not UserIsDeletingStagesNow Then
