@@ -12,8 +12,8 @@ Partial Public Class FormMainNew
         Dim j As Integer
         Dim nIndex As Integer
         Dim dx As Double
-        ' This shows StageCur before the clamp below, so it can differ from the stage that is
-        ' actually drawn.
+        ' This shows StageCur before the clamp below; it is set again once the stage is
+        ' clamped.
         STB.Panels(0).Text = "Stage: " & DesignSections(nSection).StageCur
         MOD_DesignSections.WhatCalledMe = "CLEAR"
         STB.Panels(5).Text = "(" & GeneralInfo.UnitL & ", " & GeneralInfo.UnitD & ", " & GeneralInfo.UnitF & ")"
@@ -68,6 +68,7 @@ Partial Public Class FormMainNew
         ' j indexes both the parent's and this section's Stages and StagesR, so all of those
         ' arrays must have at least j+1 entries.
         j = DesignSections(nSection).StageCur
+        STB.Panels(0).Text = "Stage: " & j
         With DesignSections(nSection)
             DesignSections(nSection).GlobalXY.Xmax = DesignSections(nSection).MyInfo.Right
             DesignSections(nSection).GlobalXY.Xmin = DesignSections(nSection).MyInfo.Left
@@ -311,7 +312,7 @@ Partial Public Class FormMainNew
 
                         DrawLayers(g, MyWidth, MyHeight, DesignSections(nIndexParent).StagesR(j), DesignSections(nIndexParent).MyWall(1), PS, PH, Xo, Zo, DesignSections(nIndexParent).BoringIndex, SoilTransparent, SoilDrawingScaleFactor, False, DesignSections(nIndexParent).ProjectInfo.Bottom)
                     Else
-                        DrawLayers(g, MyWidth, MyHeight, DesignSections(nIndexParent).StagesR(j), DesignSections(nIndexParent).MyWall(1), PS, PH, Xo, Zo, DesignSections(nIndexParent).BoringIndex, DesignSections(nIndexParent).RT_Wal(0), SoilTransparent, SoilDrawingScaleFactor, False, DesignSections(nIndexParent).ProjectInfo.Bottom)
+                        DrawLayers(g, MyWidth, MyHeight, DesignSections(nIndexParent).StagesR(j), DesignSections(nIndexParent).MyWall(1), PS, PH, Xo, Zo, DesignSections(nIndexParent).BoringIndex, DesignSections(nIndexParent).RT_Wal(1), SoilTransparent, SoilDrawingScaleFactor, False, DesignSections(nIndexParent).ProjectInfo.Bottom)
                     End If
                 End If
             Catch ex As Exception
@@ -612,7 +613,7 @@ Output:
             ' This is half of the larger of 20 wall widths and the wall top above the lower
             ' surface. Example: W 0.5 gives 10; top 100 over surface 85 gives 15; so Ysurch is
             ' 7.5. Point loads are drawn within the wall Y ±7.5.
-            Ysurch = 0.5 * Max(20 * (DesignSections(nIndexParent).MyWall(0).W), DesignSections(nIndexParent).MyWall(0).Top - Min(DesignSections(nSection).Stages(j).SurfaceR(0).Y, DesignSections(nIndexParent).Stages(j).SurfaceR(DesignSections(nIndexParent).Stages(j).SurfaceL.GetUpperBound(0)).Y))
+            Ysurch = 0.5 * Max(20 * (DesignSections(nIndexParent).MyWall(0).W), DesignSections(nIndexParent).MyWall(0).Top - Min(DesignSections(nSection).Stages(j).SurfaceR(0).Y, DesignSections(nIndexParent).Stages(j).SurfaceR(DesignSections(nIndexParent).Stages(j).SurfaceR.GetUpperBound(0)).Y))
             'BUG FOR OVERLAPPING FREEWATER
             Pointloads_Draw(g, MOD_Surcharges.PointLoads, j, Xo, Zo, PS, PH, SCLlineLoad, DesignSections(nIndexParent).MyWall(0).Y - Ysurch, DesignSections(nIndexParent).MyWall(0).Y + Ysurch, bFN1)
 
@@ -816,7 +817,7 @@ Nexti:
                         If DesignSections(nIndexParent).Stages(j).WallIsActive Then DrawSoilKp(j, g, Borings(DesignSections(nIndexParent).BoringIndex), PS, Xo, Zo, DesignSections(nIndexParent).Stages(j), DesignSections(nSection).MyWall(0), Soils, DesignSections(nSection), DesignSections(nSection).Water(0), Bff, 0, DesignSections(nSection).Stages(j))
 
                         If DesignSections(nIndexParent).UseRightWall Then
-                            If DesignSections(nIndexParent).StagesR(j).WallIsActive Then DrawSoilKp(j, g, Borings(DesignSections(nSection).BoringIndex), PS, Xo, Zo, DesignSections(nIndexParent).StagesR(j), DesignSections(nIndexParent).MyWall(1), Soils, DesignSections(nSection), DesignSections(nIndexParent).Water(1), Bff, 1, DesignSections(nSection).Stages(j))
+                            If DesignSections(nIndexParent).StagesR(j).WallIsActive Then DrawSoilKp(j, g, Borings(DesignSections(nIndexParent).BoringIndex), PS, Xo, Zo, DesignSections(nIndexParent).StagesR(j), DesignSections(nIndexParent).MyWall(1), Soils, DesignSections(nSection), DesignSections(nIndexParent).Water(1), Bff, 1, DesignSections(nSection).Stages(j))
                         End If
                     End If
                 End If
@@ -1041,6 +1042,7 @@ Nexti:
 
             End Try
         End If
+        If Lm1 IsNot ModMain.MyFontMedium Then Lm1.Dispose()
         ' This clears the flag on nSectionCur, not on nSection.
         DesignSections(nSectionCur).UpdateBitmapsNow = False
         UserIsZooming = False
