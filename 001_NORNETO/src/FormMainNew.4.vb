@@ -6,6 +6,7 @@ Partial Public Class FormMainNew
 
         Dim g As Graphics = target.CreateGraphics
         g.Clear(Color.Yellow)
+        g.Dispose()
 
 
     End Sub
