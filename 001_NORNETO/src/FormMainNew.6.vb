@@ -99,7 +99,7 @@ Partial Public Class FormMainNew
                                 MsgBox("Second surcharge point must be on left side of wall.")
                             Else
                                 PointSelectX(2) = Xcoord
-                                PointSelectY(2) = Zcoord
+                                PointSelectY(2) = Ycoord
                                 ResetCalculated(DesignSections(CoarseStageIndex).Stages, ExStage, True)
                                 Try
                                     AddNewSurfaceSurcharge(DesignSections(CoarseStageIndex).Surcharges, PointSelectX(1), PointSelectY(1), PointSelectX(2), PointSelectY(2), 1.0, 0.0, CoarseStageIndex)
@@ -144,6 +144,8 @@ Partial Public Class FormMainNew
 
                             End Try
                             GoTo EndCommand
+                        Else
+                            ClickIs = 0
                         End If
 
                     End If
@@ -223,6 +225,8 @@ Partial Public Class FormMainNew
                             ClickIs = 0
                             ExamineAllLinks(CoarseStageIndex, DesignSections)
                             GoTo EndCommand
+                        Else
+                            ClickIs = 0
                         End If
                     End If
                 End If
@@ -290,7 +294,7 @@ Partial Public Class FormMainNew
                     If ClickIs = 1 Then
                         ret = DetectWall(DesignSections(CoarseStageIndex), Xcur, Zcur, True, True, ExStage)
                         If ret >= 0 Then
-                            PointSelectX(1) = DesignSections(CoarseStageIndex).MyWall(0).X + DesignSections(CoarseStageIndex).MyWall(0).W
+                            PointSelectX(1) = DesignSections(CoarseStageIndex).MyWall(ret).X + DesignSections(CoarseStageIndex).MyWall(ret).W
                             If ((DesignSections(CoarseStageIndex).MyWall(ret).UsePileOffset = True And DesignSections(CoarseStageIndex).MyWall(ret).WallType = 0) Or DesignSections(CoarseStageIndex).MyWall(ret).WallType = 3) Then
                                 PointSelectX(1) += DesignSections(CoarseStageIndex).MyWall(ret).PileOffset
 
@@ -493,8 +497,10 @@ Partial Public Class FormMainNew
                         ' The second value only updates Zcur.
                         Footings(FootingIndex).Y = Zcoord
                     Catch ex1 As Exception
-                        ReDim Preserve Footings(0)
-                        FootingIndex = 0
+                        If Footings Is Nothing Then
+                            ReDim Preserve Footings(0)
+                            FootingIndex = 0
+                        End If
                         YS = Y_Surface(ExStage, Xcur, DesignSections(CoarseStageIndex).Stages(ExStage), DesignSections(CoarseStageIndex).MyWall(0))
                         Default_Footing(Xcur, YS, Footings(FootingIndex), FootingIndex, ExStage, DesignSections(CoarseStageIndex).Stages, DesignSections(CoarseStageIndex).MyInfo.UnitSystem, DesignSections(CoarseStageIndex).MyWall(0), nStage)
                         Footings(FootingIndex).Y = Zcoord
