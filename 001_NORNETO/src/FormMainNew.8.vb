@@ -266,10 +266,10 @@ Partial Public Class FormMainNew
                   TopWall = ReturnActiveWallTop(DesignSections(iparent).MyWall(1), iStage, DesignSections(iparent), 1, True)
                   BotWall = ReturnActiveWallBottom(DesignSections(iparent).MyWall(1), iStage, DesignSections(iparent), 1, True)
               End Select
-              ' An on-wall surcharge is bounded by wall 0's full length, from Top down to Top -
-              ' L, whatever its WallIndex. Only the current stage's depth of point SEL_j is
+              ' An on-wall surcharge is bounded by the active range of its own wall for this
+              ' stage. Only the current stage's depth of point SEL_j is
               ' written.
-              If Zcur <= DesignSections(iparent).MyWall(0).Top And Zcur >= (DesignSections(iparent).MyWall(0).Top - DesignSections(iparent).MyWall(0).L) Then
+              If Zcur <= TopWall And Zcur >= BotWall Then
                 For i = 0 To DesignSections(iparent).Stages.GetUpperBound(0)
                   DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, iStage) = Zcur
                 Next i
