@@ -101,9 +101,10 @@ Partial Public Class FormMainNew
         ElseIf DeepCommandManager.IsActive("PushAddMSEWall") Then
             If (ClickIs < 0) Then ClickIs = 0
             Select Case ClickIs
-                Case 0 : lCommandText = "Select/Enter 1st point to add the MSE Wall at start (x z)"
-                Case 1 : lCommandText = "Select/Enter 2nd point at end (x z)"
-                Case 2 : lCommandText = ""
+                Case 0 : lCommandText = "Select/Enter 1st point for MSE wall at top (x z)"
+                Case 1 : lCommandText = "Select/Enter 2nd point at base for MSE wall press ENTER (hor. base)"
+                Case 2 : lCommandText = "Select/Enter 3nd point at base for MSE wall press ENTER (inclined base)"
+                Case 3 : lCommandText = "Select/Enter last point at top for MSE wall"
             End Select
 
         ElseIf DeepCommandManager.IsActive("PushAddSoilReinforcementGroup") Then
