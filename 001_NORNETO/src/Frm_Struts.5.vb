@@ -365,7 +365,7 @@ SetSection:
         TXT_RED_Dplus.Text = CStr(R.STR_Dplus)
         TXT_RED_Dminus.Text = CStr(R.STR_Dminus)
         TXT_RED_DpMax.Text = CStr(R.STR_DPmax)
-        TXT_RED_DPmin.Text = CStr(R.STR_Dminus)
+        TXT_RED_DPmin.Text = CStr(R.STR_DPmin)
         TXT_RED_Dtp.Text = CStr(R.STR_TP_DT)
         If R.STR_KeepSame Then CHK_RED_KeepSame.Checked = True Else CHK_RED_KeepSame.Checked = False
 
@@ -446,9 +446,9 @@ SetSection:
                 TXT_E.Text = CStr(Math.Round(Steel(NumMat).E, 2))
                 Dim Stext As String = CStr(sender.text)
                 MyST1(I).Fy = CDbl(TXT_Fy.Text)
-                MyST1(I).FcConc = CDbl(CBX_Fc.Text)
+                If IsNumeric(CBX_Fc.Text) Then MyST1(I).FcConc = CDbl(CBX_Fc.Text)
                 MyST1(I).E = CDbl(TXT_E.Text)
-                MyST1(I).Econc = CDbl(TXT_Econc.Text)
+                If IsNumeric(TXT_Econc.Text) Then MyST1(I).Econc = CDbl(TXT_Econc.Text)
 
                 Try
                     MyST1(I).Fmax = Math.Round(0.9 * MyST1(I).A * MyST1(I).Fy, 1)
