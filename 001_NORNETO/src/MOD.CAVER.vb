@@ -44,7 +44,7 @@ Partial Module MOD_Caver
                     ' then records those capacities with a ratio of 0.
                     MR0B = MR11
                     MR121B = MR0
-                    MR120A = MR121
+                    MR120A = MR120
                     MR121A = MR121
                     MsDENOMabs = MR120A
                     MsNUMabs01 = MR121B
@@ -89,13 +89,19 @@ Partial Module MOD_Caver
                             MsRatAbs = System.Math.Abs(MX(AtIndex) / MsNUMabs01)
                             ' The larger of the two single-action ratios controls.
                             PMSrat01 = System.Math.Max(PMsRatAbs, MsRatAbs)
+                            If Double.IsNaN(PMSrat01) Then PMSrat01 = 100
                         Catch ex As Exception
                             ' 100 marks the point as far over capacity when the ratio cannot be
                             ' computed.
                             PMSrat01 = 100
                         End Try
                     Else 'combined method B
-                        DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(MySLB, MsDENOMabs, MsNUMabs01, MR121A, MR0B, MX(AtIndex), FX(AtIndex), True)
+                        Try
+                            DetermineAllowableAxialAndMomentsFromEnvelopeAndLoadVector(MySLB, MsDENOMabs, MsNUMabs01, MR121A, MR0B, MX(AtIndex), FX(AtIndex), True)
+                        Catch ex As Exception
+                            MsDENOMabs = 0
+                            MsNUMabs01 = 0
+                        End Try
                         '---Determine controlling ratio!---
                         Try
                             ' Method B compares the length of the load vector with the length of
@@ -337,7 +343,7 @@ nextind:
 #End Region 'CHECKS
 
         Public Sub MultipleSections_GenerateFiles_DesignSectionOneWall(ByRef DS As DesignSection, ByRef iW As Integer, ByRef MCONC() As StructuralMaterial, ByRef MREB() As StructuralMaterial, ByRef CC As ConcreteCode, ByVal tempFile As String, ByVal DSindex As Integer, ByVal Jobname As String, ByRef UserSoilCodeIndex1 As Integer)
-            Dim FSstage() As Double
+            Dim FSstage(DS.Stages.GetUpperBound(0)) As Double
             Dim ActText As String = ""
             Dim CinText As String
             Dim RATE As String
@@ -476,13 +482,23 @@ nextind:
                     CaverProcess.StartInfo.RedirectStandardOutput = True
                     Try
                         CaverProcess.Start()
-                        ' After 70000 ms (70 s) the wait returns and the method goes on to read
-                        ' the result files, whether or not the solver has exited.
-                        CaverProcess.WaitForExit(70000)
+                        ' Standard output is drained as it arrives so the solver cannot block on it.
+                        CaverProcess.BeginOutputReadLine()
+                        ' After 70000 ms (70 s) the wait returns; a solver still running is stopped
+                        ' and the method goes on to read the result files.
+                        If Not CaverProcess.WaitForExit(70000) Then
+                            Try
+                                CaverProcess.Kill()
+                                CaverProcess.WaitForExit()
+                            Catch ex As Exception
+                            End Try
+                        End If
                     Catch e As Exception
                         ' If the process cannot start, no results are read and no checks run.
                         MessageBox.Show("Could not start process" & e.ToString)
                         Exit Sub
+                    Finally
+                        CaverProcess.Dispose()
                     End Try
                 End If
             End If
@@ -517,7 +533,7 @@ nextind:
                     For stages = 0 To DS.StagesR.GetUpperBound(0)
                         'NOTE: Should wall be Reactv or Ultimate. Slab is ultimate working values.
                         FSstage(stages) = 1
-                        If DS.StagesR(stages).UseWallFS = True And DS.StagesR(stages).FS_STR_Wall <> 1 Then FSstage(stages) = DS.Stages(stages).FS_STR_Wall
+                        If DS.StagesR(stages).UseWallFS = True And DS.StagesR(stages).FS_STR_Wall <> 1 Then FSstage(stages) = DS.StagesR(stages).FS_STR_Wall
                         Return_TempUserCode(stages, DS, UserSoilCodeIndex1, UserCode1)
                         If UserCode1.S(0).UseWallFS = True Then FSstage(stages) = UserCode1.S(0).F_Wall
                         If FSstage(stages) <> 1 Then
@@ -569,12 +585,13 @@ nextind:
                         DS.MyWall(iW).Shear_MinShearAreaCode = System.Math.Min(UseV_ASTk(stages), DS.MyWall(iW).Shear_MinShearAreaCode)
                     End If
                 Next
-                ' Starts True. The loop below changes only the provided and minimum areas, not
-                ' this flag.
+                ' Starts True. The loop below sets it False for any failing diaphragm and adjusts
+                ' the provided and minimum areas.
                 DS.MyWall(iW).Shear_MeetsMinArea = True
                 For stages = 0 To ND
                     If UseAstStgk(stages) = True Then
                         If UseReturnReqAs(stages) = False Then
+                            DS.MyWall(iW).Shear_MeetsMinArea = False
                             ' ReqAs holds the provided area and ReturnReqAs the code minimum, by
                             ' the ByRef order of the overload. For a failing diaphragm, the wall's
                             ' provided area drops to that diaphragm's value when the demand
