@@ -299,7 +299,7 @@ Module MOD_BasalFS
           End If
 
           temp1 += tempEL
-          ELtemp = MyW.EL(0) - tempHbase - temp1
+          ELtemp = MyW.EL(MyW.iExc(MyN)) - temp1
 
           tempSOIL = SoilAt_XYZ(MyN, MyW.X, ELtemp, ST, MyB, MyW, MySoils, tempUserCode, False, DS, False, False, False)
 
@@ -741,13 +741,13 @@ Module MOD_BasalFS
                 .MajorGridY = 1.0#
                 .MinorGridY = 0.25
                 If tempSum1 > 10.0# Then
-                  .MajorGridX = 5.0#
-                  .MinorGridX = 1.0#
+                  .MajorGridY = 5.0#
+                  .MinorGridY = 1.0#
                 End If
               Case Is >= 2
                 .Ytitle = "dx (" & MyI.UnitD & ")"
-                .MajorGridX = 2.0#
-                .MinorGridX = 0.5
+                .MajorGridY = 2.0#
+                .MinorGridY = 0.5
                 If tempSum1 > 20.0# Then
                   .MajorGridY = 10.0#
                   .MinorGridY = 2.0#
@@ -794,6 +794,7 @@ Module MOD_BasalFS
       mypen = New Pen(Color.Black)
       tempSTR = "Predicted Displacements vs System Stiffness (Clough 1989)"
       DrawStringRectangle(g, tempSTR, MyXo, 0, 25, mywidth - MyXo - 40, 0, 0, False, MyFontTitle, MyBrush, mypen)
+      mypen.Dispose()
 
       If DrawMyAxes Then
 
@@ -895,6 +896,7 @@ Module MOD_BasalFS
 
           tempSTR = "FS= " & Math.Round(MyFS(Nst), 3)
 
+          MyBrush.Dispose()
           MyBrush = New SolidBrush(Color.Red)
 
           tempY = MyYo + (GR1.Ymax - temp1) * tempScaleY - 10
@@ -906,6 +908,7 @@ Module MOD_BasalFS
       Catch ex As Exception
 
       End Try
+      MyBrush.Dispose()
 
     End If
 
@@ -1416,7 +1419,7 @@ Module MOD_BasalFS
     ' Am is used only with more than one node and a positive sum. Otherwise it stays 1, so no
     ' zero reaches the negative power in Clough_Am.
     If N < MyW.SpLI.GetUpperBound(0) And avgEUR > 0.0# Then
-      avgEUR = avgEUR / ((MyW.SpLI.GetUpperBound(0) - N))
+      avgEUR = avgEUR / ((MyW.SpLI.GetUpperBound(0) - N + 1))
       tempAm = Clough_Am(avgEUR, MyU)
     End If
     ST.SETTL_Am = tempAm
@@ -1441,7 +1444,7 @@ Module MOD_BasalFS
     'atm
     PA = 2.1153444676409188
 
-    If MyU = 2 Then
+    If MyU >= 2 Then
       'PA IN KPA
       PA = 101.325#
     End If
@@ -1486,6 +1489,7 @@ Module MOD_BasalFS
 
     For i = 0 To ST.GetUpperBound(0)
       If ST(i).Clough_Calculate And ST(i).WallIsActive Then
+        tempstr = vbNullString
         Try
           If ST(i).Clough_Calculate Then
             If Windex = 0 Then
@@ -2058,7 +2062,7 @@ Module MOD_BasalFS
       ' The average is used only when there is more than one node and a positive sum. Otherwise
       ' tempAVge stays as summed or zero, and the Eur/Pa divisions below need a positive value.
       If N < MyW.SpLI.GetUpperBound(0) And tempAVge > 0.0# Then
-        tempAVge = tempAVge / ((MyW.SpLI.GetUpperBound(0) - N))
+        tempAVge = tempAVge / ((MyW.SpLI.GetUpperBound(0) - N + 1))
         tempECHO &= MySpaceS & "* Average reloading young modulus for soil from excavation to bottom Eur = " & Math.Round(tempAVge, 3) & " " & GeneralInfo.UnitS & vbCrLf
       End If
 
@@ -2180,10 +2184,10 @@ ESC_ERR:
 
         If ELswitch = (-1) Then
           'left wall
-          RS1 = Math.Abs((tempID - tempOD) / (tempPE - tempPI))
+          RS1 = Math.Abs((tempID - tempOD) / (TPE - TPI))
         ElseIf ELswitch = 1 Then
           'right wall
-          RS1 = Math.Abs((tempOD - tempID) / (tempPI - tempPE))
+          RS1 = Math.Abs((tempOD - tempID) / (TPI - TPE))
         End If
 
       Catch ex As Exception
