@@ -197,7 +197,7 @@ Partial Module MOD_Buildings
 
                     For ic = 0 To nST
                         B.Columns(i, j, 0).IsSupportedOnFooting(ic) = True               ' All columns at bottom are seated on footings
-                        If B.nFloors > 0 Or B.nBasement > 0 Then
+                        If B.nFloors + B.nBasement > 1 Then
                             B.Columns(i, j, 0).IsSupportingCol(ic) = True           ' The bottom column supports the next column up
                         Else
                             B.Columns(i, j, 0).IsSupportingCol(ic) = False
@@ -376,8 +376,8 @@ Partial Module MOD_Buildings
                     ntot = ntot + 1
                     ' Assume floors lie on footings if we are at level 1 or the lowest level relative to the grade level
                     If (k = 0) Then
-                        ' Only level 0 is flagged True. Every higher level gets False for footing,
-                        ' column and wall support alike.
+                        ' Only level 0 is flagged True for footing and wall support. Column support
+                        ' is the reverse, since level 0 has no columns below it.
                         Load = True
                     Else
                         Load = False
@@ -413,10 +413,10 @@ Partial Module MOD_Buildings
                     B.Floors(i, j, k).Level_N = -B.nBasement + k
                     For ic = 0 To nST
                         ' Starting from the second floor on, all floors have 4 columns on each corner from the layer below on the top level
-                        B.Floors(i, j, k).IsSupportedOnCol(0, ic) = Load
-                        B.Floors(i, j, k).IsSupportedOnCol(1, ic) = Load
-                        B.Floors(i, j, k).IsSupportedOnCol(2, ic) = Load
-                        B.Floors(i, j, k).IsSupportedOnCol(3, ic) = Load
+                        B.Floors(i, j, k).IsSupportedOnCol(0, ic) = Not Load
+                        B.Floors(i, j, k).IsSupportedOnCol(1, ic) = Not Load
+                        B.Floors(i, j, k).IsSupportedOnCol(2, ic) = Not Load
+                        B.Floors(i, j, k).IsSupportedOnCol(3, ic) = Not Load
                         B.Floors(i, j, k).IsSupportedOnWall(0, ic) = Load
                         B.Floors(i, j, k).IsSupportedOnWall(1, ic) = Load
                         B.Floors(i, j, k).IsSupportedOnWall(2, ic) = Load
@@ -492,6 +492,7 @@ Partial Module MOD_Buildings
                             B.Beams(ntot).Y1 = B.Floors(i, j, 0).Y(0)
                             B.Beams(ntot).Y2 = B.Floors(i, j, 0).Y(1)
                             B.Beams(ntot).Z1 = B.Floors(i, j, 0).Z - B.Floors(i, j, 0).T ' Beam Z1 elevation minus half its depth a little lower than the floor
+                            B.Beams(ntot).Z2 = B.Beams(ntot).Z1
                         Else
                             ' There is no panel at j = nYcol, so the beam on the last line takes
                             ' its geometry from edge 2 of the panel just below it.
@@ -500,12 +501,13 @@ Partial Module MOD_Buildings
                             B.Beams(ntot).Y1 = B.Floors(i, nYcol - 1, 0).Y(3)
                             B.Beams(ntot).Y2 = B.Floors(i, nYcol - 1, 0).Y(2)
                             B.Beams(ntot).Z1 = B.Floors(i, nYcol - 1, 0).Z - B.Floors(i, nYcol - 1, 0).T ' Beam Z1 elevation minus half its depth a little lower than the floor
+                            B.Beams(ntot).Z2 = B.Beams(ntot).Z1
                         End If
 
                         B.Beams(ntot).SEC = B.GradeBeam
                         ' Only unit systems 1 and 2 assign a grade beam density here; for any
                         ' other value this routine leaves MAT.g unset. The Y-direction grade beams
-                        ' below do not assign MAT.g at all.
+                        ' below assign MAT.g the same way.
                         Select Case MyI.UnitSystem
                             Case 1
                                 B.Beams(ntot).MAT.g = 0.15
@@ -587,7 +589,7 @@ Partial Module MOD_Buildings
                                 B.Beams(ntot).SupFL_I(1, indEx) = i
                                 B.Beams(ntot).SupFL_J(1, indEx) = j
                                 B.Beams(ntot).SupFL_K(1, indEx) = 0
-                                B.Beams(ntot).SupIndex(1, indEx) = 1 ' Defines that top of floor face edge is Left side
+                                B.Beams(ntot).SupIndex(1, indEx) = 0 ' Defines that top of floor face edge is Left side
 
                                 ' Define the beam building item as a supporting beam
                                 ' i, j may be adesign description
@@ -620,16 +622,24 @@ Partial Module MOD_Buildings
                             B.Beams(ntot).Y1 = B.Floors(i, j, 0).Y(0) + B.FootBy / 2
                             B.Beams(ntot).Y2 = B.Floors(i, j, 0).Y(3) - B.FootBy / 2
                             B.Beams(ntot).Z1 = B.Floors(i, j, 0).Z - B.Floors(i, j, 0).T ' Beam Z1 elevation minus half its
+                            B.Beams(ntot).Z2 = B.Beams(ntot).Z1
                         Else
                             B.Beams(ntot).X1 = B.Floors(i - 1, j, 0).X(1)
                             B.Beams(ntot).X2 = B.Floors(i - 1, j, 0).X(2)
                             B.Beams(ntot).Y1 = B.Floors(i - 1, j, 0).Y(1) + B.FootBy / 2
                             B.Beams(ntot).Y2 = B.Floors(i - 1, j, 0).Y(2) - B.FootBy / 2
                             B.Beams(ntot).Z1 = B.Floors(i - 1, j, 0).Z - B.Floors(i - 1, j, 0).T ' Beam Z1 elevation minus half its depth a little
+                            B.Beams(ntot).Z2 = B.Beams(ntot).Z1
                         End If
 
                         ' Establish location of suporting FLOORS to indicate adjascent slabs on the same level if At all
                         B.Beams(ntot).SEC = B.GradeBeam
+                        Select Case MyI.UnitSystem
+                            Case 1
+                                B.Beams(ntot).MAT.g = 0.15
+                            Case 2
+                                B.Beams(ntot).MAT.g = 25
+                        End Select
                         B.Beams(ntot).IsSupportedOnFooting = True
                         ' Define indexes of columns supporting each beam to identify what load to add from columns
                         B.Beams(ntot).Sup_ColIndex1I = i
@@ -841,7 +851,7 @@ Partial Module MOD_Buildings
                                         B.Beams(ntot).SupFL_I(1, indEx) = i
                                         B.Beams(ntot).SupFL_J(1, indEx) = j
                                         B.Beams(ntot).SupFL_K(1, indEx) = k
-                                        B.Beams(ntot).SupIndex(1, indEx) = 1
+                                        B.Beams(ntot).SupIndex(1, indEx) = 0
                                         ' Defines that top of floor face edge is Left side
                                         ' Define the beam building item as a supporting beam
                                         ' i, j may be adesign description
