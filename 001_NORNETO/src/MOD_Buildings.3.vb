@@ -180,7 +180,7 @@ Partial Module MOD_Buildings
                 B.BeamSec.r = 0.3
                 B.BeamSec.IsCircular = False
 
-                B.BeamDENS = 25
+                B.BeamDENS = 25 * GF
 
                 B.BasementWall.DENS = Math.Round(25 * GF, 3)
                 B.InteriorWall.DENS = Math.Round(10 * GF, 3)
@@ -404,12 +404,12 @@ Partial Module MOD_Buildings
                                 J = 0
                                 ' J is the column row passed to Draw_Building2D. A cut at or
                                 ' beyond the far edge takes the last row; otherwise J is the first
-                                ' row from 1 up whose Yb and the next row's Yb (column 0, stage 0)
+                                ' row from 0 up whose Yb and the next row's Yb (column 0, stage 0)
                                 ' bracket Ysection.
                                 If Ysection >= Ysup Then
                                     J = B(ID(I)).Columns.GetUpperBound(1)
                                 Else
-                                    For MaxColX = 1 To B(ID(I)).Columns.GetUpperBound(1) - 1
+                                    For MaxColX = 0 To B(ID(I)).Columns.GetUpperBound(1) - 1
                                         If (B(ID(I)).Columns(0, MaxColX, 0).Yb <= Ysection And B(ID(I)).Columns(0, MaxColX + 1, 0).Yb >= Ysection) Then
                                             J = MaxColX
                                             GoTo GOJED
@@ -428,7 +428,7 @@ GOJED:
                                 Draw_Building2D(B(ID(I)), MyN, g, MyG, Xo, Zo, Ysection, J, MyI)
                             End If
                         Else
-                            If Ysection >= Yd And Ysection <= Yu Then
+                            If B(ID(I)).IsActive(MyN) = True And Ysection >= Yd And Ysection <= Yu Then
                                 J = 0
                                 If Ysection >= Ysup Then
                                     J = B(ID(I)).Columns.GetUpperBound(1)
