@@ -149,7 +149,7 @@ endstep:
         Dim Mylbl As String
         Dim d, dmin As Double
         Dim N As Integer
-        If MyC.SEC.IsCircular = True Then d = MyC.SEC.r Else d = MyC.SEC.bx
+        If MyC.SEC.IsCircular = True Then d = 2 * MyC.SEC.r Else d = MyC.SEC.bx
 
 
         If DrawWithinLimits = True Then
@@ -164,6 +164,9 @@ endstep:
         h = CInt((MyC.Zt - MyC.Zb) * SCLz)
         g.FillRectangle(myBrush, x, z, w, h)
         g.DrawRectangle(MyPen, x, z, w, h)
+        MyPen.Dispose()
+        f.Dispose()
+        myBrush.Dispose()
 
 
     End Sub
@@ -187,13 +190,16 @@ endstep:
         Dim d, dmin As Double
         Dim N As Integer
 
-        y = CInt(Xo + (MyF.X(1) - MyG.Xmin) * SCLx)
+        y = CInt(Xo + (Math.Min(MyF.X(0), MyF.X(1)) - MyG.Xmin) * SCLx)
         ' Z is the floor's top face; the slab is drawn T below it.
         z = CInt(Zo + (MyG.Ymax - MyF.Z) * SCLz)
         w = CInt(Math.Abs(MyF.X(1) - MyF.X(0)) * SCLx)
         h = CInt(MyF.T * SCLz)
         g.FillRectangle(myBrush, y, z, w, h)
         g.DrawRectangle(MyPen, y, z, w, h)
+        MyPen.Dispose()
+        f.Dispose()
+        myBrush.Dispose()
 
 
 dendSub:
@@ -226,6 +232,9 @@ dendSub:
         h = CInt(MyBM.SEC.by * SCLz)
         g.FillRectangle(myBrush, y, z, w, h)
         g.DrawRectangle(MyPen, y, z, w, h)
+        MyPen.Dispose()
+        f.Dispose()
+        myBrush.Dispose()
 
 
 dendSub:
@@ -258,6 +267,9 @@ dendSub:
         myBrush.Color = MyBM.MyColor
         g.FillRectangle(myBrush, y, z, w, h)
         g.DrawRectangle(MyPen, y, z, w, h)
+        MyPen.Dispose()
+        f.Dispose()
+        myBrush.Dispose()
 
 
 dendSub:
@@ -289,6 +301,8 @@ dendSub:
             g.DrawString(Mylbl, a, myBrush, CInt(y), CInt(z))
         Catch ex As Exception
         End Try
+        a.Dispose()
+        myBrush.Dispose()
     End Sub
     Public Sub Draw_BuildingDeactivated(ByRef MyN As Integer, ByRef MyB As Building, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef SCLx As Double, ByRef SCLz As Double, ByRef Xo As Integer, ByRef Zo As Integer, ByRef DrawWithinLimits As Boolean)
         If DrawWithinLimits = True Then
