@@ -94,7 +94,7 @@ Partial Module MOD_Buildings
             'DISTRIBUTE THE ACTIVE FLOOR LOADS TO SUPPORTING COLUMNS...
             Suppls = B.Floors(ic, jc, kc).X.GetUpperBound(0)
             ' Above grade the active supporting columns are counted; at level 0 the active
-            ' footings are counted.
+            ' bottom tier columns are counted.
             If kc > 0 Then
               ' FLOORS ABOVE GRADE
               QtyColForLoad = 0
@@ -111,7 +111,7 @@ Partial Module MOD_Buildings
                 I1 = B.Floors(ic, jc, kc).Sup_ColIndexI(i)
                 J1 = B.Floors(ic, jc, kc).Sup_ColIndexJ(i)
                 K1 = B.Floors(ic, jc, kc).Sup_ColIndexK(i)
-                If B.Foot(I1, J1).IsActive(myN) Then QtyColForLoad += 1
+                If B.Columns(I1, J1, max(K1, 0)).IsActive(myN) Then QtyColForLoad += 1
               Next
             End If
             'MOD 14.44: PROPORTION THE FLOOR LOAD TO THE COLUMNS ACCORDING TO
@@ -284,8 +284,8 @@ SkipWalls:
     End Try
     'NOW ADD COLUMN LOADS FROM TOP TO BOTTOM...
     Try
-      ' Loads are carried down only when nBasement + nFloors is at least 3.
-      If B.nBasement + B.nFloors - 1 > 1 Then
+      ' Loads are carried down only when nBasement + nFloors is at least 2.
+      If B.nBasement + B.nFloors - 1 > 0 Then
         Ncols = B.Columns.GetUpperBound(2)
         ' Columns are walked from the top tier down. Each column's Pb, already holding what came
         ' from above, is pushed to the column below before that column is reached. Tier 0 is never
