@@ -293,7 +293,11 @@ Partial Module MOD_Buildings
             For k = 0 To kz
                 For i = 0 To ix
                     For j = 0 To jy
-                        CopyStage_BuildingFloor(B.Floors(i, j, k), N1, N2)
+                        Try
+                            CopyStage_BuildingFloor(B.Floors(i, j, k), N1, N2)
+                        Catch exc As Exception
+                            MsgBox(exc.ToString, MsgBoxStyle.OkOnly, "DEEP: Error copying building floor stage")
+                        End Try
                     Next
                 Next
             Next
@@ -321,7 +325,11 @@ Partial Module MOD_Buildings
             ix = B.Walls.GetUpperBound(0)
             i = -1
             For i = 0 To ix
-                CopyStage_BuildingWall(B.Walls(i), N1, N2)
+                Try
+                    CopyStage_BuildingWall(B.Walls(i), N1, N2)
+                Catch exc As Exception
+                    MsgBox(exc.ToString, MsgBoxStyle.OkOnly, "DEEP: Error copying buildinf walls stage")
+                End Try
             Next
         Catch exc As Exception
             If i < 0 Then
@@ -455,6 +463,15 @@ Partial Module MOD_Buildings
                 For j = 0 To jy
                     Move_Footing(B.Foot(i, j), 0, DZ)
                 Next
+            Next
+        Catch exc As Exception
+        End Try
+
+        '----- WALLS
+        Try
+            ix = B.Walls.GetUpperBound(0)
+            For i = 0 To ix
+                Move_BuildingWall(B.Walls(i), DZ)
             Next
         Catch exc As Exception
         End Try
