@@ -201,7 +201,8 @@ Partial Module MOD_Buildings
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.ToString, vbOKOnly, "DEEP: Error reading levels for building")
+            Exit Sub
         End Try
 
         ' The full form reads footings, floors, columns, walls and beams in this fixed order. The
@@ -336,7 +337,7 @@ Partial Module MOD_Buildings
                     String_ToBuildingWall(B.Walls(i), e, n, DIVS, MyVER)
                 Next
             Catch ex As Exception
-                If m >= 0 And nj >= 0 And NY >= 0 Then
+                If m >= 0 Then
                     MsgBox(ex.ToString, vbOKOnly, "DEEP: Error reading building wall " & i)
                 Else
                     'THERE ARE NO WALLS IN THIS BUILDING
