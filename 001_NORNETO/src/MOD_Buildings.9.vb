@@ -31,8 +31,6 @@ Partial Module MOD_Buildings
         Dim i As Integer
         Dim UBnd1 As Integer
         M.E *= U.E
-        M.Fb *= U.fc
-        M.Fc *= U.fc
         If M.Ft Is Nothing Then
             ReDim M.Ft(0)
             ReDim M.Fut(0)
@@ -40,6 +38,8 @@ Partial Module MOD_Buildings
             ReDim M.TH(0)
             M.Ft(0) = M.Fb
         End If
+        M.Fb *= U.fc
+        M.Fc *= U.fc
         ' The loop bound comes from Ft, so Fut and TH must be at least as long as Ft.
         UBnd1 = M.Ft.GetUpperBound(0)
         For i = 0 To UBnd1
@@ -610,6 +610,8 @@ Partial Module MOD_Buildings
         ReDim B2.IsSupportingCol(UBnd)
         For i = 0 To UBnd
             B2.IsActive(i) = B1.IsActive(i)
+            B2.Pb(i) = B1.Pb(i)
+            B2.Pt(i) = B1.Pt(i)
             B2.IsSupportedOnCol(i) = B1.IsSupportedOnCol(i)
             B2.IsSupportedOnFooting(i) = B1.IsSupportedOnFooting(i)
             B2.IsSupportingCol(i) = B1.IsSupportingCol(i)
