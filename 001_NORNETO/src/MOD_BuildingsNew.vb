@@ -87,7 +87,7 @@ Partial Module MOD_Buildings
                                         End If
                                     End If
                                     If BL(NB).Foot(NX, NY).x >= xmin2 And BL(NB).Foot(NX, NY).x <= xmax2 Then
-                                        If BL(NB).Foot(NX, NY).z(MyN) > DS.MyWall(0).Top - DS.MyWall(0).L Then
+                                        If BL(NB).Foot(NX, NY).z(MyN) > DS.MyWall(1).Top - DS.MyWall(1).L Then
                                             GoTo NextFooting
                                         End If
                                     End If
@@ -170,7 +170,7 @@ NextFooting:
                                     End If
                                 End If
                                 If BL(NB).Foot(NX, NY).x >= xmin2 And BL(NB).Foot(NX, NY).x <= xmax2 Then
-                                    If BL(NB).Foot(NX, NY).z(MyN) > DS.MyWall(0).Top - DS.MyWall(0).L Then
+                                    If BL(NB).Foot(NX, NY).z(MyN) > DS.MyWall(1).Top - DS.MyWall(1).L Then
                                         GoTo NextFooting
                                     End If
                                 End If
@@ -193,7 +193,7 @@ NextFooting:
                                 End If
                             End If
 
-                            Call Calc_SX3D_Footing_AtPoint(MyN, BL(NB).Foot(NX, NY), ST, x, y, z, IgnoreSide, THETArad, MyW, v, MyLF, tempWarningMindlin)
+                            SX = Calc_SX3D_Footing_AtPoint(MyN, BL(NB).Foot(NX, NY), ST, x, y, z, IgnoreSide, THETArad, MyW, v, MyLF, tempWarningMindlin)
 
                             TotalSX = TotalSX + SX
 NextFooting:
