@@ -98,7 +98,7 @@ Partial Module MOD_COST
                     i = i + 1
                     tableData(0, i) = "Drilled Piles/Concrete"
                     tableData(1, i) = uV
-                    tableData(2, i) = Math.Round((SC.Qwall_Steel_W), 1).ToString
+                    tableData(2, i) = Math.Round((SC.Qwall_Conc_V), 1).ToString
                     tableData(3, i) = Math.Round((SC.Cwall_MAT_Conc), 1).ToString
                     tableData(4, i) = " - "
                     tableData(5, i) = Math.Round((SC.Cwall_MAT_Conc + SC.Cwall_INST_Conc), 1).ToString
@@ -129,7 +129,7 @@ Partial Module MOD_COST
                 End Try
 
                 tableData(1, i) = uF
-                tableData(2, i) = Math.Round((SC.Qwall_Steel_L), 1).ToString
+                tableData(2, i) = Math.Round((SC.Qwall_Steel_W), 1).ToString
                 tableData(3, i) = Math.Round((SC.Cwall_MAT_Steel), 1).ToString
                 tableData(4, i) = Math.Round((SC.Cwall_INST_Steel), 1).ToString
                 tableData(5, i) = Math.Round((SC.Cwall_MAT_Steel + SC.Cwall_INST_Steel), 1).ToString
@@ -143,7 +143,7 @@ Partial Module MOD_COST
 
             Case Is = 3 'Contiguous
                 i = i + 1
-                tableData(0, i) = "Secant Piles "
+                tableData(0, i) = "Contiguous Piles "
                 Try
                     tableData(0, i) = tableData(0, i) + MyW.Beam.DES
                 Catch ex As Exception
@@ -156,7 +156,7 @@ Partial Module MOD_COST
                 End Try
 
                 tableData(1, i) = uF
-                tableData(2, i) = Math.Round((SC.Qwall_Steel_L), 1).ToString
+                tableData(2, i) = Math.Round((SC.Qwall_Steel_W), 1).ToString
                 tableData(3, i) = Math.Round((SC.Cwall_MAT_Steel), 1).ToString
                 tableData(4, i) = Math.Round((SC.Cwall_INST_Steel), 1).ToString
                 tableData(5, i) = Math.Round((SC.Cwall_MAT_Steel + SC.Cwall_INST_Steel), 1).ToString
@@ -216,7 +216,7 @@ Partial Module MOD_COST
                 End Try
 
                 tableData(1, i) = uF
-                tableData(2, i) = Math.Round((SC.Qwall_Steel_L), 1).ToString
+                tableData(2, i) = Math.Round((SC.Qwall_Steel_W), 1).ToString
                 tableData(3, i) = Math.Round((SC.Cwall_MAT_Steel), 1).ToString
                 tableData(4, i) = Math.Round((SC.Cwall_INST_Steel), 1).ToString
                 tableData(5, i) = Math.Round((SC.Cwall_MAT_Steel + SC.Cwall_INST_Steel), 1).ToString
