@@ -84,7 +84,7 @@ Partial Module MOD_COST
         gs.DrawString(Mystring, auxfont1, My_Brush, CSng(Yo), CSng(Xo))
         Xo = Xo + 15
 
-        Mystring = "Currency: " + CStr(C.CUR.CONV) + " , Conversion Factor to US Dollars= " + CStr(Math.Round(C.CUR.CONV, 3))
+        Mystring = "Currency: " + C.CUR.DES + " , Conversion Factor to US Dollars= " + CStr(Math.Round(C.CUR.CONV, 3))
         gs.DrawString(Mystring, auxfont1, My_Brush, CSng(Yo), CSng(Xo))
         Xo = Xo + 15
 
@@ -387,6 +387,7 @@ Partial Module MOD_COST
 
         Else
             Mystring = Mystring + "Dewatering cost estimations are not included."
+            aux = ""
             Mystring = Mystring + aux
             gs.DrawString(Mystring, auxfont1, My_Brush, CSng(Yo), CSng(Xo))
             Xo = Xo + 40
@@ -423,6 +424,12 @@ Partial Module MOD_COST
         Mystring = Mystring + aux
 
         gs.DrawString(Mystring, auxfont1, My_Brush, CSng(Yo), CSng(Xo))
+
+        My_Brush.Dispose()
+        Pen1.Dispose()
+        auxfont1.Dispose()
+        auxfont.Dispose()
+        gs.Dispose()
 
     End Function
 
@@ -474,7 +481,11 @@ Partial Module MOD_COST
 
             Try
                 ' The slope is cost per day, spread evenly over the stage.
-                Slope_K(K) = (Cost_Si(K) / (ST(K).Stage_EndDate.ToOADate - ST(K).Stage_StartDate.ToOADate))
+                If ST(K).Stage_EndDate.ToOADate - ST(K).Stage_StartDate.ToOADate = 0 Then
+                    Slope_K(K) = 0
+                Else
+                    Slope_K(K) = (Cost_Si(K) / (ST(K).Stage_EndDate.ToOADate - ST(K).Stage_StartDate.ToOADate))
+                End If
             Catch ex As Exception
                 Slope_K(K) = 0
             End Try
