@@ -219,6 +219,10 @@ Partial Module MOD_COST
             ' Uses the same estimate at about 4 units per character for the 10 pt line, shifted 40
             ' units right.
             gr.DrawString(tt, FZ2, bbr, (MyWidth / 2 - tt.Length * 2 + 40), (MyYo - 60))
+            FZ.Dispose()
+            FZ2.Dispose()
+            bbr.Dispose()
+            myPen.Dispose()
 
         Catch ex As Exception
         End Try
@@ -652,6 +656,11 @@ Partial Module MOD_COST
             tt = tt + " , State: " + DEEP_COST(0).StateDes
 
             gr.DrawString(tt, FZ2, bbr, (MyWidth / 2 - tt.Length * 2), (MyYo - 60))
+            FZ.Dispose()
+            FZ2.Dispose()
+            bbr.Dispose()
+            bbr2.Dispose()
+            myPen.Dispose()
 
 
         Catch ex As Exception
