@@ -138,7 +138,7 @@ Partial Module MOD_COST
                 End Try
 
                 MyMaterial(1, n) = MyMassUnit
-                MyMaterial(2, n) = Math.Round(SC.Qwall_Steel_L, 1)
+                MyMaterial(2, n) = Math.Round(SC.Qwall_Steel_W, 1)
                 MyMaterial(3, n) = Math.Round(SC.Cwall_MAT_Steel, 1)
                 MyMaterial(4, n) = Math.Round(SC.Cwall_INST_Steel, 1)
                 MyMaterial(5, n) = Math.Round(SC.Cwall_MAT_Steel + SC.Cwall_INST_Steel, 1)
@@ -154,7 +154,7 @@ Partial Module MOD_COST
             Case 3 ''CONTIGUOUS PILES
                 '#1
                 n += 1
-                MyMaterial(0, n) = "Secant Piles "
+                MyMaterial(0, n) = "Contiguous Piles "
                 Try
                     MyMaterial(0, n) += MyW.Beam.DES
                 Catch ex As Exception
@@ -169,7 +169,7 @@ Partial Module MOD_COST
                 End Try
 
                 MyMaterial(1, n) = MyMassUnit
-                MyMaterial(2, n) = Math.Round(SC.Qwall_Steel_L, 1)
+                MyMaterial(2, n) = Math.Round(SC.Qwall_Steel_W, 1)
                 MyMaterial(3, n) = Math.Round(SC.Cwall_MAT_Steel, 1)
                 MyMaterial(4, n) = Math.Round(SC.Cwall_INST_Steel, 1)
                 MyMaterial(5, n) = Math.Round(SC.Cwall_MAT_Steel + SC.Cwall_INST_Steel, 1)
@@ -242,7 +242,7 @@ Partial Module MOD_COST
                 End Try
 
                 MyMaterial(1, n) = MyMassUnit
-                MyMaterial(2, n) = Math.Round(SC.Qwall_Steel_L, 1)
+                MyMaterial(2, n) = Math.Round(SC.Qwall_Steel_W, 1)
                 MyMaterial(3, n) = Math.Round(SC.Cwall_MAT_Steel, 1)
                 MyMaterial(4, n) = Math.Round(SC.Cwall_INST_Steel, 1)
                 MyMaterial(5, n) = Math.Round(SC.Cwall_MAT_Steel + SC.Cwall_INST_Steel, 1)
