@@ -106,6 +106,7 @@ Partial Module MOD_Caver
                     process.StartInfo.RedirectStandardOutput = True
                     Try
                         process.Start()
+                        process.BeginOutputReadLine() ' drains the redirected output so the checker cannot block on a full pipe
 
                         ' Waits at most 70000 ms (70 s). The result reading below runs whether or
                         ' not the program has exited by then.
@@ -213,11 +214,12 @@ Partial Module MOD_Caver
                         DS.MyWall(iW).Shear_MinShearAreaCode = Min(Vc_ACI(i), DS.MyWall(iW).Shear_MinShearAreaCode)
                     End If
                 Next
-                ' Set to True for every wall on this path, whatever the slab results are.
+                ' Starts True. A slab that fails the minimum sets it False below.
                 DS.MyWall(iW).Shear_MeetsMinArea = True
                 For i = 0 To nSlab
                     If SlabIsActive(i) = True Then
                         If boolShearBelowMinC(i) = False Then
+                            DS.MyWall(iW).Shear_MeetsMinArea = False
                             'this is to account fo the cases when the reinforcemnt meets min as for part of the slab
                             'If Shear did not meet min for Part of the slab then we need to determine min vc for the whole section
                             If Vc_ACI(i) > vMin(i) Then DS.MyWall(iW).Shear_ShearAreaProvided = vMin(i)
