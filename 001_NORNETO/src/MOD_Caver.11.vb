@@ -506,6 +506,7 @@ Partial Module MOD_Caver
                 Proc.StartInfo.RedirectStandardOutput = True
                 Try
                     Proc.Start()
+                    Proc.BeginOutputReadLine() ' drains the redirected output so the checker cannot block on a full pipe
                     ' This waits at most 70 seconds. Execution then continues to the result
                     ' reading whether or not the process has exited.
                     Proc.WaitForExit(70000)
