@@ -125,6 +125,7 @@ Partial Module MOD_Caver
 
             Try
                 CaverProc.Start()
+                CaverProc.BeginOutputReadLine() ' drains the redirected output so the checker cannot block on a full pipe
                 ' WaitForExit returns after at most 70 s. Its result is not checked, so on a
                 ' timeout the code goes on to read whatever .RAT output exists.
                 CaverProc.WaitForExit(70000) 'waits for exit
