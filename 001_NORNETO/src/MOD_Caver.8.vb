@@ -97,6 +97,7 @@ Partial Module MOD_Caver
 
                     Try
                         myProcess.Start()
+                        myProcess.BeginOutputReadLine() ' drains the redirected output so the checker cannot block on a full pipe
                         ' Blocks until the solver exits; the slab and RAT reads below need its
                         ' finished output.
                         myProcess.WaitForExit()
