@@ -197,6 +197,7 @@ Partial Module MOD_Caver
 
                 Try
                     So.Start()
+                    So.BeginOutputReadLine() ' drains the redirected output so the checker cannot block on a full pipe
                     ' WaitForExit returns after at most 70,000 ms (70 s) whether or not the
                     ' checker has finished. The slab and ratio files are read below in either
                     ' case.
