@@ -480,7 +480,7 @@ Partial Module ModMain
         End Try
         Try
             'determine the point load locations
-            Dim DistV As Double = 0.5 * Max(20 * DS.MyWall(0).W, (DS.MyWall(0).Top - Min(DS.Stages(MyN).SurfaceR(0).Y, DS.Stages(MyN).SurfaceR(DS.Stages(MyN).SurfaceL.GetUpperBound(0)).Y)))
+            Dim DistV As Double = 0.5 * Max(20 * DS.MyWall(0).W, (DS.MyWall(0).Top - Min(DS.Stages(MyN).SurfaceR(0).Y, DS.Stages(MyN).SurfaceR(DS.Stages(MyN).SurfaceR.GetUpperBound(0)).Y)))
             'point load
             Call Pointloads_Draw(g, PointLoads, MyN, Xo, Zo, MyG, DS.MyInfo, Val2, DS.MyWall(0).Y - DistV, DS.MyWall(0).Y + DistV, MyFont)
         Catch ex As Exception
