@@ -58,15 +58,15 @@ Public Class WaterData
     End Sub
 
     Private Sub ValidatePositiveNumber(ByVal sender As Object)
-        ' Empty and non-numeric text are rejected. CLng rounds before the sign check, so the test
-        ' uses the rounded value and zero passes.
+        ' Empty and non-numeric text are rejected. CDbl keeps the sign, so "-0.4" is rejected and
+        ' zero passes.
         If sender.Text.Length = 0 Then Throw New Exception("This is a required field")
-        Dim PR As Long
+        Dim PR As Double
         Dim s As String = sender.Text
         Dim IsNum As Boolean = IsNumeric(s)
         If Not IsNum Then Throw New Exception("Enter a numeric value")
         If IsNum Then
-            PR = CLng(sender.Text)
+            PR = CDbl(sender.Text)
             If PR < 0 Then Throw New Exception("Enter a positive value")
         End If
     End Sub
