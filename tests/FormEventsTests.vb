@@ -128,4 +128,22 @@ Public Class FormEventsTests
             End Sub)
     End Sub
 
+    ' Issue 57: the ribbon's Wizard opens on the project's unit system: the Metric (N, m, mm) option
+    ' for unit system 3 and the consistent SI option for unit system 6.
+    <Fact>
+    Public Sub Wizard_OpensOnTheProjectsUnitSystem()
+        RunSta(
+            Sub()
+                Dim Checked As New List(Of String)
+                For Each U As Integer In {3, 6}
+                    Dim W As DeepMainElegant = TestProject.MainWindow(U)
+                    TestUi.PressWithDialog(Of FRM_Wizard)(W.RBTN_Wizard,
+                        Sub(F)
+                            Checked.Add(U & ": " & String.Join(",", {F.RB_English, F.RB_Metric, F.RB_Metric1, F.RB_Metric2, F.RB_Metric3, F.RB_Metric4}.Where(Function(R) R.Checked).Select(Function(R) R.Name)))
+                        End Sub)
+                Next
+                Assert.Equal({"3: RB_Metric1", "6: RB_Metric4"}, Checked)
+            End Sub)
+    End Sub
+
 End Class
