@@ -169,4 +169,38 @@ Public Class ModelInputTests
             End Sub)
     End Sub
 
+    ' J19: the slab dialog names the strengths fck/fyk for the Eurocode 2 bar sizes and fc'/fy for
+    ' the others.
+    <Fact>
+    Public Sub Slabs_StrengthLabelsFollowTheSizeStandard()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                Dim Labels As New List(Of String)
+                For Each Standard As Integer In {1, 2}
+                    ModMain.DesignSections(0).SizeStandard = Standard
+                    TestUi.PressWithDialog(Of FRM_Slabs)(W.btnSlabs,
+                        Sub(F)
+                            Labels.Add(F.Label16.Text & " " & F.Label5.Text)
+                            TestUi.Press(F.BTNCancel)
+                        End Sub)
+                Next
+                Assert.Equal({"fc' fy", "fck fyk"}, Labels)
+            End Sub)
+    End Sub
+
+    ' Cost options: the well length typed is stored with OK.
+    <Fact>
+    Public Sub CostOptions_WellLengthTypedIsStored()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                TestUi.PressWithDialog(Of FRM_COST)(W.RBTN_CostOptions,
+                    Sub(F)
+                        F.TXT_Wells_ST_D.Text = "35"
+                        TestUi.Press(F.BTNOk)
+                    End Sub)
+                Assert.Equal(35.0, ModMain.DEEP_COST(0).C_WTR.Wells_ST_D)
+            End Sub)
+    End Sub
 End Class
