@@ -56,6 +56,24 @@ Public Class ResultsTests
         Assert.True(F0 > 0 And Math.Abs(DS.Supports(0).Fx(0)) > F0)
     End Sub
 
+    ' J33: the seismic dialog opened from the ribbon on a stage with a stored custom wall height
+    ' (Italian code R from factors) and ended with OK keeps that height, not the wall length.
+    <Fact>
+    Public Sub Seismic_DialogOkKeepsTheCustomWallHeight()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                Dim DS As DesignSection = ModMain.DesignSections(0)
+                DS.Stages(0).EQ_UseCustomHwall = True
+                DS.Stages(0).EQ_Hwall = 12.5
+                ModMain.DesignSections(0) = DS
+                Assert.NotEqual(12.5, DS.MyWall(0).L)
+                TestUi.PressWithDialog(Of FRM_SeismicNew)(W.RBTN_EQ_EditParatie, Sub(F) TestUi.Press(F.BTN_ok))
+                Assert.True(ModMain.DesignSections(0).Stages(0).EQ_UseCustomHwall)
+                Assert.Equal(12.5, ModMain.DesignSections(0).Stages(0).EQ_Hwall)
+            End Sub)
+    End Sub
+
     ' J34: the basal and toe factors of safety are computed for the stage with the ribbon
     ' toggles on (as a new project has them); the basal toggle switched off, the basal factor is
     ' not computed, and the rotation toggle off stores the stage's choice.
@@ -181,6 +199,52 @@ Public Class ResultsTests
                 SyncLock TestUi.Messages
                     Assert.Contains("The view could not be printed:" & vbNewLine & "No printers are installed.", TestUi.Messages.Last())
                 End SyncLock
+            End Sub)
+    End Sub
+
+    ' The results table opened from the ribbon at the second of two stages (the second cut
+    ' deeper) shows the wall results of that stage, not those of stage 0.
+    <Fact>
+    Public Sub ResultsTable_ShowsTheCurrentStage()
+        TestUi.RunSta(
+            Sub()
+                Dim DS As DesignSection = Analyse(15, Sub(W) TestUi.Press(W.BTN_Stage_Add))
+                ModMain.DesignSections(0).StageCur = 1
+                Dim Stage As Integer = -1
+                Dim PerUL As Boolean
+                Dim Cells As New List(Of String)
+                Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler Tm.Tick,
+                    Sub()
+                        Dim F As FRM_TableResults = Application.OpenForms.OfType(Of FRM_TableResults)().FirstOrDefault()
+                        If F Is Nothing OrElse Not F.Visible Then Exit Sub
+                        Tm.Stop()
+                        Try
+                            Stage = F.CBX_StageN.SelectedIndex
+                            PerUL = F.CHK_PerUL.Checked
+                            For Each R As DataGridViewRow In F.DGR.Rows
+                                For Each C As DataGridViewCell In R.Cells
+                                    Cells.Add(CStr(C.Value))
+                                Next
+                            Next
+                        Finally
+                            F.Close()
+                        End Try
+                    End Sub
+                Tm.Start()
+                TestUi.Press(ModMain.MyMainForm.RBTN_Results_Tables)
+                Tm.Dispose()
+                Dim Expected As New List(Of String)
+                Dim T(,) As String = Nothing
+                ModMain.GenerateWallResultsTable(DS.MyWall(0), 1, T, DS.ProjectInfo, PerUL, True, True, DS.Stages(1).EQ_Use)
+                For c As Integer = 2 To T.GetUpperBound(1)
+                    For r As Integer = 1 To T.GetUpperBound(0)
+                        Expected.Add(If(T(r, c) = "", " ", T(r, c)))
+                    Next
+                Next
+                Assert.Equal(1, Stage)
+                Assert.True(Cells.Count > 0)
+                Assert.Equal(Expected, Cells)
             End Sub)
     End Sub
 
