@@ -514,7 +514,7 @@ Partial Module MOD_DesignSections
     ''' is an exception whose message is meant for the user.
     ''' </summary>
     Public Sub ValidatePositiveNumber(ByVal sender As Object)
-        Dim My_Value As Long
+        Dim My_Value As Double
         Dim MyString As String
         Dim tBoolean As Boolean
         Try
@@ -536,13 +536,12 @@ Partial Module MOD_DesignSections
         End If
         MyString = sender.Text
 
-        ' CLng rounds before the sign test, so "-0.4" becomes 0 and passes. A value too large for
-        ' Long raises an overflow exception, not the message below.
+        ' The sign test uses the unrounded value, so "-0.4" fails.
         tBoolean = IsNumeric(MyString)
         If tBoolean = False Then
             Throw New Exception("Enter a numeric value")
         ElseIf tBoolean Then
-            My_Value = CLng(sender.Text)
+            My_Value = CDbl(sender.Text)
             If My_Value < 0 Then
                 Throw New Exception("Enter a positive value")
             End If
