@@ -146,4 +146,30 @@ Public Class FormEventsTests
             End Sub)
     End Sub
 
+    ' Issue 57: after a calculation, a new strut stiffness typed in the ribbon's Struts dialog asks
+    ' to reset the results; OK keeps the value (it was refused without asking).
+    <Fact>
+    Public Sub Struts_ChangeAfterCalculation_AsksAndKeepsTheValue()
+        RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+                Dim WasCalculated As Boolean = ModMain.IsCalculated
+                Dim Cancelled As Boolean = True
+                TestUi.PressWithDialog(Of FRM_Struts)(W.btnStruts,
+                    Sub(F)
+                        F.TXT_J.Text = CStr(ModMain.Struts(F.LST_Struts.SelectedIndex).J + 1)
+                        Dim e1 As New System.ComponentModel.CancelEventArgs
+                        TestUi.AnswerYes(DialogResult.OK)
+                        Raise(F.TXT_J, "OnValidating", e1)
+                        Cancelled = e1.Cancel
+                        ' A refused value would keep the dialog from closing.
+                        If Cancelled Then F.TXT_J.Text = CStr(ModMain.Struts(F.LST_Struts.SelectedIndex).J)
+                    End Sub)
+                Assert.True(WasCalculated)
+                Assert.False(Cancelled)
+                Assert.False(ModMain.IsCalculated)
+            End Sub)
+    End Sub
+
 End Class

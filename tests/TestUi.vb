@@ -65,8 +65,9 @@ Public Module TestUi
         Tm.Dispose()
     End Sub
 
-    ' Answers the next Yes/No message box with Yes (the shared closer would answer it with No).
-    Public Sub AnswerYes()
+    ' Answers the next Yes/No message box with Yes (the shared closer would answer it with No), or
+    ' an OK/Cancel one with the answer given.
+    Public Sub AnswerYes(Optional ByVal Answer As DialogResult = DialogResult.Yes)
         Dim T As New System.Threading.Thread(
             Sub()
                 For k As Integer = 1 To 400
@@ -75,7 +76,7 @@ Public Module TestUi
                         For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
                             If F.GetType().Name = "MessageBoxForm" Then
                                 F.BeginInvoke(New MethodInvoker(Sub()
-                                                                    F.DialogResult = DialogResult.Yes
+                                                                    F.DialogResult = Answer
                                                                 End Sub))
                                 Exit Sub
                             End If
