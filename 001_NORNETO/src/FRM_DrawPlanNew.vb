@@ -181,7 +181,6 @@ Public Class FRM_DrawPlanNew
 
         ' make displayImage visible by rendering it on CreateGraphics()
         newBufferedGraphics.Render()
-        newBufferedGraphics.Render(screenGraphics)
         Finally
         newBufferedGraphics.Dispose()
         screenGraphics.Dispose()
