@@ -442,8 +442,12 @@ Partial Module MOD_COST
             MyYo = MyYo - 5
         Else
             Text = "STAGE COST NOT ESTIMATED"
-            MyGraph.DrawString(Text, MyFont, _PrintBrush, X, MyYo)
+            MyGraph.DrawString(Text, MyFont, _PrintBrush, MyXo, MyYo)
         End If
+        MyPen.Dispose()
+        MyFont.Dispose()
+        _PrintBrush.Dispose()
+        _ColorBrush.Dispose()
 
     End Sub
 
