@@ -46,6 +46,7 @@ Partial Module MOD_COST
                 '
                 t = t & MyLine & vbNewLine
             Loop
+            FileClose(MyF)
             '
             Tmax = t.Length
         Catch ex As Exception
@@ -478,8 +479,8 @@ Err:
     End Sub
 
     ''' <summary>
-    ''' Builds the text first, then overwrites the file in a single write. Open or write errors are
-    ''' swallowed, so the caller gets no signal that the save failed.
+    ''' Builds the text first, then overwrites the file in a single write. Open or write errors
+    ''' close the file and are reported with a message.
     ''' </summary>
     Public Sub Save_Default_GeneralCost(ByRef C As COST, ByVal FileLocation2 As String, ByRef tempCUR As Currency, ByRef MyI As Integer, ByRef DIVS As String)
         '??Version 2.05
@@ -493,6 +494,8 @@ Err:
             PrintLine(MyF, MyLine)
             FileClose(MyF)
         Catch ex As Exception
+            FileClose(MyF)
+            MsgBox("FILE NOT SAVED:" + FileLocation2)
         End Try
     End Sub
     ''' <summary>
@@ -508,12 +511,14 @@ Err:
         '
         Deep_Cost_Options_To_String(MyLine, C, DIVS)
         Try
-            ' File number 249 is fixed. Any failure is ignored and the old file may already have
-            ' been truncated.
+            ' File number 249 is fixed. Any failure is reported with a message and the old file
+            ' may already have been truncated.
             FileOpen(MyF, FileLocation2, OpenMode.Output)
             PrintLine(MyF, MyLine)
             FileClose(MyF)
         Catch ex As Exception
+            FileClose(MyF)
+            MsgBox("FILE NOT SAVED:" + FileLocation2)
         End Try
     End Sub
 
