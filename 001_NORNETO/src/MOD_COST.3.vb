@@ -75,10 +75,12 @@ Partial Module MOD_COST
             Next
 
         Catch ex As Exception
-            ' The message appears only if nothing was read. A failure on a later row leaves the
-            ' rows already loaded and shows no message.
+            ' The not-found message appears only if nothing was read. A failure on a later row
+            ' leaves the rows already loaded and reports the row where reading stopped.
             If TTi = 0 Then
                 MsgBox("Cost Database not Found." & FLS)
+            Else
+                MsgBox("Cost Database could not be read at row " & (TTi + 1) & ". " & FLS)
             End If
         Finally
             FileClose(Fnum)
