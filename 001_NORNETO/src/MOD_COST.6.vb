@@ -34,7 +34,6 @@ Partial Module MOD_COST
         C.C_STR.Steel_C_36 *= a
         C.C_STR.INST *= a
         C.C_STR.Steel_C_50 *= a
-        C.C_STR.INST *= a
 
         'SLB
         C.C_SLB.C_MAT *= a
@@ -161,7 +160,6 @@ Partial Module MOD_COST
         C.C_STR.Steel_C_36 *= F_Mass
         C.C_STR.INST *= F_Mass
         C.C_STR.Steel_C_50 *= F_Mass
-        C.C_STR.INST *= F_Mass
 
         'SLB
         C.C_SLB.C_MAT *= Ac
@@ -289,15 +287,15 @@ Partial Module MOD_COST
     End Sub
     Public Sub Copy_Cost(ByRef C1 As COST, ByRef C2 As COST)
 
-        C2.C_WALL.SP_INST = New Double(1) {}
-        C2.C_WALL.SHP_MAT = New Double(1) {}
-        C2.C_WALL.SHP_INST = New Double(1) {}
-        C2.C_WALL.SCP_INST = New Double(1) {}
-
-        C2.C_TB.RC = New Double(2) {}
-        C2.C_TB.SC = New Double(2) {}
-        C2.C_TB.Strand_MAT = New Double(3) {}
         C2 = C1
+        C2.C_WALL.SP_INST = CType(C1.C_WALL.SP_INST.Clone(), Double())
+        C2.C_WALL.SHP_MAT = CType(C1.C_WALL.SHP_MAT.Clone(), Double())
+        C2.C_WALL.SHP_INST = CType(C1.C_WALL.SHP_INST.Clone(), Double())
+        C2.C_WALL.SCP_INST = CType(C1.C_WALL.SCP_INST.Clone(), Double())
+
+        C2.C_TB.RC = CType(C1.C_TB.RC.Clone(), Double())
+        C2.C_TB.SC = CType(C1.C_TB.SC.Clone(), Double())
+        C2.C_TB.Strand_MAT = CType(C1.C_TB.Strand_MAT.Clone(), Double())
 
     End Sub
     Public Function Size_M(ByVal m As Double, ByVal D As Double, ByVal ST_D As Double, ByVal f As Double, ByVal MoreThan1 As Boolean) As Double
