@@ -73,9 +73,11 @@ Partial Module MOD_COST
         SC.Cwall_MAT_Conc *= Mmat
         ' add the material cost for tremie concrete.
         SC.Cwall_MAT_Tremie = SC.Qwall_Tremie_V * C.C_WALL.SW_Tremie_MAT
+        SC.Cwall_MAT_Tremie *= Mmat
 
         ' Add the material cost for rebar.
         SC.Cwall_MAT_Rebar = SC.Qwall_Rebar_W * C.C_SLB.R_MAT
+        SC.Cwall_MAT_Rebar *= Mmat
 
         ' add the material cost for lagging.
         SC.Cwall_MAT_Lagging = SC.Qwall_Lagging_A * C.C_WALL.SP_Lagging_M
@@ -461,8 +463,8 @@ Partial Module MOD_COST
             STC.Ctb = STC.Ctb_MAT + STC.Ctb_INST
 
         Catch ex As Exception
-            ' Qtb_Wsteel is not reset here and keeps whatever value was assigned before the
-            ' failure.
+            ' All tieback quantities and costs are reset to zero.
+            STC.Qtb_Wsteel = 0.0#
             STC.Qtb_Lsoil = 0.0#
             STC.Qtb_Lrock = 0.0#
             STC.Qtb_Vgrout = 0.0#
@@ -686,12 +688,12 @@ SkipThis:
             If C.Use_Length Then
                 For k = 0 To st_s
                     If f(k) > 0 Then
-                        ' Per-strut weights are scaled by Exc_Lsup, but the reported total qstr
-                        ' uses Exc_L, so Qstr_W and the costs can refer to different lengths.
+                        ' Per-strut weights and the reported total qstr are both scaled by
+                        ' Exc_Lsup, so Qstr_W and the costs refer to the same length.
                         W_str(k) *= C.Exc_Lsup
                     End If
                 Next
-                qstr *= C.Exc_L
+                qstr *= C.Exc_Lsup
             End If
 
             ' Calculate costs
