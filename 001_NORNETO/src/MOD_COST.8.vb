@@ -200,6 +200,7 @@ Partial Module MOD_COST
             Dim ExcLength As Double = 1
             If C.Use_Length = True Then ExcLength = C.Exc_L
             ST(MyN).Cost_S.C_TotalPerExcA = ST(MyN).Cost_S.C_Total / (ExcLength * (MyW(0).Top - MyW(0).EL(MyW(0).iExc(MyN))))
+            If Double.IsNaN(ST(MyN).Cost_S.C_TotalPerExcA) Or Double.IsInfinity(ST(MyN).Cost_S.C_TotalPerExcA) Then ST(MyN).Cost_S.C_TotalPerExcA = 0
 
         Catch ex As Exception
             ST(MyN).Cost_S.C_TotalPerExcA = 0
@@ -359,6 +360,10 @@ Partial Module MOD_COST
         xLEg = xLOC
         ' The text is drawn as one string, so each vbNewLine starts a new line below Yloc.
         g.DrawString(strTXT, fontLeg, myBRUSHtext, xLEg, Yloc)
+        penBlack_BOLD.Dispose()
+        fontLeg.Dispose()
+        myBRUSHtext.Dispose()
+        myBRUSHfill.Dispose()
 
 
     End Sub
