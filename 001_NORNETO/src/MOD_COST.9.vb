@@ -202,6 +202,9 @@ Partial Module MOD_COST
                 ' The 10 pt line allows 3.5 px per character. DEEP_COST(0) must exist, or the
                 ' outer catch silently drops this line.
                 g.DrawString(T, MyF2, FB, MyXo + (MyWidth / 2) - (T.Length * 3.5), 30.0!)
+                MyF.Dispose()
+                MyF2.Dispose()
+                FB.Dispose()
 
             Catch ex As Exception
 
@@ -209,6 +212,17 @@ Partial Module MOD_COST
 
         End With
 
+        DisposeCostGraphPens(BP, GS.MajorGridPenX, GS.MinorGridPenX, GS.MajorGridPenY, GS.MinorGridPenY, GS.XaxisPen, GS.YaxisPen)
+        For i = 0 To 4
+            DisposeCostGraphPens(AD(i).MyPen)
+        Next i
+
+    End Sub
+
+    Private Sub DisposeCostGraphPens(ByVal ParamArray pens() As Pen)
+        For Each p As Pen In pens
+            If p IsNot Nothing Then p.Dispose()
+        Next
     End Sub
 
     Public Sub Draw_TotalCostGraph_vs_Time(ByRef target As Object, ByRef ST() As Stage, ByRef EXPT As ExpenseTracking, ByRef C As COST, ByVal ShowExpenseTrack As Boolean)
@@ -568,6 +582,10 @@ Partial Module MOD_COST
 
 
                 'Draw the Legend
+                If Not ShowExpenseTrack Then
+                    DisposeCostGraphPens(AD(5).MyPen)
+                    ReDim Preserve AD(4)
+                End If
                 DrawLegendAtXY(g, maxWidthWithoutGraph + RightMargin, maxHeightWithoutGraph, GS, AD, maxWidthWithoutGraph + RightMargin + 20, maxHeightWithoutGraph + 20)
 
                 Dim T As String
@@ -583,12 +601,21 @@ Partial Module MOD_COST
                 T = T & " , City: " & DEEP_COST(0).CityCST.City
                 T = T & " , State: " & DEEP_COST(0).StateDes
                 g.DrawString(T, MyF2, FB, (target.Width / 2) - (T.Length * 3.5), 30.0!)
+                MyF.Dispose()
+                MyF2.Dispose()
+                FB.Dispose()
 
             Catch ex As Exception
 
             End Try
 
         End With
+
+        DisposeCostGraphPens(BP, GS.MajorGridPenX, GS.MinorGridPenX, GS.MajorGridPenY, GS.MinorGridPenY, GS.XaxisPen, GS.YaxisPen)
+        For i = 0 To AD.GetUpperBound(0)
+            DisposeCostGraphPens(AD(i).MyPen)
+        Next i
+        g.Dispose()
 
     End Sub
 
