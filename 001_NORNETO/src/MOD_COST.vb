@@ -50,6 +50,7 @@ Partial Module MOD_COST
                 ' starts as Nothing, which & treats as an empty string.
                 Buff = Buff & TextLine & vbCrLf
             Loop
+            FileClose(FileNum)
 
             NUMLines = Buff.Length
         Catch ex As Exception
