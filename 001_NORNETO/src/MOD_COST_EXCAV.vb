@@ -251,7 +251,7 @@ lr:
 RestartL:
         n = X.GetUpperBound(0)
         For i = 0 To n - 1
-            For j = j + 1 To n
+            For j = i + 1 To n
                 If X(i) = X(j) Then
                     For k = j To n - 1
                         X(k) = X(k + 1)
@@ -346,7 +346,7 @@ Right:      '2. Right SIDE CALCULATIONS:
 Restart:
         n = X.GetUpperBound(0)
         For i = 0 To n - 1
-            For j = j + 1 To n
+            For j = i + 1 To n
                 If X(i) = X(j) Then
                     For k = j To n - 1
                         X(k) = X(k + 1)
@@ -717,7 +717,7 @@ Restart:
             'For cummulative values just add local costs from stage 1 till MyN-1
             N_Wells = ST(0).Cost_S.Cwtr_T
             N_Pumps = ST(0).Cost_S.Cwtr_Pumps_I
-            For ii = 0 To MyN - 1
+            For ii = 1 To MyN - 1
                 N_Pumps += ST(ii).Cost_S.Cwtr_Pumps_I
             Next
 
