@@ -362,6 +362,7 @@ Partial Module MOD_COST
         End If
         MyChar = MyChar & MyString
         g.DrawString(MyChar, afont, myBrush, myXL, myYL)
+        MyFont.Dispose() : afont.Dispose() : MyPen.Dispose() : myBrush.Dispose()
     End Function
 
 End Module
