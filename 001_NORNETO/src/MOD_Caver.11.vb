@@ -165,7 +165,7 @@ Partial Module MOD_Caver
                                 ' Double division by zero returns Infinity or NaN and does not
                                 ' throw, so a zero capacity does not reach the 100.0 fallback.
                                 If Nu >= 0 Then
-                                    STR1 = Nu / MuPosTopNSF
+                                    STR1 = Nu / (MuPosTopNSF / MyFS(j))
                                 Else
                                     STR1 = Nu / MnSTR2
                                 End If
@@ -343,7 +343,7 @@ Partial Module MOD_Caver
                             'First condition
                             Try
                                 If Nu >= 0 Then
-                                    STR1 = Nu / MuPosTopNSF
+                                    STR1 = Nu / (MuPosTopNSF / MyFS(j))
                                 Else
                                     STR1 = Nu / MnSTR2
                                 End If
@@ -507,14 +507,21 @@ Partial Module MOD_Caver
                 Try
                     Proc.Start()
                     Proc.BeginOutputReadLine() ' drains the redirected output so the checker cannot block on a full pipe
-                    ' This waits at most 70 seconds. Execution then continues to the result
-                    ' reading whether or not the process has exited.
-                    Proc.WaitForExit(70000)
+                    ' This waits at most 70 seconds. If the process has not exited by then, it is
+                    ' stopped and no results are read.
+                    If Not Proc.WaitForExit(70000) Then
+                        Proc.Kill()
+                        MessageBox.Show("Process did not finish in time")
+                        Proc.Dispose()
+                        Exit Sub
+                    End If
                 Catch ex As Exception
                     ' If the program cannot start, no results are read and MyBM is left as it was.
                     MessageBox.Show("Could not start process" & ex.ToString)
+                    Proc.Dispose()
                     Exit Sub '20250527
                 End Try
+                Proc.Dispose()
 
                 ' This skips the block below and goes straight to reading the result files.
                 GoTo RunCaverComplete
