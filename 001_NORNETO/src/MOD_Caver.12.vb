@@ -148,8 +148,8 @@ Partial Module MOD_Caver
                         ' A zero or positive load is divided by PucX; a negative load is divided
                         ' by PbcZ. Pcap records whichever capacity was used.
                         If PZ >= 0.0# Then
-                            PSTR = PZ / (PucX)
-                            BC(K).Pcap = PucX
+                            PSTR = PZ / (PucX / MyFS)
+                            BC(K).Pcap = PucX / MyFS
                         Else
                             PSTR = PZ / (PbcZ)
                             BC(K).Pcap = PbcZ
@@ -251,7 +251,7 @@ Partial Module MOD_Caver
                 ' The second row repeats the loads, except that the shears are swapped.
                 P(1) = P(0)
                 Vy(1) = W(K).Vx * cF * (MyFSloads)   'swap shears due to transforms
-                Vx(1) = Vx(0)
+                Vx(1) = Vy(0)
                 My(1) = My(0)
                 ' Mx(1) is always a unit moment of the opposite sign to Mx(0). A zero moment is
                 ' written as 1 in the first row and -1 in the second.
