@@ -86,6 +86,8 @@ Partial Module MOD_Caver
                 End If
                 FName = FName & PassWallResultsToActFile(DS.MyWall(iW), iW, True, DS.ProjectInfo.UnitSystem, Fs)
             Else
+                ReDim Fs(DS.Stages.GetUpperBound(0))
+                For ST = 0 To DS.Stages.GetUpperBound(0) : Fs(ST) = 1.0# : Next ST
                 FName = FName & "* WALL " & iW & " DOES NOT HAVE A REINFORCED CONCRETE MEMBER THUS LOADS ARE NOT PRESCRIBED" & vbCrLf
             End If
 
@@ -126,14 +128,22 @@ Partial Module MOD_Caver
             Try
                 CaverProc.Start()
                 CaverProc.BeginOutputReadLine() ' drains the redirected output so the checker cannot block on a full pipe
-                ' WaitForExit returns after at most 70 s. Its result is not checked, so on a
-                ' timeout the code goes on to read whatever .RAT output exists.
-                CaverProc.WaitForExit(70000) 'waits for exit
+                ' WaitForExit returns after at most 70 s. On a timeout the checker is stopped and
+                ' the code goes on to read whatever .RAT output exists.
+                If CaverProc.WaitForExit(70000) = False Then 'waits for exit
+                    Try
+                        CaverProc.Kill()
+                        CaverProc.WaitForExit()
+                    Catch
+                    End Try
+                End If
             Catch CaverProcErr As Exception
                 ' If the checker cannot start, no results are read and no checks are made for this
                 ' wall.
                 MessageBox.Show("Could not start process" & CaverProcErr.ToString)
                 Exit Sub
+            Finally
+                CaverProc.Dispose()
             End Try
 
 
@@ -268,7 +278,7 @@ AfterRAT:
                         ' A failing crack check is ignored so that the remaining stages are still
                         ' examined. The stage still gets its begin and end markers.
                         Try
-                            CC.ExamineCrackWidthsWall(DS.MyWall(iW), ST, CC, CRdata, DS.ProjectInfo, DS.Stages(ST).UseLongTermConditions, DS)
+                            CC.ExamineCrackWidthsWall(DS.MyWall(iW), ST, CC, CRdata, DS.ProjectInfo, If(iW = 1, DS.StagesR(ST), DS.Stages(ST)).UseLongTermConditions, DS)
                         Catch
 
                         End Try
