@@ -331,9 +331,12 @@ Partial Module MOD_Caver
                         M1(1) = 1.0
                     End If
                 End If
-                ' For the last element this reads W.EL(nelem + 1). W.EL must therefore hold at
-                ' least nelem + 2 entries, otherwise this throws out of the method.
-                dM(1) = Math.Round((W.EL(k) - W.EL(elem)), 3)
+                ' For the last element there is no next elevation, so dM(1) is set to 1.
+                If k < nelem Then
+                    dM(1) = Math.Round((W.EL(k) - W.EL(elem)), 3)
+                Else
+                    dM(1) = 1.0
+                End If
                 ' Names are WdesignationBase plus the 1-based element number.
                 Dim nc As Integer = WdesignationBase + elem
                 J1 = nc
@@ -348,9 +351,9 @@ Partial Module MOD_Caver
 
             ' This extra record writes the top-element forces with identical values at both
             ' points.
-            tens(0) = W.P(k, iST)
-            M1(0) = W.M(k, iST)
-            V2(0) = W.VJ(k, iST)
+            tens(0) = W.P(k, iST) * uFactor
+            M1(0) = W.M(k, iST) * u3Factor
+            V2(0) = W.VJ(k, iST) * uFactor
             dM(0) = 0.0
             tens(1) = tens(0)
             M1(1) = M1(0)
@@ -625,9 +628,9 @@ Follow:
                     Next b
                     SL(I).Nenv(100) = SL(I).Nenv(0)
                     SL(I).Menv(100) = SL(I).Menv(0)
-                    ' After 100 rows c sits at the end of the block. Skipping 19 more lines moves
-                    ' it to the first row of the next slab, e.g. from 136 to 155.
-                    c = c + 19
+                    ' After 100 rows c sits at the end of the block. Skipping 20 more lines moves
+                    ' it to the first row of the next slab, e.g. from 136 to 156.
+                    c = c + 20
                 Next I
 
 
