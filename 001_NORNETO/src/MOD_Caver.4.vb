@@ -244,11 +244,11 @@ Partial Module MOD_Caver
                                 strTemp = TextLines(I1 + Mystep).Substring(32, 8)
                                 AshTemp = CDbl(strTemp)
                                 AshTemp = AshTemp * Conv1.A / Conv1.L
+                                Ashear(Myrow, Mycol) = AshTemp
                             Catch ex As Exception
                                 StrainTemp = 100
                             End Try
                             STRatio(Myrow, Mycol) = StrainTemp
-                            Ashear(Myrow, Mycol) = AshTemp
                             I1 = I1 + Mystep2
 
                         Next Myrow
@@ -261,12 +261,20 @@ Partial Module MOD_Caver
             If MemberHasShearReinforcement Then
                 Try
                     ' If the file could not be read, Ashear is Nothing. The error is swallowed and
-                    ' AshearMin keeps the caller's value. Entries never assigned are Nothing, and
-                    ' CDbl turns them into 0.
-                    AshearMin = CDbl(Ashear(0, 0))
+                    ' AshearMin keeps the caller's value. Entries never assigned are Nothing and
+                    ' are skipped, so AshearMin also keeps the caller's value when none was read.
+                    Dim Seeded As Boolean = Ashear(0, 0) IsNot Nothing
+                    If Seeded Then AshearMin = CDbl(Ashear(0, 0))
                     For Mycol = 0 To Mycolmax
                         For Myrow = 0 To Myrowmax
-                            AshearMin = Math.Min(AshearMin, CDbl(Ashear(Myrow, Mycol)))
+                            If Ashear(Myrow, Mycol) IsNot Nothing Then
+                                If Seeded Then
+                                    AshearMin = Math.Min(AshearMin, CDbl(Ashear(Myrow, Mycol)))
+                                Else
+                                    AshearMin = CDbl(Ashear(Myrow, Mycol))
+                                    Seeded = True
+                                End If
+                            End If
                         Next
                     Next
                 Catch ex As Exception
@@ -365,9 +373,9 @@ Partial Module MOD_Caver
                             CapVR(Myrow, Mycol) = CapVL(Myrow, Mycol) 'in N
                             '   GET ACTION RATIO FOR CONCRETE SHEAR
                             Try
-                                ' Double division does not throw. A zero capacity gives Infinity,
-                                ' or NaN when both shears are also 0, not 100. Only an index error
-                                ' reaches the Catch.
+                                ' Double division does not throw, so a zero capacity is sent to
+                                ' the Catch and gives 100, as an index error does.
+                                If CapVR(Myrow, Mycol) = 0.0 Then Throw New DivideByZeroException()
                                 STRatioV(Myrow, Mycol) = Math.Max(Math.Abs(MyW.VI(Myrow, Mycol)), Math.Abs(MyW.VJ(Myrow, Mycol))) / CapVR(Myrow, Mycol)
                             Catch ex As Exception
                                 STRatioV(Myrow, Mycol) = 100
@@ -420,7 +428,7 @@ Partial Module MOD_Caver
             Dim LT1 As Double, RB1 As Double, LT2 As Double
             Dim st As String, Meindex As Integer
             Dim Conv1 As UnitConversion
-            If IsCircularB Then CirColAdd = 16
+            If IsCircularB Then CirColAdd = 19
             ' UnitConvert(MyU - 1) must exist, and this runs before the Try.
             Conv1 = DetermineUnitConvertor(UnitConvert(1), UnitConvert(MyU - 1)) 'Capacity unit is N and Shear Reinforcement unit is mm^2
 
@@ -499,19 +507,19 @@ Partial Module MOD_Caver
                                 End Try
                             Else
                                 Try
-                                    strTemp = TextLines(I1 + 3).Substring(32, 12)
+                                    strTemp = TextLines(I1 + 3).Substring(CirColAdd, 12)
                                     LT1 = CDbl(strTemp)
                                 Catch ex As Exception
                                     LT1 = 0
                                 End Try
                                 Try
-                                    strTemp = TextLines(I1 + 4).Substring(32, 12)
+                                    strTemp = TextLines(I1 + 4).Substring(CirColAdd, 12)
                                     LT2 = CDbl(strTemp)
                                 Catch ex As Exception
                                     LT2 = 0
                                 End Try
                                 Try
-                                    strTemp = TextLines(I1 + 5).Substring(32, 12)
+                                    strTemp = TextLines(I1 + 5).Substring(CirColAdd, 12)
                                     RB1 = CDbl(strTemp)
                                 Catch ex As Exception
                                     RB1 = 0
@@ -527,11 +535,11 @@ Partial Module MOD_Caver
                                 strTemp = TextLines(I1 + Mystep4).Substring(32, 8)
                                 AshTemp = CDbl(strTemp)
                                 AshTemp = AshTemp * Conv1.A / Conv1.L
+                                Ashear(Myrow, Mycol) = AshTemp
                             Catch ex As Exception
                                 StrainTemp = 100
                             End Try
                             STRatio(Myrow, Mycol) = StrainTemp
-                            Ashear(Myrow, Mycol) = AshTemp
                             ' For example, rows mapped to a reinforced member and then an
                             ' unreinforced one advance 15 + 9 = 24 lines per stage.
                             I1 = I1 + Mystep5
@@ -548,9 +556,8 @@ Partial Module MOD_Caver
                 AshearMin(Meindex) = -1
                 For Myrow = 0 To Myrowmax
                     If SlabIndex(Myrow) = Meindex Then
-                        ' The seed is the member's first row at stage 0. It must be a real entry,
-                        ' because starting the minimum at -1 would leave every reinforced member
-                        ' at -1.
+                        ' The seed is the member's first row at stage 0. Reinforced members are
+                        ' seeded again below from their first entry that was read.
                         If Ashear IsNot Nothing Then AshearMin(Meindex) = CDbl(Ashear(Myrow, 0))
                         Exit For
                     End If
@@ -560,11 +567,17 @@ Partial Module MOD_Caver
             ' Runs after seeding. Only reinforced members take the minimum over all rows and
             ' stages, so unreinforced members keep their seed value.
             Try
+                Dim Seeded(MemberHasShearReinforcement.GetUpperBound(0)) As Boolean
                 For Mycol = 0 To Mycolmax
                     For Myrow = 0 To Myrowmax
                         Meindex = SlabIndex(Myrow)
-                        If MemberHasShearReinforcement(Meindex) Then
-                            AshearMin(Meindex) = Math.Min(AshearMin(Meindex), CDbl(Ashear(Myrow, Mycol)))
+                        If MemberHasShearReinforcement(Meindex) AndAlso Ashear(Myrow, Mycol) IsNot Nothing Then
+                            If Seeded(Meindex) Then
+                                AshearMin(Meindex) = Math.Min(AshearMin(Meindex), CDbl(Ashear(Myrow, Mycol)))
+                            Else
+                                AshearMin(Meindex) = CDbl(Ashear(Myrow, Mycol))
+                                Seeded(Meindex) = True
+                            End If
                         End If
                     Next
                 Next
