@@ -162,9 +162,9 @@ Partial Module MOD_Caver
 
                         Try
                             ' Demand is the larger absolute end shear over capacity. VI -40, VJ 30
-                            ' and capacity 0.5 give 80. A zero capacity gives Infinity, or NaN for
-                            ' 0/0, from Double division without raising, so the 100 fallback
-                            ' covers only errors such as a missing shear array.
+                            ' and capacity 0.5 give 80. A zero capacity is sent to the Catch and
+                            ' gives 100, as do errors such as a missing shear array.
+                            If CapVR(SlabIndexLoc, WallIndex) = 0.0 Then Throw New DivideByZeroException()
                             STRatioV(SlabIndexLoc, WallIndex) = Math.Max(Math.Abs(MyW.VI(SlabIndexLoc, WallIndex)), Math.Abs(MyW.VJ(SlabIndexLoc, WallIndex))) / CapVR(SlabIndexLoc, WallIndex)
                         Catch ex As Exception
                             STRatioV(SlabIndexLoc, WallIndex) = 100.0
@@ -386,10 +386,11 @@ Partial Module MOD_Caver
                                 RebarAbot = (RebarAbot * ThisUnit.A) / ThisUnit.L
                             Catch ex As Exception
                                 RebarAtop = 100.0
+                                RebarAbot = Double.NaN
                             End Try
                             If DoNotIncludeB(jdx, idx) = False Then
                                 STRatio(jdx, idx) = RebarAtop
-                                ThisAshear(jdx, idx) = RebarAbot
+                                If Not Double.IsNaN(RebarAbot) Then ThisAshear(jdx, idx) = RebarAbot
                             End If
                             ' Together with the reads above, this must total one full
                             ' shear-reinforced block, so the next iteration starts on the next
@@ -412,11 +413,17 @@ Partial Module MOD_Caver
             If MemberHasShearReinforcement AndAlso ThisAshear IsNot Nothing Then
                 AshearMin = ThisAshear(0, 0)
                 ' An exception part way through ends the scan and keeps the minimum found so far.
+                Dim AshearFound As Boolean = False
                 Try
                     For idx = 0 To nwalls
                         For jdx = 0 To nLLoads
-                            If DoNotIncludeB(jdx, idx) = False Then
-                                AshearMin = Min(AshearMin, CDbl(ThisAshear(jdx, idx)))
+                            If DoNotIncludeB(jdx, idx) = False AndAlso ThisAshear(jdx, idx) IsNot Nothing Then
+                                If AshearFound Then
+                                    AshearMin = Min(AshearMin, CDbl(ThisAshear(jdx, idx)))
+                                Else
+                                    AshearMin = CDbl(ThisAshear(jdx, idx))
+                                    AshearFound = True
+                                End If
                             End If
                         Next
                     Next
@@ -557,10 +564,10 @@ Partial Module MOD_Caver
                             CapVR(SlabIndexLoc, WallIndex) = CapVL(SlabIndexLoc, WallIndex)
                         End If
 
-                        ' A capacity left at zero by a failed read gives Infinity here rather than
-                        ' the 100 fallback.
+                        ' A capacity left at zero by a failed read gives the 100 fallback.
                         If DoNotIncludeB(SlabIndexLoc, WallIndex) = False Then
                             Try
+                                If CapVR(SlabIndexLoc, WallIndex) = 0.0 Then Throw New DivideByZeroException()
                                 STRatioV(SlabIndexLoc, WallIndex) = Math.Max(Math.Abs(MyW.VI(SlabIndexLoc, WallIndex)), Math.Abs(MyW.VJ(SlabIndexLoc, WallIndex))) / CapVR(SlabIndexLoc, WallIndex)
                             Catch ex As Exception
                                 STRatioV(SlabIndexLoc, WallIndex) = 100.0
