@@ -21,12 +21,12 @@ Partial Module MOD_Caver
             If IsCircularB = True Then tempshift = 19
             UC = DetermineUnitConvertor(ModMain.UnitConvert(1), ModMain.UnitConvert(MyU - 1))
             Dim SHIFTS1, SHIFTS2, SHIFTSA1, SHIFTSA2, SHIFTSB1, SHIFTSB2, bl As Integer
+            UB1 = STRatio.GetUpperBound(0) : UB2 = STRatio.GetUpperBound(1)
+            ReDim TEMP(UB1, UB2)
             Try
                 FileOpen(25, tempDIR & jobname & ".RAT", OpenMode.Input)
                 Dim breakfor As Boolean = False
                 bline = -1 'Line Counter
-                UB1 = STRatio.GetUpperBound(0) : UB2 = STRatio.GetUpperBound(1)
-                ReDim TEMP(UB1, UB2)
 
                 SHIFTS1 = 4 : SHIFTS2 = 9
                 SHIFTSA1 = 7 : SHIFTSA2 = 15
@@ -140,7 +140,7 @@ Partial Module MOD_Caver
                             ' gives 60, and with SRFM2 = 70 it gives 70.
                             SRFM1 = System.Math.Min(SRFM3, SRFM4)
                             SRFM1 = System.Math.Max(SRFM2, SRFM1)
-                            If DoNotIncludeB(m, k) = False Then
+                            If DoNotIncludeB(m, k) = False And IsActiveB(k) = True Then
                                 CapVL(m, k) = UC.F * SRFM1 / UC.L / 1000.0#
                                 CapVR(m, k) = CapVL(m, k)
                             End If
@@ -322,7 +322,11 @@ Partial Module MOD_Caver
                             Try
                                 ' Demand is the larger end shear in absolute value; with VI = -30,
                                 ' VJ = 20 and capacity 60 the ratio is 0.5.
-                                STRatioV(m, k) = Math.Max(Math.Abs(MyW.VI(m, k)), Math.Abs(MyW.VJ(m, k))) / CapVR(m, k)
+                                If CapVR(m, k) = 0.0# Then
+                                    STRatioV(m, k) = 100.0#
+                                Else
+                                    STRatioV(m, k) = Math.Max(Math.Abs(MyW.VI(m, k)), Math.Abs(MyW.VJ(m, k))) / CapVR(m, k)
+                                End If
                             Catch ex As Exception
                                 STRatioV(m, k) = 100.0#
 
@@ -378,12 +382,12 @@ EXITFILE:
             UC = DetermineUnitConvertor(ModMain.UnitConvert(1), ModMain.UnitConvert(MyU - 1))
             Dim SHIFTS1, SHIFTS2, SHIFTSA1, SHIFTSA2, SHIFTSB1, SHIFTSB2, bl As Integer
 
+            UB1 = STRatio.GetUpperBound(0) : UB2 = STRatio.GetUpperBound(1)
+            ReDim TEMP(UB1, UB2)
             Try
                 FileOpen(25, tempDIR & jobname & ".RAT", OpenMode.Input)
                 Dim breakfor As Boolean = False
                 bline = -1 'Line Counter
-                UB1 = STRatio.GetUpperBound(0) : UB2 = STRatio.GetUpperBound(1)
-                ReDim TEMP(UB1, UB2)
 
                 SHIFTS1 = 4 : SHIFTS2 = 9
                 SHIFTSA1 = 7 : SHIFTSA2 = 15
@@ -483,7 +487,7 @@ EXITFILE:
 
                             SRFM1 = System.Math.Min(SRFM3, SRFM4)
                             SRFM1 = System.Math.Max(SRFM2, SRFM1)
-                            If DoNotIncludeB(m, k) = False Then
+                            If DoNotIncludeB(m, k) = False And IsActiveB(k) = True Then
                                 CapVL(m, k) = UC.F * SRFM1 / UC.L / 1000.0#
                                 CapVR(m, k) = CapVL(m, k)
                             End If
