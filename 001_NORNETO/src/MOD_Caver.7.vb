@@ -104,6 +104,7 @@ Partial Module MOD_Caver
                         ' Left and right capacities are always equal here.
                         CapVR(slabI, it) = CapVL(slabI, it)
                         Try
+                            If CapVR(slabI, it) = 0.0 Then Throw New DivideByZeroException()
                             STRatioV(slabI, it) = Math.Max(Math.Abs(MyW.VI(slabI, it)), Math.Abs(MyW.VJ(slabI, it))) / CapVR(slabI, it)
                         Catch
                             ' Any exception in the ratio falls back to 100.0.
@@ -358,6 +359,7 @@ LinearOut:
                     Try
                         ' The demand is the absolute shear of the matching load entry divided by
                         ' the capacity just stored. An exception falls back to 100.0.
+                        If BC(it).VcapX = 0.0 Then Throw New DivideByZeroException()
                         BC(it).StressCheckVX = Math.Abs(MyL(it).Vx) / BC(it).VcapX
                     Catch
                         BC(it).StressCheckVX = 100.0
