@@ -200,6 +200,10 @@ Partial Module MOD_Caver
             DS.Supports(iSP).Pult(iStage) = Pall
             DS.Supports(iSP).MxULT(iStage) = Mult2
 
+            ' The moment ratio below divides by MxULT, so a negative (bottom tension) moment is
+            ' checked against the top-compression capacity.
+            If MyM < 0 Then DS.Supports(iSP).MxULT(iStage) = MultTopComp2 ' bottom tension
+
             If Not FS_Envelope = 1 Then
                 Pall = Pall * (1 / FS_Envelope)
                 PullTension = PullTension * (1 / FS_Envelope)
@@ -215,10 +219,6 @@ Partial Module MOD_Caver
 
 
             DS.Supports(iSP).MxALL(iStage) = Mult2
-
-            ' The moment ratio below divides by MxULT, so a negative (bottom tension) moment is
-            ' checked against the top-compression capacity.
-            If MyM < 0 Then DS.Supports(iSP).MxULT(iStage) = MultTopComp2 ' bottom tension
 
             ' set the pult and pall ratios as well as the moments
             Try
@@ -607,7 +607,7 @@ Partial Module MOD_Caver
             ' These zero-load envelope values remain when both Paxial and MXcurrent are zero.
             MxTopAtPx = MxTopAtM0
             MxBotAtPx = MxBotAtM0
-            PtensAtMx = PultcompAtM0
+            PtensAtMx = PullTenAtM0
             PcompAtMx = PultcompAtM0
 
             If Paxial <> 0 Or MXcurrent <> 0 Then
