@@ -51,7 +51,8 @@ Partial Module MOD_Concrete
                 End If
                 If BotR = False Then
                     If Paxial > 0 Then
-                        Dim temp1 As Slab = S
+                        Dim temp1 As Slab
+                        Call CopySlab(S, temp1)
                         ' Mirrored section: top and bottom covers and steel areas are swapped so
                         ' the top face is checked in tension with the same bottom-face routine.
                         temp1.Ctop(0) = S.Cbot(0)
@@ -107,7 +108,7 @@ Partial Module MOD_Concrete
         If MyU = 1 Then
 
         Else
-            Fc1 = Fc * UnitConvert(0).fc / UnitConvert(MyU - 1).fc
+            Fc1 = Fc * UnitConvert(MyU - 1).fc / UnitConvert(0).fc
 
         End If
         ' Fc1 is compared in ksi-scale units. Example: Fc1 = 5 gives 0.80, and the 0.65 floor is
@@ -157,7 +158,7 @@ Partial Module MOD_Concrete
 
                 ' Net tension beyond 0.02*Fc*Actw skips the moment-based formula and uses the
                 ' reduced tension expression, clamped at zero.
-                If Nu >= -0.02 * Fc * Actw Then
+                If Nu * 1000 >= -0.02 * Fc * Actw Then
                     If Mu1 <> 0 Then
 
 
@@ -260,7 +261,7 @@ OnlyShear:          Val3 = 2 * (1 + Nu * 1000 / (500 * Ac)) * Math.Sqrt(Fc) * Ac
         Fy1 = Math.Min(Fy1, 60)
         Dim VC1 As Double = FIShear * Vconc_Cap_Rect(SL1, Asv, Sv1, Mu, Vu, Nu, OptionIncludeAxial, True)
         Dim Dtie As Double = SL1.D - 2 * SL1.Ctop(0)
-        Dtie = Math.Max(Dtie, 0.8 * Dtie)
+        Dtie = Math.Max(Dtie, 0.8 * SL1.D)
         Dim Ag1 = Math.PI * Dtie ^ 2 / 4
 
         Dim Vs1 As Double = Fvc * Vs_COL(Sv1, Asv, Fy1, Dtie, IsSpiral)
@@ -606,7 +607,7 @@ Exitnow:
             Case 1
                 UnitF = 1
             Case 2
-                UnitF = UnitConvert(0).fc
+                UnitF = UnitConvert(1).fc / UnitConvert(0).fc
         End Select
         Dim Fy1 As Double = Fy
         Dim Fc1 As Double = Fc
@@ -622,7 +623,7 @@ Exitnow:
                     ' For Fy = 60 the ratio is 0.0018; for Fy = 80 it is 0.00135, raised to the
                     ' 0.0014 floor. Smax is written only in this branch and is otherwise left as
                     ' passed.
-                    ShrinkageReinforcementRatio = 0.108 / Fy
+                    ShrinkageReinforcementRatio = 0.108 / Fy1
                     ShrinkageReinforcementRatio = Math.Max(ShrinkageReinforcementRatio, 0.0014)
                     Smax = 18
                 End If
