@@ -80,7 +80,8 @@ Partial Module MOD_Concrete
                     If MySP(nSP).UseCustomUnbraced = True Then
                         Lu = MySP(nSP).LuV
                     End If
-                    Dim S1 As Slab = S
+                    Dim S1 As Slab
+                    Call CopySlab(S, S1)
 icstart:
                     M_Pos = MySP(nSP).wL(PntDxUp)
                     SZ1 = W_Slab(S1, 1, MyI, fc)
@@ -224,7 +225,7 @@ icstart:
                                 MySP(nSP).PultSTR(ns1x) = Round(MNEG_Pos, 2)
 
                                 MySP(nSP).Pall(ns1x) = MySP(nSP).PallSTR(ns1x)
-                                MySP(nSP).Pult(ns1x) = MySP(nSP).PallSTR(ns1x)
+                                MySP(nSP).Pult(ns1x) = MySP(nSP).PultSTR(ns1x)
                                 MySP(nSP).PallGEO(ns1x) = 0.0#
                                 MySP(nSP).PultGEO(ns1x) = 0.0#
                                 MySP(nSP).StressCheck(ns1x) = Sz1
@@ -251,11 +252,14 @@ icstart:
                     For ixs = 0 To nsup
                         MyS_metric(ixs) = MySP(ixs)
                     Next
-                    Dim S1 As Slab = S
+                    Dim S1 As Slab
+                    Call CopySlab(S, S1)
                     For ixs = 0 To nsup
                         ModifyUnits_Supports(MyS_metric(ixs), UnitConvert(0), False, DS1)
                     Next
                     ModifyUnits_Slab(S1, UnitConvert(0), False)
+                    MyDup = MyS_metric(nSP).Fx(PntDxUp)
+                    Lu = MyS_metric(nSP).Lfree
                     'SET FS TO 1.7 AND CONTINUE AS NORMAL
                     If MyS_metric(nSP).UseCustomUnbraced = True Then
                         Lu = MyS_metric(nSP).LuV
@@ -379,7 +383,7 @@ ics:
                                 MyS_metric(nSP).PultSTR(ns1x) = Round(MNEG_Pos, 2)
 
                                 MyS_metric(nSP).Pall(ns1x) = MyS_metric(nSP).PallSTR(ns1x)
-                                MyS_metric(nSP).Pult(ns1x) = MyS_metric(nSP).PallSTR(ns1x)
+                                MyS_metric(nSP).Pult(ns1x) = MyS_metric(nSP).PultSTR(ns1x)
                                 MyS_metric(nSP).PallGEO(ns1x) = 0.0#
                                 MyS_metric(nSP).PultGEO(ns1x) = 0.0#
                                 MyS_metric(nSP).StressCheck(ns1x) = Sz1
@@ -402,7 +406,7 @@ ics:
 
                     End Try
                     Try
-                        Call CopySlab(S1, S)
+                        If OUT = True Then Call CopySlab(S1, S)
                         For ns = 0 To Ndx
                             MySP(ns) = MyS_metric(ns)
                         Next
@@ -488,7 +492,8 @@ EndIt:
 
                 'BRANCH UNITS:
                 If MyI.UnitSystem = UnitSystemConstants.English Then
-                    Dim s1 As Slab = S
+                    Dim s1 As Slab
+                    Call CopySlab(S, s1)
 istart:
                     MNEG_Pos = 0
                     Sz1 = 0.0
@@ -631,7 +636,8 @@ CONTINUE_DIAGRAM_ENGLISH:
                     ' Axial force and moment are scaled into working units before Sp is formed.
                     MyPup = MyPup * DS2.F
                     M = M * DS2.M
-                    Dim s1 As Slab = S
+                    Dim s1 As Slab
+                    Call CopySlab(S, s1)
                     ModifyUnits_Slab(s1, DS2, False)
 vcstart:
 
@@ -750,7 +756,7 @@ CONTINUE_DIAGRAM_METRIC:
                     End If
 
                     Try
-                        ' s1 is converted back and copied into S even when OUT is False.
+                        ' s1 is converted back, and copied into S only when OUT is True.
                         DS2 = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
                         ModifyUnits_Slab(s1, DS2, False)
                     Catch exp As Exception
@@ -759,7 +765,7 @@ CONTINUE_DIAGRAM_METRIC:
 
                     End Try
                     Try
-                        Call CopySlab(s1, S)
+                        If OUT = True Then Call CopySlab(s1, S)
                     Catch exp As Exception
                         MsgBox(exp.ToString, , "DEEP: ERROR PASSING PARAMETERS TO PERMANENT SLABS")
                     End Try
