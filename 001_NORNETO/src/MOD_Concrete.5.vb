@@ -159,9 +159,11 @@ Partial Module MOD_Concrete
         ' The fill goes first so the outline stays on top.
         g.FillPath(sb, z)
         g.DrawPath(mypen, z)
+        sb.Dispose()
+        z.Dispose()
         '=======================================================
 
-        If EnableOnlyTrench = True Then Exit Sub
+        If EnableOnlyTrench = True Then mypen.Dispose() : Exit Sub
 
         'Draw Intermediate rebars (For HEAVY beams only)
         If S.Sh > 0.0 And S.Rv.Ast > 0.0 And S.Sh > (3 * S.Rv.D) Then
@@ -212,6 +214,7 @@ Partial Module MOD_Concrete
                 Loop
             End If
         End If
+        mypen.Dispose()
         '=====================================================================
 
 
@@ -344,6 +347,9 @@ Partial Module MOD_Concrete
 
         g.FillPath(sb, z)
         g.DrawPath(mypen, z)
+        sb.Dispose()
+        z.Dispose()
+        mypen.Dispose()
         '=======================================================
 
 
@@ -477,6 +483,7 @@ Partial Module MOD_Concrete
         If I >= 1 Then
             g.FillEllipse(sb, Xo - I, Yo - I, 2 * I, 2 * I)
         End If
+        sb.Dispose()
     End Sub
 
 
@@ -513,7 +520,7 @@ Partial Module MOD_Concrete
         CIRCOL_Qo = (D ^ 3) * (Sin(alpha) ^ 3) / 12
     End Function
     Public Function CIRCOL_Io(ByRef alpha As Double, ByRef D As Double) As Double
-        CIRCOL_Io = (D ^ 4) * (4 * alpha - Sin(alpha)) / 256
+        CIRCOL_Io = (D ^ 4) * (4 * alpha - Sin(4 * alpha)) / 256
     End Function
     ''' <summary>
     ''' Distance from the circle center to the segment centroid, Qo / Aseg. Example: alpha = PI/2
@@ -758,15 +765,15 @@ End Function
                     D += Abs(fs(I))
                 Else
                     If Abs(a(I)) > Abs(EY) Then a(I) = Abs(EY)
-                    fs(I) = a(I) * Es * AR(I) * (C11 - 1) * MyI.ConvAE * MyI.ConvE
+                    fs(I) = a(I) * Econc * AR(I) * (C11 - 1) * MyI.ConvAE * MyI.ConvE
                     CF2 += fs(I)
                 End If
             Next I
-            B1 = AB * C2
+            B1 = Dc / 2 - AB * (Dc / 2 - C2)
             Q = Acos(B1 / (0.5 * Dc))
             Qa = CIRCOL_Aseg(Q, Dc)
             Cscal = CIRCOL_Xave(Q, Dc)
-            T = 0.85 * Qa * ET / cu
+            T = 0.85 * Fc * Qa * ET / cu * MyI.ConvAE * MyI.ConvE
 
             For I = 0 To N
                 MomentS += fs(I) * (XR(I) - C2)
@@ -856,7 +863,7 @@ End Function
         Dim FTemp As Double = A
 
         Dim F1, F2 As Double
-        If P = 0.0 Then
+        If P = 0.0 And M = 0.0 Then
             F2 = P / FTemp
             Fc = F2
         Else
@@ -952,11 +959,11 @@ End Function
         End If
 
         ' Steel area of the pipe ring, PI/4 times (OD^2 - ID^2). Example: OD = 12 and Tpipe = 0.5
-        ' give 18.06, so PL_A = CInt(36.1) = 36. Each piece then has area 18.06 / 37 = 0.488, and
+        ' give 18.06, so PL_A = CInt(36.1) = 36. Each piece then has area 18.06 / 35 = 0.516, and
         ' PL_A drops to 35.
         Pipe_FCAPA = 0.7853981633974483 * (OD ^ 2.0 - (OD - 2.0 * Tpipe) ^ 2.0) 'REFER TO DESIGN GUIDE (COLUMN DESIGN EXAMPLES)
         PL_A = CInt(Pipe_FCAPA / Tpipe)
-        PL_W = Pipe_FCAPA / (PL_A + 1)
+        PL_W = Pipe_FCAPA / (PL_A - 1)
         PL_A -= 1
         ReDim ARp(PL_A), XRp(PL_A), YRp(PL_A)
         For I = 0 To PL_A
