@@ -319,7 +319,7 @@ Partial Module MOD_Concrete
                         ' then pulls the maximum spacing to 0, so every positive Sv fails the
                         ' check. A Double division by zero raises no exception here: SL.Sh = 0
                         ' makes A and sh infinite, so this limit simply drops out of the Math.Min.
-                        Ast = 0.08 * Math.Sqrt(fck) / SL.Fy
+                        Ast = 0.08 * Math.Sqrt(fck) / fyk
                         Dim A As Double
                         'eny sect dist of reinf
                         If IsCircular = False Then
@@ -415,9 +415,9 @@ Partial Module MOD_Concrete
 
             Dim Shear_MinSpaceV As Double = W.Diaphragm(0).Rv.D * 4
             Dim Shear_MaxSpaceV As Double
-            Dim IsCircular As Boolean = True
+            Dim IsCircular As Boolean = False
             If W.WallType = enumWallType.CircleColumn Or W.WallType = enumWallType.CirclePier Then
-                IsCircular = False
+                IsCircular = True
             End If
             Shear_MaxSpaceV = ReturnMaxSpacing(Index, W.Diaphragm(0), ExamineSeismicB, MyI, IsCircular)
 
@@ -470,11 +470,11 @@ Partial Module MOD_Concrete
             ' Results go out only through the ByRef arguments, and W's own Shear fields are left
             ' unchanged. This lets ExamineWallShearSpacingMultipleSlabs gather one result per
             ' slab.
-            Dim _Shear_MinSpaceV As Double = W.Diaphragm(0).Rv.D * 4
+            Dim _Shear_MinSpaceV As Double = W.Diaphragm(iSLB).Rv.D * 4
             Dim _Shear_MaxSpaceV As Double
-            Dim IsCircular As Boolean = True
+            Dim IsCircular As Boolean = False
             If W.WallType = enumWallType.CircleColumn Or W.WallType = enumWallType.CirclePier Then
-                IsCircular = False
+                IsCircular = True
             End If
             _Shear_MaxSpaceV = ReturnMaxSpacing(Index, W.Diaphragm(iSLB), ExamineSeismicB, MyI, IsCircular)
 
@@ -534,8 +534,9 @@ Partial Module MOD_Concrete
 
                         Shear_MinSpaceV = WSEC(ii).Diaphragm(0).Rv.D * 4
 
+                        IsCircular = False
                         If WSEC(ii).WallType = enumWallType.CircleColumn Or WSEC(ii).WallType = enumWallType.CirclePier Then
-                            IsCircular = False
+                            IsCircular = True
                         End If
                         Shear_MaxSpaceV = ReturnMaxSpacing(Index, WSEC(ii).Diaphragm(0), ExamineSeismicB, MyI, IsCircular)
 
@@ -688,7 +689,7 @@ Partial Module MOD_Concrete
             ExamineIfHighSeismicApplies = False
             ' Any exception leaves the result False.
             Try 'specific stage version
-                If DS.ExamineHighSeismicReinfRequire = False Then
+                If DS.ExamineHighSeismicReinfRequire = True Then
                     If ST.EQ_Use = True And ST.EQ_ax <> 0 Then
                         ExamineIfHighSeismicApplies = True
                         Exit Function
@@ -869,8 +870,8 @@ Partial Module MOD_Concrete
                     End If
 
                     AsMin = 3 * Math.Sqrt(Fck) / Fyk * Ac
-                    AsMin2 = 200 * Fyk * Ac
-                    AsMin = Math.Max(AsMin2, Ac)
+                    AsMin2 = 200 / Fyk * Ac
+                    AsMin = Math.Max(AsMin, AsMin2)
                     AsMin *= KFactor
 
                 Case 2, 7 'EC2-2004
