@@ -587,6 +587,7 @@ Partial Module MOD_Concrete
                                 MAXFIS = MyW.FISmaxST(j)
                                 goodstr2 = MyW.Crack_Good(j)
                             End If
+                            ISTOPstr = S(6, tindex)
                             For i = 0 To DS.WallElements.GetUpperBound(0)
                                 ' Only elements that belong to this wall count.
                                 If DS.WallElements(i).WallIndex <> Windex Then GoTo skipnext
@@ -629,7 +630,7 @@ skipnext:
                                 S(2, tindex) = GOODstr
                                 S(3, tindex) = Math.Round(MAXFIS, 3)
                                 S(4, tindex) = Math.Round(MAXW, 3)
-                                ' ISTOPstr is assigned only in the widest-element branch above.
+                                ' ISTOPstr starts from the wall-level side and is replaced in the widest-element branch above.
                                 S(6, tindex) = ISTOPstr
 
                             End If
