@@ -168,7 +168,7 @@ Partial Module MOD_Concrete
             R(L).D *= UnitConvert(1).Dx / UnitConvert(MyU - 1).Dx
         End If
         R(L).Ast = Math.Round((R(L).D ^ 2) * Math.PI / 4, Da)
-        R(L).D = Math.Round(R(L).D, 3)
+        R(L).D = Math.Round(R(L).D, Aa)
         R(L).Standard = 2
 
 
@@ -325,7 +325,8 @@ Partial Module MOD_Concrete
     End Function
     Public Function I_Tbeam(ByVal B As Double, ByVal Bw As Double, ByVal Tf As Double,
                             ByVal D As Double) As Double
-        I_Tbeam = 1 / 12 * B * D ^ 3
+        Dim Yc As Double = (B * Tf * Tf / 2 + Bw * (D - Tf) * (D + Tf) / 2) / A_Tbeam(B, Bw, Tf, D)
+        I_Tbeam = B * Tf ^ 3 / 12 + B * Tf * (Yc - Tf / 2) ^ 2 + Bw * (D - Tf) ^ 3 / 12 + Bw * (D - Tf) * ((D + Tf) / 2 - Yc) ^ 2
     End Function
     Public Function Mn_Conc_Rect(ByVal P As Double, ByRef SL_1 As Slab, ByVal TopM As Boolean,
                                  ByRef MyC As DesignCode, ByRef MyU As Integer) As Double
@@ -462,7 +463,7 @@ Partial Module MOD_Concrete
         P = Ptemp
 
         Mn = Mn * (1 / UC.M)
-        Mn_Conc_Rect = MyC.Fa * Mn
+        Mn_Conc_Rect = MyC.Fb * Mn
 
 
     End Function
@@ -585,7 +586,7 @@ Partial Module MOD_Concrete
         End Try
 
         Islab = b * (Yc ^ 3) / 3 + b * ((A - Yc) ^ 3) / 3
-        I_RectBeamUncracked = Islab + n * (Asc * (Yc - B1) ^ 2 + Ast * (A - T - Yc) ^ 2)
+        I_RectBeamUncracked = Islab + (n - 1) * (Asc * (Yc - B1) ^ 2 + Ast * (A - T - Yc) ^ 2)
 
 
     End Function
@@ -714,7 +715,7 @@ Partial Module MOD_Concrete
         ' steel at depth T = Cbot, and AsTop is the tension steel.
         Dc = S.Ctop(0)
         T = S.Cbot(0)
-        h = S.D - T
+        h = S.D - Dc
         Bw = S.Bf
 
         Asbot = S.AsBot(0)
@@ -769,7 +770,7 @@ Partial Module MOD_Concrete
         Dim A As Double
         PLCtop = S.AsTop(0) * S.Fy
         PLCbot = S.AsBot(0) * S.Fy
-        PLCslab = 0.85 * S.D * S.Bf
+        PLCslab = 0.85 * S.Fc * S.D * S.Bf
         A = (PLCtop * (S.D - S.Ctop(0) - S.Cbot(0)) + PLCslab * (S.D / 2 - S.Cbot(0))) / (PLCtop + PLCslab + PLCbot)
         X_PLCentroid_Rect = A
     End Function
