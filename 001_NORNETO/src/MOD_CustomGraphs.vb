@@ -205,6 +205,7 @@ Module MOD_CustomGraphs
 
 
             g2.MyDrawSettings = g1.MyDrawSettings
+            g2.MyDate = g1.MyDate
 
         End Sub
         Public Function ToString(ByRef D As String, ByRef MyVER As Double) As String
