@@ -139,8 +139,6 @@ a4:
                 Ans = DesignSections(nSectionCur).Surcharges.GetUpperBound(0)
                 For j = 0 To Ans
                     If DesignSections(nSectionCur).Surcharges(j).IsOnWall And DesignSections(nSectionCur).Surcharges(j).WallIndex = nW Then
-                        DesignSections(nSectionCur).Surcharges(j).X(0) = DesignSections(nSectionCur).Surcharges(j).X(0) + (MyW1.X - XwallInitial)
-                        DesignSections(nSectionCur).Surcharges(j).X(1) = DesignSections(nSectionCur).Surcharges(j).X(1) + (MyW1.X - XwallInitial)
                         ' The start point Z(0,0) is tested against the top, and the end point
                         ' Z(1,0) against the bottom.
                         If DesignSections(nSectionCur).Surcharges(j).Z(0, 0) > CurrentWallTop Or DesignSections(nSectionCur).Surcharges(j).Z(1, 0) < CurrentWallBot Then
@@ -163,6 +161,12 @@ a4:
                     End If
                 Next
             Loop
+            For j = 0 To DesignSections(nSectionCur).Surcharges.GetUpperBound(0)
+                If DesignSections(nSectionCur).Surcharges(j).IsOnWall And DesignSections(nSectionCur).Surcharges(j).WallIndex = nW Then
+                    DesignSections(nSectionCur).Surcharges(j).X(0) = DesignSections(nSectionCur).Surcharges(j).X(0) + (MyW1.X - XwallInitial)
+                    DesignSections(nSectionCur).Surcharges(j).X(1) = DesignSections(nSectionCur).Surcharges(j).X(1) + (MyW1.X - XwallInitial)
+                End If
+            Next
         Catch ex As Exception
             GoTo a5
         End Try
@@ -174,7 +178,6 @@ a5:
                 Ans = DesignSections(nSectionCur).LineLoads.GetUpperBound(0)
                 For j = 0 To Ans
                     If DesignSections(nSectionCur).LineLoads(j).IsOnWall And DesignSections(nSectionCur).LineLoads(j).WallIndex = nW Then
-                        DesignSections(nSectionCur).LineLoads(j).X = DesignSections(nSectionCur).LineLoads(j).X + (MyW1.X - XwallInitial)
                         If DesignSections(nSectionCur).LineLoads(j).Z(0) > CurrentWallTop Or DesignSections(nSectionCur).LineLoads(j).Z(0) < CurrentWallBot Then
                             MyMsg = "WARNING: THIS ACTION WILL ERASE LINE LOAD " & j & vbCrLf
                             MyMsg = MyMsg & "DO YOU WANT TO PROCEED?"
@@ -195,6 +198,11 @@ a5:
                     End If
                 Next
             Loop
+            For j = 0 To DesignSections(nSectionCur).LineLoads.GetUpperBound(0)
+                If DesignSections(nSectionCur).LineLoads(j).IsOnWall And DesignSections(nSectionCur).LineLoads(j).WallIndex = nW Then
+                    DesignSections(nSectionCur).LineLoads(j).X = DesignSections(nSectionCur).LineLoads(j).X + (MyW1.X - XwallInitial)
+                End If
+            Next
         Catch ex As Exception
             GoTo a6
         End Try
@@ -206,7 +214,6 @@ a6:
                 Ans = DesignSections(nSectionCur).MomentLoads.GetUpperBound(0)
                 For j = 0 To Ans
                     If DesignSections(nSectionCur).MomentLoads(j).WallIndex = nW Then
-                        DesignSections(nSectionCur).MomentLoads(j).X = DesignSections(nSectionCur).MomentLoads(j).X + (MyW1.X - XwallInitial)
                         If DesignSections(nSectionCur).MomentLoads(j).Z > CurrentWallTop Or DesignSections(nSectionCur).MomentLoads(j).Z < CurrentWallBot Then
                             MyMsg = "WARNING: THIS ACTION WILL ERASE LINE LOAD " & j & vbCrLf
                             MyMsg = MyMsg & "DO YOU WANT TO PROCEED?"
@@ -227,6 +234,11 @@ a6:
                     End If
                 Next
             Loop
+            For j = 0 To DesignSections(nSectionCur).MomentLoads.GetUpperBound(0)
+                If DesignSections(nSectionCur).MomentLoads(j).WallIndex = nW Then
+                    DesignSections(nSectionCur).MomentLoads(j).X = DesignSections(nSectionCur).MomentLoads(j).X + (MyW1.X - XwallInitial)
+                End If
+            Next
         Catch ex As Exception
             GoTo a7
         End Try
@@ -238,7 +250,6 @@ a7:
                 Ans = DesignSections(nSectionCur).PrescribedLoads.GetUpperBound(0)
                 For j = 0 To Ans
                     If DesignSections(nSectionCur).PrescribedLoads(j).WallIndex = nW Then
-                        DesignSections(nSectionCur).PrescribedLoads(j).X = DesignSections(nSectionCur).PrescribedLoads(j).X + (MyW1.X - XwallInitial)
                         If DesignSections(nSectionCur).PrescribedLoads(j).Z > CurrentWallTop Or DesignSections(nSectionCur).PrescribedLoads(j).Z < CurrentWallBot Then
                             MyMsg = "WARNING: THIS ACTION WILL ERASE PRESCRIBED LOAD " & j & vbCrLf
                             MyMsg = MyMsg & "DO YOU WANT TO PROCEED?"
@@ -259,6 +270,11 @@ a7:
                     End If
                 Next
             Loop
+            For j = 0 To DesignSections(nSectionCur).PrescribedLoads.GetUpperBound(0)
+                If DesignSections(nSectionCur).PrescribedLoads(j).WallIndex = nW Then
+                    DesignSections(nSectionCur).PrescribedLoads(j).X = DesignSections(nSectionCur).PrescribedLoads(j).X + (MyW1.X - XwallInitial)
+                End If
+            Next
         Catch ex As Exception
             GoTo a8
         End Try
