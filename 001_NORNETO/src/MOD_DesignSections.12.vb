@@ -303,18 +303,22 @@ Partial Module MOD_DesignSections
         Try
             nC = Concrete.GetUpperBound(0)
         Catch ex As Exception
+            nC = -1
         End Try
         Try
             nRsteel = RebarSteel.GetUpperBound(0)
         Catch ex As Exception
+            nRsteel = -1
         End Try
         Try
             nSteel = Steel.GetUpperBound(0)
         Catch ex As Exception
+            nSteel = -1
         End Try
         Try
             nUserMat = UserMat.GetUpperBound(0)
         Catch ex As Exception
+            nUserMat = -1
         End Try
 
         ' An exception stops all remaining walls. Walls already handled keep their indexes and any
@@ -347,13 +351,14 @@ Partial Module MOD_DesignSections
                     ' The name comes from Fc rounded to 2 decimals, e.g. Fc 4.0 gives "4 Conc".
                     ' Different densities or moduli with the same Fc therefore share a name.
                     Concrete(nC).Name = CStr(Round(TMat.Fc, 2)) + " Conc"
+                    DS(i).MyWall(j).ConcMatIndex = nC
 ConcreteFoundLabel:
                     'REBAR STEEL
                     ResetMat(TMat) 'zero OUT FIRST
                     TMat.Type = 2
-                    ' Rebar steel takes its yield from FySteel, the same field the beam steel uses
-                    ' below. Only Type and density differ.
-                    TMat.Ft(0) = DS(i).MyWall(j).FySteel
+                    ' Rebar steel takes its yield from FyRebar, while the beam steel below uses
+                    ' FySteel.
+                    TMat.Ft(0) = DS(i).MyWall(j).FyRebar
                     TMat.E = DS(i).MyWall(j).Esteel
                     For k = 0 To nRsteel
                         If IsSameMaterial(RebarSteel(k), TMat, False) = True Then
@@ -368,6 +373,7 @@ ConcreteFoundLabel:
                     ReDim Preserve RebarSteel(nRsteel)
                     RebarSteel(nRsteel) = TMat
                     RebarSteel(nRsteel).Name = CStr(Round(TMat.Ft(0), 2)) + " Grade"
+                    DS(i).MyWall(j).ConcSteelIndex = nRsteel
 RebarsteelFoundLabel:
                     'STEEL: BEAM/SHEET
                     ResetMat(TMat) 'zero OUT FIRST
@@ -388,6 +394,7 @@ RebarsteelFoundLabel:
                     ReDim Preserve Steel(nSteel)
                     Steel(nSteel) = TMat
                     Steel(nSteel).Name = CStr(Round(TMat.Ft(0), 2)) + " Grade"
+                    DS(i).MyWall(j).SteelMatIndex = nSteel
 SteelFoundLabel:
                     'UserBeamMat
                     For k = 0 To DS(i).MyWall(j).UserBeams.GetUpperBound(0)
@@ -406,6 +413,7 @@ SteelFoundLabel:
                         ReDim Preserve UserMat(nUserMat)
                         UserMat(nUserMat) = TMat
                         UserMat(nUserMat).Name = CStr(Round(TMat.E, 1)) + " User mat"
+                        DS(i).MyWall(j).UserBeams(k).UserMatIndex = nUserMat
 USERSteelFoundLabel:
                     Next
                 Next
