@@ -59,12 +59,12 @@ Partial Module MOD_DesignSections
             WL(i).ConcMatIndex = NumMconc
 CONCR_SELECTED:
 
-            ' Rebar and structural steel both come from FySteel and Esteel. Rebar is Type 2; steel
-            ' is Type 0 and also carries g and v = 0.3.
+            ' Rebar comes from FyRebar and structural steel from FySteel, both with Esteel. Rebar is
+            ' Type 2; steel is Type 0 and also carries g and v = 0.3.
             ResetMat(MyMat)
             With MyMat
                 .Type = 2 'steel
-                .Ft(0) = WL(i).FySteel
+                .Ft(0) = WL(i).FyRebar
                 .E = WL(i).Esteel
             End With
 
@@ -153,6 +153,7 @@ ENDSUB:
             ReDim Preserve Concrete(NumMconc)
             Concrete(NumMconc) = MyMat
             Concrete(NumMconc).Name = Math.Round(MyMat.Fc, 2) & " Grout"
+            TB(i).ConcMatIndex = NumMconc
 CONCR_SELECTED:
 
             ResetMat(MyMat)
@@ -176,6 +177,7 @@ CONCR_SELECTED:
             ReDim Preserve RebarSteel(NumMrebar)
             RebarSteel(NumMrebar) = MyMat
             RebarSteel(NumMrebar).Name = Math.Round(MyMat.Ft(0), 2) & " Grade"
+            TB(i).RebarMatIndex = NumMrebar
 REBAR_SELECTED:
         Next i
 
@@ -220,6 +222,7 @@ ENDSUB:
             ReDim Preserve Steel(NumMsteel)
             Steel(NumMsteel) = MyMat
             Steel(NumMsteel).Name = Math.Round(MyMat.Ft(0), 2) & " Grade"
+            TB(i).SteelMatIndex = NumMsteel
 STEEL_SELECTED:
         Next i
 
@@ -264,6 +267,7 @@ ENDSUB:
             ReDim Preserve Concrete(NumMconc)
             Concrete(NumMconc) = MyMat
             Concrete(NumMconc).Name = Math.Round(MyMat.Fc, 2) & " Grout"
+            TB(i).ConcMatIndex = NumMconc
 CONCR_SELECTED:
 
             ResetMat(MyMat)
@@ -288,6 +292,7 @@ CONCR_SELECTED:
             ReDim Preserve RebarSteel(NumMrebar)
             RebarSteel(NumMrebar) = MyMat
             RebarSteel(NumMrebar).Name = Math.Round(MyMat.Ft(0), 2) & " Grade"
+            TB(i).RebarMatIndex = NumMrebar
 REBAR_SELECTED:
         Next i
 
@@ -343,6 +348,7 @@ ENDSUB:
                 ReDim Preserve Concrete(NumMconc)
                 Concrete(NumMconc) = MyMat
                 Concrete(NumMconc).Name = Math.Round(MyMat.Fc, 2) & " Conc"
+                TB(i).ConcMatIndex = NumMconc
             End If
 Concr_SELECTED:
 
@@ -369,6 +375,7 @@ Concr_SELECTED:
                 ReDim Preserve RebarSteel(NumMrebar)
                 RebarSteel(NumMrebar) = MyMat
                 RebarSteel(NumMrebar).Name = Math.Round(MyMat.Ft(0), 2) & " Grade"
+                TB(i).RebarMatIndex = NumMrebar
             End If
 REBAR_SELECTED:
             ' MyMat is not reset here, so fields not set below carry over from the rebar step. g
@@ -396,6 +403,7 @@ REBAR_SELECTED:
                 ReDim Preserve Steel(NumMsteel)
                 Steel(NumMsteel) = MyMat
                 Steel(NumMsteel).Name = Math.Round(MyMat.Ft(0), 2) & " Grade"
+                TB(i).SteelMatIndex = NumMsteel
 STEEL_SELECTED:
 
             End If
