@@ -184,7 +184,7 @@ Partial Module MOD_DesignSections
         Dim i, j, Index As Integer 'Material index counters
         Dim Index1 As Integer = -1
         Try
-336:        For i = 0 To M.GetUpperBound(0)
+336:        For i = M.GetUpperBound(0) To 0 Step -1
                 Select Case M(i).MatType
                     Case 0 'SECTION CHANGES
                         Dim jdim As Integer = MSindex.GetUpperBound(0)
@@ -220,10 +220,10 @@ Partial Module MOD_DesignSections
                         Next
                 End Select
                 M(0).DeleteChange(M, i)
-                ' Jumping to the For line restarts the loop with i = 0 and reads M.GetUpperBound
-                ' again, so the loop runs over the array as it stands after DeleteChange. An empty
-                ' or Nothing array throws and is ignored.
-                GoTo 336
+                ' The loop runs from the last entry down, so DeleteChange only shifts entries that
+                ' were already handled and the entries still to visit keep their positions. An
+                ' empty or Nothing array throws and is ignored.
+                GoTo 335
 335:        Next
         Catch ex As Exception
 
