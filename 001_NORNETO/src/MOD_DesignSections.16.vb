@@ -216,6 +216,8 @@ Partial Module MOD_DesignSections
                     ' into the next.
                     FR_Fg_KAKP = 1
                     d_multFR = 1.0#
+                    d_multES = 1.0#
+                    SD = False
 
                     s_multESR = 1.0#
                     s_multES = 1.0#
@@ -287,7 +289,7 @@ Partial Module MOD_DesignSections
                         UsePatKaKp = False
                         PARATIE_SetLayerKpKaForStage(MyN, MyB, i, SL, ST, MyW, NumSpringLayers, DS.ProjectInfo,
                                  UserFR, DS, GWT, vLayer_IsClay(ii), VminIsKp(ii), vTopEarth(ii), vBottomEarth(ii), KpLBase(ii), KpRBase(ii), KaLBase(ii), KaRBase(ii),
-                                 KpLRect(ii), KpRRect(ii), KpLRect(ii), KpLFinal(ii), KpRFinal(ii), KaLFinal(ii), KaRFinal(ii), KoL(ii), KoR(ii),
+                                 KpLRect(ii), KpRRect(ii), KaLRect(ii), KpLFinal(ii), KpRFinal(ii), KaLFinal(ii), KaRFinal(ii), KoL(ii), KoR(ii),
                                  NoteKpL(ii), NoteKpR(ii), NoteKaL(ii), NoteKaR(ii), NoteKoL(ii), NoteKoR(ii), NoteMethod(ii),
                                  UserFR.S(0).UseGlobalMultiplierInParatie, GlobalMultL(ii), GlobalMultR(ii), DS.UseActualKpEquationsInParatie, UsePatKaKp,
                                  WarningSlopeExceedsFRupB(ii), WarningSlopeExceedsFRdownB(ii), UseCustomLineMode,
@@ -341,7 +343,7 @@ Partial Module MOD_DesignSections
                                 Else
                                     tempKARs(ii) = CalcMethod & "(" & Math.Round(KaLClay(ii), 3) & ")x" & Math.Round(UserFR.S(0).F_DriveEarth, 3)
                                 End If
-                                tempKARs(ii) = CalcMethod & Math.Round(KaLClay(ii), 3)
+                                If Not UserFR.S(0).UseGlobalMultiplierInParatie Then tempKARs(ii) = CalcMethod & Math.Round(KaLClay(ii), 3)
                                 tempKPLs(ii) = CalcMethod & Math.Round(KpRClay(ii), 3)
                                 If SD Then tempKPLs(ii) = tempKPLs(ii) & "/" & Math.Round(KP_RatAtEnd, 3)
                                 tempKALs(ii) = CalcMethod & Math.Round(KaRClay(ii), 3)
