@@ -159,7 +159,7 @@ Partial Module MOD_DesignSections
             End If
 
             If DS.UseRightWall Then
-                j = DS.Stages(StageL).SurfaceR.GetUpperBound(0)
+                j = DS.StagesR(StageL).SurfaceL.GetUpperBound(0)
                 TopL = System.Math.Max(DS.StagesR(StageL).SurfaceL(j).Y,
                                            DS.StagesR(StageL).SurfaceR(0).Y)
                 TopR = System.Math.Min(DS.StagesR(StageL).SurfaceL(j).Y,
@@ -189,7 +189,7 @@ Partial Module MOD_DesignSections
         SL_o = SoilAt_XYZ(MyLayer_L, DS.MyWall(0).X, DZ0L, DS.Stages(MyLayer_L), MyB, DS.MyWall(0), SL, SC, False, DS, UseCustomLineMode, False, False)
         Angle_L_top = SL_o.FR * PI / 180
         If DS.UseRightWall Then
-            SL_o = SoilAt_XYZ(MyLayer_R, DS.MyWall(1).X, DZ0R, DS.StagesR(MyLayer_L), MyB, DS.MyWall(1), SL, SC, False, DS, UseCustomLineMode, False, False)
+            SL_o = SoilAt_XYZ(MyLayer_R, DS.MyWall(1).X, DZ0R, DS.StagesR(MyLayer_R), MyB, DS.MyWall(1), SL, SC, False, DS, UseCustomLineMode, False, False)
             Angle_R_top = SL_o.FR * PI / 180
         End If
 
@@ -383,7 +383,7 @@ Partial Module MOD_DesignSections
             End If
 
             If DS.UseRightWall Then
-                j = DS.Stages(StageL).SurfaceR.GetUpperBound(0)
+                j = DS.StagesR(StageL).SurfaceL.GetUpperBound(0)
                 TopL = System.Math.Max(DS.StagesR(StageL).SurfaceL(j).Y,
                                        DS.StagesR(StageL).SurfaceR(0).Y)
                 TopR = System.Math.Min(DS.StagesR(StageL).SurfaceL(j).Y,
@@ -401,11 +401,13 @@ Partial Module MOD_DesignSections
             End If
         Next
 
-        ' DZ0 is still 0 at this call. It takes per-wall values only in the loop below.
-        SL_o = SoilAt_XYZ(MyLayer_L, DS.MyWall(0).X, DZ0, DS.Stages(MyLayer_L), MyB, DS.MyWall(0), SL, SC, False, DS, UseCustomLineMode, False, False)
+        ' Friction angle at the wall tip for the governing stage, read at the tip elevation.
+        DZ0L = DS.MyWall(0).Top - DS.MyWall(0).L
+        SL_o = SoilAt_XYZ(MyLayer_L, DS.MyWall(0).X, DZ0L, DS.Stages(MyLayer_L), MyB, DS.MyWall(0), SL, SC, False, DS, UseCustomLineMode, False, False)
         Angle_L_top = SL_o.FR * PI / 180
         If DS.UseRightWall Then
-            SL_o = SoilAt_XYZ(MyLayer_R, DS.MyWall(1).X, DZ0, DS.StagesR(MyLayer_L), MyB, DS.MyWall(1), SL, SC, False, DS, UseCustomLineMode, False, False)
+            DZ0R = DS.MyWall(1).Top - DS.MyWall(1).L
+            SL_o = SoilAt_XYZ(MyLayer_R, DS.MyWall(1).X, DZ0R, DS.StagesR(MyLayer_R), MyB, DS.MyWall(1), SL, SC, False, DS, UseCustomLineMode, False, False)
             Angle_R_top = SL_o.FR * PI / 180
         End If
 
