@@ -475,7 +475,7 @@ Partial Module MOD_DesignSections
                 TempString = i2.ToString
                 n = n + TempString.Length + 2
                 ' A negative count clears the soil changes and throws only to skip the loop. The
-                ' empty Catch below absorbs it.
+                ' Catch below absorbs it, and any failure leaves no partial list.
                 If i2 < 0 Then
                     DS.Soil_Changes = Nothing
                     Throw New Exception
@@ -486,6 +486,7 @@ Partial Module MOD_DesignSections
                     String_ToSoilChange(DS.Soil_Changes(i1), InputText, n, DIVchar, MyVER)
                 Next
             Catch ERROR_CATCH As Exception
+                DS.Soil_Changes = Nothing
             End Try
         End If
         Try
@@ -528,6 +529,7 @@ Partial Module MOD_DesignSections
         DS.SurfaceSettings(1).UseBackColor = False
         DS.SurfaceSettings(1).MarkStyle = 0
         DS.SurfaceSettings(1).UseLine = True
+        If DS.SurfaceSettings(1).MyPen IsNot Nothing Then DS.SurfaceSettings(1).MyPen.Dispose()
         DS.SurfaceSettings(1).MyPen = New Pen(DS.SurfaceSettings(1).ForeColor, 4)
 
         ReDim Preserve DS.WaterSettings(0)
@@ -539,6 +541,7 @@ Partial Module MOD_DesignSections
         DS.WaterSettings(0).MarkStyle = 5
 
         ReDim Preserve DS.LayerLineSettings(0)
+        If DS.LayerLineSettings(0).MyPen IsNot Nothing Then DS.LayerLineSettings(0).MyPen.Dispose()
         DS.LayerLineSettings(0).MyPen = New Pen(Color.LightGray, 1)
         DS.LayerLineSettings(0).MyPen.DashStyle = Drawing2D.DashStyle.Dash
         DS.LayerLineSettings(0).BackColor = Color.White
@@ -618,11 +621,13 @@ Partial Module MOD_DesignSections
             Try : WallSections = Nothing : Catch Error1 : End Try
             Try : RT_WallSections = Nothing : Catch Error1 : End Try
             Try : DesignSections_WallsToWallSections(DesignSections, WallSections, RT_WallSections) : Catch Error1 : End Try
-            ' RT_WallSections must be non-Nothing here, because this loop is outside any Try. The
+            ' The loop is skipped when RT_WallSections is Nothing, because it is outside any Try. The
             ' names become "Gravity wall 0", "Gravity wall 1" and so on.
-            For i1 = 0 To RT_WallSections.GetUpperBound(0)
-                RT_WallSections(i1).Name = "Gravity wall " & i1
-            Next
+            If RT_WallSections IsNot Nothing Then
+                For i1 = 0 To RT_WallSections.GetUpperBound(0)
+                    RT_WallSections(i1).Name = "Gravity wall " & i1
+                Next
+            End If
         Else
             ' do nothing
         End If
