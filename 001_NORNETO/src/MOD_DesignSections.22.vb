@@ -327,6 +327,7 @@ Partial Module MOD_DesignSections
                                 Else
                                     ValueMP = Math.Abs(DS.MyWall(0).M(Iwall, Istage) / DS.MyWall(0).MultL(Iwall, Istage))
                                 End If
+                                If Double.IsNaN(ValueMP) OrElse Double.IsInfinity(ValueMP) Then ValueMP = 100
                             Catch ex As Exception
                                 ' A node that throws counts as ratio 100, which then dominates the
                                 ' row's maximum.
@@ -349,6 +350,7 @@ Partial Module MOD_DesignSections
                                     Else
                                         ValueMP = Math.Abs(DS.MyWall(1).M(Iwall, Istage) / DS.MyWall(1).MultL(Iwall, Istage))
                                     End If
+                                    If Double.IsNaN(ValueMP) OrElse Double.IsInfinity(ValueMP) Then ValueMP = 100
                                 Catch ex As Exception
                                     ValueMP = 100
                                 End Try
