@@ -228,8 +228,8 @@ Partial Module MOD_DesignSections
                 If UseParatieResultsB = False Then
 
                     If DS.Supports(MyKList(0)).WallIndex = 0 Then
-                        DS.Supports(MyKList(0)).FxST = DS.Supports(MyKList(0)).FxEND
-                        DS.Supports(MyKList(0)).Fx = DS.Supports(MyKList(0)).FxEND
+                        DS.Supports(MyKList(0)).FxST(MyN) = DS.Supports(MyKList(0)).FxEND(MyN)
+                        DS.Supports(MyKList(0)).Fx(MyN) = DS.Supports(MyKList(0)).FxEND(MyN)
                     End If
                     DS.Stages(MyN).ToeFSrot = 100
                     DS.Stages(MyN).Use_FS_PAS = True
@@ -376,7 +376,7 @@ Partial Module MOD_DesignSections
             End If
 
         Next K
-        If TempB = False Then
+        If ReturnActiveWallBottom = 10 ^ 9 Then
             ReturnActiveWallBottom = DS.MyWall(Windex).Top - DS.MyWall(Windex).L
         End If
 
@@ -576,14 +576,15 @@ SkipThis:
             Dim i As Integer, Bound As Integer
             Bound = DS.PorePressureLines.GetUpperBound(0)
             ' Every pore pressure line is drawn with the same dashed blue pen.
-            Dim Museum As New Pen(Color.Blue)
-            Museum.DashStyle = DashStyle.Dash
+            Using Museum As New Pen(Color.Blue)
+                Museum.DashStyle = DashStyle.Dash
 
-            For i = 0 To Bound
-                DS.PorePressureLines(i).Draw(g, Xo, Yo, MyG, Museum)
+                For i = 0 To Bound
+                    DS.PorePressureLines(i).Draw(g, Xo, Yo, MyG, Museum)
 
 
-            Next i
+                Next i
+            End Using
         Catch Ex As Exception
 
         End Try
