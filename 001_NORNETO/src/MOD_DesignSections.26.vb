@@ -242,7 +242,7 @@ Partial Module MOD_DesignSections
                 ' the user code wins whenever both apply.
                 FF = 1
                 If DS(indexDS).Stages(indexQXL(0)).UseWallFS = True Then
-                    FF = DS(iDSmax).Stages(indexQXL(0)).FS_STR_Wall
+                    FF = DS(indexDS).Stages(indexQXL(0)).FS_STR_Wall
                 End If
                 Call Return_TempUserCode(indexQXL(0), DS(indexDS), iCode, TempCodeW)
                 If TempCodeW.S(0).UseWallFS = True Then
@@ -354,6 +354,14 @@ Partial Module MOD_DesignSections
                                                 iDScrit, _
                                                 iWcrit, _
                                                 IsWallElementBcrit)
+
+            If iDScrit < 0 Or iWcrit < 0 Then
+                If OptionShowMSG = True Then
+                    Tempstr = "Wall optimizer failed to find proper solution"
+                    MsgBox(Tempstr, MsgBoxStyle.OkOnly, "Optimization: Not Successful")
+                End If
+                Exit Sub
+            End If
 
             If IsWallElementB = False Then
 
@@ -907,7 +915,7 @@ L0:
 
             For j = 0 To DS(i).WallElements.GetUpperBound(0)
 
-                If DS(i).WallElements(j).WallProperty(k) = SLBindex Then
+                If Array.IndexOf(DS(i).WallElements(j).WallProperty, SLBindex) >= 0 Then
                     iCritIndexDS += 1
 
                     ReDim Preserve Item_Index(iCritIndexDS)
