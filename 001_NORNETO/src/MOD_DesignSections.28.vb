@@ -65,8 +65,8 @@ reSurf:         n = DS.Stages(L).SurfaceR.GetUpperBound(0) ' n = dimension of th
                 a = DS.StagesR(L).SurfaceL.GetUpperBound(0) ' a = dimension of the surface Right wall
                 If n < a Or n > a Then ' If the dimensions are different, if n>a increase surface dimension for case L. If n<a reduce dimensions
                     For k = 0 To n
-                        DS.StagesR(L).SurfaceL(b) = DS.Stages(L).SurfaceR(b)
-                        ReDim DS.StagesR(tot_stages).SurfaceL(n)
+                        ReDim Preserve DS.StagesR(L).SurfaceL(n)
+                        DS.StagesR(L).SurfaceL(k) = DS.Stages(L).SurfaceR(k)
                     Next k
                 End If
                 a = DS.StagesR(L).SurfaceL.GetUpperBound(0)
@@ -93,7 +93,7 @@ secR1:          a = DS.StagesR(L).SurfaceR.GetUpperBound(0)
                             DS.StagesR(L).SurfaceR(j).Y = DS.StagesR(L).SurfaceR(j + 1).Y
                         Next
                         ReDim Preserve DS.StagesR(L).SurfaceR(a - 1)
-                        If a = 2 Then GoTo secR2
+                        If a = 2 Then Exit For
                         GoTo secR1
                     End If
                 Next
@@ -143,9 +143,9 @@ secR2:  If numtimes >= 1 Then
         End If
         n = DS.MyWallIndex(1)
         If n > WallSections.GetUpperBound(0) Then
-            ' The right wall falls back to section 1, not 0.
-            DS.MyWallIndex(1) = 1
-            tempECHO = tempECHO & "The wall index of right wall was greater than the number of wall sections. Property reset to 1. " & vbNewLine
+            ' The right wall falls back to section 1 when it exists, otherwise to 0.
+            DS.MyWallIndex(1) = Math.Min(1, WallSections.GetUpperBound(0))
+            tempECHO = tempECHO & "The wall index of right wall was greater than the number of wall sections. Property reset to " & CStr(DS.MyWallIndex(1)) & ". " & vbNewLine
         End If
 
         'Call defining the checks for wall points to be used in the analysis.
@@ -447,7 +447,7 @@ secR2:  If numtimes >= 1 Then
                         'calculate and check the modified Keulan factor
                         'Kkl=0.35+2*(frcv-fr.peak)
                         If Soils(k).FRpeak >= Soils(k).FRcv Then
-                            sMsg = "Clay soil: " & Soils(k).Name & " FRpeak >= FRconstant.volume Change FRpeak to atan(tan(FrCV)/1.5) = " & CStr(Math.Round(Soils(k).FRpeak, 3)) & " deg?"
+                            sMsg = "Clay soil: " & Soils(k).Name & " FRpeak >= FRconstant.volume Change FRpeak to atan(tan(FrCV)/1.5) = " & CStr(Math.Round(Math.Atan(Math.Tan(Soils(k).FRcv * Math.PI / 180) / 1.5) * 180 / Math.PI, 3)) & " deg?"
                             If MsgBox(sMsg, MsgBoxStyle.YesNo, "Integrity check: Clay model issue non-linear analysis.") = MsgBoxResult.Yes Then
                                 Soils(k).FRpeak = Math.Round(Math.Atan(Math.Tan(Soils(k).FRcv * Math.PI / 180) / 1.5) * 180 / Math.PI, 3)
                                 tempECHO = tempECHO & "Clay soil: " & Soils(k).Name & " FRpeak >= FRconstant.volume Change FRpeak to atan(tan(FrCV)/1.5) = " & CStr(Math.Round(Soils(k).FRpeak, 3)) & " deg" & vbNewLine
@@ -638,7 +638,7 @@ secR2:  If numtimes >= 1 Then
                             PaVar = Math.Round(PaVar, 3)
                         End If
                         If Soils(k).Pref < 0.7 * PaVar Then
-                            sMsg = "Reference stress Pa=" & CStr(Soils(k).Pa) & " appears to be very small. " & vbNewLine
+                            sMsg = "Reference stress Pa=" & CStr(Soils(k).Pref) & " appears to be very small. " & vbNewLine
                             sMsg = sMsg & "Typically most parameters are refenced to the Atmospheric pressure Pa= " & CStr(PaVar) & GeneralInfo.UnitS & vbNewLine
                             sMsg = sMsg & "Would you like to use this value for soil " & Soils(k).Name & " ?"
                             If MsgBox(sMsg, MsgBoxStyle.YesNo, "Warning: Change soil property?") = MsgBoxResult.Yes Then
