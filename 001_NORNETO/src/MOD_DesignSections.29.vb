@@ -88,7 +88,7 @@ Partial Module MOD_DesignSections
                 End If
 
                 ELs = DS.Water(0).Zexc(i) 'get water elevation 
-                Answer = ExamineCustomWaterInt(DS.Stages(i).UPRESSL, ELs)
+                Answer = ExamineCustomWaterInt(DS.Stages(i).UPRESSR, ELs)
                 If Answer = True Then
                     UseMessage = True
                     tempECHO = tempECHO & "* WARNING: Custom water pressure (left wall, right side) on stage " & i & ", zero user pressure applied above water table. THIS INCREASES VERTICAL STRESS IN NL ANALYSIS." & vbCrLf
@@ -113,7 +113,7 @@ Partial Module MOD_DesignSections
                     End If
 
                     ELs = DS.Water(1).Zexc(i) 'get water elevation 
-                    Answer = ExamineCustomWaterInt(DS.StagesR(i).UPRESSL, ELs)
+                    Answer = ExamineCustomWaterInt(DS.StagesR(i).UPRESSR, ELs)
                     If Answer = True Then
                         UseMessage = True
                         tempECHO = tempECHO & "* WARNING: Custom water pressure (right wall, right side) on stage " & i & ", zero user pressure applied above water table. THIS INCREASES VERTICAL STRESS IN NL ANALYSIS." & vbCrLf
@@ -362,7 +362,7 @@ A000:
         LEEX = DS.Stages(0).SurfaceR(0).X
         If DS.UseRightWall = True Then
             LERWall2 = DS.MyWall(1).X
-            LERX = DS.StagesR(1).SurfaceR(0).X
+            LERX = DS.StagesR(0).SurfaceR(0).X
         End If
         For i = 0 To DS.Surcharges.GetUpperBound(0)
 
@@ -383,7 +383,7 @@ A000:
                         DS.Surcharges(i).X(1) = DS.Surcharges(i).X(0) + 1
                     Else
                         'check if the surcharge is on the right side of the 2nd wall
-                        If Round(DS.Surcharges(i).X(0), 4) >= Round(LERX) Then
+                        If Round(DS.Surcharges(i).X(0), 4) >= Round(LERX, 4) Then
                             'the second point should be moved on the right side of surcharge
                             tempECHO = tempECHO & "*Surface surcharge " & i & " on right side of 2nd wall had zero width. Issue fixed right point moved by +1, please verify." & ControlChars.NewLine
                             DS.Surcharges(i).X(1) = DS.Surcharges(i).X(0) + 1
@@ -448,6 +448,7 @@ A000:
             End If
 
             If DS.UseRightWall = True Then
+                ipL = DS.StagesR(0).SurfaceL.GetUpperBound(0)
                 If DS.StagesR(0).SurfaceL(ipL).Y <> DS.StagesR(0).SurfaceR(0).Y Then
                     tempECHO = tempECHO & "Stage 0: Surface points left and right of 2nd wall have different elevations. In non-linear analysis points must have same elevation." & ControlChars.NewLine
                     MyMb = "Select YES to use the left point EL. " & Round(DS.StagesR(0).SurfaceL(ipL).Y, 3) & ". Select no to use the right wall El. " & Round(DS.StagesR(0).SurfaceR(0).Y, 3)
@@ -626,6 +627,7 @@ A000:
 
 
             Reset_SoilCode(XS)
+            Dim UseFQst(iED) As Boolean
 
             DS.UseActualKpEquationsInParatie = True
 
@@ -659,6 +661,7 @@ A000:
                 If DS.Stages(i).EQ_Use Then
                     If XS.S(0).F_EQ > 0 Then UseFQ = True
                 End If
+                UseFQst(i) = UseFQ
 
                 'same as single wall
                 If UseFQ = True Then 'permanent earthquake increments exist
@@ -693,6 +696,7 @@ A000:
                     DS.StagesR(i).UseWallFRP = UFrP
 
                     'same as single wall
+                    UseFQ = UseFQst(i)
                     If UseFQ = True Then 'permanent earthquake increments exist
                         DS.StagesR(i).Resist_UseCaquot = False
                         DS.StagesR(i).Resist_UseLancellotta = UFrP
