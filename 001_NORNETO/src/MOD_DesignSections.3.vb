@@ -207,8 +207,8 @@ Partial Module MOD_DesignSections
             Try
                 ' DS still holds the caller's sections at this point; it is rebuilt only at
                 ' the design-section count. The unit system therefore comes from the project
-                ' that was open before.
-                Dim uidx As Integer = DS(0).ProjectInfo.UnitSystem
+                ' information read at the start of this file.
+                Dim uidx As Integer = GI.UnitSystem
                 GeneneralCost_From_String(DEEP_COST(0), InputText, n, DEEP_COST(0).CUR, uidx, DIVchar)
             Catch ex As Exception
                 MsgBox(ex.ToString, , "DEEP: OPENING ERROR FULL COST DATA")
@@ -283,7 +283,7 @@ Partial Module MOD_DesignSections
         ' are discarded.
         ReDim DS(m)
         For j = 0 To m
-            DS(0).UpdateBitmapsNow = True
+            DS(j).UpdateBitmapsNow = True
             ' Skips the section's header line.
             Stext = GetTextToChar(InputText, n, CharsInFile1, vbCrLf, True)
             n = n + Stext.Length + 2
@@ -693,6 +693,7 @@ Partial Module MOD_DesignSections
                         String_ToSoilChange(DS(j).Soil_Changes(i), InputText, n, DIVchar, MyVER)
                     Next i
                 Catch ex As Exception
+                    DS(j).Soil_Changes = Nothing
                 End Try
             End If
             '*********************************************
@@ -1332,9 +1333,10 @@ Partial Module MOD_DesignSections
                 EnableEqKpChanges = True
             End Try
         Else
-            ' Older files leave EnableEqKpChanges at its current value.
+            ' Older files get all three flags set to True.
             EnableSlopeAngleAdjust = True
             EnableWallFrictionAdjust = True
+            EnableEqKpChanges = True
         End If
         IsCalculated = False
         '**************************************************
