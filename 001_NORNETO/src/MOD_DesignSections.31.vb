@@ -386,7 +386,7 @@ Partial Module MOD_DesignSections
                     W.ShowFillWithConcrete = False
                     W.ShowFillWithConcreteOptions = False
                     W.FillWithConcrete = False
-                    W.EnableFillWithConcrete = True
+                    W.EnableFillWithConcrete = False
                     W.IsSteelChannel = False
                     W.IsDoubleSteelChannel = False
                     W.IsCustom = False
@@ -400,7 +400,7 @@ Partial Module MOD_DesignSections
                     End If
                     W.WallType = 2
                     W.PileType = 3
-                    W.UsesConcreteMAT = False
+                    W.UsesConcreteMAT = True
                     W.ShowConcreteTAB = False
                     W.UsesRebarMAT = False
                     W.UsesSteelMAT = True
