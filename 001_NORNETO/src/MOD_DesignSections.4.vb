@@ -347,7 +347,7 @@ Partial Module MOD_DesignSections
         KMax = DS.DEEP_RED.GetUpperBound(0)
         GetMyInputToText_V7_1 = GetMyInputToText_V7_1 & KMax & vbCrLf
         For k = 0 To KMax
-            RedesignToString(GetMyInputToText_V7_1, DS.DEEP_RED(0), MyChar, InputVERSION)
+            RedesignToString(GetMyInputToText_V7_1, DS.DEEP_RED(k), MyChar, InputVERSION)
         Next k
 
         'Footing Output
