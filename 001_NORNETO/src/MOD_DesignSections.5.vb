@@ -381,7 +381,7 @@ Partial Module MOD_DesignSections
             n = DS(k).DEEP_RED.GetUpperBound(0)
             AA = AA & n & vbCrLf
             For i = 0 To n
-                RedesignToString(AA, DS(k).DEEP_RED(0), caS, InputVersion)
+                RedesignToString(AA, DS(k).DEEP_RED(i), caS, InputVersion)
             Next
 
             ' An empty list is routed through the Catch, just like a missing one, so -1 is written
@@ -437,9 +437,9 @@ Partial Module MOD_DesignSections
                     For J = 0 To n
                         For i = 0 To dummy
                             If i < dummy Then
-                                NM = NM & DS(k).BuildingUsed(J, i) & caS
+                                AA = AA & DS(k).BuildingUsed(J, i) & caS
                             Else
-                                NM = NM & DS(k).BuildingUsed(J, i) & vbCrLf
+                                AA = AA & DS(k).BuildingUsed(J, i) & vbCrLf
                             End If
                         Next
                     Next
@@ -458,9 +458,9 @@ Partial Module MOD_DesignSections
                     For J = 0 To n
                         For i = 0 To dummy
                             If i < dummy Then
-                                NM = NM & DS(k).FootingUsed(J, i) & caS
+                                AA = AA & DS(k).FootingUsed(J, i) & caS
                             Else
-                                NM = NM & DS(k).FootingUsed(J, i) & vbCrLf
+                                AA = AA & DS(k).FootingUsed(J, i) & vbCrLf
                             End If
                         Next
                     Next
@@ -578,7 +578,7 @@ Partial Module MOD_DesignSections
                 NM = MOD_WallElements.WallElementsToString(DS(k).WallElements, caS, InputVersion)
                 AA = AA & NM
             End If
-            If MyVersion >= 8.167 Then
+            If InputVersion >= 8.167 Then
                 AA = AA & DS(k).ControlESP & vbCrLf
             End If
 
