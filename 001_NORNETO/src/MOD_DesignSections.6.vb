@@ -52,11 +52,13 @@ Partial Module MOD_DesignSections
 
             End Try
         End If
-        ii = RT_WallSections.GetUpperBound(0)
-        For i = 0 To ii
-            ' Names are overwritten by position on every call, so any name set earlier is lost.
-            RT_WallSections(i).Name = "Gravity wall " & i
-        Next i
+        If RT_WallSections IsNot Nothing Then
+            ii = RT_WallSections.GetUpperBound(0)
+            For i = 0 To ii
+                ' Names are overwritten by position on every call, so any name set earlier is lost.
+                RT_WallSections(i).Name = "Gravity wall " & i
+            Next i
+        End If
 
         If ResetWallSectionsB Then
             Try
@@ -460,14 +462,14 @@ L0:
                 ' Lateral reaction and moment are filled only for piles. Other supports keep
                 ' "N/A".
                 If SP(i).IsPile Then
-                    VL = Math.Abs(SP(i).Flat(0))
+                    VL = Math.Abs(SP(i).Flat(0) / per)
                     For ii = 0 To NS
                         VL = Math.Max(VL, Math.Abs(SP(i).Flat(ii) / per))
                     Next ii
                     VL = Math.Round(VL, 3)
                     TableS(11, 2 + i) = VL
 
-                    VL = Math.Abs(SP(i).M(0))
+                    VL = Math.Abs(SP(i).M(0) / per)
                     For ii = 0 To NS
                         VL = Math.Max(VL, Math.Abs(SP(i).M(ii) / per))
                     Next ii
