@@ -279,8 +279,8 @@ Partial Module MOD_DesignSections
                             ReDim Preserve DS2.StagesR(I).Mult_CodesIsIncluded(NNs)
                             DS2.StagesR(I).UseMultipleCodes = DS2.StagesR(0).UseMultipleCodes
                             For I1 = 0 To NNs
-                                DS2.StagesR(I).Mult_Codes(I1) = DS2.Stages(0).Mult_Codes(I1)
-                                DS2.StagesR(I).Mult_CodesIsIncluded(I1) = DS2.Stages(0).Mult_CodesIsIncluded(I1)
+                                DS2.StagesR(I).Mult_Codes(I1) = DS2.StagesR(0).Mult_Codes(I1)
+                                DS2.StagesR(I).Mult_CodesIsIncluded(I1) = DS2.StagesR(0).Mult_CodesIsIncluded(I1)
                             Next
                         Next
                     End If
@@ -299,10 +299,10 @@ Partial Module MOD_DesignSections
                 Ns = DS1.SurfaceSettings.GetUpperBound(0)
                 ReDim DS2.SurfaceSettings(Ns)
                 For I = 0 To Ns
+                    DS2.SurfaceSettings(I) = DS1.SurfaceSettings(I)
                     If DS2.SurfaceSettings(I).MyPen Is Nothing Then
                         DS2.SurfaceSettings(I).MyPen = New System.Drawing.Pen(System.Drawing.Color.Black)
                     End If
-                    DS2.SurfaceSettings(I) = DS1.SurfaceSettings(I)
                 Next
             Catch ex As Exception
             End Try
@@ -311,8 +311,8 @@ Partial Module MOD_DesignSections
                 Ns = DS1.LayerLineSettings.GetUpperBound(0)
                 ReDim DS2.LayerLineSettings(Ns)
                 For I = 0 To Ns
-                    DS2.LayerLineSettings(I).MyPen = New System.Drawing.Pen(System.Drawing.Color.LightGray)
                     DS2.LayerLineSettings(I) = DS1.LayerLineSettings(I)
+                    If DS2.LayerLineSettings(I).MyPen Is Nothing Then DS2.LayerLineSettings(I).MyPen = New System.Drawing.Pen(System.Drawing.Color.LightGray)
                 Next
             Catch ex As Exception
             End Try
@@ -321,8 +321,8 @@ Partial Module MOD_DesignSections
                 Ns = DS1.WaterSettings.GetUpperBound(0)
                 ReDim DS2.WaterSettings(Ns)
                 For I = 0 To Ns
-                    DS2.WaterSettings(I).MyPen = New System.Drawing.Pen(System.Drawing.Color.Blue)
                     DS2.WaterSettings(I) = DS1.WaterSettings(I)
+                    If DS2.WaterSettings(I).MyPen Is Nothing Then DS2.WaterSettings(I).MyPen = New System.Drawing.Pen(System.Drawing.Color.Blue)
                 Next
             Catch ex As Exception
             End Try
