@@ -91,8 +91,8 @@ Partial Module MOD_DesignSections
                         ' section still holds a valid wall.
                         CopyWall(WL(0), DS(II).MyWall(J), 0, False, False, False, False, False, DesignSections(0), False, 0, True, True, False, J, False)
                     End If
-                Next J
 NextWall:
+                Next J
                 ' Errors here are swallowed for this section only, so an unallocated WallElements
                 ' array does not stop the remaining sections.
                 Try
@@ -218,8 +218,8 @@ NextWall:
                         Copy_RT_Wall(WL(0), DS(II).RT_Wal(J))
                         Set_RT_WallPath(DS(II).RT_Wal(J), DS(II).MyWall(J), DS(II).ProjectInfo)
                     End If
-                Next J
 NextWall:
+                Next J
             Next II
         Catch ex As Exception
         End Try
@@ -259,8 +259,8 @@ NextWall:
                         DS(J).MyWallIndex(I) = 0
                         CopyWall(WL(0), DS(J).MyWall(I), 0, False, False, False, False, False, DesignSections(0), False, 0, True, True, False, I, False)
                     End If
-                Next I
 CheckRolls:
+                Next I
                 ' Stages are rechecked for every section after its walls are updated, whether or
                 ' not a match was found.
                 Recheck_Stages(DS(J).Stages, DS(J).MyWall, DS(J).ProjectInfo, DS(J))
@@ -339,8 +339,8 @@ CheckRolls:
             Catch ex As Exception
             End Try
 
-            ' Arrays resized without Preserve are cleared; only IsActive, Prestress, the
-            ' NMax-sized arrays and wL keep their old values.
+            ' Arrays resized without Preserve are cleared; only IsActive, Prestress and the
+            ' arrays resized with Preserve keep their old values.
             ReDim SP2.Fx(LL)
             ReDim SP2.FxEND(LL)
             ReDim Preserve SP2.IsActive(LL)
@@ -356,12 +356,12 @@ CheckRolls:
             ReDim SP2.PultSTR(LL)
             ReDim SP2.ResultsExist(LL)
             ReDim SP2.StressCheck(LL)
-            ' These arrays follow SP1's stage count even when LL is larger.
-            ReDim Preserve SP2.StressCheckGEO(NMax)
-            ReDim Preserve SP2.StressCheckSTR(NMax)
-            ReDim Preserve SP2.ThermalE(NMax)
-            ReDim Preserve SP2.TreatSlabAsPlug(NMax)
-            ReDim Preserve SP2.uBottom(NMax)
+            ' These arrays keep their old values and take the same stage count LL.
+            ReDim Preserve SP2.StressCheckGEO(LL)
+            ReDim Preserve SP2.StressCheckSTR(LL)
+            ReDim Preserve SP2.ThermalE(LL)
+            ReDim Preserve SP2.TreatSlabAsPlug(LL)
+            ReDim Preserve SP2.uBottom(LL)
             ReDim Preserve SP2.wL(LL)
 
 
