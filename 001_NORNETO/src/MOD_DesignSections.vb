@@ -236,10 +236,9 @@ Partial Module MOD_DesignSections
         Catch ex As Exception
             sz_Buildings = 0
         End Try
-        ' Parsed as Not ((qPERMcalculated + sz_Buildings) = 0), with True counting as -1. The flag
-        ' ends False only when that sum is exactly zero. Example: a False flag with 0 gives False,
-        ' and a False flag with 12.5 gives True.
-        qPERMcalculated = Not qPERMcalculated + sz_Buildings = 0
+        ' The flag turns True once a term is nonzero and then stays True. Example: a False flag
+        ' with 0 gives False, and a False flag with 12.5 gives True.
+        qPERMcalculated = qPERMcalculated Or sz_Buildings <> 0
 
 
         Try
@@ -250,7 +249,7 @@ Partial Module MOD_DesignSections
 
         ' Same test with the footing term, starting from the flag left by the building step. The
         ' line-load and strip-load calls below receive this updated flag.
-        qPERMcalculated = Not qPERMcalculated + sz_Footings = 0
+        qPERMcalculated = qPERMcalculated Or sz_Footings <> 0
 
         Try
             sz_LineLoad = ModMain.Calculate_SZ_LineLoads_AtPoint(MyN, LL, x, y, z, v, ST, MyW, DS, MyLH, MyLV, qPERMcalculated)
