@@ -426,6 +426,11 @@ Partial Module MOD_DesignSections
 
         End If
 
+        myPen.Dispose()
+        myBrush.Dispose()
+        myBrushKA.Dispose()
+        myBrushKAW.Dispose()
+
     End Sub
 
 
