@@ -71,12 +71,12 @@ Partial Module MOD_DetectItems
                         Dim FRM As New FRM_QuickWall(MyDSparent, ItemIndex, False, False)
                         If FRM.Getvalues Then UpdateGenTreeNow = True
                     Case ModMain.SoilObjects.SN_FACING
-                        MyDSparent = GetMyDSparent(DesignSections, MyDSparent)
+                        MyDSparent = GetMyDSparent(DesignSections, nDesignSection)
 
                         Dim FRM As New FRM_SoilNailFacing(ItemIndex, MyN, MyDSparent, False)
                         If FRM.GetVals Then UpdateGenTreeNow = True
                     Case ModMain.SoilObjects.SOIL_REINFORCEMENT
-                        MyDSparent = GetMyDSparent(DesignSections, MyDSparent)
+                        MyDSparent = GetMyDSparent(DesignSections, nDesignSection)
 
                         Dim FRM As New FRM_Soil_Reinforcement(ItemIndex, MyN, MyDSparent, False)
                         If FRM.GetValues Then UpdateGenTreeNow = True
