@@ -380,7 +380,7 @@ Function DetectPrescribedLoads(ByVal P() As MOD_PrescribedConditions.PrescribedL
     ''' wall, between X(0) and X(1) at the given stage, within a tolerance of 1.
     ''' </summary>
     Function DetectSurfaceSurcharge(ByVal MySU As Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSections.DesignSection) As Boolean
-        Dim TMPint As Integer, TMPINT2 As Integer, Xl As Double, Zl As Double, UB As Integer, k As Integer
+        Dim TMPint As Integer, TMPINT2 As Double, Xl As Double, Zl As Double, UB As Integer, k As Integer
         Dim DeltaX As Double, DeltaZ As Double, STminiDX As Double, SlopeUP As Double, MyTolerance As Double
         Dim AddElement As Boolean = False, SlpeDwn As Double, XcurD As Double, ZCURD As Double
         DetectSurfaceSurcharge = False
@@ -499,8 +499,8 @@ Function DetectPrescribedLoads(ByVal P() As MOD_PrescribedConditions.PrescribedL
                         SlopeDwn = 0
                     End Try
 
-                    TMPint = TMPSTZ(TMPint) + SlopeDwn * (X - TMPSTX(TMPint))
-                    If Y <= TMPint + MyTolerance And Y >= TMPint - MyTolerance Then
+                    ZCURD = TMPSTZ(TMPint) + SlopeDwn * (X - TMPSTX(TMPint))
+                    If Y <= ZCURD + MyTolerance And Y >= ZCURD - MyTolerance Then
                         Detected = True
                     Else
 
