@@ -63,11 +63,11 @@ Partial Module MOD_Draw2DPlan
                 Next K
                 'Rechange original index
                 For K = Ierror.GetUpperBound(0) To 0 Step -1
-                    ' Drops the map entry whose value equals the deleted index, so the checks
+                    ' Drops the map entry at the deleted item's position, so the checks
                     ' in later sections no longer find that item. Exit For removes one match
                     ' per deleted index.
                     For M = 0 To iPerOriginal.GetUpperBound(0)
-                        If iPerOriginal(M) = Ierror(K) Then
+                        If M = Ierror(K) Then
                             Array_RemoveItem(iPerOriginal, M)
                             Exit For
                         End If
@@ -99,7 +99,7 @@ Partial Module MOD_Draw2DPlan
                 'Rechange original index
                 For K = Ierror.GetUpperBound(0) To 0 Step -1
                     For M = 0 To iSurOriginal.GetUpperBound(0)
-                        If iSurOriginal(M) = Ierror(K) Then
+                        If M = Ierror(K) Then
                             Array_RemoveItem(iSurOriginal, M)
                             Exit For
                         End If
@@ -131,7 +131,7 @@ Partial Module MOD_Draw2DPlan
                 'Rechange original index
                 For K = Ierror.GetUpperBound(0) To 0 Step -1
                     For M = 0 To iWallOriginal.GetUpperBound(0)
-                        If iWallOriginal(M) = Ierror(K) Then
+                        If M = Ierror(K) Then
                             Array_RemoveItem(iWallOriginal, M)
                             Exit For
                         End If
@@ -162,7 +162,7 @@ Partial Module MOD_Draw2DPlan
                 'Rechange original index
                 For K = Ierror.GetUpperBound(0) To 0 Step -1
                     For M = 0 To iWaleOriginal.GetUpperBound(0)
-                        If iWaleOriginal(M) = Ierror(K) Then
+                        If M = Ierror(K) Then
                             Array_RemoveItem(iWaleOriginal, M)
                             Exit For
                         End If
@@ -310,16 +310,22 @@ Partial Module MOD_Draw2DPlan
                 ' cleanup below still runs.
                 Case 0 're NODES
                     Delete_Nodes3d(NODES, n)
+                    Array_RemoveItem(iOriginal, n)
                 Case 1 're VARIANT NODES
                     Delete_NodesVar3d(NODES_VAR, n)
+                    Array_RemoveItem(iOriginalV, n)
                 Case 2 're PERIMETERS
                     Delete_Perimeter(Perimeters3D, n)
+                    Array_RemoveItem(iPerOriginal, n)
                 Case 3 're SURFACES
                     Delete_Surface3D(Surfaces3D, n)
+                    Array_RemoveItem(iSurOriginal, n)
                 Case 4 're WALLPERIMETER
                     Delete_WallPerimeter3D(WallPerimeters, n)
+                    Array_RemoveItem(iWallOriginal, n)
                 Case 5 're WALE SEGMENTS
                     Delete_WaleSegment3D(WaleSegments, n)
+                    Array_RemoveItem(iWaleOriginal, n)
                 Case 6 're ANCHORS 3D
                     Delete_Anchor3D(Anchors3D, n)
                 Case 7 're STRUTS
@@ -582,6 +588,7 @@ NXN1:           Next I
         Dim I, J, SZ As Integer
         Dim SZ1, SZ2 As Integer
 
+        SZ = -1
         Try
             PER2.Name = PER1.Name
             PER2.IsOpen = PER1.IsOpen
@@ -592,18 +599,20 @@ NXN1:           Next I
             ' are dropped.
             ReDim Preserve PER2.N1(SZ)
             ReDim Preserve PER2.OFF(SZ)
+            ReDim Preserve PER2.IsVAR(SZ)
 
             'Dynamic Double Array OFF
             For I = 0 To SZ
                 PER2.N1(I) = PER1.N1(I)
                 PER2.OFF(I) = PER1.OFF(I)
+                PER2.IsVAR(I) = PER1.IsVAR(I)
             Next I
 
         Catch ex As Exception
         End Try
 
-        ' Only a zero-length N1 (upper bound -1) clears the three arrays. If reading N1
-        ' throws, SZ keeps its earlier value.
+        ' A zero-length N1 (upper bound -1) clears the three arrays. If reading N1
+        ' throws, SZ stays -1 and the arrays are cleared as well.
         Try : If SZ < 0 Then : PER2.N1 = Nothing : PER2.IsVAR = Nothing : PER2.OFF = Nothing : End If
         Catch ex As Exception : End Try
 
@@ -700,7 +709,7 @@ NXN1Var:
             IP = iPerOriginal.GetUpperBound(0)
             For I = 0 To IP
                 If SZ = iPerOriginal(I) Then
-                    SUR.iPER = iPerOriginal(I)
+                    SUR.iPER = I
                     GoTo NXNPer
                 End If
 
