@@ -175,6 +175,7 @@ Partial Module MOD_Draw2DPlan
                             nitems = nitems + 1
                             ReDim Preserve iSEGS(nitems)
                             iSEGS(nitems) = iSEG
+                            GoTo Label2
                         Catch ex As Exception
                         End Try
                     Else
@@ -377,6 +378,8 @@ Label2:
 
                     WP2.SEGS(iseg).N1 = WP1.SEGS(iseg).N1
                     WP2.SEGS(iseg).N2 = WP1.SEGS(iseg).N2
+                    WP2.SEGS(iseg).IsVar1 = WP1.SEGS(iseg).IsVar1
+                    WP2.SEGS(iseg).IsVar2 = WP1.SEGS(iseg).IsVar2
 
                     WP2.SEGS(iseg).Name = WP1.SEGS(iseg).Name
 
@@ -385,6 +388,7 @@ Label2:
 
                 Next iseg
             Catch ex As Exception
+                n1 = -1
             End Try
             Try
                 iseg = WP1.IsActive.GetUpperBound(0)
@@ -467,7 +471,7 @@ Label2:
                 For n2 = 0 To iWallPerOriginal.GetUpperBound(0)
                     If WL.WP_Index = iWallPerOriginal(n2) Then
 
-                        WL.WP_Index = iWallPerOriginal(n2)
+                        WL.WP_Index = n2
                         Examine_WaleSegment3D = False
                         GoTo REMOVEFROMPAN
                     End If
@@ -615,7 +619,7 @@ REMOVEFROMPAN:
                 Examine_Anchor3D = True
                 For n2 = 0 To iOriginal.GetUpperBound(0)
                     If iOriginal(n2) = A3D.N1 Then
-                        A3D.N1 = iOriginal(n2)
+                        A3D.N1 = n2
                         Examine_Anchor3D = False
                         GoTo Nodestart
                     End If
@@ -629,8 +633,8 @@ REMOVEFROMPAN:
             Try
                 Examine_Anchor3D = True
                 For n2 = 0 To iWaleOriginal.GetUpperBound(0)
-                    If iWaleOriginal(n2) = A3D.N1 Then
-                        A3D.WS_Index1 = iWaleOriginal(n2)
+                    If iWaleOriginal(n2) = A3D.WS_Index1 Then
+                        A3D.WS_Index1 = n2
                         Examine_Anchor3D = False
                         GoTo Nodestart
                     End If
@@ -656,7 +660,7 @@ Nodestart:
                 Examine_Anchor3D = True
                 For n2 = 0 To iOriginal.GetUpperBound(0)
                     If iOriginal(n2) = A3D.N2 Then
-                        A3D.N2 = iOriginal(n2)
+                        A3D.N2 = n2
                         Examine_Anchor3D = False
                         ' Leaves the search with the result set to False, meaning the anchor is
                         ' kept.
@@ -671,8 +675,8 @@ Nodestart:
             Try
                 Examine_Anchor3D = True
                 For n2 = 0 To iWaleOriginal.GetUpperBound(0)
-                    If iWaleOriginal(n2) = A3D.N2 Then
-                        A3D.WS_Index2 = iWaleOriginal(n2)
+                    If iWaleOriginal(n2) = A3D.WS_Index2 Then
+                        A3D.WS_Index2 = n2
                         Examine_Anchor3D = False
                         Exit Try
                     End If
