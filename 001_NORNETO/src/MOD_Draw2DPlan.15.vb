@@ -210,7 +210,7 @@ S_1:
                 iuc = iPerOriginal.GetUpperBound(0)
                 For i = 0 To iuc
                     If A3D.PER_Index = iPerOriginal(i) Then
-                        A3D.PER_Index = iPerOriginal(i)
+                        A3D.PER_Index = i
                         Examine_Slab3D = False
                         GoTo S_0
                     End If
@@ -224,7 +224,7 @@ S_1:
                 iuc = iSurOriginal.GetUpperBound(0)
                 For i = 0 To iuc
                     If A3D.SUR_Index = iSurOriginal(i) Then
-                        A3D.SUR_Index = iSurOriginal(i)
+                        A3D.SUR_Index = i
                         Examine_Slab3D = False
                         GoTo S_0
                     End If
@@ -318,7 +318,11 @@ S_0:
         End If
         Generate3DText = Generate3DText & vbNewLine
 
-        ix = SUR.GetUpperBound(0)
+        Try
+            ix = SUR.GetUpperBound(0)
+        Catch ex As Exception
+            ix = -1
+        End Try
         Dim free_water As Double
         Dim lwp_index As Integer
         ' DRAW MATERIAL
@@ -326,6 +330,7 @@ S_0:
             ' An exception inside one category ends that category's loop, but the later categories
             ' still run.
             For i = 0 To SUR.GetUpperBound(0)
+                If SUR(i).IsActive Is Nothing Then Continue For
                 ' The stage index is clamped to the item's own IsActive array. With an upper bound
                 ' of 2 and MyN = 5, IsActive(2) is used, so the last stored state carries forward.
                 ix1 = Min(MyN, SUR(i).IsActive.GetUpperBound(0))
@@ -341,6 +346,7 @@ S_0:
         ' Second pass covers man-made surfaces that are not cuts.
         Try
             For i = 0 To SUR.GetUpperBound(0)
+                If SUR(i).IsActive Is Nothing Then Continue For
                 ix1 = Min(MyN, SUR(i).IsActive.GetUpperBound(0))
                 If SUR(i).IsNatural = False And SUR(i).IsActive(ix1) = True And SUR(i).IsExcavation = False Then
                     isur = isur + 1
@@ -354,6 +360,7 @@ S_0:
         ' Excavations come last among the surfaces and are drawn as vertical cuts.
         Try
             For i = 0 To SUR.GetUpperBound(0)
+                If SUR(i).IsActive Is Nothing Then Continue For
                 ix1 = Min(MyN, SUR(i).IsActive.GetUpperBound(0))
                 If SUR(i).IsNatural = False And SUR(i).IsExcavation = True And SUR(i).IsActive(ix1) = True Then
                     isur = isur + 1
@@ -387,6 +394,7 @@ S_0:
                     ix1 = Min(MyN, WP(i).IsActive.GetUpperBound(0))
                     bIsActive = WP(i).IsActive(ix1)
                 Else
+                    ix1 = MyN
                     bIsActive = True
                 End If
                 If bIsActive Then
