@@ -2,8 +2,9 @@ Partial Module MOD_Draw2DPlan
 #Region "Geo3D general functions"
     ''' <summary>
     ''' Joins consecutive segments of WP.SEGS into chains as long as each segment starts at the end
-    ''' node of the one before; a mismatch starts a new chain. A chain is written only when the last
-    ''' segment is reached. Each record gets the ID MyID_i, with i counting from 0 (e.g. "W1_0").
+    ''' node of the one before; a mismatch starts a new chain. A chain is written when a mismatch
+    ''' starts a new chain and when the last segment is reached. Each record gets the ID MyID_i,
+    ''' with i counting from 0 (e.g. "W1_0").
     ''' The return type is Object, and it stays Nothing if no record is written.
     ''' </summary>
     Function GEN3D_WallPerimeter(ByRef MyN As Integer, ByVal MyID As String, ByRef WP As WallPerimeter, ByRef NN() As NODE, ByRef DS() As DesignSection, ByRef MyU As Integer)
@@ -98,6 +99,16 @@ Partial Module MOD_Draw2DPlan
                             GEN3D_WallPerimeter = GEN3D_WallPerimeter & vbCrLf
                         End If
                     Else
+                        'print the chain built so far
+                        i = i + 1
+                        ReDim Preserve MyNL(ic)
+                        For Myi = 0 To ic
+                            MyNL(Myi) = NODES(ss(Myi))
+                        Next
+                        ry = DS(MyN1).MyWall(MyN2).W / 2
+                        MyT = GEN3D_WallSequence(DS(MyN1).MyWall(MyN2), MyID & "_" & CStr(i), MyNL, ll, ry, "POS", MyU, Find_Hexc(MyN2, MyN, DS(MyN1)))
+                        GEN3D_WallPerimeter = GEN3D_WallPerimeter & MyT
+                        GEN3D_WallPerimeter = GEN3D_WallPerimeter & vbCrLf
                         ' Starts a new two-node chain from this segment alone, with ic back at 1.
                         ReDim Preserve ss(1)
                         ReDim Preserve ll(1)
@@ -188,6 +199,7 @@ Partial Module MOD_Draw2DPlan
 
 
         Ntot = NN1.GetUpperBound(0)
+        rr = MyW.W * 0.5
         If Not MyW.UseReinforcement Then
             MyFT = "Pile"
             ' Section sizes from Beam are divided by DM, which is 12 when MyU is below 2 and
