@@ -81,7 +81,7 @@ Partial Module MOD_Draw2DPlan
                 IsA1Active = True
                 J = WP(WL(S.WS_Index1).WP_Index).DS_Index
                 I = WL(S.WS_Index1).SP_Index
-                AS1 = DS(J).Supports(I).S
+                If I >= 0 Then AS1 = DS(J).Supports(I).S
                 ' A zero or negative spacing is replaced by 1, so later spacing and rib-count
                 ' divisions never divide by zero.
                 If AS1 <= 0 Then AS1 = 1.0#
@@ -265,7 +265,7 @@ Partial Module MOD_Draw2DPlan
                             MyRes = GEN3D_TierodLine(Nij, MyID, N1, N2, S, AS1, MyU)
                         Else
                             Call Find_PointSegmentFromOffset(N1(0).X, N1(0).Y, N1(0).Z, N1(1).X, N1(1).Y, N1(1).Z, S.Xoff1, MyN1(0).X, MyN1(0).Y, MyN1(0).Z)
-                            Call Find_PointSegmentFromOffset(N2(0).X, N2(0).Y, N2(0).Z, N2(1).X, N2(1).Y, N2(1).Z, S.Xoff1, MyN2(0).X, MyN2(0).Y, MyN2(0).Z)
+                            Call Find_PointSegmentFromOffset(N2(0).X, N2(0).Y, N2(0).Z, N2(1).X, N2(1).Y, N2(1).Z, S.Xoff2, MyN2(0).X, MyN2(0).Y, MyN2(0).Z)
                             MyRes = GEN3D_TierodSingle(Nij, MyID, MyN1, MyN2, S, MyU)
                         End If
                         MyS = MyS & MyRes
@@ -403,7 +403,7 @@ Partial Module MOD_Draw2DPlan
 
         ' If the two nodes coincide, Ln is 0 and 0/0 gives NaN, which is written into Angles
         ' without raising an error.
-        Dim Az As Double = Math.Atan((NN1.Z - NN2.Z) / Ln) * 180.0# / Math.PI
+        Dim Az As Double = Math.Asin((NN1.Z - NN2.Z) / Ln) * 180.0# / Math.PI
 
         L1 = ANCH3D.Lfix
         L2 = ANCH3D.Lfree
