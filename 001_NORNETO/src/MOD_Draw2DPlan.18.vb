@@ -75,7 +75,7 @@ Partial Module MOD_Draw2DPlan
                 WA1 = True
                 Index1 = WP(WL(S.WL1_Index).WP_Index).DS_Index
                 tt1 = WL(S.WL1_Index).SP_Index
-                s1 = DS(Index1).Supports(tt1).S
+                If tt1 >= 0 Then s1 = DS(Index1).Supports(tt1).S Else s1 = S.S
                 If WL(S.WL1_Index).UserActive = False And tt1 >= 0 Then
                     ' The stage index is clamped to the last stored stage, so MyN = 5 against
                     ' IsActive(0..3) reads entry 3. A negative MyN is not clamped.
@@ -88,6 +88,7 @@ Partial Module MOD_Draw2DPlan
             Else
                 ii = Math.Min(MyN, S.IsActive.GetUpperBound(0))
                 WA1 = S.IsActive(ii)
+                s1 = S.S
             End If
             ' Exiting here leaves sCMD2 unset, so nothing is returned for an inactive strut.
             If WA1 = False Then Exit Try
@@ -101,6 +102,7 @@ Partial Module MOD_Draw2DPlan
             'now compute width substractions
             If IsActive = True Then
                 '731    here I'm not changing the strut size
+                sCMD2 = sCMD2 & sCmd
                 GoTo searchend
             Else
                 If S.UseWaleN1 Then
@@ -285,7 +287,8 @@ Partial Module MOD_Draw2DPlan
                         Off2 = S.OFFset1 + i * s1
                         Find_PointSegmentFromOffset(Nodei(0).X, Nodei(0).Y, Nodei(0).Z, Nodei(1).X, Nodei(1).Y, Nodei(1).Z, Off2, Node2(0).X, Node2(0).Y, Node2(0).Z)
 
-                        sCmd = GEN3D_Strut(MyN, MyID & "_" & i, Node2(0), Node2(1), S, 0, 0, True, False, MyU, Plane1, Plane2)
+                        sCmd = GEN3D_Strut(MyN, 0, Node2(0), Node2(1), S, 0, 0, True, False, MyU, Plane1, Plane2)
+                        sCmd = sCmd.Replace("ID: 0" & vbCrLf, "ID: " & MyID & "_" & i & vbCrLf)
                         sCMD2 = sCMD2 & sCmd
                         ' Each block in the wale-only and no-wale branches is followed by a blank
                         ' line.
@@ -327,7 +330,8 @@ Partial Module MOD_Draw2DPlan
                         Off2 = S.OFFset2 + i * s1
                         Find_PointSegmentFromOffset(Nodei(0).X, Nodei(0).Y, Nodei(0).Z, Nodei(1).X, Nodei(1).Y, Nodei(1).Z, Off2, Node2(0).X, Node2(0).Y, Node2(0).Z)
 
-                        sCmd = GEN3D_Strut(MyN, MyID & "_" & i, Node2(0), Node2(1), S, 0, 0, True, False, MyU, Plane1, Plane2)
+                        sCmd = GEN3D_Strut(MyN, 0, Node2(0), Node2(1), S, 0, 0, True, False, MyU, Plane1, Plane2)
+                        sCmd = sCmd.Replace("ID: 0" & vbCrLf, "ID: " & MyID & "_" & i & vbCrLf)
                         sCMD2 = sCMD2 & sCmd
                         sCMD2 = sCMD2 & vbCrLf
                     Next
