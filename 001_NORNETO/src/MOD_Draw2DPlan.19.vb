@@ -407,12 +407,14 @@ Partial Module MOD_Draw2DPlan
                     Dim X_WLE1() As Double, Y_WLE1() As Double, AT_WLE1() As Double
                     AVAIL_Str1 = Find_PathIntervalPoints(WXS, WYS, STR3D.OFFset1, USERZOFF, X_WLE1, Y_WLE1, AT_WLE1)
 
-                    If AVAIL_Str2 = True Then
+                    If AVAIL_Str1 = True Then
                         SP_Index = STR3D.SP_Index
 
                         If STR3D.IsConcrete = False Then
                             MOD_Struts.Pass_Strut_To_Beam(Struts(SP_Index), AN)
                         End If
+
+                        BEAMORSTRUT = True
 
                         Dim WALESDEFINED As Integer
                         WALESDEFINED = Math.Min(X_str2.GetUpperBound(0), X_WLE1.GetUpperBound(0))
