@@ -16,7 +16,7 @@ Partial Module MOD_Draw2DPlan
         Dim Aux As Double
         Dim MYSTR As String
         Dim k As Integer
-        Dim BrushD As Drawing.SolidBrush = New Drawing.SolidBrush(Drawing.Color.Black)
+        Dim BrushD As Drawing.SolidBrush = Nothing
         Dim UL As String
         Dim UD As String
         Dim UA As String
@@ -110,7 +110,7 @@ Partial Module MOD_Draw2DPlan
 
             Else
                 MYt = MyWY + OffSet * Math.Sin(ALPHA) + MySlope * (MyG.Xmin - MyW.X)
-                If MYt < MyG.Ymin Or MYt > MyG.Xmax Then Exit Sub
+                If MYt < MyG.Ymin Or MYt > MyG.Ymax Then Exit Sub
 
                 iRows = Math.Sqrt(((MyG.Xmin - MyW.X) ^ 2 + (MYt - MyWY) ^ 2)) / MyTK
                 Try
@@ -135,7 +135,7 @@ Partial Module MOD_Draw2DPlan
             Else
                 MYt = MyWY + OffSet * Math.Sin(ALPHA) + MySlope * (MyG.Xmax - MyW.X)
                 iColumns = Math.Sqrt(((MyG.Xmax - MyW.X) ^ 2 + (MYt - MyWY) ^ 2)) / MyTK
-                If MYt < MyG.Ymin Or MYt > MyG.Xmax Then Exit Sub
+                If MYt < MyG.Ymin Or MYt > MyG.Ymax Then Exit Sub
                 Try
                     iColumns = iColumns * (MyG.Xmax - MyW.X) / Math.Abs(MyG.Xmax - MyW.X)
                 Catch ex As Exception
@@ -471,10 +471,12 @@ Partial Module MOD_Draw2DPlan
             MYSTR = Math.Round(MyTK, 2) & " " & MyI.UnitL
 
             pY2 = (pY2 + pY) / 2 - 10
+            BrushD = New Drawing.SolidBrush(Drawing.Color.Black)
             g.DrawString(MYSTR, MyF, BrushD, pX2 + 5, pY2)
         Catch ex As Exception
 
         End Try
+        If BrushD IsNot Nothing Then BrushD.Dispose()
 
         'design section
         Try
