@@ -365,8 +365,8 @@ Partial Module MOD_Draw2DPlan
             ' Collects the indexes of supports tied to this wall into iJ1. ip stays -1 when none
             ' match, and the generation block is skipped.
             For ICOUNT1 = 0 To SEGS
-                If DS.Supports(ICOUNT1).IsPile = False And DS.Supports(ICOUNT1).WallIndex = iWall Or _
-                    DS.Supports(ICOUNT1).WallIndexEnd = iWall Then
+                If DS.Supports(ICOUNT1).IsPile = False And (DS.Supports(ICOUNT1).WallIndex = iWall Or _
+                    DS.Supports(ICOUNT1).WallIndexEnd = iWall) Then
                     ip += 1
                     ReDim Preserve iJ1(ip)
                     iJ1(ip) = ICOUNT1
