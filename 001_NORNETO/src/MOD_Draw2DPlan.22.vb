@@ -122,10 +122,10 @@ Partial Module MOD_Draw2DPlan
             'we need to cut from 3 down to NofSideOld, so some points must be removed
             'these will be new nodes, since any VAR nodes will already have been overwritten with the above loop
 
-            ReDim Preserve NN(0 To 3)
+            ReDim Preserve NN(0 To NN_max + 3 - NofSideOld)
 
-            For I = NN_max + 1 To 3
-                J = I - NN_max - 1
+            For I = NN_max + 1 To NN_max + 3 - NofSideOld
+                J = I - NN_max + NofSideOld
 
                 NN(I).Name = "NN" & I
                 NN(I).Index = I
@@ -226,7 +226,7 @@ Partial Module MOD_Draw2DPlan
         'if we are here, then we will be at least trying to use the old points, where possible. Some will retain as VARs or not
 
 
-        ReDim Preserve NN(0 To NN_max + NofN - NofSideOld)
+        ReDim Preserve NN(0 To NN_max + Math.Max(NofN - NofSideOld, 0))
 
         For I = 0 To Math.Min(NofSideOld, nSegs - 1)
 
@@ -247,7 +247,6 @@ Partial Module MOD_Draw2DPlan
             End If
 
             PER.OFF(I) = 0
-            PER.N1(I) = Math.Max(NofSideOld, 0) + I
         Next I
 
 
@@ -255,10 +254,10 @@ Partial Module MOD_Draw2DPlan
             'we need to cut down from NofSides-1 to NofSideOld, so some points must be removed
             'these will be new nodes, since any VAR nodes will already have been overwritten with the above loop
 
-            ReDim Preserve NN(0 To nSegs - 1)
+            ReDim Preserve NN(0 To NN_max + nSegs - 1 - NofSideOld)
 
-            For I = NofSideOld + 1 To nSegs - 1
-                J = I
+            For I = NN_max + 1 To NN_max + nSegs - 1 - NofSideOld
+                J = I - NN_max + NofSideOld
 
                 NN(I).Name = "N" & I
                 NN(I).Index = I
