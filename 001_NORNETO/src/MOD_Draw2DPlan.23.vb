@@ -319,7 +319,7 @@ Partial Module MOD_Draw2DPlan
                 CUTsect2 = Min(CUTsect1, CUTsect2)                         'qui mi prendo il minimo
                 CUTsect1 = CUTsect2
 
-                If CUTsect1 < 0 Then
+                If CUTsect1 < 0 OrElse Not (NLPTS1 And NLPTS2 And NLPTS3 And NLPTS4) Then
                     CUTsect1 = -1
                 Else
                     '##############################################################################
