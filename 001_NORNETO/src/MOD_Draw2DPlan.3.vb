@@ -175,6 +175,7 @@ Partial Module MOD_Draw2DPlan
                 Next
                 'draw path
                 g.FillPath(Psoil, MyGphPath)
+                MyGphPath.Dispose()
 
                 'draw beam section
                 Draw_SteelBeamSection(MyW.Beam, THETA, g, SCL, x1, y1, Color.Black, Color.Empty, MyW.UseDoubleChannel, MyW.ChannelOffset, False, Color.Black)
@@ -182,6 +183,7 @@ Partial Module MOD_Draw2DPlan
             Case 6
                 Draw_CustomSection(g, MyW, THETA, x1, y1, SCLP, Color.LightCoral)
         End Select
+        DisposeDrawObjects(Psoil, B)
 
     End Sub
 #End Region
@@ -244,6 +246,7 @@ Partial Module MOD_Draw2DPlan
 
         g.FillPath(fBrush, MyGphPath)
         g.DrawPath(MyPen, MyGphPath)
+        DisposeDrawObjects(fBrush, MyPen, MyGphPath)
 
     End Sub
 #End Region
@@ -492,6 +495,7 @@ Partial Module MOD_Draw2DPlan
         ' Inactive loads get a grey outline and hatch. Of the two brush colours set below,
         ' BlanchedAlmond is the one used for the text.
         If S.IsActive(MyN) = False Then
+            Fbrush.Dispose()
             Fbrush = New System.Drawing.Drawing2D.HatchBrush _
              (System.Drawing.Drawing2D.HatchStyle.DiagonalCross, Color.LightGray, Color.Khaki)
             MyBrush.Color = Color.Black
@@ -543,10 +547,10 @@ Partial Module MOD_Draw2DPlan
         End If
 
         'check for not in zoom 2D window
-        If xr(0) <= MyG.Xmin And xr(1) <= MyG.Xmin Then Exit Sub
+        If xr(0) <= MyG.Xmin And xr(1) <= MyG.Xmin Then DisposeDrawObjects(Fbrush, MyPen, MyFont, MyBrush) : Exit Sub
         ' Only the two corners computed for Ymin are tested. The strip is skipped when both lie
         ' beyond the same X edge of the window.
-        If xr(0) >= MyG.Xmax And xr(1) >= MyG.Xmax Then Exit Sub
+        If xr(0) >= MyG.Xmax And xr(1) >= MyG.Xmax Then DisposeDrawObjects(Fbrush, MyPen, MyFont, MyBrush) : Exit Sub
 
         'draw
         Dim MyGphPath As New GraphicsPath
@@ -580,6 +584,7 @@ Partial Module MOD_Draw2DPlan
 
         teststring = Math.Round(S.qZ(1, MyN), 2) & " " & MyI.UnitS
         g.DrawString(teststring, MyFont, MyBrush, xi(2) - 20, yi(2) + 40)
+        DisposeDrawObjects(Fbrush, MyPen, MyFont, MyBrush, MyGphPath)
 
 
     End Sub
@@ -609,6 +614,7 @@ Partial Module MOD_Draw2DPlan
         Dim teststring As String = ""
 
         If S.IsActive(MyN) = False Then
+            Fbrush.Dispose()
             Fbrush = New System.Drawing.Drawing2D.HatchBrush _
              (System.Drawing.Drawing2D.HatchStyle.DiagonalCross, Color.LightGray, Color.Khaki)
             MyBrush.Color = Color.Black
@@ -676,6 +682,7 @@ Partial Module MOD_Draw2DPlan
         'write load value
         teststring = Math.Round(S.Pz(MyN), 2) & " " & MyI.UnitF & "/" & MyI.UnitL
         g.DrawString(teststring, MyFont, MyBrush, xi(1) - 20, yi(0) - 20)
+        DisposeDrawObjects(Fbrush, MyPen, MyFont, MyBrush, MyGphPath)
 
 
     End Sub
@@ -716,8 +723,9 @@ Partial Module MOD_Draw2DPlan
                 ' radius.
                 Xic = CInt(Xc - d * CONVD * SCLP)
                 YiC = CInt(Yc - d * CONVD * SCLP)
-                DiamO = CInt(DiamO * CONVD * SCLP)
+                DiamO = CInt(2 * d * CONVD * SCLP)
                 g.DrawArc(myPen, Xic, YiC, DiamO, DiamO, 0, 360)
+                myPen.Dispose()
             End If
 
         End If
@@ -744,6 +752,12 @@ Partial Module MOD_Draw2DPlan
         Next
 
 
+    End Sub
+
+    Private Sub DisposeDrawObjects(ByVal ParamArray items() As IDisposable)
+        For Each item As IDisposable In items
+            If item IsNot Nothing Then item.Dispose()
+        Next
     End Sub
 #End Region
 #End Region
