@@ -142,6 +142,9 @@ Partial Module MOD_Draw2DPlan
             my_Pen1.Color = Color.Gray
         End If
         g.DrawPath(my_Pen1, gpth)
+        gpth.Dispose()
+        my_Pen1.Dispose()
+        my_Brush.Dispose()
 
 
     End Sub
@@ -418,6 +421,8 @@ HERE:
         End If
         g.FillEllipse(my_Brush1, Xpos, Ypos, width1, width1)
         g.DrawEllipse(my_Pen1, Xpos, Ypos, width1, width1)
+        my_Pen1.Dispose()
+        my_Brush1.Dispose()
 
 
     End Sub
@@ -538,7 +543,11 @@ HERE:
             Ypos = yt - textheight / 2
             my_Brush1.Color = Color.Black
             g.DrawString(mytext, myfont, my_Brush1, Xpos, Ypos)
+            myfont.Dispose()
         End If
+        gpth.Dispose()
+        my_Pen1.Dispose()
+        my_Brush1.Dispose()
 
 
     End Sub
