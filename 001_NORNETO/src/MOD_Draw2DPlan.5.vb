@@ -108,9 +108,9 @@ Partial Module MOD_Draw2DPlan
                     If b > d Then
                         ' Tick spacing is at least 1 unit before scaling. The sign follows the
                         ' direction from d to b, so the loops step toward b.
-                        Dxx = Max(MySP.LuV, 1) * FactorX : Dyy = Max(MySP.LuH, 1) * FactorX
+                        Dxx = Max(Max(MySP.LuV, 1) * FactorX, 1) : Dyy = Max(Max(MySP.LuH, 1) * FactorX, 1)
                     Else
-                        Dxx = -Max(MySP.LuV, 1) * FactorX : Dyy = -Max(MySP.LuH, 1) * FactorX
+                        Dxx = -Max(Max(MySP.LuV, 1) * FactorX, 1) : Dyy = -Max(Max(MySP.LuH, 1) * FactorX, 1)
                     End If
                     ' Ticks run from 6 to 2 px above and from 2 to 6 px below the axis, leaving a
                     ' gap across the centerline. Dx and Dy are reused here as pixel rows.
@@ -137,9 +137,11 @@ Partial Module MOD_Draw2DPlan
                 ' 9-character label starts 45 px left of the midpoint.
                 Dx = CSng((d + b) / 2 - s.Length * 5) : j = CInt((e + c) / 2 - 12)
                 g.DrawString(s, Font1, BrS, Dx, j)
+                Font1.Dispose()
             End If
 
             ' Leaves here so the sloped-axis drawing below does not also run.
+            GRP.Dispose() : pnBL.Dispose() : pnFL.Dispose() : BrS.Dispose()
             Exit Sub
         End If
         '
@@ -152,9 +154,9 @@ Partial Module MOD_Draw2DPlan
             Dim DeepUnits As Double = MyG.ScaleX
             Dim BraceUnits As Double = DeepUnits * Units
 
-            Call Pass_Strut_To_Beam(Struts(m), MyBeam)
+            Call Pass_Strut_To_Beam(MyStrut, MyBeam)
 
-            perpAng = Struts(m).Rotation
+            perpAng = MyStrut.Rotation
 
             ' The plan projection Lfree*cos(Angle) is split along THETArad. With THETArad = PI,
             ' NP2 lies that distance toward lower X, with Y nearly unchanged.
@@ -162,6 +164,7 @@ Partial Module MOD_Draw2DPlan
             NP2.Y = NP1.Y + MySP.Lfree * Sin(THETArad) * Cos(MySP.Angle * PI / 180)
             Call DrawPlan_Beam(g, MyBeam, Xo, Yo, MyG, DeepUnits, BraceUnits, NP1, NP2, perpAng, 0, False, 0, 0)
         End If
+        pnBL.Dispose() : pnFL.Dispose() : BrS.Dispose()
     End Sub
     Public Sub DrawPlan_Rect(ByRef g As Graphics, ByRef Width As Double, ByRef Height As Double, _
                            ByRef Xc As Double, ByRef Yc As Double, ByRef THETArad As Double, ByRef MyG As GraphSetting, _
