@@ -264,6 +264,10 @@ Partial Module MOD_Draw2DPlan
 
         Catch ex As Exception
         End Try
+        MyPen.Dispose()
+        StrFont.Dispose()
+        StrFont9.Dispose()
+        StrFont11.Dispose()
     End Sub
     '##########################################################################################
     Public Sub Draw_WallPerimeter(ByRef g As System.Drawing.Graphics, ByRef WP1 As WallPerimeter, ByRef MyW As Wall, _
@@ -376,6 +380,8 @@ Partial Module MOD_Draw2DPlan
             End If
 
         Next
+        MyBrush.Dispose()
+        MyPen.Dispose()
 
     End Sub
     Public Sub DrawPlan_WallSegment(ByRef g As System.Drawing.Graphics, ByRef WS As WallSegment, ByRef MyW As Wall, _
@@ -473,7 +479,7 @@ Partial Module MOD_Draw2DPlan
 
                     ' Soldier piles are respaced to fit the segment evenly. For example, LL = 10
                     ' and S = 3 give TempNO = 3 and SM = 3.333.
-                    SM = LL / TempNO
+                    SM = LL / Math.Max(TempNO, 1)
                     TEMPNOext = LL / SM
                 Case 1
                     ' Sheet walls get one pile fewer, because the first pile already sits one
@@ -535,12 +541,12 @@ Partial Module MOD_Draw2DPlan
                 ' under unit system 1 give 11 / 12 = 0.917.
                 X1 = X_START + InitOffset * System.Math.Cos(Y_off) + (MyW.Beam.D - MyW.Beam.tf) * SCL / SCLP
 
-                LagWidth = MyW.S - MyW.Beam.tw * 2 * SCL / SCLP
+                LagWidth = SM - MyW.Beam.tw * 2 * SCL / SCLP
                 For i = 0 To TempNO - 1
                     X1 = TempX1 + C_Off * Math.Sin(TempBeta) + (i * SM + Temp_Offset) * Math.Cos(TempBeta)
                     ' TempY1 is reused as the panel centre Y. The segment start is no longer
                     ' needed once Y_START is set.
-                    TempY1 = Y_START + InitOffset * System.Math.Sin(Y_off) + (MyW.S / 2 + i * MyW.S - MyW.Beam.tw * SCL / SCLP) * Math.Sin(TempBeta) + (MyW.Beam.D - MyW.Beam.tf) * SCL / SCLP * Math.Sin(TempBeta - Math.PI / 2)
+                    TempY1 = Y_START + InitOffset * System.Math.Sin(Y_off) + (SM / 2 + i * SM - MyW.Beam.tw * SCL / SCLP) * Math.Sin(TempBeta) + (MyW.Beam.D - MyW.Beam.tf) * SCL / SCLP * Math.Sin(TempBeta - Math.PI / 2)
 
 
                     ' Every listed position overwrites X1. Any other LagPosition keeps the value
@@ -548,23 +554,23 @@ Partial Module MOD_Draw2DPlan
                     Select Case MyW.LagPosition
                         Case BeamLaggingPosition.Behind
 
-                            X1 = X_START + InitOffset * System.Math.Cos(Y_off) - 0 * Math.Cos(TempBeta - Math.PI / 2) + (MyW.S / 2 + i * MyW.S) * Math.Cos(TempBeta)
+                            X1 = X_START + InitOffset * System.Math.Cos(Y_off) - 0 * Math.Cos(TempBeta - Math.PI / 2) + (SM / 2 + i * SM) * Math.Cos(TempBeta)
 
 
                         Case BeamLaggingPosition.Lagging_in_front_of_Beam
 
-                            X1 = X_START + InitOffset * System.Math.Cos(Y_off) + (Lag_T + MyW.Beam.tf * SCL / SCLP) * Math.Cos(TempBeta - Math.PI / 2) + (MyW.S / 2 + i * MyW.S) * Math.Cos(TempBeta)
+                            X1 = X_START + InitOffset * System.Math.Cos(Y_off) + (Lag_T + MyW.Beam.tf * SCL / SCLP) * Math.Cos(TempBeta - Math.PI / 2) + (SM / 2 + i * SM) * Math.Cos(TempBeta)
 
 
                         Case BeamLaggingPosition.Lagging_Skip
 
-                            X1 = X_START + InitOffset * System.Math.Cos(Y_off) + (Lag_T * 0.5 + 0.5 * (MyW.Beam.D - MyW.Beam.tf) * SCL / SCLP) * Math.Cos(TempBeta - Math.PI / 2) + (MyW.S / 2 + i * MyW.S) * Math.Cos(TempBeta)
+                            X1 = X_START + InitOffset * System.Math.Cos(Y_off) + (Lag_T * 0.5 + 0.5 * (MyW.Beam.D - MyW.Beam.tf) * SCL / SCLP) * Math.Cos(TempBeta - Math.PI / 2) + (SM / 2 + i * SM) * Math.Cos(TempBeta)
 
                         Case BeamLaggingPosition.Beam_in_front_of_Lag
-                            X1 = X_START + InitOffset * System.Math.Cos(Y_off) + (MyW.Beam.D - MyW.Beam.tf) * SCL / SCLP * Math.Cos(TempBeta - Math.PI / 2) + (MyW.S / 2 + i * MyW.S) * Math.Cos(TempBeta)
+                            X1 = X_START + InitOffset * System.Math.Cos(Y_off) + (MyW.Beam.D - MyW.Beam.tf) * SCL / SCLP * Math.Cos(TempBeta - Math.PI / 2) + (SM / 2 + i * SM) * Math.Cos(TempBeta)
 
                         Case BeamLaggingPosition.Lagging_Under_W_Shape
-                            X1 = X_START + InitOffset * System.Math.Cos(Y_off) + (Lag_T + MyW.Beam.D * SCL / SCLP) * Math.Cos(TempBeta - Math.PI / 2) + (MyW.S / 2 + i * MyW.S) * Math.Cos(TempBeta)
+                            X1 = X_START + InitOffset * System.Math.Cos(Y_off) + (Lag_T + MyW.Beam.D * SCL / SCLP) * Math.Cos(TempBeta - Math.PI / 2) + (SM / 2 + i * SM) * Math.Cos(TempBeta)
 
                     End Select
 
