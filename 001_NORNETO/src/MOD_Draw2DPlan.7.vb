@@ -165,6 +165,10 @@ Partial Module MOD_Draw2DPlan
         g.DrawPath(Pens.Black, BeamPath)
         g.DrawLine(Pn, X8(7), Y8(7), X8(6), Y8(6))
         g.DrawLine(Pn, X8(4), Y8(4), X8(5), Y8(5))
+        PE.Dispose()
+        Pn.Dispose()
+        SolidBrush1.Dispose()
+        BeamPath.Dispose()
 
     End Sub
     ''' <summary>
@@ -280,6 +284,10 @@ Partial Module MOD_Draw2DPlan
 
         g.FillPath(Brushes.LightGray, BeamPath)
         g.DrawPath(Pens.Black, BeamPath)
+        PE.Dispose()
+        Pn.Dispose()
+        SolidBrush1.Dispose()
+        BeamPath.Dispose()
 
     End Sub
 
@@ -376,7 +384,7 @@ Partial Module MOD_Draw2DPlan
                         If WSEC(M3Start).Auto_Angle = True Then
 
                             Try
-                                If DS(WP(P).DS_Index).Supports(MgS).Type = 0 Then
+                                If WS(I).WP_Index >= 0 AndAlso DS(WP(P).DS_Index).Supports(MgS).Type = 0 Then
                                     BETA = 90 - DS(WP(P).DS_Index).Supports(MgS).Angle
                                 End If
                             Catch ex As Exception
@@ -640,13 +648,13 @@ Goouut:
             ' offsets 1, 4, 7 and 10.
             If STR3D.GenMultiple And STR3D.UseWaleN1 And STR3D.UseWaleN2 Then
 
-                ' Assigning a Double to an Integer rounds to the nearest value, with ties to even,
-                ' so a quotient of 3.6 counts as 4. num1 is rebuilt from OFFset1 and OFFset2 on
+                ' Each quotient is rounded down before it is stored in the Integer num1, so a
+                ' quotient of 3.6 counts as 3. num1 is rebuilt from OFFset1 and OFFset2 on
                 ' every pass, not from OXX1, so it stays fixed. An S of zero gives an infinite
                 ' quotient whose conversion throws, and the Catch ends the sub after the first
                 ' strut.
-                num1 = (DLwale1 - STR3D.OFFset1) / STR3D.S
-                num1 = CInt(Math.Min(num1, (DLwale2 - STR3D.OFFset2) / STR3D.S))
+                num1 = CInt(Math.Floor((DLwale1 - STR3D.OFFset1) / STR3D.S))
+                num1 = CInt(Math.Min(num1, Math.Floor((DLwale2 - STR3D.OFFset2) / STR3D.S)))
                 num1 += 1
                 num2 += 1
 
