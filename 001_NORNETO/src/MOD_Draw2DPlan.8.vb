@@ -643,7 +643,7 @@ ESCI2:
                 XX(1) = XX(2) + Math.Cos(AngleZ * Math.PI / 180) * MySP.Lfix * Math.Cos(Ang)
                 YY(1) = YY(2) + Math.Cos(AngleZ * Math.PI / 180) * MySP.Lfix * Math.Sin(Ang)
             Else
-                If MySP.N1 = WS(MySP.WS_Index2).N1 Then
+                If MySP.N2 = WS(MySP.WS_Index2).N1 Then
                     I1 = WS(MySP.WS_Index2).N1
                     I2 = WS(MySP.WS_Index2).N2
                 Else
@@ -738,6 +738,9 @@ ESCI2:
         MyPen.Width = 2
         MyPen.Color = MyTB(I1).StrandColor
         g.DrawLine(MyPen, X2px, Y2px, X0px, Y0px)
+
+        MyPen.Dispose()
+        MyBrush.Dispose()
 
     End Sub
 
