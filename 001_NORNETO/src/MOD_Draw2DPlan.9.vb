@@ -128,7 +128,7 @@ Partial Module MOD_Draw2DPlan
 
                             bot1 = WS(MySP(i).WS_Index1).SP_Index
 
-                            If bot1 >= 0 And DS(top1).Supports(bot1).Type = 0 Then
+                            If bot1 >= 0 AndAlso DS(top1).Supports(bot1).Type = 0 Then
                                 XDIFF = DS(top1).Supports(bot1).S
                                 top2 = 0
                                 ' Assigning to an Integer rounds. Together with the check below,
@@ -159,7 +159,7 @@ Partial Module MOD_Draw2DPlan
 
                             Else
                                 ' Without a type-0 support, only index 0 is drawn.
-                                XDIFF = DS(top1).Supports(bot1).S
+                                If bot1 >= 0 Then XDIFF = DS(top1).Supports(bot1).S
                                 top2 = 0
                                 top1 = 0
                             End If
@@ -220,7 +220,7 @@ Partial Module MOD_Draw2DPlan
                                     bot1 = WS(Sind).SP_Index
 
 
-                                    If bot1 >= 0 And DS(top1).Supports(bot1).Type = 0 Then
+                                    If bot1 >= 0 AndAlso DS(top1).Supports(bot1).Type = 0 Then
                                         XDIFF = DS(top1).Supports(bot1).S
                                         top2 = 0
                                         top1 = LW1 / XDIFF
@@ -261,7 +261,7 @@ Partial Module MOD_Draw2DPlan
 
 
                                     Else
-                                        XDIFF = DS(top1).Supports(bot1).S
+                                        If bot1 >= 0 Then XDIFF = DS(top1).Supports(bot1).S
                                         top2 = 0
                                         top1 = 0
                                     End If
@@ -358,7 +358,7 @@ Partial Module MOD_Draw2DPlan
         top1 = WallPerimeters(top2).DS_Index
         bot1 = WaleSegments(MySP.WS_Index1).SP_Index
 
-        If bot1 >= 0 And DS(top1).Supports(bot1).Type = 0 Then
+        If bot1 >= 0 AndAlso DS(top1).Supports(bot1).Type = 0 Then
             XDIFF = DS(top1).Supports(bot1).S
         Else
             ' A spacing of 0 places every iOFF at Xoff1.
@@ -382,7 +382,7 @@ Partial Module MOD_Draw2DPlan
         top1 = WallPerimeters(top2).DS_Index
         bot1 = WaleSegments(MySP.WS_Index1).SP_Index
 
-        If bot1 >= 0 And DS(top1).Supports(bot1).Type = 0 Then
+        If bot1 >= 0 AndAlso DS(top1).Supports(bot1).Type = 0 Then
             ' Plan length is the length times cos(Z). For example, Z = 30 with Lfree = 10 gives
             ' 8.66.
             Z = DS(top1).Supports(bot1).Angle
@@ -438,6 +438,8 @@ Partial Module MOD_Draw2DPlan
         p.Width = 2
         p.Color = MyTB(TOP1).StrandColor
         g.DrawLine(p, ANG, SW, top2, bot1)
+        p.Dispose()
+        BR1.Dispose()
 
 
     End Sub
@@ -500,6 +502,9 @@ Partial Module MOD_Draw2DPlan
         Catch ex As Exception
 
         End Try
+        path.Dispose()
+        path2.Dispose()
+        B.Dispose()
 
 
     End Sub
