@@ -283,6 +283,7 @@ Partial Module MOD_Draw2DPlan
             Else
                 Dim MyHatchBrush As New System.Drawing.Drawing2D.HatchBrush(System.Drawing.Drawing2D.HatchStyle.DiagonalCross,
          Color.Blue, FcolorIn)
+                MyHatchBrush.Dispose()
                 PbrH.Color = Color.Blue
                 FcolorIn = Color.Blue
                 g.FillRectangle(PbrH, XCL, MyYo, MyWidth - X, Myheight)
@@ -591,13 +592,16 @@ Partial Module MOD_Draw2DPlan
                         XCR = MyXo + (PP(0) - MyG.Xmin) * MyG.ScaleX
                         YCR = MyYo + (MyG.Ymax - WW(0)) * MyG.ScaleY
                         path.AddLine(XCL, YCL, XCR, YCR)
-                        g.FillPath(Pbr, path)
+                        g.FillPath(PbrH, path)
                     End If
 
                 End If
             End If
         End If
 
+        path.Dispose()
+        PbrH.Dispose()
+        Pbr.Dispose()
     End Sub
 
 
