@@ -224,7 +224,12 @@ Module MOD_Footings
             End Try
 
 
+            NewPath.Dispose()
         End If
+        MyPen.Dispose()
+        MyFont.Dispose()
+        MyBrush.Dispose()
+        MyBrush2.Dispose()
     End Sub
     ''' <summary>
     ''' Same section drawing, with scales supplied by the caller, a fixed 4 px column and optional
@@ -306,7 +311,12 @@ Module MOD_Footings
                 End Try
             End If
 
+            NewPath.Dispose()
         End If
+        MyPen.Dispose()
+        MyFont.Dispose()
+        MyBrush.Dispose()
+        MyBrush2.Dispose()
     End Sub
     ''' <summary>
     ''' Adds the horizontal pressure of every footing active at stage MyN to the wall nodes, each
@@ -459,10 +469,11 @@ Module MOD_Footings
                     Q1 += yy(J)
                 Next J
                 qx1(i) = Q1 / (N + 1)
-                ' When the Poisson ratio changes at the node, the J-side average replaces the
-                ' I-side one and is used for both ends.
+                qx2(i) = qx1(i)
+                ' When the Poisson ratio changes at the node, the J-side average is taken
+                ' separately and used for the J end.
                 If Not MyW.nPoissonI(i) = MyW.nPoissonJ(i) Then
-                    qx1(i) = 0.0#
+                    qx2(i) = 0.0#
                     Q2 = 0.0#
                     For J = 0 To N
                         Footing_Sx(F, MyN, ST, MyW.X, xx(J), MyW.EL(i), yy(J), S_Sign, MyW, MyW.nPoissonJ(i), THETArad, MyLF, WarningMindlin)
@@ -476,9 +487,8 @@ Module MOD_Footings
                         End If
                         Q2 += yy(J)
                     Next J
-                    qx1(i) = Q2 / (N + 1)
+                    qx2(i) = Q2 / (N + 1)
                 End If
-                qx2(i) = qx1(i)
             Next
             ' In averaged mode both end values of the last node are zeroed, while the first node
             ' keeps its value.
@@ -548,10 +558,10 @@ Module MOD_Footings
                 End If
             End If
             If Not F.TreatAsPointLoad(MyN) Then
-                ' When F.THETA equals THETArad the footing is integrated cell by cell. Any other
-                ' value uses the closed-form rectangle solution, which works on the unrotated
-                ' outline.
-                If F.THETA - THETArad <> 0 Then
+                ' When F.THETA, turned into radians, equals THETArad the footing is integrated cell
+                ' by cell. Any other value uses the closed-form rectangle solution, which works on
+                ' the unrotated outline.
+                If F.THETA * PI / 180.0# - THETArad <> 0 Then
                     If F.IsSurface Then
                         Try
                             tempX = qX_Footing_Rect_AtXYZ(F, MyN, X, Y, Z)
@@ -744,10 +754,10 @@ Finalize:
             Dim Rj As Double
             Rj = Sqrt(r ^ 2 + h1 ^ 2)
 
-            ' Both terms carry the factor 1 / (1 - 2v). With v = 0.5 this divides by zero and
+            ' Both terms carry the factor 1 / (1 - v). With v = 1 this divides by zero and
             ' yields infinity or NaN rather than an exception.
-            S_zz = -(Py / (8 * PI * (1 - 2 * v))) * ((((1 - 2 * v) * (h - h2)) / (Rj ^ 3)) - ((3 * a ^ 2 * (h - h2)) / (Rj ^ 5)) + (((1 + 2 * v) * ((3 * (h - h2)) - (4 * v * (h + h2)))) / (RI ^ 3)) - (((3 * (3 - (4 * v)) * (a ^ 2) * (h - h2)) - (6 * h2 * (h + h2) * (((1 - (2 * v)) * h) - (2 * v * h2)))) / (RI ^ 5)) - ((30 * h2 * a ^ 2 * h * (h + h2)) / (RI ^ 7)) - ((4 * (1 - v) * (1 - (2 * v))) / (RI * (RI + h + h2)) * (1 - ((a ^ 2) / (RI * (RI + h + h2))) - (a ^ 2) / (RI ^ 2))))
-            S_xz = -(Py / (8 * PI * (1 - 2 * v))) * ((((1 - 2 * v) * (h - h2)) / (Rj ^ 3)) - ((3 * b ^ 2 * (h - h2)) / (Rj ^ 5)) + (((1 + 2 * v) * ((3 * (h - h2)) - (4 * v * (h + h2)))) / (RI ^ 3)) - (((3 * (3 - (4 * v)) * (b ^ 2) * (h - h2)) - (6 * h2 * (h + h2) * (((1 - (2 * v)) * h) - (2 * v * h2)))) / (RI ^ 5)) - ((30 * h2 * b ^ 2 * h * (h + h2)) / (RI ^ 7)) - ((4 * (1 - v) * (1 - (2 * v))) / (RI * (RI + h + h2)) * (1 - ((b ^ 2) / (RI * (RI + h + h2))) - (b ^ 2) / (RI ^ 2))))
+            S_zz = -(Py / (8 * PI * (1 - v))) * ((((1 - 2 * v) * (h - h2)) / (Rj ^ 3)) - ((3 * a ^ 2 * (h - h2)) / (Rj ^ 5)) + (((1 + 2 * v) * ((3 * (h - h2)) - (4 * v * (h + h2)))) / (RI ^ 3)) - (((3 * (3 - (4 * v)) * (a ^ 2) * (h - h2)) - (6 * h2 * (h + h2) * (((1 - (2 * v)) * h) - (2 * v * h2)))) / (RI ^ 5)) - ((30 * h2 * a ^ 2 * h * (h + h2)) / (RI ^ 7)) - ((4 * (1 - v) * (1 - (2 * v))) / (RI * (RI + h + h2)) * (1 - ((a ^ 2) / (RI * (RI + h + h2))) - (a ^ 2) / (RI ^ 2))))
+            S_xz = -(Py / (8 * PI * (1 - v))) * ((((1 - 2 * v) * (h - h2)) / (Rj ^ 3)) - ((3 * b ^ 2 * (h - h2)) / (Rj ^ 5)) + (((1 + 2 * v) * ((3 * (h - h2)) - (4 * v * (h + h2)))) / (RI ^ 3)) - (((3 * (3 - (4 * v)) * (b ^ 2) * (h - h2)) - (6 * h2 * (h + h2) * (((1 - (2 * v)) * h) - (2 * v * h2)))) / (RI ^ 5)) - ((30 * h2 * b ^ 2 * h * (h + h2)) / (RI ^ 7)) - ((4 * (1 - v) * (1 - (2 * v))) / (RI * (RI + h + h2)) * (1 - ((b ^ 2) / (RI * (RI + h + h2))) - (b ^ 2) / (RI ^ 2))))
 
             'get vertical and horizontal forces
             AV = S_zz
@@ -791,7 +801,7 @@ Finalize:
             Dim Ri_p As Double
             Ri_p = Sqrt(r ^ 2 + (h + h2) ^ 2)
 
-            S_zz = -(Py / (8 * PI * (1 - v))) * (-(1 - (2 * v)) * (h - h2) / (RJ ^ 3) + (((1 - (2 * v)) * (h - h2)) / (Ri_p ^ 2)) - (3 * ((h - h2) ^ 3) / (RJ ^ 5)) - (((3 * (3 - (4 * v)) * h * (h + h2) ^ 2) - (3 * h2 * (h + h2) * ((5 * h) - h2))) / (Ri_p ^ 5)) - ((30 * h2 * h * (h + h2) ^ 3) / (Ri_p ^ 7)))
+            S_zz = -(Py / (8 * PI * (1 - v))) * (-(1 - (2 * v)) * (h - h2) / (RJ ^ 3) + (((1 - (2 * v)) * (h - h2)) / (Ri_p ^ 3)) - (3 * ((h - h2) ^ 3) / (RJ ^ 5)) - (((3 * (3 - (4 * v)) * h * (h + h2) ^ 2) - (3 * h2 * (h + h2) * ((5 * h) - h2))) / (Ri_p ^ 5)) - ((30 * h2 * h * (h + h2) ^ 3) / (Ri_p ^ 7)))
 
             'get vertical and horizontal forces
             AV = S_zz
@@ -1034,7 +1044,7 @@ Finalize:
                         End If
                     End If
                     If FT(i).x >= uz21 And FT(i).x <= uz22 Then
-                        If FT(i).z(MyN) > DS.MyWall(0).Top - DS.MyWall(0).L Then
+                        If FT(i).z(MyN) > DS.MyWall(1).Top - DS.MyWall(1).L Then
                             Continue For
                         End If
                     End If
@@ -1282,7 +1292,7 @@ Finalize:
 
             Select Case MyCase
                 Case 0
-                    ux = 1.0# - B / L
+                    ux = 1.0# - 0.4 * B / L
                 Case 1
                     If FR < 10 Then
                         ux = 1.0#
@@ -1526,8 +1536,8 @@ Finalize:
                     If InterX <= T2 Then GoTo COMPLETEBLOCK
                     If InterX > T2 And InterX <= T1 Then
                         Dim M1 As Double, M2 As Double
-                        M1 = Min(T1, x2)
-                        M2 = Max(InterX, T2)
+                        M1 = Min(InterX, x2)
+                        M2 = Max(T2, x1)
                         ux = P1 * A1 * (M1 - M2) / (Min(T1, x2) - Max(T2, x1))
                         GoTo COMPLETEBLOCK
                     End If
@@ -2061,6 +2071,7 @@ COMPLETEBLOCK:
     Public Sub CopyFooting_to_Footing(ByRef F1 As Footing, ByRef F2 As Footing)
         Dim N As Integer
         N = F1.IsActive.GetUpperBound(0)
+        F2 = F1
         ReDim F2.IsActive(N)
         ReDim F2.z(N)
         ReDim F2.Mx(N)
@@ -2071,7 +2082,6 @@ COMPLETEBLOCK:
         ReDim F2.TreatAsPointLoad(N)
         ReDim F2.AverageLoad(N)
 
-        F2 = F1
         Dim i As Integer
 
         For i = 0 To N
@@ -2145,7 +2155,7 @@ COMPLETEBLOCK:
         ReDim Preserve F2.TreatAsPointLoad(J)
         ReDim Preserve F2.AverageLoad(J)
         For i = J To n + 1 Step -1
-            CopyStageForFooting(F2, n, n - 1, ST, MyW)
+            CopyStageForFooting(F2, i - 1, i, ST, MyW)
         Next
 
     End Sub
@@ -2402,8 +2412,8 @@ COMPLETEBLOCK:
         MyY = CType(MyY + 15, Single)
         MyFont = New Font("Arial", 10, FontStyle.Regular)
         Dim ss4 As String
-        ss4 = "x= " & Math.Round(MyF.x, 3) & my_unitl & ", y= " & Math.Round(MyF.y) & my_unitl
-        ss4 &= ", Widths Bx= " & Math.Round(MyF.Bx, 3) & my_unitl & " By= " & Math.Round(MyF.By) & my_unitl & ", Thick T= " & Math.Round(MyF.T, 3) & my_unitl
+        ss4 = "x= " & Math.Round(MyF.x, 3) & my_unitl & ", y= " & Math.Round(MyF.y, 3) & my_unitl
+        ss4 &= ", Widths Bx= " & Math.Round(MyF.Bx, 3) & my_unitl & " By= " & Math.Round(MyF.By, 3) & my_unitl & ", Thick T= " & Math.Round(MyF.T, 3) & my_unitl
         ss4 &= ", Col. L= " & Math.Round(MyF.L, 3) & my_unitl & vbNewLine
         ss4 &= "Descretization Parameters: Dx= " & Math.Round(MyF.Dx, 3) & my_unitl & ", Dy= " & Math.Round(MyF.Dy, 3) & my_unitl & ", Dyw= " & Math.Round(MyF.Dyw, 3) & my_unitl & ", nMin= " & MyF.nMin
 
