@@ -489,7 +489,7 @@ PROCEED:
                     Next nST
                     Continue For
 PROCEED:
-                    nP = DS.WallElements(Windex).WallProperty(DS.WallElements(Windex).iST_STRmaxM)
+                    nP = DS.WallElements(Windex).WallProperty(DS.WallElements(Windex).iST_STRmaxV)
                     S = WallSections(nP).S
                     R.Vcap.CheckResult(R.Vcap, 0.0, DS.WallElements(Windex).VcapCritL / S, DS_Index, DS.WallElements(Windex).WallIndex, DS.WallElements(Windex).i_STRmaxV, False, DS.WallElements(Windex).iST_STRmaxV, DS.WallElements(Windex).iST_STRmaxV, True)
                     R.Vcap.CheckResult(R.Vcap, 0.0, DS.WallElements(Windex).VcapCritR / S, DS_Index, DS.WallElements(Windex).WallIndex, DS.WallElements(Windex).i_STRmaxV, False, DS.WallElements(Windex).iST_STRmaxV, DS.WallElements(Windex).iST_STRmaxV, True)
@@ -796,7 +796,7 @@ PROCEED:
                     MyPresent = False
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
-                        If DS.Stages(nSP).IsCalculated Then
+                        If DS.Stages(nST).IsCalculated Then
                             If DS.Supports(nSP).IsActive(nST) Then
                                 MyPresent = True
                                 GoTo PROCEED
@@ -827,7 +827,7 @@ skipnSP:
                     MyPresent = False
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
-                        If DS.Stages(nSP).IsCalculated Then
+                        If DS.Stages(nST).IsCalculated Then
                             If DS.Supports(nSP).IsActive(nST) Then
                                 MyPresent = True
                                 GoTo PROCEED
@@ -858,9 +858,9 @@ skipnSP:
                     MyPresent = False
                     'Add this check to avoid going beyond defined stages for current DS
                     If DS.Supports(nSP).Type >= 4 Then GoTo skipnSP
-                    If Not DS.Stages(nSP).IsCalculated Then GoTo skipnSP
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
+                        If Not DS.Stages(nST).IsCalculated Then GoTo skipnSP
                         If DS.Supports(nSP).IsActive(nST) Then
                             MyPresent = True
                             GoTo PROCEED
@@ -899,7 +899,7 @@ PROCEED:
                     'Add this check to avoid going beyond defined stages for current DS
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
-                        If DS.Stages(nSP).IsCalculated Then
+                        If DS.Stages(nST).IsCalculated Then
                             If DS.Supports(nSP).IsActive(nST) Then
                                 MyPresent = True
                                 GoTo PROCEED2
@@ -930,7 +930,7 @@ skipnSP2:
                     If DS.Supports(nSP).Type >= 4 Then GoTo skipnSP
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
-                        If DS.Stages(nSP).IsCalculated Then
+                        If DS.Stages(nST).IsCalculated Then
                             If DS.Supports(nSP).IsActive(nST) Then
                                 MyPresent = True
                                 GoTo PROCEED
@@ -962,7 +962,7 @@ skipnSP:
                     MyPresent = False
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
-                        If DS.Stages(nSP).IsCalculated Then
+                        If DS.Stages(nST).IsCalculated Then
                             If DS.Supports(nSP).IsActive(nST) Then
                                 MyPresent = True
                                 GoTo PROCEED
@@ -995,7 +995,7 @@ PROCEED:
                     MyPresent = False
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
-                        If DS.Stages(nSP).IsCalculated Then
+                        If DS.Stages(nST).IsCalculated Then
                             If DS.Supports(nSP).IsActive(nST) Then
                                 MyPresent = True
                                 GoTo PROCEED
@@ -1024,9 +1024,9 @@ PROCEED:
                     R.ISupportCHK(nSP).Type = 1
                     MyPresent = False
                     If DS.Supports(nSP).Type >= 4 Then GoTo skipnSP
-                    If Not DS.Stages(nSP).IsCalculated Then GoTo skipnSP
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
+                        If Not DS.Stages(nST).IsCalculated Then GoTo skipnSP
                         If DS.Supports(nSP).IsActive(nST) Then
                             MyPresent = True
                             GoTo PROCEED
@@ -1063,7 +1063,7 @@ PROCEED:
                     'Add this check to avoid going beyond defined stages for current DS
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
-                        If DS.Stages(nSP).IsCalculated Then
+                        If DS.Stages(nST).IsCalculated Then
                             If DS.Supports(nSP).IsActive(nST) Then
                                 MyPresent = True
                                 GoTo PROCEED2
@@ -1092,7 +1092,7 @@ skipnSP2:
                     If DS.Supports(nSP).Type >= 4 Then GoTo skipnSP
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
-                        If DS.Stages(nSP).IsCalculated Then
+                        If DS.Stages(nST).IsCalculated Then
                             If DS.Supports(nSP).IsActive(nST) Then
                                 MyPresent = True
                                 GoTo PROCEED
@@ -1152,8 +1152,8 @@ PROCEED:
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
                         ' Nail results count only where slope stability was calculated.
-                        If DS.Stages(nSP).IsCalculated Then
-                            If DS.Stages(nSP).SlopeStabIsCalculated Then
+                        If DS.Stages(nST).IsCalculated Then
+                            If DS.Stages(nST).SlopeStabIsCalculated Then
                                 If DS.SoilNails(nSP).IsActive(nST) Then
                                     MyPresent = True
                                     GoTo PROCEED
@@ -1184,9 +1184,9 @@ skipnSP:
                 SPNmaxIMAX = DS.SoilNails.GetUpperBound(0)
                 For nSP = 0 To SPNmaxIMAX
                     MyPresent = False
-                    If Not DS.Stages(nSP).IsCalculated Then GoTo skipnSP
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
+                        If Not DS.Stages(nST).IsCalculated Then GoTo skipnSP
                         If DS.SoilNails(nSP).IsActive(nST) Then
                             MyPresent = True
                             GoTo PROCEED
@@ -1211,8 +1211,8 @@ PROCEED:
                     MyPresent = False
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
-                        If DS.Stages(nSP).IsCalculated Then
-                            If DS.Stages(nSP).SlopeStabIsCalculated Then
+                        If DS.Stages(nST).IsCalculated Then
+                            If DS.Stages(nST).SlopeStabIsCalculated Then
                                 If DS.SoilNails(nSP).IsActive(nST) Then
                                     MyPresent = True
                                     GoTo PROCEED
@@ -1243,8 +1243,8 @@ skipnSP:
                     MyPresent = False
                     STNmaxIMAX = DS.Stages.GetUpperBound(0)
                     For nST = 0 To STNmaxIMAX
-                        If DS.Stages(nSP).IsCalculated Then
-                            If DS.Stages(nSP).SlopeStabIsCalculated Then
+                        If DS.Stages(nST).IsCalculated Then
+                            If DS.Stages(nST).SlopeStabIsCalculated Then
                                 If DS.SoilNails(nSP).IsActive(nST) Then
                                     MyPresent = True
                                     GoTo PROCEED
@@ -3148,14 +3148,17 @@ COLORONLY:
             MinVal = 0.0
 
             DSindexABS = -1
+            STindexABS = -1
             WindexABS = -1
             IndexABS = -1
 
             DSindexMAX = -1
+            STindexMAX = -1
             WindexMAX = -1
             IndexMAX = -1
 
             DSindexMIN = -1
+            STindexMIN = -1
             WindexMIN = -1
             IndexMIN = -1
 
