@@ -15,6 +15,7 @@ Partial Module MOD_ImportParatie
                 INP = " "
                 tempIN = (AO(ix)).ToString + vbCrLf
                 '==========================================================
+                Try
                 p = WINPARA_RET_slabPARAM(tempIN, INP)
                 Select Case INP
                     Case "Id"
@@ -22,14 +23,15 @@ Partial Module MOD_ImportParatie
                         WR.ename = p
                     Case "Elevation"
                         WR.Z = p
+                        WR.Z = Math.Round(WR.Z * ConvL, 3)
                         ' This is the start of the token after the value: key, space, value,
                         ' space. "Elevation -3.5 ..." gives 9 + 4 + 2 = 15. It relies on p being
                         ' the untrimmed value.
                         IP1 = INP.Length + p.Length + 2
                         ix2 = tempIN.IndexOf(" ", IP1)
                         tempOUT = tempIN.Substring(IP1, ix2 - IP1)
-                        ' A missing or non-integer token throws, and the Catch then skips all
-                        ' remaining lines of this record. Fields read so far keep their values.
+                        ' A missing or non-integer token throws, and the Catch then skips the
+                        ' rest of this line. Other lines are still read.
                         tix1 = tempOUT
                         IP1 = IP1 + tempOUT.Length + 1
                         ix2 = tempIN.IndexOf(" ", IP1)
@@ -38,7 +40,6 @@ Partial Module MOD_ImportParatie
                         ix2 = tempIN.IndexOf(" ", IP1)
                         tempOUT = tempIN.Substring(IP1, ix2 - IP1)
                         tix2 = tempOUT
-                        WR.Z = Math.Round(WR.Z * ConvL, 3)
                     Case "OnlyCompression"
 
                     Case "InitForce"
@@ -68,6 +69,8 @@ Partial Module MOD_ImportParatie
                         WR.area = WR.area
 
                 End Select
+                Catch ex As Exception
+                End Try
 
             Next
 
@@ -229,11 +232,12 @@ Partial Module MOD_ImportParatie
                 .Fy = 60
 
             End If
-            ' With no name match above, K stays 1 and Actual_NconcMat stays 0, so MCONC(0)
-            ' receives this Fc.
-            MCONC(Actual_NconcMat).Fc = .Fc
-            MCONC(Actual_NconcMat).g = 0
-            MCONC(Actual_NconcMat).FcTP = 10
+            ' With no name match above, K stays 1 and no concrete material receives this Fc.
+            If mycoord <= MAT_NAME.GetUpperBound(0) Then
+                MCONC(Actual_NconcMat).Fc = .Fc
+                MCONC(Actual_NconcMat).g = 0
+                MCONC(Actual_NconcMat).FcTP = 10
+            End If
 
 
             .IsRect = True
@@ -264,7 +268,7 @@ Partial Module MOD_ImportParatie
 
             .RBot(0).D = 1
             .RBot(0).Name = "D10"
-            .RBot(0).Ast = 1
+            .RBot(0).Ast = (0.7853981633974483)
             .RTop(0).Name = "D10"
             .RTop(0).D = 1
             ' This is π/4, the area of a bar of diameter 1.
@@ -277,7 +281,7 @@ Partial Module MOD_ImportParatie
             .Sh = 5
             .Sv = 5
 
-            ' With 8 bars, AsBot = 8 and AsTop = 8 × 0.785 = 6.28.
+            ' With 8 bars, AsBot = AsTop = 8 × 0.785 = 6.28.
             .AsBot(0) = .RBot(0).Ast * .NRbot(0)
             .AsTop(0) = .RTop(0).Ast * .NRtop(0)
 
@@ -337,6 +341,7 @@ Partial Module MOD_ImportParatie
                 INP = " "
                 tempIN = (AO(ix)).ToString + vbCrLf
                 '==========================================================
+                Try
                 p = WINPARA_RET_slabLOAD(tempIN, INP)
                 Select Case INP
                     Case "IdxLC"
@@ -346,6 +351,8 @@ Partial Module MOD_ImportParatie
                         WR.SlabID = p
                     Case "Value"
                         WR.Value = p
+                        ' Rounded to 4 places after conversion, while elevations are rounded to 3.
+                        WR.Value = Math.Round(WR.Value * ConvF / ConvL ^ 2, 4)
                         IP1 = INP.Length + p.Length + 2
                         ix2 = tempIN.IndexOf(" ", IP1)
                         tempOUT = tempIN.Substring(IP1, ix2 - IP1)
@@ -357,13 +364,13 @@ Partial Module MOD_ImportParatie
                         ix2 = tempIN.IndexOf(" ", IP1)
                         tempOUT = tempIN.Substring(IP1, ix2 - IP1)
                         tix2 = tempOUT
-                        ' Rounded to 4 places after conversion, while elevations are rounded to 3.
-                        WR.Value = Math.Round(WR.Value * ConvF / ConvL ^ 2, 4)
                     Case "LCActiveFromStep"
                         WR.LCActiveFromStep = p
                     Case "LCActiveToStep"
                         WR.LCActiveToStep = p
                 End Select
+                Catch ex As Exception
+                End Try
 
             Next
 
@@ -426,6 +433,7 @@ Partial Module MOD_ImportParatie
                 tempIN = (AO(ix)).ToString + vbCrLf
                 INP = " "
                 '==========================================================
+                Try
                 p = WINPARA_RET_celaPARAM(tempIN, INP)
                 Select Case INP
 
@@ -434,6 +442,7 @@ Partial Module MOD_ImportParatie
                         WR.ename = p
                     Case "Elevation"
                         WR.z = p
+                        WR.z = Math.Round(WR.z * ConvL, 3)
                         IP1 = INP.Length + p.Length + 2
                         ix2 = tempIN.IndexOf(" ", IP1)
                         tempOUT = tempIN.Substring(IP1, ix2 - IP1)
@@ -444,7 +453,6 @@ Partial Module MOD_ImportParatie
                         IP1 = IP1 + tempOUT.Length + 1
                         ix2 = tempIN.IndexOf(" ", IP1)
                         tempOUT = tempIN.Substring(IP1, ix2 - IP1)
-                        WR.z = Math.Round(WR.z * ConvL, 3)
                     Case "Rigidity"
                         kr = p
                     Case "TranslationSpring"
@@ -459,6 +467,8 @@ Partial Module MOD_ImportParatie
                         WR.STEP2 = p
 
                 End Select
+                Catch ex As Exception
+                End Try
             Next
 
 
