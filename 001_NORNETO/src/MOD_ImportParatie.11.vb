@@ -7,8 +7,7 @@ Partial Module MOD_ImportParatie
 #Region "Import ELPL"
     ''' <summary>
     ''' Fills WR from one block of "Key value" lines in AO. Lengths are scaled by ConVL and forces
-    ''' by ConvF/ConVL. Any exception ends the parse silently, so later lines are not read and
-    ''' WR.Windex is not set.
+    ''' by ConvF/ConVL. A line that fails to parse is skipped, and the later lines are still read.
     ''' </summary>
     Public Sub WINPARA_SetELPL(ByRef AO As Object, ByRef WR As PARATIE_ELPL, ByRef W_INDEX As Integer, ByVal nST As Integer, ByVal MyUnitSystem As Integer, ByVal ConVL As Double, ByVal ConvF As Double)
 
@@ -40,6 +39,7 @@ Partial Module MOD_ImportParatie
                 ' The appended line break lets the extractor find the end of a value that has no
                 ' trailing space.
                 T += vbCrLf
+                Try
                 VALUE = WINPARA_RET_elplPARAM(T, CHK)
                 Select Case CHK
                     Case "Id"
@@ -47,9 +47,12 @@ Partial Module MOD_ImportParatie
                         WR.ename = VALUE
                     Case "Elevation"
                         WR.z = VALUE
+                        ' Converted once, before the extra tokens are read, and rounded to 3
+                        ' decimals.
+                        WR.z = Math.Round(WR.z * ConVL, 3)
                         ' Skips "Key value " (key, space, value, space) to reach the tokens that
                         ' follow. Each token must end in a space, otherwise Substring throws and
-                        ' the rest of the block is skipped.
+                        ' the rest of this line is skipped.
                         idx = CHK.Length + VALUE.Length + 2
                         idx2 = T.IndexOf(" ", idx)
                         tmpSTR = T.Substring(idx, idx2 - idx)
@@ -63,9 +66,6 @@ Partial Module MOD_ImportParatie
                         idx2 = T.IndexOf(" ", idx)
                         tmpSTR = T.Substring(idx, idx2 - idx)
                         CDcnt = CInt(tmpSTR)
-                        ' Converted once, after the extra tokens are read, and rounded to 3
-                        ' decimals.
-                        WR.z = Math.Round(WR.z * ConVL, 3)
                     Case "Angle" : WR.alpha = VALUE
                     ' The rigidity multiplier replaces any earlier kt and kr, which are zeroed.
                     Case "RigidityMultiplier" : WR.a_L = VALUE : WR.kt = 0.0 : WR.kr = 0.0
@@ -78,6 +78,8 @@ Partial Module MOD_ImportParatie
                     Case "MinForce" : WR.Pminus = VALUE : WR.Pminus *= (ConvF / ConVL)
                     Case "MaxForce" : WR.Pplus = VALUE : WR.Pplus *= (ConvF / ConVL)
                 End Select
+                Catch ex As Exception
+                End Try
 
             Next
             WR.Windex = W_INDEX
@@ -237,6 +239,7 @@ Partial Module MOD_ImportParatie
                 CHK = " "
                 T = AO(i).ToString
                 T += vbCrLf
+                Try
                 VALUE = WINPARA_RET_stripPARAM(T, CHK)
                 Select Case CHK
 
@@ -245,8 +248,9 @@ Partial Module MOD_ImportParatie
                     Case "Distance"
                         VALUE = VALUE.Trim(Chr(34))
                         LBm = VALUE
+                        LBm *= ConvL
                         ' Same token layout as the support elevation line; a token without a
-                        ' trailing space aborts the import.
+                        ' trailing space skips the rest of this line.
                         idx = CHK.Length + VALUE.Length + 2
                         idx2 = T.IndexOf(" ", idx)
                         tmpSTR = T.Substring(idx, idx2 - idx)
@@ -258,7 +262,6 @@ Partial Module MOD_ImportParatie
                         idx2 = T.IndexOf(" ", idx)
                         tmpSTR = T.Substring(idx, idx2 - idx)
                         idxf2 = CInt(tmpSTR)
-                        LBm *= ConvL
                     Case "Width" : LB = VALUE : LB *= ConvL
                         ' X(0) is always the lower x. Side -1 measures back from Xw; side +1
                         ' measures from the first right-surface point of stage 0, of the left or
@@ -308,9 +311,10 @@ Partial Module MOD_ImportParatie
                             End If
                         Next
                 End Select
+                Catch ex As Exception
+                End Try
             Next
-            ' Reached only if no line threw; otherwise pressure and activity stay unset. qX is
-            ' left at zero.
+            ' qX is left at zero.
             For k1 = 0 To nST
                 PR.qZ(0, k1) = PB
                 PR.qZ(1, k1) = PB
@@ -421,6 +425,8 @@ Partial Module MOD_ImportParatie
             ' added.
             Dim DIMM As Integer = -1
             Dim IDX1 As Integer = FUNLOAD.P.GetUpperBound(0) - 1
+            ' A depth without its pressure forms no segment.
+            ekst1 = Math.Min(ekst1, ekst2)
             ' At least two depths are needed to form a segment; n depths give n-1 surcharges.
             If ekst1 > 0 Then
                 Try
