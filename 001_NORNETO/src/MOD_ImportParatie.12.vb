@@ -43,6 +43,7 @@ Partial Module MOD_ImportParatie
                 INP = " "
                 ' The CRLF gives the last value a terminator when no space follows it.
                 tempIN = AO(i).ToString & vbCrLf
+                Try
                 OUT = WINPARA_RET_extloadPARAM(tempIN, INP)
 
 
@@ -58,10 +59,11 @@ Partial Module MOD_ImportParatie
 
                     Case "Elevation"
                         EL = CDbl(OUT)
+                        EL = EL * ConvL
                         ' The offset skips the key, the value and two separating spaces, so it
                         ' lands on the next token. For example, "Elevation 3.5 7 x 2 " gives 9 + 3
                         ' + 2 = 14, the start of "7". Each of the following three tokens must end
-                        ' with a space, or Substring throws and the whole load is dropped.
+                        ' with a space, or Substring throws and the rest of this line is skipped.
                         ZI = INP.Length + OUT.Length + 2
                         K = tempIN.IndexOf(" ", ZI)
                         strELEV = tempIN.Substring(ZI, K - ZI)
@@ -74,7 +76,6 @@ Partial Module MOD_ImportParatie
                         K = tempIN.IndexOf(" ", ZI)
                         strELEV = tempIN.Substring(ZI, K - ZI)
                         j1 = CInt(strELEV)
-                        EL = EL * ConvL
 
                     Case "Value"
                         tempValue = CDbl(OUT)
@@ -118,6 +119,8 @@ Partial Module MOD_ImportParatie
                         LCActiveTostep = Min(LCActiveTostep, nST)
 
                 End Select
+                Catch ex As Exception
+                End Try
             Next
 
             ' All lines are read before anything is built, so key order in AO does not matter.
