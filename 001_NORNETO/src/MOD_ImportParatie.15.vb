@@ -15,9 +15,9 @@ Partial Module MOD_ImportParatie
         Dim NewName As String
         Dim MyNum As Double
         Dim IDX_SL As Integer
-        ' ConvFS scales unit weights (VAR 0, 1 and 2). It starts as the plain force factor and is
+        ' ConvFS scales unit weights (VAR 0, 1 and 2). It starts as force over length cubed and is
         ' multiplied by 1000 when MyU = 1.
-        Dim ConvFS As Double = ConvF
+        Dim ConvFS As Double = ConvF / (ConvL ^ 3.0)
         ' ConvFS2 is force over length squared and is used for Young modulus and Winkler values.
         ' It is never multiplied by 1000. For example, ConvF = 2 and ConvL = 0.5 give 2 / 0.25 =
         ' 8.
@@ -107,6 +107,9 @@ Partial Module MOD_ImportParatie
                                         SC(j).VAR = 12
                                     Case "0"
                                         SC(j).VAR = 11
+                                    Case Else
+                                        j -= 1
+                                        ReDim Preserve SC(j)
                                 End Select
                             Else 'They have different behaviour
                                 ' The uphill record is always appended before the downhill record.
@@ -129,6 +132,9 @@ Partial Module MOD_ImportParatie
                                         SC(j).VAR = 12
                                     Case "0"
                                         SC(j).VAR = 11
+                                    Case Else
+                                        j -= 1
+                                        ReDim Preserve SC(j)
                                 End Select
                                 j += 1
                                 ReDim Preserve SC(j)
@@ -145,6 +151,9 @@ Partial Module MOD_ImportParatie
                                         SC(j).VAR = 12
                                     Case "0"
                                         SC(j).VAR = 11
+                                    Case Else
+                                        j -= 1
+                                        ReDim Preserve SC(j)
                                 End Select
                             End If
                         ElseIf (WC(i).nUH_Behaviour <> "") And (WC(i).nDH_Behaviour = "") Then
@@ -163,6 +172,9 @@ Partial Module MOD_ImportParatie
                                     SC(j).VAR = 12
                                 Case "0"
                                     SC(j).VAR = 11
+                                Case Else
+                                    j -= 1
+                                    ReDim Preserve SC(j)
                             End Select
                         ElseIf (WC(i).nUH_Behaviour = "") And (WC(i).nDH_Behaviour <> "") Then
                             j += 1
@@ -180,6 +192,9 @@ Partial Module MOD_ImportParatie
                                     SC(j).VAR = 12
                                 Case "0"
                                     SC(j).VAR = 11
+                                Case Else
+                                    j -= 1
+                                    ReDim Preserve SC(j)
                             End Select
                         End If
                     Catch
@@ -223,8 +238,8 @@ Partial Module MOD_ImportParatie
                             ' outer handler and stops the rest of the import.
                             MyNum = CDbl(WC(i).GammaD)
                         End Try
-                        ' If WINPARA_GetVAL returns 18, with ConvF = 1 and MyU = 1, the stored
-                        ' value is 18 × 1000 = 18000.
+                        ' If WINPARA_GetVAL returns 18, with ConvF = 1, ConvL = 1 and MyU = 1, the
+                        ' stored value is 18 × 1000 = 18000.
                         MyNum = MyNum * ConvFS
                         SC(j).VAL = MyNum
                         SC(j).TYPE = 0
@@ -998,11 +1013,10 @@ Partial Module MOD_ImportParatie
         Catch ex As Exception
             ' The inner Try keeps a failure while reporting the error from escaping the method.
             Try
-                ' Reading SC(j) throws when j = -1 or SC is Nothing. That skips the message box,
-                ' so errors raised before any record exists are not shown.
+                ' The error text is shown whether or not SC holds any record.
+                MsgBox(ex.ToString, , "DEEP: Error Importing Data for mSOIL")
+                ' Reading SC(j) throws when j = -1 or SC is Nothing; that is caught below.
                 NewName = SC(j).VAR
-                ' The error text is shown only when SC holds at least one record.
-                If (j >= 0) Then MsgBox(ex.ToString, , "DEEP: Error Importing Data for mSOIL")
             Catch ex2 As Exception
             End Try
         End Try
