@@ -14,8 +14,8 @@ Partial Module MOD_ImportParatie
         Dim myKeyWord As String = " "
         Dim myOutVal As String
         Dim RealNumber As Double
-        ' Any failure, including a value that will not convert to a number, is swallowed here and
-        ' ends the loop. Settings from earlier lines stay, and later lines are never applied.
+        ' A line that fails, including a value that will not convert to a number, is skipped, and
+        ' the later lines are still applied.
         Try
 
             End_Riga = AO.getUpperbound(0)
@@ -40,6 +40,7 @@ Partial Module MOD_ImportParatie
                 ' The appended line break lets the parser find the end of a value that is the last
                 ' token on the line.
                 tempIN = (AO(i)).ToString & vbCrLf
+                Try
                 myOutVal = WINPARA_RET_eqkPARAM(tempIN, myKeyWord)
 
                 Select Case myKeyWord
@@ -193,6 +194,8 @@ Partial Module MOD_ImportParatie
 
 
                 End Select
+                Catch ex As Exception
+                End Try
             Next
 
 
@@ -345,8 +348,7 @@ Partial Module MOD_ImportParatie
         EnvelopeOFP.Y = New Double(1) {}
         EnvelopeOFP.P = New Double(1) {}
 
-        ' Any exception ends parsing silently. A failure on the MeshDensity line also skips the
-        ' DELTA and Nd assignments after the loop.
+        ' A line that fails to parse is skipped, and the later lines are still read.
         Try
 
             End_Riga = AO.getUpperbound(0)
@@ -354,10 +356,14 @@ Partial Module MOD_ImportParatie
             For i = 0 To End_Riga
                 myKeyWord = " "
                 tempIN = (AO(i)).ToString & vbCrLf
+                Try
                 myOutVal = WINPARA_RET_solverPARAM(tempIN, myKeyWord)
                 Select Case myKeyWord
                     Case "MeshDensity"
                         meshDensity = myOutVal
+                        ' Scaled by the length conversion factor before the other tokens are read,
+                        ' so both DELTA and Nd use the converted value.
+                        meshDensity = meshDensity * ConvL
                         ' Points at the third token, assuming single spaces and an unquoted value,
                         ' because myOutVal's length is used. Example: "MeshDensity 0.5 3 x 7 ..."
                         ' gives 11 + 3 + 2 = 16, the start of "3". Each token read here must be
@@ -382,10 +388,6 @@ Partial Module MOD_ImportParatie
                         Voce = tempIN.Substring(indexIn, (indexOut - indexIn))
                         iridx = Voce
 
-                        ' Scaled by the length conversion factor after parsing, so both DELTA and
-                        ' Nd use the converted value.
-                        meshDensity = meshDensity * ConvL
-
                     Case "MaxIterations"
                         DS.PARATIE_Iterations = myOutVal
 
@@ -404,6 +406,8 @@ Partial Module MOD_ImportParatie
                         End If
 
                 End Select
+                Catch ex As Exception
+                End Try
 
             Next
 
