@@ -336,7 +336,10 @@ Partial Module MOD_ImportParatie
 
             'get ending position...
             ends = tempIN.IndexOf(" ", starts)
-            ' This has no CRLF fallback, so a value must be followed by a space. If not, "~" is
+            If (ends = -1) Then '..there's no space, must be a word. Get carriage return
+                ends = tempIN.IndexOf(vbCrLf, starts)
+            End If
+            ' The value runs to the next space, or else to the CRLF. If neither follows, "~" is
             ' returned and INP is left unchanged, so no case matches.
             tempOUT = tempIN.Substring(starts, ends - starts)
 
