@@ -215,9 +215,10 @@ Partial Module MOD_ProjectManagement
                 If C.Use_Length Then dx = C.Exc_L
                 ' Cost per excavated area is total cost divided by (length, or 1) times depth from
                 ' wall top to the excavation level. For example, 600000 / (100 * (100 - 70)) =
-                ' 200. In Double arithmetic a zero depth gives Infinity or NaN, not an exception.
+                ' 200. A zero depth gives Infinity or NaN in Double arithmetic, which is set to 0 too.
                 ' The Catch covers thrown errors such as an index outside iExc.
                 ST(i).Cost_S.C_TotalPerExcA = (ST(i).Cost_S.C_Total) / (dx * (MyW.Top - MyW.EL(MyW.iExc(i))))
+                If Double.IsNaN(ST(i).Cost_S.C_TotalPerExcA) Or Double.IsInfinity(ST(i).Cost_S.C_TotalPerExcA) Then ST(i).Cost_S.C_TotalPerExcA = 0
             Catch ex As Exception
                 ST(i).Cost_S.C_TotalPerExcA = 0
             End Try
