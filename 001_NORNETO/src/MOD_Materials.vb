@@ -97,7 +97,7 @@ Partial Module MOD_Materials
             Dim i, N, j, dum As Integer
             N = -1
             Try
-lb1:            For i = 0 To M.GetUpperBound(0)
+lb1:            For i = M.GetUpperBound(0) To 0 Step -1
                     Select Case M(i).MatType
                         Case 0
                             For j = 0 To MSindex.GetUpperBound(0)
@@ -132,7 +132,7 @@ lb1:            For i = 0 To M.GetUpperBound(0)
                     ' Called on M(0) only to reach the instance method. DeleteChange works on the
                     ' array passed in, not on M(0) itself.
                     dum = M(0).DeleteChange(M, i)
-                    GoTo lb1
+                    GoTo lb2
 lb2:
                 Next i
             Catch ex As Exception
