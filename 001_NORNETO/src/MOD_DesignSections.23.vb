@@ -245,6 +245,7 @@ Partial Module MOD_DesignSections
                                     Else
                                         f = Math.Abs(DS.MyWall(0).M(c, iST) / DS.MyWall(0).MultL(c, iST))
                                     End If
+                                    If Double.IsNaN(f) OrElse Double.IsInfinity(f) Then f = 100
                                 Catch ex As Exception
                                     ' A node whose ratio cannot be read counts as 100, which
                                     ' dominates the maximum so the failure shows up as a large
@@ -269,6 +270,7 @@ Partial Module MOD_DesignSections
                                         Else
                                             f = Math.Abs(DS.MyWall(1).M(c, iST) / DS.MyWall(1).MultL(c, iST))
                                         End If
+                                        If Double.IsNaN(f) OrElse Double.IsInfinity(f) Then f = 100
                                     Catch ex As Exception
                                         f = 100
                                     End Try
