@@ -838,11 +838,11 @@ RvLines:
                 MyPen.Width = 2
                 If X3f > X3s Then
                     ' Ticks mark every LuV along the span, and Max with 1 keeps the step at least
-                    ' one length unit when drawing left to right. For example, LuV 5 with ScaleX 4
-                    ' places a tick every 20 pixels.
-                    W = System.Math.Max(MySP.LuV, 1) * ScaleX
+                    ' one length unit when drawing left to right, and at least one pixel either way.
+                    ' For example, LuV 5 with ScaleX 4 places a tick every 20 pixels.
+                    W = System.Math.Max(System.Math.Max(MySP.LuV, 1) * ScaleX, 1)
                 Else
-                    W = -MySP.LuV * ScaleX
+                    W = -System.Math.Max(MySP.LuV * ScaleX, 1)
                 End If
                 y1 = Y3f - 6
                 y2 = Y3f - 2

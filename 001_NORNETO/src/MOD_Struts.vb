@@ -1938,13 +1938,14 @@ Module MOD_Struts
                     Dim yyp As Double
                     If x2 > x1 Then
                         ' Ticks mark every LuV and circles every LuH, scaled by MySX. Drawing left
-                        ' to right, both spacings are held to at least 1 length unit. Drawing
-                        ' right to left, they are negated so the loops step backwards.
-                        xxp = Math.Max(MySP.LuV, 1) * MySX
-                        yyp = Math.Max(MySP.LuH, 1) * MySX
+                        ' to right, both spacings are held to at least 1 length unit. Both steps are
+                        ' held to at least 1 pixel, and drawing right to left they are negated so the
+                        ' loops step backwards.
+                        xxp = Math.Max(Math.Max(MySP.LuV, 1) * MySX, 1)
+                        yyp = Math.Max(Math.Max(MySP.LuH, 1) * MySX, 1)
                     Else
-                        xxp = -MySP.LuV * MySX
-                        yyp = -MySP.LuH * MySX
+                        xxp = -Math.Max(MySP.LuV * MySX, 1)
+                        yyp = -Math.Max(MySP.LuH * MySX, 1)
                     End If
                     'FORCE TO WORK BY
                     'DRAW NEXT LINE
