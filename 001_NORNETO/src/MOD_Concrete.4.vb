@@ -83,7 +83,7 @@ Partial Module MOD_Concrete
             Dim OKREB() As Boolean
             If MyI.UnitSystem = unit_system.ENGLISH Then                           'English System
 
-                OU = S
+                CopySlab(S, OU)
                 Do
                     q = 0
                     area = 0
@@ -258,7 +258,7 @@ CHECKLEAVE17:
                 'Convert inputs to metric
                 PP *= RU.F
                 M *= RU.M
-                OU = S
+                CopySlab(S, OU)
                 ModifyUnits_Slab(OU, RU, False)
 
                 Do
@@ -381,8 +381,7 @@ CHECKLEAVE310:
                 End If
 
 
-                ' Results are converted back and copied into S even when OK is False, so S can
-                ' hold a thickened section and the last trial bar.
+                ' Results are converted back and copied into S only when OK is True.
                 Try
                     'Convert outputs to English 
                     RU = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
@@ -392,7 +391,7 @@ CHECKLEAVE310:
                     MsgBox(exc.ToString, , "DEEP: ERROR CONVERTING UNITS TEMP SLABS")
                 End Try
                 Try
-                    CopySlab(OU, S)
+                    If OK = True Then CopySlab(OU, S)
                 Catch exc As Exception
                     MsgBox(exc.ToString, , "DEEP: ERROR PASSING PARAMETERS TO PERMANENT SLABS")
                 End Try
@@ -482,7 +481,7 @@ EndOFRedesignTOP:
             Dim IRR As Integer = MyI.UnitSystem
             Dim DCOL As Double
             If MyI.UnitSystem = unit_system.ENGLISH Then                           'English System
-                OU = S
+                CopySlab(S, OU)
 
                 Do
                     q = 0
@@ -642,7 +641,7 @@ CHECKLEAVE1:
                 'Convert inputs to metric
                 PP *= RU.F
                 M *= RU.M
-                OU = S
+                CopySlab(S, OU)
                 ModifyUnits_Slab(OU, RU, False)
 
                 Do
@@ -769,7 +768,7 @@ CHECKLEAVE:
                 End If
 
 
-                ' The slab is converted back and copied into S even when OK is False.
+                ' The slab is converted back and copied into S only when OK is True.
                 Try
                     'Convert outputs to English 
                     RU = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
@@ -778,7 +777,7 @@ CHECKLEAVE:
                     MsgBox(exc.ToString, , "DEEP: ERROR CONVERTING UNITS TEMP SLABS")
                 End Try
                 Try
-                    CopySlab(OU, S)
+                    If OK = True Then CopySlab(OU, S)
                 Catch exc As Exception
                     MsgBox(exc.ToString, , "DEEP: ERROR PASSING PARAMETERS TO PERMANENT SLABS")
                 End Try
