@@ -178,9 +178,9 @@ Partial Module Reports
                 ReportBuilder.addLine(16, strings.SelectSingleNode("Str269").InnerText & index & ": " & load.Name, TABLE_TITLE_FONT)
 
                 ReportBuilder.addLine(0, "x = " & Math.Round(load.x, 3) & " " & GeneralInfo.UnitL _
-                                & ", y = " & Math.Round(load.y) & " " & GeneralInfo.UnitL _
+                                & ", y = " & Math.Round(load.y, 3) & " " & GeneralInfo.UnitL _
                                 & ", " & strings.SelectSingleNode("Str270").InnerText & " Bx = " & Math.Round(load.Bx, 3) & " " & GeneralInfo.UnitL _
-                                & " By = " & Math.Round(load.By) & " " & GeneralInfo.UnitL _
+                                & " By = " & Math.Round(load.By, 3) & " " & GeneralInfo.UnitL _
                                 & ", " & strings.SelectSingleNode("Str271").InnerText & Math.Round(load.T, 3) & " " & GeneralInfo.UnitL _
                                 & ", " & strings.SelectSingleNode("Str272").InnerText & Math.Round(load.L, 3) & " " & GeneralInfo.UnitL, SECTION_TEXT_FONT)
 

@@ -12,8 +12,8 @@ Partial Module Reports
                 rb.addLine(0, title, TABLE_TITLE_FONT)
                 rb.addLine(16, _
                     "x = " & Math.Round(load.x, 3) & " " & GeneralInfo.UnitL & ", " & _
-                    "y = " & Math.Round(load.y) & " " & GeneralInfo.UnitL & ", " & _
-                    strings.SelectSingleNode("Str270").InnerText & " Bx = " & Math.Round(load.Bx, 3) & " " & GeneralInfo.UnitL & " By = " & Math.Round(load.By) & " " & GeneralInfo.UnitL & ", " & _
+                    "y = " & Math.Round(load.y, 3) & " " & GeneralInfo.UnitL & ", " & _
+                    strings.SelectSingleNode("Str270").InnerText & " Bx = " & Math.Round(load.Bx, 3) & " " & GeneralInfo.UnitL & " By = " & Math.Round(load.By, 3) & " " & GeneralInfo.UnitL & ", " & _
                     lstr(271) & Math.Round(load.T, 3) & " " & GeneralInfo.UnitL & ", " & _
                     lstr(272) & Math.Round(load.L, 3) & " " & GeneralInfo.UnitL, _
                     SECTION_TEXT_FONT)
