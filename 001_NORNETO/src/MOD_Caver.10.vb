@@ -108,15 +108,22 @@ Partial Module MOD_Caver
                         process.Start()
                         process.BeginOutputReadLine() ' drains the redirected output so the checker cannot block on a full pipe
 
-                        ' Waits at most 70000 ms (70 s). The result reading below runs whether or
-                        ' not the program has exited by then.
+                        ' Waits at most 70000 ms (70 s). If the program has not exited by then it
+                        ' is stopped and no results are read.
                         If process.WaitForExit(70000) = True Then
-
+                            process.WaitForExit()
                         Else
+                            Try
+                                process.Kill()
+                            Catch ex As Exception
+                            End Try
+                            Exit Sub
                         End If
                     Catch e1 As Exception
                         MessageBox.Show("Could not start process" & e1.ToString)
                         Exit Sub
+                    Finally
+                        process.Dispose()
                     End Try
 
                 End If
@@ -125,6 +132,7 @@ Partial Module MOD_Caver
 
             '################## READ OUTPUT FILE
 
+            If Not UseRC Then Exit Sub
 
             ReadSlabResults(DS.MyWall(iW).Diaphragm, tempFile, Jobname, DS.ProjectInfo.UnitSystem)
 
@@ -238,11 +246,12 @@ Partial Module MOD_Caver
                 Call CC.ExamineWallShearSpacingMultipleSlabs(DS.MyWall(iW), DS.ProjectInfo, ExamineSlabForHighSeismic)
 
                 'Examine Crack widths
-                For i = 0 To DS.Stages.GetUpperBound(0)
+                Dim WallStages = If(iW = 1, DS.StagesR, DS.Stages)
+                For i = 0 To WallStages.GetUpperBound(0)
                     ' A failure in one stage is ignored so the remaining stages are still
                     ' examined.
                     Try
-                        CC.ExamineCrackWidthsWall(DS.MyWall(iW), i, CC, StrError, DS.ProjectInfo, DS.Stages(i).UseLongTermConditions, DS)
+                        CC.ExamineCrackWidthsWall(DS.MyWall(iW), i, CC, StrError, DS.ProjectInfo, WallStages(i).UseLongTermConditions, DS)
                     Catch ex As Exception
 
                     End Try
