@@ -198,10 +198,18 @@ Partial Module MOD_Caver
                 Try
                     So.Start()
                     So.BeginOutputReadLine() ' drains the redirected output so the checker cannot block on a full pipe
-                    ' WaitForExit returns after at most 70,000 ms (70 s) whether or not the
-                    ' checker has finished. The slab and ratio files are read below in either
-                    ' case.
-                    So.WaitForExit(70000)
+                    ' WaitForExit returns after at most 70,000 ms (70 s). If the checker has
+                    ' not finished by then, it is stopped and no results are read.
+                    If So.WaitForExit(70000) = False Then
+                        Try
+                            So.Kill()
+                            So.WaitForExit()
+                        Catch exk As Exception
+                        End Try
+                        So.Dispose()
+                        Exit Sub
+                    End If
+                    So.Dispose()
                 Catch exc As Exception
                     'Catch all exceptions for example when the executable isn't found. 
                     MessageBox.Show("Could not start process" & exc.ToString)
@@ -258,7 +266,7 @@ Partial Module MOD_Caver
                 Case 1
                     For ii = 0 To DS.StagesR.GetUpperBound(0)
                         GlobalAmp(ii) = 1
-                        If DS.StagesR(ii).UseWallFS = True And DS.StagesR(ii).FS_STR_Wall <> 1 Then GlobalAmp(ii) = DS.Stages(ii).FS_STR_Wall
+                        If DS.StagesR(ii).UseWallFS = True And DS.StagesR(ii).FS_STR_Wall <> 1 Then GlobalAmp(ii) = DS.StagesR(ii).FS_STR_Wall
                         Return_TempUserCode(ii, DS, UserSoilCodeIndex1, DSoilCode)
                         If DSoilCode.S(0).UseWallFS = True Then GlobalAmp(ii) = DSoilCode.S(0).F_Wall
                         If WEL.IsActive(ii) = True Then
@@ -452,6 +460,7 @@ Partial Module MOD_Caver
             If CC.UseDeepShearCodes = True Then
                 Dim UBEL As Integer = WEL.EL.GetUpperBound(0)
                 Dim MZERO(UBEL) As Double
+                WEL.CopyToWall(Wcur)
                 For itst = 0 To WEL.IsActive.GetUpperBound(0)
                     If HasConcreteB(itst) = True Then
 
