@@ -637,7 +637,7 @@ nextind:
                         If UserCode1.S(0).UseWallFS = True Then FSstage(stages) = UserCode1.S(0).F_Wall
 
                         Try
-                            CC.ExamineCrackWidthsWall(DS.MyWall(iW), stages, CC, ActText, DS.ProjectInfo, DS.Stages(stages).UseLongTermConditions, DS)
+                            CC.ExamineCrackWidthsWall(DS.MyWall(iW), stages, CC, ActText, DS.ProjectInfo, If(iW = 1, DS.StagesR(stages), DS.Stages(stages)).UseLongTermConditions, DS)
                         Catch ex As Exception
                         End Try
                         If ActText <> "" Then

@@ -194,7 +194,7 @@ Partial Module MOD_Caver
 
                         Try
                             If Nu >= 0 Then
-                                STR1 = Nu / MuPosTopNSF
+                                STR1 = Nu / (MuPosTopNSF / MyFS(j))
                             Else
                                 STR1 = Nu / MnSTR2
                             End If
