@@ -55,4 +55,27 @@ Public Class AnalysisTests
         Assert.True(MaxAbs(DS.MyWall(0).M, 0) > M15)
     End Sub
 
+
+    ' Metric slab rules: the shrinkage ratio of a 420 MPa bar is 0.108 over its strength in
+    ' ksi (a 400 MPa bar stays at 0.002), and a bottom-face redesign that finds no layout for
+    ' a moment far too large leaves the slab's covers, steel and depth as they were.
+    <Fact>
+    Public Sub MetricSlab_ShrinkageRatio_AndFailedRedesignKeepsTheSlab()
+        TestProject.MainWindow(2)
+        Dim Smax As Double
+        Assert.Equal(0.108 / (420.0 * 0.145), MOD_Concrete.ShrinkageReinforcementRatio(0, 420.0, 30.0, 2, Smax), 4)
+        Assert.Equal(0.002, MOD_Concrete.ShrinkageReinforcementRatio(0, 400.0, 30.0, 2, Smax), 6)
+        Dim S As Slab
+        CopySlab(ModMain.Slabs(0), S)
+        S.D = 20 : S.Bf = 100 : S.Bw = 100 : S.Ctop(0) = 5 : S.Cbot(0) = 5
+        S.RTop(0) = MOD_Concrete.Rebars(12) : S.RBot(0) = MOD_Concrete.Rebars(12)
+        S.AsTop(0) = 3.0 : S.AsBot(0) = 3.0 : S.NRtop(0) = 2 : S.NRbot(0) = 2
+        Dim FS As Double = 1.5, Lu As Double = 3
+        Assert.False(MOD_Concrete.Redesign_WallSlab_Bottom(S, 10000000.0, 10, FS, Lu, MOD_Concrete.Rebars, 10, 20, 5, False, 40, 5, ModMain.DesignSections(0).MyInfo, ModMain.Concrete))
+        Assert.Equal(5.0, S.Ctop(0), 6)
+        Assert.Equal(5.0, S.Cbot(0), 6)
+        Assert.Equal(3.0, S.AsTop(0), 6)
+        Assert.Equal(3.0, S.AsBot(0), 6)
+        Assert.Equal(20.0, S.D, 6)
+    End Sub
 End Class

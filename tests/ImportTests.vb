@@ -129,4 +129,27 @@ Public Class ImportTests
         End Try
     End Sub
 
+
+    ' A support (Elpl) and a strip load whose Elevation and Distance lines carry three more
+    ' tokens are read whole: the support stands at -3 and acts from the second step, and the
+    ' strip's pressure is 10 there.
+    <Fact>
+    Public Sub ImportProject_SupportAndStripLines_AreReadWhole()
+        Dim T As String = String.Join(vbCrLf, {"Project", "MeasUnit 3 1 0 1", "bLW_Active 1", "LW_Horiz_Coordinate 0",
+            "LW_Bottom_Elevation -15", "LW_Top_Elevation 0", "bRW_Active 0", "ProblemType 0", "End",
+            "Layer", "Id ""Clay""", "End", "Soil", "Idx 1", "TopElevation 0", "Id ""L1""", "LayerId ""Clay""", "End",
+            "Step", "IdxLC 0", "Note ""Initial""", "LeftZField 0", "LeftZEscav 0", "End",
+            "Step", "IdxLC 1", "Note ""Dig""", "LeftZField 0", "LeftZEscav -5", "End",
+            "Elpl", "Id ""E1""", "Elevation -3 1 0 2", "LCActiveFromStep 1", "LCActiveToStep 1", "End",
+            "Strip", "Distance 2 1 0 2", "Width 3", "Height 0", "Pressure 10", "LCActiveFromStep 1", "End"})
+        TestProject.MainWindow(2)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Assert.True(MOD_ImportParatie.WINPARA_ImportProject(T, DS))
+        Assert.Equal(-3.0, DS.Supports(0).Z, 6)
+        Assert.False(DS.Supports(0).IsActive(0))
+        Assert.True(DS.Supports(0).IsActive(1))
+        Dim k As Integer = DS.Surcharges.GetUpperBound(0)
+        Assert.True(DS.Surcharges(k).IsActive(1))
+        Assert.Equal(10.0, DS.Surcharges(k).qZ(0, 1), 6)
+    End Sub
 End Class

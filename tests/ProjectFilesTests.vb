@@ -191,4 +191,35 @@ Public Class ProjectFilesTests
             IO.File.Delete(Settings)
         End Try
     End Sub
+
+    ' J3: File > Save of a section that uses a building and a footing, then File > Open, reads
+    ' both tables and the fields after them (the wall top) back as they were.
+    <Fact>
+    Public Sub SaveAndOpen_KeepsBuildingAndFootingTables()
+        Dim W = TestProject.MainWindow(2)
+        TestUi.Press(W.BTN_Stage_Add)
+        ReDim ModMain.DesignSections(0).BuildingUsed(0, 1)
+        ModMain.DesignSections(0).BuildingUsed(0, 1) = True
+        ReDim ModMain.DesignSections(0).FootingUsed(0, 1)
+        ModMain.DesignSections(0).FootingUsed(0, 0) = True
+        ModMain.DesignSections(0).MyWall(0).Top = 2.5
+        Dim F As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c) & "\ProjectFilesTables.TR3D"
+        W.SaveFileDialog2.InitialDirectory = IO.Path.GetTempPath()
+        W.OpenFileDialog1.InitialDirectory = IO.Path.GetTempPath()
+        IO.File.Delete(F)
+        Try
+            TestUi.AnswerDialogs(F)
+            TestUi.Press(W.ButtonSave)
+            TestProject.NewProject(2)
+            TestUi.Messages.Clear()
+            TestUi.AnswerDialogs(F)
+            TestUi.Press(W.ButtonOpen)
+            Assert.Empty(TestUi.Messages)
+            Assert.Equal({False, True}, {ModMain.DesignSections(0).BuildingUsed(0, 0), ModMain.DesignSections(0).BuildingUsed(0, 1)})
+            Assert.Equal({True, False}, {ModMain.DesignSections(0).FootingUsed(0, 0), ModMain.DesignSections(0).FootingUsed(0, 1)})
+            Assert.Equal(2.5, ModMain.DesignSections(0).MyWall(0).Top)
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
 End Class
