@@ -206,15 +206,14 @@ Partial Module MOD_Caver
                             So.WaitForExit()
                         Catch exk As Exception
                         End Try
-                        So.Dispose()
                         Exit Sub
                     End If
-                    So.Dispose()
                 Catch exc As Exception
                     'Catch all exceptions for example when the executable isn't found. 
                     MessageBox.Show("Could not start process" & exc.ToString)
                     Exit Sub
-
+                Finally
+                    So.Dispose()
                 End Try
             Else
                 Try
