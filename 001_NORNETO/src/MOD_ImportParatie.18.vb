@@ -215,7 +215,7 @@ TURF_H_R:
 
                     ns_L = ns_L + 1
                     ReDim Preserve DS.Surcharges(ns_L)
-                    If side = -1 And HasBothSides Then
+                    If side = 1 And HasBothSides Then
                         iHor_Common = ns_L
                     End If
                     Redim_SurchargeNstages(DS.Surcharges(ns_L), ns)
@@ -317,9 +317,9 @@ TURF_H_R_2:
                     For iup = 1 To DS.Stages.GetUpperBound(0)
                         If DS.Surcharges(ns_L).IsActive(iup) Then
                             If side = -1 Then
-                                Py = DS.Stages(iup).SurfaceL(0).Y
-                            ElseIf side = 1 Then
                                 Py = DS.Stages(iup).SurfaceR(0).Y
+                            ElseIf side = 1 Then
+                                Py = DS.Stages(iup).SurfaceL(0).Y
                             End If
                             If Py <> DS.Surcharges(ns_L).Z(0, iup) Then GoTo TURF_H_R_3
                         End If
@@ -346,7 +346,7 @@ TURF_H_R_3:
                         ' This reuses the shared load instead of appending, so its X, Name and
                         ' WallIndex are overwritten below. The load then carries this wall's
                         ' geometry and WallIndex 1.
-                        If side = 1 AndAlso iHor_Common > 0 Then
+                        If side = 1 AndAlso iHor_Common >= 0 Then
                             ns_L = iHor_Common
                         Else
                             ns_L = ns_L + 1
@@ -354,7 +354,7 @@ TURF_H_R_3:
                             Redim_SurchargeNstages(DS.Surcharges(ns_L), ns)
                         End If
                         If side = -1 Then
-                            Px = Xmin : Px2 = DS.MyWall(0).X
+                            Px = Xref : Px2 = DS.MyWall(1).X
                             DS.Surcharges(ns_L).IsAtLeft = True
                             Py = DS.StagesR(0).SurfaceL(0).Y
                         ElseIf side = 1 Then
@@ -468,12 +468,12 @@ TURF_H_L_R:
                         For iup = 1 To DS.Stages.GetUpperBound(0)
                             If DS.Surcharges(ns_L).IsActive(iup) Then
                                 If side = -1 Then
-                                    Py = DS.StagesR(iup).SurfaceL(0).Y
-                                ElseIf side = 1 Then
                                     Py = DS.StagesR(iup).SurfaceR(0).Y
+                                ElseIf side = 1 Then
+                                    Py = DS.StagesR(iup).SurfaceL(0).Y
                                 End If
-                                ' The surface test compares against the far-side ground line, not
-                                ' the line used for Py in the loop above.
+                                ' The surface test compares against the same ground line used
+                                ' for Py in the loop above.
                                 If Py <> DS.Surcharges(ns_L).Z(0, iup) Then GoTo TURF_Q_L_R
                             End If
                         Next
