@@ -272,10 +272,12 @@ Partial Module MOD_ImportParatie
                 Case "IdxLC"
                 Case "Description"
                 Case "YoungModulus"
-                    ' If no further space follows the value, IndexOf gives -1 and Substring throws
-                    ' here, so INP = TP is skipped and the caller ignores the line. A YoungModulus
-                    ' line needs another token after its value.
+                    ' If no further space follows the value, the value ends at the line end, as for
+                    ' the other keys.
                     CH_FINE = tempIN.IndexOf(" ", CH_INIZIO)
+                    If CH_FINE = -1 Then
+                        CH_FINE = tempIN.IndexOf(vbCrLf, CH_INIZIO)
+                    End If
                     VVV = tempIN.Substring(CH_INIZIO, CH_FINE - CH_INIZIO)
 
             End Select
@@ -316,7 +318,7 @@ Partial Module MOD_ImportParatie
         Dim i As Integer
         If DS.UseRightWall = True Then
             For i = 0 To DS.StagesR.GetUpperBound(0)
-                DS.Stages(i).SurfaceR(DS.Stages(i).SurfaceR.GetUpperBound(0)).X = Xmax
+                DS.StagesR(i).SurfaceR(DS.StagesR(i).SurfaceR.GetUpperBound(0)).X = Xmax
             Next
             DS.ProjectInfo.Right = Xmax
             DS.MyInfo.Right = Xmax
