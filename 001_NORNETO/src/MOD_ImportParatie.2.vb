@@ -234,13 +234,13 @@ Partial Module MOD_ImportParatie
                     Case "L"
                         Select Case Ucur
                             Case 0
-                                cFACTOR = 0.3048 'Ft to m
+                                cFACTOR = 1.0 / 0.3048 'm to Ft
                             Case 1
-                                cFACTOR = 0.003048 * 0.1
+                                cFACTOR = 1.0 / 304.8
                             Case 2
                                 cFACTOR = 1.0 / 30.48
                             Case 3
-                                cFACTOR = 12.0
+                                cFACTOR = 1.0 / 12.0
                             Case 4
                                 cFACTOR = 1.0
                         End Select
