@@ -160,9 +160,9 @@ Partial Module MOD_ImportParatie
 
                     Case "K0"
 
-                        KoForeign = CDbl(VV)
-                        S.KoNC = CDbl(VV)
                         If VV <> "" Then
+                            KoForeign = CDbl(VV)
+                            S.KoNC = CDbl(VV)
                             SoilKO = CDbl(VV)
                         End If
 
@@ -202,7 +202,7 @@ Partial Module MOD_ImportParatie
 
                         ' SoilKO is replaced only when an earlier K0 left a nonzero KoNC. An empty
                         ' or "0" value keeps the existing KoNC.
-                        If Not S.KoNC = 0.0 Then
+                        If Not S.KoNC = 0.0 AndAlso VV <> "" Then
                             SoilKO = CDbl(VV)
                         End If
                         If VV <> "" And VV <> "0" Then
@@ -354,7 +354,7 @@ Partial Module MOD_ImportParatie
 
                         If S.IsClay = True Then
                             S.FRpeak = CDbl(VV)
-                            S.yAngle = nForeign - S.FR
+                            S.yAngle = S.FRpeak - S.FR
                         End If
 
                     Case "bBehaviour"
@@ -424,7 +424,7 @@ Partial Module MOD_ImportParatie
             S.gt = Math.Round(S.gt * FGKa / KhForeign ^ 3, 3)
             gammaW = Math.Round(gammaW * FGKa / KhForeign ^ 3, 3)
             S.Kx = Math.Round(S.Kx * KhForeign, 12)
-            S.Kz = Math.Round(S.Kx * KhForeign, 12)
+            S.Kz = Math.Round(S.Kx, 12)
             ' Strengths and moduli are force over length squared. Subgrade and Kwu values use
             ' length cubed.
             S.Su = Math.Round(S.Su * FGKa / KhForeign ^ 2, 3)
