@@ -121,6 +121,7 @@ Partial Module MOD_ImportParatie
                 tempIN = tempIN & AO(i).ToString & vbCrLf
             Next
             For i = 0 To Nar
+                Try
                 ' Reset on every line so that a line that fails to parse cannot repeat the
                 ' previous line's Case.
                 Param = " "
@@ -130,8 +131,7 @@ Partial Module MOD_ImportParatie
                     Case "TopElevation"
                         Dim value As Double
                         ' The string-to-Double conversion follows the current culture. A
-                        ' non-numeric value throws, and the outer Catch then skips all remaining
-                        ' lines.
+                        ' non-numeric value throws, and only this line is then skipped.
                         value = temp
                         value *= ConvL
                         B.EL(iLayer) = value
@@ -168,6 +168,8 @@ Partial Module MOD_ImportParatie
 
 
                 End Select
+                Catch ex As Exception
+                End Try
             Next
 
         Catch ex As Exception
@@ -263,7 +265,8 @@ Partial Module MOD_ImportParatie
                         Dim LUNIT As Double
 
                         ' The tokens are: name, value, force code, an ignored token, and length
-                        ' code. Each code needs a space after it. Otherwise Substring gets a
+                        ' code. Each token before the length code needs a space after it; the
+                        ' length code may also end at the line break. Otherwise Substring gets a
                         ' negative length, the outer Catch ends the routine, and MyE keeps its
                         ' incoming value.
                         j = tempIN.IndexOf(" ", 0)
@@ -284,6 +287,9 @@ Partial Module MOD_ImportParatie
 
                         Jmat += (token.Length + 1)
                         j = tempIN.IndexOf(" ", Jmat)
+                        If j = -1 Then
+                            j = tempIN.IndexOf(vbCrLf, Jmat)
+                        End If
                         token = tempIN.Substring(Jmat, j - Jmat)
                         Dim lengthKIND As Integer = CType(token, Integer)
 
