@@ -61,15 +61,15 @@ Partial Module MOD_ImportParatie
                     Case "Type"
                         WIN_W.Type = CInt(propVal)
                     Case "Thickness" 'Double
-                        WIN_W.Thickness = CDbl(propVal)
+                        WIN_W.Thickness = Double.Parse(propVal, Globalization.CultureInfo.InvariantCulture)
                     Case "PileDiameter"
-                        WIN_W.PileDiameter = CDbl(propVal)
+                        WIN_W.PileDiameter = Double.Parse(propVal, Globalization.CultureInfo.InvariantCulture)
                     Case "PileStep" 'Double
-                        WIN_W.PileStep = CDbl(propVal)
+                        WIN_W.PileStep = Double.Parse(propVal, Globalization.CultureInfo.InvariantCulture)
                     Case "Inertia" 'Double
-                        WIN_W.Inertia = CDbl(propVal)
+                        WIN_W.Inertia = Double.Parse(propVal, Globalization.CultureInfo.InvariantCulture)
                     Case "Diameter" 'Double
-                        WIN_W.Diameter = CDbl(propVal)
+                        WIN_W.Diameter = Double.Parse(propVal, Globalization.CultureInfo.InvariantCulture)
                     Case "MaterialName" 'String
                         WIN_W.MaterialName = propVal
                     Case "MaterialOuterPileName" 'String
