@@ -445,17 +445,17 @@ Partial Module MOD_ImportParatie
                 MyW.Beam.Syy = MyW.Beam.Sxx
 
                 MyW.Beam.D = MyW.W * mmForce
-                ' T and tP use the same expression. When 12·Ixx/π exceeds D^4, Math.Pow of a
+                ' T and tP use the same expression. When 64·Ixx/π exceeds D^4, Math.Pow of a
                 ' negative base to 0.25 returns NaN, and that NaN flows into A, tw, tf and rY.
                 MyW.Beam.T = (MyW.Beam.D - (MyW.Beam.D ^
-                                              4 - 12 * MyW.Beam.Ixx / Math.PI) ^
+                                              4 - 64 * MyW.Beam.Ixx / Math.PI) ^
                              0.25) / 2
                 MyW.Beam.A = Math.Round(Math.PI *
                                         (MyW.Beam.D ^ 2 -
                                          (MyW.Beam.D - 2 *
                                           MyW.Beam.T) ^ 2) / 4, 4)
                 MyW.Beam.tP = (MyW.Beam.D - (MyW.Beam.D ^
-                                             4 - 12 * MyW.Beam.Ixx / Math.PI) ^
+                                             4 - 64 * MyW.Beam.Ixx / Math.PI) ^
                                0.25) / 2
                 MyW.Beam.Zyy = Math.Round(MyW.Beam.Sxx, 3)
                 MyW.Beam.Zxx = Math.Round(MyW.Beam.Sxx, 3)
