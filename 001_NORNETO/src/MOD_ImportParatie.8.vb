@@ -30,6 +30,7 @@ Partial Module MOD_ImportParatie
             Next
 
             For i = 0 To k
+                s = " "
                 TempIN = AO(i).ToString & vbCrLf
                 prop = WINPARA_RET_propBEAM(TempIN, s)
                 Select Case s
