@@ -93,7 +93,7 @@ Partial Module MOD_ImportParatie
                         MREB(j).Ft(0) = MREB(0).Ft(0)
                         MREB(j).Fut(0) = MREB(0).Fut(0)
                         MREB(j).Fta(0) = MREB(0).Ft(0)
-                        MREB(j).Fut(0) = MREB(0).Ft(0)
+                        MREB(j).Fut(0) = MREB(0).Fut(0)
 
                         ReDim Preserve MAT_PARR(j)
                         MAT_PARR(j) = i
@@ -135,7 +135,7 @@ Partial Module MOD_ImportParatie
         MyTB.Dstrand = Math.Round(Math.Sqrt(4.0 * E / Math.PI), 9)
 
         MyTB.Dfix = Math.Round(MyTB.Dstrand * 5.0, 3)
-        MyTB.Afix = Math.PI * (MyTB.Dfix ^ 4) / 4.0
+        MyTB.Afix = Math.PI * (MyTB.Dfix ^ 2) / 4.0
 
         MyTB.BarName = "From Paratie"
 
@@ -388,12 +388,12 @@ Partial Module MOD_ImportParatie
                 End If
         End Select
 
-        MySTR.Fy = Freg
-        MySTR.T = MySTR.D - 2.0 * Tpipe
+        MySTR.Fy = pinit
         MySTR.tP = Tpipe
         ' Thin-walled pipe area A = pi*(D - t)*t solved for D. For example, A = 100 and t = 2
         ' gives 100/(pi*2) + 2 = 17.915.
         MySTR.D = Math.Round(MySTR.A / (Math.PI * Tpipe) + Tpipe, 3)
+        MySTR.T = MySTR.D - 2.0 * Tpipe
         MySTR.Ixx = PipeI(MySTR.D, Tpipe, 2 * 3)
         MySTR.Iyy = MySTR.Ixx
         MySTR.Sxx = PipeSxx(MySTR.D, Tpipe, 2 * 3)
@@ -456,6 +456,7 @@ Partial Module MOD_ImportParatie
                         MREB(j).E = Freg
                         ReDim Preserve MREB(j).Ft(0)
                         ReDim Preserve MREB(j).Fut(0)
+                        MREB(j).Fb = MREB(0).Ft(0)
                         MREB(j).Ft(0) = MREB(0).Ft(0)
                         MREB(j).Fut(0) = MREB(0).Fut(0)
 
@@ -489,7 +490,7 @@ Partial Module MOD_ImportParatie
         MyTB.Nstrands = 1.0
         MyTB.Dstrand = Math.Round(Math.Sqrt(4.0 * Afree / Math.PI), 3)
         MyTB.Dfix = Math.Round(MyTB.Dstrand * 5.0, 3)
-        MyTB.Afix = Math.PI * (MyTB.Dfix ^ 4) / 4.0
+        MyTB.Afix = Math.PI * (MyTB.Dfix ^ 2) / 4.0
 
         MyTB.BarName = "From Paratie"
 
