@@ -97,7 +97,7 @@ Partial Module MOD_ImportParatie
         If MyU = 1 Then     ' an english system
             If ConvFtoLBF = True Then
                 ConvFtoLBF = True ' to delete... the format is always lbf ft 
-                val *= ConvFtoLBF ^ vF
+                val *= Math.Abs(CDbl(ConvFtoLBF)) ^ vF
             End If
         End If
         Return val
@@ -216,7 +216,7 @@ Partial Module MOD_ImportParatie
         If MyU = 1 Then     ' an english system
             If ConvFtoLBF = True Then
                 ConvFtoLBF = True ' to delete... the format is always lbf ft 
-                val *= ConvFtoLBF ^ vF
+                val *= Math.Abs(CDbl(ConvFtoLBF)) ^ vF
             End If
         End If
         Return val
@@ -362,7 +362,7 @@ Partial Module MOD_ImportParatie
                                         ConvL = 0.03280839895013123 'from cm to ft 
                                         ConvDX = 2.54
                                     Case 3
-                                        ConvL = 25.4 / 1000
+                                        ConvL = 1 / 12
                                         ConvDX = 1
                                     Case 4
                                         ConvL = 1
