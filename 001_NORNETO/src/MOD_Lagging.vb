@@ -402,7 +402,7 @@ Module MOD_Lagging
                     Mcap = TimberLaggingSections(MyW.LagIndex_Timber).MomentCapacity(TimberLaggingSections(MyW.LagIndex_Timber), Ft, MyI)
                     ' Timber moment and shear capacities are both reduced to 85 percent.
                     Mcap = 0.85 * Mcap '85% load factor
-                    Vcap = TimberLaggingSections(MyW.LagIndex_Timber).ShearCap(TimberLaggingSections(MyW.LagIndex_Timber), Ft, MyI)
+                    Vcap = TimberLaggingSections(MyW.LagIndex_Timber).ShearCap(TimberLaggingSections(MyW.LagIndex_Timber), Timber(TimberLaggingSections(MyW.LagIndex_Timber).TimberMat_Index).Fv, MyI)
                     Vcap = 0.85 * Vcap '85% load factor
                 Case 1      'ConcreteLagging
                     'Vcap only for arch section
@@ -851,7 +851,7 @@ GoForward3:
                         ' earlier values.
                         If WEL(i).LagFSm(n) > FSm Or WEL(i).LagFSv(n) > FSv Then
                             S(0, n) = "Stage " & n & " element " & i & " " & WEL(i).Name
-                            Select Case MyW.LagType
+                            Select Case WSEC(windex_result).LagType
                                 'lagging type 0
                                 Case 0
                                     S(1, n) = TimberLaggingSections(WSEC(windex_result).LagIndex_Timber).Name
@@ -932,7 +932,7 @@ GoForward3:
                     TimberLaggingSections(WSEC(windex_result).LagIndex_Timber).Sxx = Sxx
                     Mcap = TimberLaggingSections(WSEC(windex_result).LagIndex_Timber).MomentCapacity(TimberLaggingSections(WSEC(windex_result).LagIndex_Timber), Ft, MyI)
                     Mcap = 0.85 * Mcap '85% load factor
-                    Vcap = TimberLaggingSections(WSEC(windex_result).LagIndex_Timber).ShearCap(TimberLaggingSections(WSEC(windex_result).LagIndex_Timber), Ft, MyI)
+                    Vcap = TimberLaggingSections(WSEC(windex_result).LagIndex_Timber).ShearCap(TimberLaggingSections(WSEC(windex_result).LagIndex_Timber), Timber(TimberLaggingSections(WSEC(windex_result).LagIndex_Timber).TimberMat_Index).Fv, MyI)
                     Vcap = 0.85 * Vcap '85% load factor
                 Case 1      'ConcreteLagging
                     'Vcap only for arch section
@@ -1011,7 +1011,7 @@ GoForward3:
         End If
         If DR_Side = 1 Then
             For j = 0 To MyWL.Nd
-                If MyW.EL(j) < YL Then Exit For
+                If MyWL.EL(j) < YL Then Exit For
                 If MyWL.EL(j) < MyW.Bottom Then Exit For
                 If MyWL.EL(j) > MyW.Top Then Continue For
                 temp_value = Math.Min(0.6 * MyWL.SpRI(j).R(MyN), Qlimit) - 0.6 * MyWL.EQI(j, MyN) - MyWL.QpresI(j, MyN) + MyWL.WpresR(j, MyN) - MyWL.WpresL(j, MyN)
