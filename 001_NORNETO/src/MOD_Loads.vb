@@ -114,6 +114,7 @@ Module MOD_Loads
 
         MyI(2) = 80
 
+        myfont.Dispose()
         myfont = New Font("Times New Roman", 12, FontStyle.Underline)
         myMessage = "Table: Beam Loading Combination"
 
@@ -135,12 +136,14 @@ Module MOD_Loads
             x = xx
             y = MyHDY
             ev.Graphics.DrawRectangle(pen, x, y, eX, eY)
+            myfont.Dispose()
             myfont = New Font("Times New Roman", 8, FontStyle.Italic)
             ' Centres text at about 2.5 units per character, or 3 for values. For a column 80 wide
             ' at x=100, "Mx" starts at 100+40-5=135.
             e = x + eX / 2 - Mystr(i, 0).Length * 2.5
             ev.Graphics.DrawString(Mystr(i, 0), myfont, mbrush, e, MyHDY + 10)
 
+            myfont.Dispose()
             myfont = New Font("Times New Roman", 8, FontStyle.Regular)
             e = x + eX / 2 - Mystr(i, 1).Length * 2.5
             ev.Graphics.DrawString(Mystr(i, 1), myfont, mbrush, e, MyHDY + 25)
@@ -156,6 +159,9 @@ Module MOD_Loads
 
         ' Every column has the same row count, so yy is the table bottom. Example: MyHDY 100 with
         ' 3 loads gives 125+40+60=225.
+        myfont.Dispose()
+        pen.Dispose()
+        mbrush.Dispose()
         Return yy
 
     End Function
