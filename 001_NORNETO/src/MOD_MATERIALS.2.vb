@@ -248,7 +248,8 @@ Partial Module MOD_Materials
             Fc(2) = 360 'MPa
         Else 'Not MKS or MSs not to be used...By NOW!!!
 
-            myFT = S.Ft(0) * UnitConvert(1).fc / UnitConvert(MyU - 1).fc 'MPa
+            Factor = UnitConvert(MyU - 1).fc / UnitConvert(1).fc
+            myFT = S.Ft(0) * Factor 'MPa
             ReDim Fc(2)
             ReDim Fu(2)
             Fu(0) = 360 'MPa
@@ -353,6 +354,7 @@ Partial Module MOD_Materials
         MyST(2).g = 0.15
         MyST(2).E = Math.Round(ConcreteE(5), 2)
         MyST(2).v = 0.15
+        MyST(2).kTemp = 0.1
         MyST(2).FcTP = 10
 
         Try
