@@ -387,6 +387,7 @@ Partial Module MOD_NewDrawingFunctions
                 GRP.CloseFigure()
             Catch ex As Exception
             End Try
+            MyFont.Dispose()
 
         End Sub
 
@@ -799,6 +800,8 @@ Partial Module MOD_NewDrawingFunctions
             ' An 8 px tick makes the half tick 4 px. An offset of 0 puts the arrow tip on the load
             ' point. The outline goes into this instance's GRP.
             GenerateFromLeader(g, X11, Y11, TotalLength * SCL4, MyAngle, RR, 0, CStr(TotalLength), DP)
+            MyPEN.Dispose()
+            MyBRUSH.Dispose()
 
         End Sub
 
@@ -955,6 +958,8 @@ Partial Module MOD_NewDrawingFunctions
 
             Catch ex As Exception
             End Try
+            MyFont.Dispose()
+            b.Dispose()
 
         End Sub
 
