@@ -51,13 +51,13 @@ Partial Module MOD_NewDrawingFunctions
                 End If
                 J1 = CInt(Yo + ((Yval1 - jSTART) * j) * q)
 
-                ' The second end is placed by its offset from the first value, added to Xo. On a
-                ' log axis that offset is log10(Xval2) − log10(Xval1).
-                I2 = CInt(Xo + (((Xval2 - Xval1) * i) * p))
+                ' The second end is placed like the first, by its offset from the axis start, added
+                ' to Xo. On a log axis that offset is log10(Xval2) − MyLStart.
+                I2 = CInt(Xo + (((Xval2 - iSTART) * i) * p))
                 If MyG.LogScaleX Then
-                    I2 = CInt(Xo + ((Math.Log(Xval2, 10) - Math.Log(Xval1, 10)) * i) * p)
+                    I2 = CInt(Xo + ((Math.Log(Xval2, 10) - MyLStart) * i) * p)
                 End If
-                J2 = CInt(Yo + ((Yval2 - Yval1) * j) * q)
+                J2 = CInt(Yo + ((Yval2 - jSTART) * j) * q)
                 DP.ActualX = Xval1
                 DP.ActualY = Yval1
                 ' Both ends move by the same amount, so the segment keeps its length and
@@ -369,6 +369,8 @@ Partial Module MOD_NewDrawingFunctions
             GRP.Reset()
             GRP.AddLines(PTS)
             GRP.CloseFigure()
+            MyPen.Dispose()
+            MySB.Dispose()
         End Sub
 
 
@@ -426,6 +428,8 @@ Partial Module MOD_NewDrawingFunctions
             PTS(8).Y = MyY + 7
             PTS(9).Y = MyY + 1
 
+            MyPen.Dispose()
+            MySB.Dispose()
         End Sub
 
         Public Sub GenerateFromGroundWaterSurface(ByRef g As Graphics, ByVal MyWT As GroundWater, ByVal MyStage As Integer, _
@@ -585,6 +589,8 @@ Partial Module MOD_NewDrawingFunctions
                 PTS(10).Y = PTS(9).Y
                 PTS(11).Y = PTS(8).Y
             End If
+            FontSample.Dispose()
+            MyPen.Dispose()
             '
 
             GRP.Reset()
@@ -677,6 +683,9 @@ Partial Module MOD_NewDrawingFunctions
                             DP.GRP.AddLine(X1 - 5, Y2, X1, Y2 + 5)
                             DP.GRP.AddLine(X1, Y2 + 5, X1 + 5, Y2 + 1)
                             DP.GRP.AddLines(DP.PTS)
+                            FontSample.Dispose()
+                            MySB.Dispose()
+                            MySym.MyPen.Dispose()
                             ' Returns before the final CloseFigure, so this figure is left open.
                             Exit Sub
                         Else
@@ -691,6 +700,9 @@ Partial Module MOD_NewDrawingFunctions
 
 
                             DP.GRP.AddLines(DP.PTS)
+                            FontSample.Dispose()
+                            MySB.Dispose()
+                            MySym.MyPen.Dispose()
                             Exit Sub
                         End If
 
@@ -732,6 +744,7 @@ Partial Module MOD_NewDrawingFunctions
                 DP.PTS(3).Y = DP.PTS(1).Y + 7
 
                 DP.GRP.Reset()
+                DP.GRP.AddLines(DP.PTS)
                 ' VAL is in degrees; it is converted to radians and negated before being used as
                 ' the leader angle.
                 GenerateFromLeaderAngle(DP.GRP, X1, Y1, 0, -P.VAL * Math.PI / 180, 2, 10, 20, tempstring, C)
@@ -771,6 +784,9 @@ Partial Module MOD_NewDrawingFunctions
             ' For an iDIR other than 1, 2 or 3, DP.PTS and DP.GRP keep their previous content
             ' apart from this CloseFigure.
             DP.GRP.CloseFigure()
+            FontSample.Dispose()
+            MySB.Dispose()
+            MySym.MyPen.Dispose()
         End Sub
 
         Public Sub GenerateFromMoment(ByRef g As Graphics, ByRef P As MomentLoad, ByRef MyN As Integer, ByRef SCLX As Double, _
@@ -826,6 +842,9 @@ Partial Module MOD_NewDrawingFunctions
             GenerateFromLeaderAngle(DP.GRP, X1, Y1, 0, -Math.PI / 4, 2, 10, 20, tempstring, C)
             '
             DP.GRP.CloseFigure()
+            FontSample.Dispose()
+            MySB.Dispose()
+            MySym.MyPen.Dispose()
         End Sub
 
 
