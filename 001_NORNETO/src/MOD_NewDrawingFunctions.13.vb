@@ -46,6 +46,7 @@ Partial Module MOD_NewDrawingFunctions
                 PN.Width = MyThickness
                 PN.Color = MyColor
                 PN.DashStyle = Drawing2D.DashStyle.Solid
+                PN.Dispose()
 
 
                 ' Drawing Tick1
@@ -623,10 +624,10 @@ Partial Module MOD_NewDrawingFunctions
 
                     Xs1 = Xo + (MyS.Slices(iz).Xs1 - MyG.Xmin) * MyG.ScaleX
                     Xs2 = Xo + (MyS.Slices(iz).Xs2 - MyG.Xmin) * MyG.ScaleX
-                    Ys1 = Xo + (MyG.Ymax - MyS.Slices(iz).Zs1) * MyG.ScaleY
-                    Ys2 = Xo + (MyG.Ymax - MyS.Slices(iz).Zs2) * MyG.ScaleY
-                    Ys3 = Xo + (MyG.Ymax - MyS.Slices(iz).ZT2) * MyG.ScaleY
-                    Ys4 = Xo + (MyG.Ymax - MyS.Slices(iz).ZT1) * MyG.ScaleY
+                    Ys1 = Yo + (MyG.Ymax - MyS.Slices(iz).Zs1) * MyG.ScaleY
+                    Ys2 = Yo + (MyG.Ymax - MyS.Slices(iz).Zs2) * MyG.ScaleY
+                    Ys3 = Yo + (MyG.Ymax - MyS.Slices(iz).ZT2) * MyG.ScaleY
+                    Ys4 = Yo + (MyG.Ymax - MyS.Slices(iz).ZT1) * MyG.ScaleY
                     MyS.Slices(iz).DetectPath.GRP = New Drawing2D.GraphicsPath
                     MyS.Slices(iz).DetectPath.GRP.Reset()
                     MyS.Slices(iz).DetectPath.GRP.AddLine(Xs1, Ys1, Xs2, Ys2)
