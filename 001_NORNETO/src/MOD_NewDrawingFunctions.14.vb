@@ -220,6 +220,10 @@ Partial Module MOD_NewDrawingFunctions
             Else                                      'nR = 1, only one circle
                 r1 = SL.rSingle
                 dr = 0
+                x = x1                      'start and end are both at the circle bottom, below the center (x1,z1) at a distance of r1, as drawn by DrawSlopeCircleRegion
+                z = z1 - r1
+                x2 = x1
+                z2 = z1 - r1
             End If
 
             Dim Colour As Drawing.Pen = New Drawing.Pen(Drawing.Color.DarkGreen, 1)  'pen declararion
@@ -240,6 +244,8 @@ Partial Module MOD_NewDrawingFunctions
             ' into a filled outline about 3 pixels wide that IsVisible can hit.
             SL.DetectPathR.GRP.Widen(pColor)     'Broadens the path 
             SL.DetectPathR.GRP.CloseFigure()
+            pColor.Dispose()
+            Colour.Dispose()
 
         End Sub
 
@@ -416,6 +422,7 @@ Partial Module MOD_NewDrawingFunctions
             DP.Width = 2
 
             g.DrawPath(DP, GRP)
+            DP.Dispose()
 
         End Sub
 
