@@ -495,6 +495,8 @@ Partial Module MOD_NewDrawingFunctions
         DetectWaterPixel = -1
         Dim WasSelected(1) As Boolean
         Dim WasSelectedR2 As Boolean
+        Dim WasSelectedL2 As Boolean
+        Dim WasSelectedC As Boolean
         Try
             UB = MySP.GetUpperBound(0)
             WasSelected(0) = MySP(0).DetectPathL.IsSelected
@@ -512,6 +514,7 @@ Partial Module MOD_NewDrawingFunctions
                 MySP(1).DetectPathR.IsSelected = False
                 If MySP(1).DetectPathL Is Nothing Then
                 Else
+                    WasSelectedL2 = MySP(1).DetectPathL.IsSelected
                     MySP(1).DetectPathL.IsSelected = False
                 End If
             End If
@@ -548,7 +551,7 @@ Partial Module MOD_NewDrawingFunctions
                 End Try
             Else
                 Try
-                    WasSelected(0) = MySP(0).CustomSurface(MyN).DetectPath.IsSelected
+                    WasSelectedC = MySP(0).CustomSurface(MyN).DetectPath.IsSelected
                     MySP(0).CustomSurface(MyN).DetectPath.IsSelected = False
                 Catch ex As Exception
                 End Try
@@ -558,6 +561,7 @@ Partial Module MOD_NewDrawingFunctions
                 Else
 
                 End If
+                If Not WasSelectedC = MySP(0).CustomSurface(MyN).DetectPath.IsSelected Then ChangeHasOccured = True
             End If
             If Not WasSelected(0) = MySP(0).DetectPathL.IsSelected Then
                 ChangeHasOccured = True
@@ -569,6 +573,7 @@ Partial Module MOD_NewDrawingFunctions
                         If Not WasSelectedR2 = MySP(1).DetectPathR.IsSelected Then
                             ChangeHasOccured = True
                         Else
+                            If MySP(1).DetectPathL IsNot Nothing AndAlso (Not WasSelectedL2 = MySP(1).DetectPathL.IsSelected) Then ChangeHasOccured = True
                         End If
                     Else
 
