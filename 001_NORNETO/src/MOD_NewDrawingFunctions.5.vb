@@ -482,12 +482,15 @@ Partial Module MOD_NewDrawingFunctions
                 AuxPW = (X3 + Y1) / 2 - MyPrestr.Length * 5
                 AuxPH = (Y3 + Y2) / 2 - 6
                 g.DrawString(MyPrestr, MyFont, MyBrushText, AuxPW, AuxPH)
+                MyFont.Dispose()
             End If
 
         End With
 
         ' Called last, after DP.X, DP.Y and the handle hold their final sprite-local values.
         Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
+        MyPen.Dispose()
+        MyBrushText.Dispose()
     End Sub
 
     Public Sub DrawStrut_SPRITE(ByRef g As System.Drawing.Graphics, ByRef MySP As ModMain.Support, ByVal MyStrut As MOD_Struts.Strut, ByVal MyStage As Integer, ByRef MyG As MODgraphs.GraphSetting, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef DP As MOD_NewDrawingFunctions.DetectionPath, ByRef StartPixelX As Integer, ByRef StartPixelY As Integer)
@@ -640,11 +643,14 @@ Partial Module MOD_NewDrawingFunctions
                 AuxPW = (X1 + X2) / 2 - MyStrLoad.Length * 5
                 AuxPH = (Y1 + Y2) / 2 - 12
                 g.DrawString(MyStrLoad, MyFont, MyBrushText, AuxPW, AuxPH)
+                MyFont.Dispose()
             End If
         End With
 
         ' Called last, after DP.X, DP.Y and the handle hold their final sprite-local values.
         Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
+        MyPen.Dispose()
+        MyBrushText.Dispose()
 
     End Sub
 
