@@ -379,6 +379,8 @@ Partial Module MOD_NewDrawingFunctions
             '
         End If
         ' #########################################################
+        PenUP.Dispose()
+        SLDBrush.Dispose()
 
     End Sub
 
@@ -524,8 +526,8 @@ Partial Module MOD_NewDrawingFunctions
             '
             count = 1
             '
-            sXMSU(count) = XXX
-            sZMSU(count) = ZZZ
+            sXMSU(count) = MySU.X(1)
+            sZMSU(count) = MySU.Z(1, MyStage)
             '
             qZkPa(count) = MySU.qZ(1, MyStage)
             qXkPa(count) = MySU.qX(1, MyStage)
@@ -615,6 +617,10 @@ Partial Module MOD_NewDrawingFunctions
             '
             P1XLMA(i) = P1XA(i) - qXkPa(i) * SCLload
             P1YLMA(i) = P1YA(i) - qZkPa(i) * SCLload
+            P1XA(i) += -minpX + BMOX
+            P1YA(i) += -minpZ + BMOZ
+            P1XLMA(i) += -minpX + BMOX
+            P1YLMA(i) += -minpZ + BMOZ
             '
         Next i
 
@@ -672,6 +678,8 @@ Partial Module MOD_NewDrawingFunctions
         DP.ActualX = MySU.X(0)
         DP.ActualY = MySU.Z(0, MyStage)
         Call Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
+        PenUP.Dispose()
+        SLDBrush.Dispose()
         '
     End Sub
 
@@ -815,6 +823,8 @@ Partial Module MOD_NewDrawingFunctions
         DrawMark(g, P1X, P1Y, MyMarkDef)
         '
         Call Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
+        PenUP.Dispose()
+        SLDBrush.Dispose()
 
     End Sub
 
@@ -1000,6 +1010,7 @@ Partial Module MOD_NewDrawingFunctions
             MyXEnd = TextSize.ToPointF.X + 2
 
             g.DrawString(MyText, MyFont, MyBrush, New RectangleF(CSng(MyXStart), CSng(MyYStart), CSng(MyXEnd), CSng(MyYEnd)))
+            MyBrush.Dispose()
 
 
             ' Eleven points are traced in order: 0 at the head, 1-2 along one head line, 3-8
@@ -1072,6 +1083,7 @@ Partial Module MOD_NewDrawingFunctions
             '
         Catch ex As Exception
         End Try
+        MyFont.Dispose()
     End Sub
 
 
