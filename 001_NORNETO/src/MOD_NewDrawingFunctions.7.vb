@@ -736,6 +736,9 @@ Partial Module MOD_NewDrawingFunctions
         ' Runs after all fills so that DP's draw coordinates are built from the corners set at the
         ' start.
         Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
+        gp.Dispose()
+        p.Dispose()
+        p1.Dispose()
     End Sub
 
 #End Region
