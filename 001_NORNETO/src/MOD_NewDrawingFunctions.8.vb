@@ -74,7 +74,7 @@ Partial Module MOD_NewDrawingFunctions
         ' For wall type 7 the left point list is extended to reach the right surface. The left
         ' fill then runs across to SurfaceR(0) instead of stopping at the last left point.
         If MyW.WallType = 7 Then
-            If R.y(1) = R.y(2) And R.y(2) > MyW.X Then
+            If R.y(1) = R.y(2) And R.x(2) > MyW.X Then
                 ' xx is read only when this call reports a hit.
                 foundX = Inter_ClosedPath_MultiYatX(R.y, R.x, xx, MyDpoint(j).Y, False)
                 If foundX = True Then
@@ -547,6 +547,10 @@ Partial Module MOD_NewDrawingFunctions
         ' Runs on every path after DP's rectangle and handle are set, including when Nlayers is
         ' zero or less.
         Call Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
+
+        GP.Dispose()
+        MySolidBrush.Dispose()
+        MyPen.Dispose()
 
     End Sub
 
