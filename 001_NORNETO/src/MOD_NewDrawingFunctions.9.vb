@@ -293,6 +293,8 @@ DEFAULTwallGEOMETRY:
         Catch ex As Exception
 
         End Try
+        MyFont.Dispose()
+        MyBrush.Dispose()
     End Sub
 
     ''' <summary>
@@ -564,6 +566,11 @@ DEFAULTwallGEOMETRY:
         Next
 
         Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
+        Pen.Dispose()
+        MyFont.Dispose()
+        MyFont2.Dispose()
+        MyBrush.Dispose()
+        MyBrush2.Dispose()
 
     End Sub
 
@@ -654,7 +661,7 @@ DEFAULTwallGEOMETRY:
 
         Else
             X1 = 0
-            Y1 = 0
+            Y1 = H
 
             X2 = Xc + (MyG.Xmax - myWL.X - myWL.W) * SignX * scaleX
             DP.ActualX = myWL.X + myWL.W
@@ -689,6 +696,8 @@ DEFAULTwallGEOMETRY:
 
         End If
         Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
+        Lpen.Dispose()
+        LBrush.Dispose()
     End Sub
 
     ''' <summary>
@@ -747,6 +756,9 @@ DEFAULTwallGEOMETRY:
         ' Y1 still holds the last dash row (MyY+W+6), so point 8 lies 3 px below it.
         DP.Y(8) = Y1 + 3
         DP.Y(9) = MyY + 1
+        Lpen.Dispose()
+        LBrush.Dispose()
+        MyGRP.Dispose()
 
     End Sub
 
@@ -851,14 +863,14 @@ DEFAULTwallGEOMETRY:
         Dim H_offset As Integer = 0
         If DRAW_LOAD Then
             Dim SZ As SizeF = g.MeasureString(MyStr, MyFont)
-            g.DrawString(MyStr, MyFont, MyBrush2, F_Left - SZ.Width * 0.5, CInt(F_Voffset - 12))
+            g.DrawString(MyStr, MyFont, MyBrush2, Footer_MidPoint - SZ.Width * 0.5, CInt(F_Voffset - 12))
             ' H_offset ends on the topmost label row: 22 px above the name, 12 px above the load.
             H_offset = F_Voffset - 12
         End If
 
         If DRAW_NAME Then
             Dim SZ As SizeF = g.MeasureString(MyZstring, MyFont)
-            g.DrawString(MyZstring, MyFont, MyBrush2, F_Left - SZ.Width * 0.5, CInt(F_Voffset - 22))
+            g.DrawString(MyZstring, MyFont, MyBrush2, Footer_MidPoint - SZ.Width * 0.5, CInt(F_Voffset - 22))
             H_offset = F_Voffset - 22
         End If
         DP.ActualX = F.x
@@ -905,6 +917,11 @@ DEFAULTwallGEOMETRY:
             DP.Y(11) = DP.Y(8)
         End If
         Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
+        Pen.Dispose()
+        MyFont.Dispose()
+        MyBrush.Dispose()
+        MyBrush2.Dispose()
+        GRP.Dispose()
     End Sub
 
 
