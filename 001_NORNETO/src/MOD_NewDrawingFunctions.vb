@@ -308,5 +308,6 @@ Partial Module MOD_NewDrawingFunctions
         Catch ex As Exception
         End Try
 
+        myPen.Dispose()
     End Function
 End Module
