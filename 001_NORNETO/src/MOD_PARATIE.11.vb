@@ -451,7 +451,7 @@ Partial Module MOD_PARATIE
                         sThis = PARATIE_ADD_Surcharge(qR, zR, qL, zL)
                     End If
                     If OptionIgnoreParatieCommentsB = False Then
-                        sThis = "* Field surcharge applied " & vbCrLf & LABEL & vbCrLf & LABEL & sThis & vbCrLf
+                        sThis = "* Field surcharge applied " & vbCrLf & LABEL & vbCrLf & sThis & vbCrLf
                     End If
                 Else
                     sThis = ""
