@@ -143,7 +143,7 @@ Partial Module MOD_PARATIE
 
                     ' When the text runs out inside a block, control jumps straight to the
                     ' safety-factor step below and the partly collected block is not stored.
-                    If k > Istr Then
+                    If k >= Istr AndAlso sline <> "\END" Then
                         GoTo done
                     End If
                     If sline = "\END" Then
@@ -347,14 +347,15 @@ Partial Module MOD_PARATIE
                         ' the arrays in the beam and soil cases. Those blocks must therefore
                         ' follow a displacement block for the same wall in the text.
                         Nd = EL.GetUpperBound(0)
-                        If Nd <> DS.MyWall(0).EL.GetUpperBound(0) Then
+                        ND2 = DS.MyWall(0).EL.GetUpperBound(0)
+                        If Nd <> ND2 Then
                             ReDim DS.MyWall(0).EL(Nd)
 
                         End If
                         For I = 0 To Nd
                             DS.MyWall(0).EL(I) = EL(I)
                         Next
-                        If Nd <> DS.MyWall(0).EL.GetUpperBound(0) Then
+                        If Nd <> ND2 Then
                             DS.MyWall(0).Nd = Nd
                             ReDim DS.MyWall(0).MenvN(Nd)
                             ReDim DS.MyWall(0).MenvP(Nd)
@@ -604,14 +605,15 @@ Partial Module MOD_PARATIE
                         PAR_ToPARAM_upTo8(dx, EL, dummy, dummy, dummy, dummy, dummy, dummy, True, True, False, False, False, False, False, False, 2, 0, sres)
 
                         NdR = EL.GetUpperBound(0)
-                        If NdR <> DS.MyWall(1).EL.GetUpperBound(0) Then
+                        ND2 = DS.MyWall(1).EL.GetUpperBound(0)
+                        If NdR <> ND2 Then
                             ReDim DS.MyWall(1).EL(NdR)
                         End If
                         For I = 0 To NdR
                             DS.MyWall(1).EL(I) = EL(I)
                         Next
                         DS.MyWall(1).Nd = NdR
-                        If NdR <> DS.MyWall(1).EL.GetUpperBound(0) Then
+                        If NdR <> ND2 Then
                             ReDim DS.MyWall(1).MenvN(NdR)
                             ReDim DS.MyWall(1).MenvP(NdR)
                             ReDim DS.MyWall(1).Mcrack(NdR)
@@ -639,8 +641,8 @@ Partial Module MOD_PARATIE
 
                             ReDim DS.MyWall(1).EQI(NdR, DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).EQJ(NdR, DS.StagesR.GetUpperBound(0))
-                            ReDim DS.MyWall(1).EQIw(Nd, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).EQJw(Nd, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).EQIw(NdR, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).EQJw(NdR, DS.Stages.GetUpperBound(0))
 
                             ReDim DS.MyWall(1).HTL(NdR, DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).HTR(NdR, DS.StagesR.GetUpperBound(0))
@@ -667,18 +669,18 @@ Partial Module MOD_PARATIE
                             ReDim DS.MyWall(1).an(NdR, DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).StressCheck(NdR, DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).StressCheckV(NdR, DS.StagesR.GetUpperBound(0))
-                            ReDim DS.MyWall(1).StressCheckM(Nd, DS.StagesR.GetUpperBound(0))
+                            ReDim DS.MyWall(1).StressCheckM(NdR, DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).STRmaxMST(DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).STRmaxVST(DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).STRmaxST(DS.StagesR.GetUpperBound(0))
 
                             'water pressure
-                            ReDim DS.MyWall(1).Wnet(Nd, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).Wnet(NdR, DS.Stages.GetUpperBound(0))
 
-                            ReDim DS.MyWall(1).WIL(Nd, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).WJL(Nd, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).WI(Nd, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).WJ(Nd, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).WIL(NdR, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).WJL(NdR, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).WI(NdR, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).WJ(NdR, DS.Stages.GetUpperBound(0))
                         End If
 
                     ' Same as the left displacements, but the arrays are sized from NdR and
@@ -720,8 +722,8 @@ Partial Module MOD_PARATIE
 
                             ReDim DS.MyWall(1).EQI(NdR, DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).EQJ(NdR, DS.StagesR.GetUpperBound(0))
-                            ReDim DS.MyWall(1).EQIw(Nd, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).EQJw(Nd, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).EQIw(NdR, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).EQJw(NdR, DS.Stages.GetUpperBound(0))
 
                             ReDim DS.MyWall(1).HTL(NdR, DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).HTR(NdR, DS.StagesR.GetUpperBound(0))
@@ -730,12 +732,12 @@ Partial Module MOD_PARATIE
                             ReDim DS.MyWall(1).QpresJ(NdR, DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).TpresI(NdR, DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).TpresJ(NdR, DS.StagesR.GetUpperBound(0))
-                            ReDim DS.MyWall(1).P(Nd, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).P(NdR, DS.Stages.GetUpperBound(0))
 
-                            ReDim DS.MyWall(1).PaxialCapCompressionGEO(Nd, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).PaxialCapCompressionGEO_DES(Nd, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).PaxialCapTensionGEO(Nd, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).PaxialCapTensionGEO_DES(Nd, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).PaxialCapCompressionGEO(NdR, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).PaxialCapCompressionGEO_DES(NdR, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).PaxialCapTensionGEO(NdR, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).PaxialCapTensionGEO_DES(NdR, DS.Stages.GetUpperBound(0))
                             ReDim DS.MyWall(1).PaxialBearingCap(DS.Stages.GetUpperBound(0))
                             ReDim DS.MyWall(1).PaxialBearingCap_DES(DS.Stages.GetUpperBound(0))
 
@@ -748,17 +750,17 @@ Partial Module MOD_PARATIE
 
                             ReDim DS.MyWall(1).StressCheck(NdR, DS.Stages.GetUpperBound(0))
                             ReDim DS.MyWall(1).StressCheckV(NdR, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).StressCheckM(Nd, DS.StagesR.GetUpperBound(0))
+                            ReDim DS.MyWall(1).StressCheckM(NdR, DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).STRmaxMST(DS.StagesR.GetUpperBound(0))
                             ReDim DS.MyWall(1).STRmaxVST(DS.StagesR.GetUpperBound(0))
 
                             'water pressure
-                            ReDim DS.MyWall(1).Wnet(Nd, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).Wnet(NdR, DS.Stages.GetUpperBound(0))
 
-                            ReDim DS.MyWall(1).WIL(Nd, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).WJL(Nd, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).WI(Nd, DS.Stages.GetUpperBound(0))
-                            ReDim DS.MyWall(1).WJ(Nd, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).WIL(NdR, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).WJL(NdR, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).WI(NdR, DS.Stages.GetUpperBound(0))
+                            ReDim DS.MyWall(1).WJ(NdR, DS.Stages.GetUpperBound(0))
                         End If
 
                         For I = 0 To DS.MyWall(1).EL.GetUpperBound(0)
