@@ -104,7 +104,7 @@ Em11:
 
         j = S.IndexOf(" ", nS)
         Tmp = S.Substring(nS, j - nS)
-        If Redim2 Then
+        If Redim3 Then
             PAR3(n) = CDbl(Tmp)
         End If
         nS = j + 1
@@ -120,7 +120,7 @@ Em12:
 
         j = S.IndexOf(" ", nS)
         Tmp = S.Substring(nS, j - nS)
-        If Redim2 Then
+        If Redim4 Then
             PAR4(n) = CDbl(Tmp)
         End If
         nS = j + 1
@@ -136,7 +136,7 @@ Em13:
 
         j = S.IndexOf(" ", nS)
         Tmp = S.Substring(nS, j - nS)
-        If Redim2 Then
+        If Redim5 Then
             PAR5(n) = CDbl(Tmp)
         End If
         nS = j + 1
@@ -152,7 +152,7 @@ Em14:
 
         j = S.IndexOf(" ", nS)
         Tmp = S.Substring(nS, j - nS)
-        If Redim2 Then
+        If Redim6 Then
             PAR6(n) = CDbl(Tmp)
         End If
         nS = j + 1
@@ -168,7 +168,7 @@ Em15:
 
         j = S.IndexOf(" ", nS)
         Tmp = S.Substring(nS, j - nS)
-        If Redim2 Then
+        If Redim7 Then
             PAR7(n) = CDbl(Tmp)
         End If
         nS = j + 1
@@ -184,7 +184,7 @@ Em16:
 
         j = S.IndexOf(" ", nS)
         Tmp = S.Substring(nS, j - nS)
-        If Redim2 Then
+        If Redim8 Then
             PAR8(n) = CDbl(Tmp)
         End If
         nS = j + 1
@@ -328,9 +328,9 @@ Em01:
                                     ' Pairs with the same nACT keep their ranges here.
                                     If SL(i).nACT <> SL(k).nACT Then
                                         If SL(i).nACT < SL(k).nACT Then
-                                            SL(i).nFIN = SL(k).nACT - 1
+                                            SL(i).nFIN = Min(SL(i).nFIN, SL(k).nACT - 1)
                                         Else
-                                            SL(k).nFIN = SL(i).nACT - 1
+                                            SL(k).nFIN = Min(SL(k).nFIN, SL(i).nACT - 1)
                                         End If
                                     Else
 
