@@ -671,7 +671,7 @@ Partial Module MOD_PARATIE
                         temp_Kp = Caquot_Kp(MyFRU, 0, 0, False, True)
                     Else
                         SKpD = GetKpString("Butee_", MyFRU, 0, 0, 0, 0, True)
-                        temp_Kp = Kp_ButteeTable(MyFRU, 0, TempBackUp, False, True)
+                        temp_Kp = Kp_ButteeTable(0, 0, MyFRU, False, True)
                     End If
                 End If
             End If
@@ -718,6 +718,7 @@ Partial Module MOD_PARATIE
                         tempFRa = MyW.DFR
                 End Select
             End If
+            If ModMain.EnableWallFrictionAdjust = False Then tempFRa = 0
 
             SKaU = GetKaString("Rankine_", TempBackUp, 0, 0, 0, 0, True)
             ' tempCal is the Rankine Ka of the unfactored friction angle, the base of the Ka
@@ -838,7 +839,7 @@ Partial Module MOD_PARATIE
                             temp_Kp = Caquot_Kp(MyFRU, 0, 0, False, True)
                         Else
                             SKpD = GetKpString("Butee_", MyFRU, 0, 0, 0, 0, True)
-                            temp_Kp = Kp_ButteeTable(MyFRU, 0, TempBackUp, False, True)
+                            temp_Kp = Kp_ButteeTable(0, 0, MyFRU, False, True)
                         End If
                     End If
                 End If
@@ -865,9 +866,9 @@ Partial Module MOD_PARATIE
                         tempSKpU = "* KpUH= " & SKpD & " = " & System.Math.Round(MyKPU, 3) & vbCrLf
                     End If
                 End If
-                ' The friction chosen here uses the passive flag and the downhill friction angle,
+                ' The friction chosen here uses the active flag and the downhill friction angle,
                 ' and it feeds the downhill Ka calls below.
-                If STcodes.UseWallFRP = False Then
+                If STcodes.UseWallFRA = False Then
                     tempFRa = 0
                 Else
                     Select Case MyW.DFrictionType
@@ -879,6 +880,7 @@ Partial Module MOD_PARATIE
                             tempFRa = MyW.DFR
                     End Select
                 End If
+                If ModMain.EnableWallFrictionAdjust = False Then tempFRa = 0
                 '....ka
                 SKaU = GetKaString("Rankine_", TempBackUp, 0, 0, 0, 0, True)
                 tempCal = (1 - Sin(TempBackUp * PI / 180)) / (1 + Sin(TempBackUp * PI / 180))
@@ -891,11 +893,11 @@ Partial Module MOD_PARATIE
                     If SU0 <> 0 And tempFRa = 0 Then
                         SKaD = GetKaString("Coulomb_", MyFRD, 0, DF_base, 0, 0, True)
                         tempKa1 = Coulomb_Ka(MyFRD, 90, DF_base, tempFRa, False, True)
-                        If Math.Round(Math.Abs(DF_base), 3) >= MyFRD Then WarningSlopeExceedsFrictionUpB = True
+                        If Math.Round(Math.Abs(DF_base), 3) >= MyFRD Then WarningSlopeExceedsFrictionDownB = True
                     Else
                         SKaD = GetKaString("Coulomb_", MyFRD, tempFRa, DF_base, 0, 0, True)
                         tempKa1 = Coulomb_Ka(MyFRD, 90, DF_base, tempFRa, False, True)
-                        If Math.Round(Math.Abs(DF_base), 3) >= MyFRD Then WarningSlopeExceedsFrictionUpB = True
+                        If Math.Round(Math.Abs(DF_base), 3) >= MyFRD Then WarningSlopeExceedsFrictionDownB = True
                     End If
                 End If
                 ' The downhill Ka is built from MyKAB, not from MyKAD, so the uphill ratio applied
