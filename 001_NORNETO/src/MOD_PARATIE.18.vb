@@ -123,7 +123,7 @@ Found_i:
                 For i = c1 To iXo - 1
                     SlopeLength = LineLength(Xseg, Zseg, slopeX(i + 1), slopeY(i + 1))
                     SumLength = SumLength + SlopeLength
-                    SumDepthMult = SumDepthMult + SlopeLength * (Ztop + Zseg) / 2
+                    SumDepthMult = SumDepthMult + SlopeLength * (Zseg + slopeY(i + 1)) / 2
                     Xseg = slopeX(i + 1)
                     Zseg = slopeY(i + 1)
                 Next i
@@ -141,7 +141,7 @@ Found_i:
                     End If
                     SlopeLength = LineLength(Xseg, Zseg, slopeX(i + 1), slopeY(i + 1))
                     SumLength = SumLength + SlopeLength
-                    SumDepthMult = SumDepthMult + SlopeLength * (Ztop + Zseg) / 2
+                    SumDepthMult = SumDepthMult + SlopeLength * (Zseg + slopeY(i + 1)) / 2
                     Xseg = slopeX(i + 1)
                     Zseg = slopeY(i + 1)
                 Next i
@@ -346,7 +346,7 @@ Found_i:
                 Dim bLimitWoS As Boolean = True
                 Dim bSubtractCohesion As Boolean = True
                 Dim tempPaqNoCohesion0 As Double
-                tempPaqNoCohesion0 = Kp_ButteeTable(FrCV, STUS, tempPaqNoCohesion, bLimitWoS, bSubtractCohesion)
+                tempPaqNoCohesion0 = Kp_ButteeTable(STUS, tempPaqNoCohesion, FrCV_rad, bLimitWoS, bSubtractCohesion)
                 KpCV_Drill_Ave = tempPaqNoCohesion0
                 KpCV_Drill_Ave *= 1.0# / tempRES
                 Text1 += "* KpCVcalc= (1 / Fres) x KpCV Caquot (" & FrCV_rad & " = " & Round(KpCV_Drill_Ave, 3) & vbCrLf
@@ -437,6 +437,8 @@ Found_i:
 
             UseSingleAlphaUphill(i) = bUpHill
             UseSingleAlphaDownHill(i) = bDownHill
+            AlphaUphill(i) = SurfaceAlpha
+            AlphaDownHill(i) = SurfaceBeta
         Next
 
     End Function
