@@ -87,7 +87,8 @@ Partial Module MOD_PARATIE
 
         Try
             FILE1 = ModMain.ParentDirectory
-            If ModMain.WriteTemporaryFilesInMyDocuments Then TempPath = PARATIE_TemporaryDirectory
+            ' With the setting off, the tools run in the folder the caller wrote s into.
+            If ModMain.WriteTemporaryFilesInMyDocuments Then TempPath = PARATIE_TemporaryDirectory Else TempPath = IO.Path.GetFullPath(s).Substring(0, IO.Path.GetFullPath(s).Length - MyJobName.Length)
             ' These folder-based paths replace the RPath defaults before any tool runs, so only
             ' PARATIE_FOLDER decides which executables are used.
             wgen = PARATIE_FOLDER & "wgen.exe"
@@ -377,7 +378,7 @@ Partial Module MOD_PARATIE
                                 End If
                             End If
                         Catch ex As Exception
-                            DS.Stages(j).FS_BasalIsCalculated = True
+                            DS.Stages(j).FS_BasalIsCalculated = False
                         End Try
                     Next
                 Catch ex As Exception
@@ -431,7 +432,7 @@ Partial Module MOD_PARATIE
                                     End If
                                 End If
                             Catch ex As Exception
-                                DS.StagesR(j).FS_BasalIsCalculated = True
+                                DS.StagesR(j).FS_BasalIsCalculated = False
                             End Try
                         Next
                     End If
