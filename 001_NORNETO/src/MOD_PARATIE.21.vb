@@ -167,8 +167,12 @@ Partial Module MOD_PARATIE
 
 
                 Calc_Message = "Left wall: Resisting pressures wedge solution under progress for stage " & CStr(MyN) & Chr(13) & Chr(10)
-                TXT_Up.Text = Calc_Message & TXT_Up.Text & vbCrLf
-                TXT_Up.Refresh()
+                Try
+                    TXT_Up.Text = Calc_Message & TXT_Up.Text & vbCrLf
+                    TXT_Up.Refresh()
+                Catch ex As Exception
+
+                End Try
 
                 Check_Slope_Passive_Solution(MyN, MyW, MyGWTY, 5, ST, ST, MIn, _
                                          MyW.iExc(MyN), MyI.UnitSystem, MySoils, tempUserCode, DS, UseCustomLineMode)
