@@ -602,10 +602,10 @@ Partial Module MOD_PARATIE
                 FX_SoilResistancePassive = DS.Stages(MyN).ToeFSmob_Fres / DS.MyWall(Windex).S
 
             Case 1
-                If DS.Stages(MyN).WaterIsPluggedLeft = True Then
+                If DS.StagesR(MyN).WaterIsPluggedLeft = True Then
                     Elevation_Water_Surface_leftx = Math.Min(Elevation_Water_Surface_leftx, DS.StagesR(MyN).SurfaceL(DS.StagesR(MyN).SurfaceL.GetUpperBound(0)).Y)
                 End If
-                If DS.Stages(MyN).WaterIsPluggedRight = True Then
+                If DS.StagesR(MyN).WaterIsPluggedRight = True Then
                     Elevation_Water_Surface_rightx = Math.Min(Elevation_Water_Surface_rightx, DS.StagesR(MyN).SurfaceR(0).Y)
                 End If
                 FX_SoilDriveActive = DS.StagesR(MyN).FS_Active_TRUE / DS.MyWall(Windex).S
