@@ -427,17 +427,18 @@ Partial Module MOD_PARATIE
                     ' blocks. This block or a displacement block must therefore come first in the
                     ' file.
                     IEL = CIx1.GetUpperBound(0)
+                    Dim bResizeL As Boolean = (IEL <> DS.MyWall(0).EL.GetUpperBound(0))
 
                     ' Elevations are copied on every pass, and EL is resized only when the node
                     ' count changes.
-                    If IEL <> DS.MyWall(0).EL.GetUpperBound(0) Then
+                    If bResizeL Then
                         ReDim DS.MyWall(0).EL(IEL)
                     End If
                     For j = 0 To IEL
                         DS.MyWall(0).EL(j) = CIx1(j)
                     Next j
 
-                    If IEL <> DS.MyWall(0).EL.GetUpperBound(0) Then
+                    If bResizeL Then
                         DS.MyWall(0).Nd = IEL
                         ReDim DS.MyWall(0).MenvN(IEL), DS.MyWall(0).MenvP(IEL), DS.MyWall(0).Mcrack(IEL)
                         ReDim DS.MyWall(0).dx(IEL, DS.Stages.GetUpperBound(0))
@@ -484,8 +485,11 @@ Partial Module MOD_PARATIE
 
                         ReDim DS.MyWall(0).P(IEL, DS.Stages.GetUpperBound(0))
                         ReDim DS.MyWall(0).PaxialCapCompressionGEO(IEL, DS.Stages.GetUpperBound(0))  '05/02/2014
+                        ReDim DS.MyWall(0).PaxialCapCompressionGEO_DES(IEL, DS.Stages.GetUpperBound(0))
                         ReDim DS.MyWall(0).PaxialCapTensionGEO(IEL, DS.Stages.GetUpperBound(0))  '05/02/2014
+                        ReDim DS.MyWall(0).PaxialCapTensionGEO_DES(IEL, DS.Stages.GetUpperBound(0))
                         ReDim DS.MyWall(0).PaxialBearingCap(DS.Stages.GetUpperBound(0))
+                        ReDim DS.MyWall(0).PaxialBearingCap_DES(DS.Stages.GetUpperBound(0))
                         ReDim DS.MyWall(0).MultL(IEL, DS.Stages.GetUpperBound(0))  '04/02/2014
                         ReDim DS.MyWall(0).MultR(IEL, DS.Stages.GetUpperBound(0))  '04/02/2014
                         ReDim DS.MyWall(0).VultL(IEL, DS.Stages.GetUpperBound(0))  '04/02/2014
@@ -507,6 +511,7 @@ Partial Module MOD_PARATIE
                         ReDim DS.MyWall(0).WJL(IEL, DS.Stages.GetUpperBound(0))
                         ReDim DS.MyWall(0).WI(IEL, DS.Stages.GetUpperBound(0))
                         ReDim DS.MyWall(0).WJ(IEL, DS.Stages.GetUpperBound(0))
+                        ReDim DS.MyWall(0).DoNotUseBaseWall(IEL, DS.Stages.GetUpperBound(0))
 
                         ReDim DS.MyWall(0).FIC(IEL, DS.Stages.GetUpperBound(0))
                         ReDim DS.MyWall(0).FIS(IEL, DS.Stages.GetUpperBound(0))
@@ -929,7 +934,8 @@ Partial Module MOD_PARATIE
                     End If
 
                     IELR = CIx1.GetUpperBound(0)
-                    If IELR <> DS.MyWall(1).EL.GetUpperBound(0) Then
+                    Dim bResizeR As Boolean = (IELR <> DS.MyWall(1).EL.GetUpperBound(0))
+                    If bResizeR Then
                         ReDim DS.MyWall(1).EL(IELR)
                     End If
 
@@ -937,7 +943,7 @@ Partial Module MOD_PARATIE
                         DS.MyWall(1).EL(j) = CIx1(j)
                     Next j
                     DS.MyWall(1).Nd = IELR
-                    If IELR <> DS.MyWall(1).EL.GetUpperBound(0) Then
+                    If bResizeR Then
 
                         ReDim DS.MyWall(1).MenvN(IELR), DS.MyWall(1).MenvP(IELR), DS.MyWall(1).Mcrack(IELR)
                         ReDim DS.MyWall(1).dx(IELR, DS.StagesR.GetUpperBound(0))
