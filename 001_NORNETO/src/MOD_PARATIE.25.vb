@@ -117,7 +117,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM3 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR3(J) = CDbl(PARAM3)
+        If Redim3 Then PAR3(J) = CDbl(PARAM3)
 
         Op1 = t + 1
         If nPARAM = 3 Then GoTo 10
@@ -131,7 +131,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM4 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR4(J) = CDbl(PARAM4)
+        If Redim4 Then PAR4(J) = CDbl(PARAM4)
 
         Op1 = t + 1
         If nPARAM = 4 Then GoTo 10
@@ -145,7 +145,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM5 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR5(J) = CDbl(PARAM5)
+        If Redim5 Then PAR5(J) = CDbl(PARAM5)
 
         Op1 = t + 1
         If nPARAM = 5 Then GoTo 10
@@ -159,7 +159,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM6 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR6(J) = CDbl(PARAM6)
+        If Redim6 Then PAR6(J) = CDbl(PARAM6)
 
         Op1 = t + 1
         If nPARAM = 6 Then GoTo 10
@@ -173,7 +173,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM7 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR7(J) = CDbl(PARAM7)
+        If Redim7 Then PAR7(J) = CDbl(PARAM7)
 
         Op1 = t + 1
         If nPARAM = 7 Then GoTo 10
@@ -187,7 +187,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM8 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR8(J) = CDbl(PARAM8)
+        If Redim8 Then PAR8(J) = CDbl(PARAM8)
 
         Op1 = t + 1
 
@@ -327,7 +327,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM3 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR3(J) = CDbl(PARAM3)
+        If Redim3 Then PAR3(J) = CDbl(PARAM3)
 
         Op1 = t + 1
         If nPARAM = 3 Then GoTo 10
@@ -341,7 +341,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM4 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR4(J) = CDbl(PARAM4)
+        If Redim4 Then PAR4(J) = CDbl(PARAM4)
 
         Op1 = t + 1
         If nPARAM = 4 Then GoTo 10
@@ -355,7 +355,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM5 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR5(J) = CDbl(PARAM5)
+        If Redim5 Then PAR5(J) = CDbl(PARAM5)
 
         Op1 = t + 1
         If nPARAM = 5 Then GoTo 10
@@ -369,7 +369,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM6 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR6(J) = CDbl(PARAM6)
+        If Redim6 Then PAR6(J) = CDbl(PARAM6)
 
         Op1 = t + 1
         If nPARAM = 6 Then GoTo 10
@@ -383,7 +383,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM7 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR7(J) = CDbl(PARAM7)
+        If Redim7 Then PAR7(J) = CDbl(PARAM7)
 
         Op1 = t + 1
         If nPARAM = 7 Then GoTo 10
@@ -397,7 +397,7 @@ Partial Module MOD_PARATIE
         t = buffer.IndexOf(" ", Op1)
 
         PARAM8 = buffer.Substring(Op1, t - Op1)
-        If Redim2 Then PAR8(J) = CDbl(PARAM8)
+        If Redim8 Then PAR8(J) = CDbl(PARAM8)
 
         Op1 = t + 1
 
