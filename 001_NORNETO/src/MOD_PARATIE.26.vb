@@ -165,7 +165,7 @@ Partial Module MOD_PARATIE
     ElseIf iW = 1 Then
       Call Activate_Springs(MyN, MyW, DS.StagesR(MyN), DS, iW)
       Call SetUp_SoilSpringStrengthsOneStage(MyN, MyB, MyW, DS.StagesR(MyN), DS.Water(1), MySoils, tempUserCode, DS, iW, False)
-      If DS.Water(0).Mode(MyN) <> 3 Then
+      If DS.Water(1).Mode(MyN) <> 3 Then
         Call Calculate_WaterPressures(MyN, MyW, DS.StagesR(MyN),
                                                 DS.Water(1), MyB, DS.ProjectInfo, MySoils, tempUserCode, DS, False)
       End If
