@@ -144,7 +144,7 @@ Partial Module MOD_PARATIE
             Call Activate_Springs(MyN, WTEMP, DS.StagesR(MyN), DS, iW)
             Call SetUp_SoilSpringStrengthsOneStage(MyN, Bor, WTEMP, DS.StagesR(MyN), DS.Water(1), MySoils, tempUserCode, DS, iW, False)
 
-            If DS.Water(0).Mode(MyN) <> 3 Then
+            If DS.Water(1).Mode(MyN) <> 3 Then
                 Call Calculate_WaterPressures(MyN, WTEMP, DS.StagesR(MyN), DS.Water(1), Bor, DS.ProjectInfo, MySoils, tempUserCode, DS, False)
             End If
 
@@ -345,7 +345,7 @@ Search:
         FXerror = FX - FxSoil
         ' The search stops once the spring force is within plus or minus TOLERANCE of the wedge
         ' force. With the caller's 0.01, FX 100 accepts any FxSoil from 99 to 101.
-        If FxSoil >= FX * (1 - TOLERANCE) And FxSoil <= FX * (1 + TOLERANCE) Then
+        If FxSoil >= FX - Math.Abs(FX) * TOLERANCE And FxSoil <= FX + Math.Abs(FX) * TOLERANCE Then
             KpNEW = InitialKp
             ' Inc_KP is never changed from 1, so the cohesion passed back is the starting cohesion
             ' at iBOT, and ResetKp gets AlphaC = 1.
@@ -410,7 +410,7 @@ Search:
                 MyW.SpRJ(k).Sp(MyN) = KpNEW * MyW.SvR(k, MyN) + 2 * MyW.SpRJ(k).c(MyN) * System.Math.Sqrt(KpNEW) * AlphaC
             Next k
             k = iBot
-            MyW.SpRI(k).Sp(MyN) = KpNEW * MyW.SvR(k, MyN) + 2 * MyW.SpRI(k).c(MyN) * System.Math.Sqrt(KpNEW)
+            MyW.SpRI(k).Sp(MyN) = KpNEW * MyW.SvR(k, MyN) + 2 * MyW.SpRI(k).c(MyN) * System.Math.Sqrt(KpNEW) * AlphaC
         End If
 
     End Sub
