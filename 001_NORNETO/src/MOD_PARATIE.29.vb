@@ -117,7 +117,7 @@ Partial Module MOD_PARATIE
 
             ' When negatives are allowed, the best force starts from a negative floor so that
             ' negative wedge forces can still be chosen. Otherwise it starts at 0, and Xcrit/Zcrit
-            ' keep their incoming values if no wedge force is positive.
+            ' are taken from the middle trial wedge if no wedge force is positive.
             If DoNotAllowNegative = False Then
                 aaa = -MyC.gt * (Ybnd_APO - MyZ) ^ 2 * DS.ProjectInfo.ConvG - MyC.c * (H_STR)
             End If
@@ -173,7 +173,7 @@ Partial Module MOD_PARATIE
             ' No wedge beat the start value: take the middle trial wedge. CInt rounds halves to
             ' even, so j = 5 picks index 2 and j = 7 picks index 4.
             If aaa = 0 Then
-                DX = Xwedge(CInt(j / 2))
+                Xcrit = Xwedge(CInt(j / 2))
                 Zcrit = Zwedge(CInt(j / 2))
             End If
 
@@ -213,14 +213,14 @@ Partial Module MOD_PARATIE
             DX = MyX - ((XbremM + XbremP) / 2)
 
             MyB = -1
-            For XX = (MyX - XbremP) To (MyX - XbremM) Step (Dx_Calc)
+            For XX = (MyX - XbremP) To (MyX - XbremM) Step (-Dx_Calc)
                 MyB = MyB + 1
 
             Next XX
             ReDim Xwedge(MyB), Zwedge(MyB), Fact(MyB), FactCV(MyB), FactPK(MyB)
             MyB = -1
 
-            For XX = (MyX - XbremP) To (MyX - XbremM) Step (Dx_Calc)
+            For XX = (MyX - XbremP) To (MyX - XbremM) Step (-Dx_Calc)
                 Fact_temp = Rx_Active_NEW(MyN, MyW, GWT, DR_Side, MyZ, MyX, XX, MyST, MySTF, x_MyB, 0, 1, 0, iborr, UnitSys, MySoils, tempUserCode, DS, True, DoNotAllowNegative, UseClayPB, Fcv_Temp, Fpk_Temp, DIRcv_Temp, DIRpk_Temp)
                 MyB = MyB + 1
                 Xwedge(MyB) = XX
@@ -240,7 +240,7 @@ Partial Module MOD_PARATIE
             FactCVmax = BBB
             FactPKmax = CCC
             If aaa = 0 Then
-                DX = Xwedge(CInt(MyB / 2))
+                Xcrit = Xwedge(CInt(MyB / 2))
                 Zcrit = Zwedge(CInt(MyB / 2))
             End If
 
@@ -377,8 +377,8 @@ EhErrH:
             MCcv(nloops) = 0
         End If
         MFR(nloops) = MyC.FR * Math.PI / 180
-        MFRcv(nloops) = MyC.FRcv * Math.PI / 180
-        MFRpk(nloops) = MyC.FRpeak * Math.PI / 180
+        MFRcv(nloops) = If(MyC.IsClay, MyC.FRcv * Math.PI / 180, MFR(nloops))
+        MFRpk(nloops) = If(MyC.IsClay, MyC.FRpeak * Math.PI / 180, MFR(nloops))
         MIsClay(nloops) = MyC.IsClay
         YWater(nloops) = Water_EL(MyN, GWT, XX(nloops), MyW.X)
         MSveLat(nloops) = SVE(MyN, XX(nloops), Ysoil(nloops), Ysoil(nloops), 0, MyST, MyB, MyW, False, MyU, MySoils, DS, False, UseCustomLineMode, tempUserCode, True)
