@@ -326,7 +326,7 @@ SideSet:
             gconv = 1
             dconv = 1
         Else
-            ' MyU 3 divides unit weights by the project's ConvG.
+            ' MyU 3 multiplies unit weights by the project's ConvG (divides by 1 / ConvG).
             gconv = 1 / MyI.ConvG
             dconv = 1
         End If
@@ -424,8 +424,8 @@ SideSet:
                 ' If both stiffnesses are still zero, E is written as Eu.
                 If eu = 0 And kwu = 0 Then eu = SL.E
                 TesT = TesT & "*Set User Specified Default KaP, KpP for clay type soil" & vbCrLf
-                TesT = TesT & "* Base parameters: UND=1 FRcv= " & Math.Round(SL.FRcv, 3) & ", KaCV= " & Math.Round(SL.KaCV, 3) & ", KpCV= " & Math.Round(SL.KpCV, 3) & ", FRpeak= " & Math.Round(SL.FRpeak, 3) & ", KaP= " & Math.Round(SL.KaP, 3) & ", KpP= " & Math.Round(SL.KpP, 3) & "Su= " & Math.Round(SL.Su / PPPT, 3) & ""
-                TesT = "Clay " & tmpUN & " " & SL.FRcv & " " & Math.Round(SL.KaCV, 3) & " " & Math.Round(SL.KpCV, 3) & " " & SL.FRpeak & " " & Math.Round(SL.KaP, 3) & " " & Math.Round(SL.KpP, 3) & " " & Math.Round(SL.Su / PPPT, 3) & " " & eu & " " & Math.Round(kwu, 3) & vbCrLf
+                TesT = TesT & "* Base parameters: UND=1 FRcv= " & Math.Round(SL.FRcv, 3) & ", KaCV= " & Math.Round(SL.KaCV, 3) & ", KpCV= " & Math.Round(SL.KpCV, 3) & ", FRpeak= " & Math.Round(SL.FRpeak, 3) & ", KaP= " & Math.Round(SL.KaP, 3) & ", KpP= " & Math.Round(SL.KpP, 3) & "Su= " & Math.Round(SL.Su / PPPT, 3) & vbCrLf
+                TesT = TesT & "Clay " & tmpUN & " " & SL.FRcv & " " & Math.Round(SL.KaCV, 3) & " " & Math.Round(SL.KpCV, 3) & " " & SL.FRpeak & " " & Math.Round(SL.KaP, 3) & " " & Math.Round(SL.KpP, 3) & " " & Math.Round(SL.Su / PPPT, 3) & " " & eu & " " & Math.Round(kwu, 3) & vbCrLf
                 '#######################################
             Else
                 '######  APPLY STRENGTH REDUCTION FACTORS  FROM DEFAULT STAGE:
@@ -548,10 +548,10 @@ SideSet:
             ' stored, FR in degrees. Zero KaP and KpP tell the program to compute both.
             If SL.UseParatieResistance = True Then
                 TesT = TesT & "*Non-clay KaP & KpP set to zero designates that both Ka & Kp are calculated within Paratie" & vbCrLf
-                TesT = "Resistance " & SL.c / PPPT & " " & SL.FR & " " & 0 & " " & 0 & vbCrLf          'SL.FR IN DEGREES
+                TesT = TesT & "Resistance " & SL.c / PPPT & " " & SL.FR & " " & 0 & " " & 0 & vbCrLf          'SL.FR IN DEGREES
             Else
                 TesT = TesT & "*Set User Specified Default KaP, KpP for non-clay layers" & vbCrLf
-                TesT = "Resistance " & SL.c / PPPT & " " & SL.FR & " " & System.Math.Round(SL.KaP, 3) & " " & System.Math.Round(SL.KpP, 3) & vbCrLf          'SL.FR IN DEGREES
+                TesT = TesT & "Resistance " & SL.c / PPPT & " " & SL.FR & " " & System.Math.Round(SL.KaP, 3) & " " & System.Math.Round(SL.KpP, 3) & vbCrLf          'SL.FR IN DEGREES
             End If
         End If
         PAR_ADD_SOILstrength = TesT
