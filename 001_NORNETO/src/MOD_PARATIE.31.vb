@@ -120,6 +120,13 @@ Partial Module MOD_PARATIE
             I_sol = SoilAt_XYZ(MyN, x_aux(N), y_aux(N) - 0.1, MyST, MyB, MyW, MySoils, tempUserCode, False, DS, UseCustomLineMode, False, False)
             c_aux(N) = I_sol.c / cr
             FR_aux(N) = I_sol.FR * Math.PI / 180
+            If I_sol.IsClay Then
+                FR_ESAU_aux(N) = I_sol.FRcv * Math.PI / 180
+                FR_atan_aux(N) = I_sol.FRpeak * Math.PI / 180
+            Else
+                FR_ESAU_aux(N) = FR_aux(N)
+                FR_atan_aux(N) = FR_aux(N)
+            End If
             V_aux(N) = Water_EL(MyN, GWT, x_aux(N), MyW.X)
 
             STR_YUm_aux(N) = SVE(MyN, x_aux(N), y_aux(N), y_aux(N), 0, MyST, MyB, MyW, False, MyU, MySoils, DS, False, UseCustomLineMode, tempUserCode, True)
@@ -201,7 +208,7 @@ Partial Module MOD_PARATIE
 
                 STR_YUm_aux(I) = SVE(MyN, x_aux(I), y_aux(I), V_aux(I), 0, MyST, MyB, MyW, False, MyU, MySoils, DS, False, UseCustomLineMode, tempUserCode, True)
 
-                If X1 >= 0 Then
+                If X1 >= X0 Then
                     Iwater_aux(I) = Water_UatXYZ(MyN, GWT, MyW, MyST, MySTF, Math.Min(x_aux(I), Xa_SUP), y_aux(I), 0, MyU, DS.ProjectInfo, DS)
                 Else
                     Iwater_aux(I) = Water_UatXYZ(MyN, GWT, MyW, MyST, MySTF, Math.Max(x_aux(I), Xa_SUP), y_aux(I), 0, MyU, DS.ProjectInfo, DS)
@@ -209,7 +216,7 @@ Partial Module MOD_PARATIE
 
                 s0_aux(I) = Y_Surface(MyN, x_aux(I), MyST, MyW)
 
-                If X1 >= 0 Then
+                If X1 >= X0 Then
                     yu_aux(I) = Math.Max(0, Water_U(MyN, GWT, Math.Min(x_aux(I), Xa_SUP), s0_aux(I), MyW.X, MyU, DS.ProjectInfo, DS))
                 Else
                     yu_aux(I) = Math.Max(0, Water_U(MyN, GWT, Math.Max(x_aux(I), Xa_SUP), s0_aux(I), MyW.X, MyU, DS.ProjectInfo, DS))
@@ -225,7 +232,7 @@ Partial Module MOD_PARATIE
                 Alfa_aux(J) = Math.Atan((y_aux(I) - y_aux(I - 1)) / dx_C)
                 alfa0_aux(J) = Math.Atan((s0_aux(I) - s0_aux(I - 1)) / dx_C)
 
-                If X1 >= 0 Then
+                If X1 >= X0 Then
                     LATw_up_aux(I) = Water_LineF(MyN, GWT, MyW, MySTF, Math.Min(x_aux(I), Xa_SUP), y_aux(I), Math.Min(x_aux(I), Xa_SUP), s0_aux(I), 1, MyU, DS.ProjectInfo, DS)
                 Else
                     LATw_up_aux(I) = Water_LineF(MyN, GWT, MyW, MySTF, Math.Max(x_aux(I), Xa_SUP), y_aux(I), Math.Max(x_aux(I), Xa_SUP), s0_aux(I), 1, MyU, DS.ProjectInfo, DS)
