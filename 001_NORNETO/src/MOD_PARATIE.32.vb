@@ -536,7 +536,7 @@ SKIPEQUIVALENTBORINGS:
         End If
 
         '*** CALCULATE ELEVATIONS FOR EQUIVALENT BORINGS
-        If DS.UseCustomLineMode Then
+        If DS.UseCustomLineMode AndAlso DS.LayerLines IsNot Nothing Then
             ' Layer-line indexes for each wall are needed only in custom line mode. They are used
             ' by the per-stage soil change commands for the separate borings.
             DS.LayerLines(0).GenerateEquivalentBoringLayerLineIndexesAtX(0, DS.MyWall(0).X, DS, MySoils, MySoil_Left)
@@ -1716,7 +1716,7 @@ SKIPSTAGE1234567CHANGES:
                         If DS.StagesR(I).WallIsActive Then
                             If OptionIgnoreParatieCommentsB = False Then Generate_PARAGEN_FILE_NEW = Generate_PARAGEN_FILE_NEW & TEMPCODE & "*17.2.1: ADD RIGHT WALL SURCHARGES CALCULATED OUTSIDE FROM PARATIE ENGINE" & vbCrLf
                             For J = 0 To MyW(1).Nd - 1
-                                If MyW(1).QpresJ(J + 1, I) <> 0.0# Or MyW(1).QpresI(J, I) <> 0.0# Then
+                                If MyW(1).QpresI(J + 1, I) <> 0.0# Or MyW(1).QpresJ(J, I) <> 0.0# Then
                                     Generate_PARAGEN_FILE_NEW = Generate_PARAGEN_FILE_NEW & TEMPCODE & TEMPCODE & "dload step " & ZOUT(1) & " " & Math.Round(MyW(1).EL(J + 1), 3) & " " & Math.Round(MyW(1).QpresI(J + 1, I), 4) & " " & Math.Round(MyW(1).EL(J), 3) & " " & Math.Round(MyW(1).QpresJ(J, I), 4) & vbCrLf
                                 End If
                             Next
@@ -1727,18 +1727,20 @@ SKIPSTAGE1234567CHANGES:
                             SSTR = PAR_SURCHARGES_TO_FieldSurcharge(DS.Surcharges, DS.StagesR(I - 1), I - 1, DS.MyWall(1), TRY3, TRY4, 1, DriveSideR, DS, SoilCodeIndex1, True, DriveStageR(I - 1), TEMPCODE)
                         End If
                         WSTR = PAR_SURCHARGES_TO_FieldSurcharge(DS.Surcharges, DS.StagesR(I), I, DS.MyWall(1), TRY3, TRY4, 1, DriveSideR, DS, SoilCodeIndex1, True, DriveStageR(I), TEMPCODE)
-                        If WSTR <> SSTR And WSTR = "" Then
+                        If WSTR <> SSTR Or I = 0 Then
                             If OptionIgnoreParatieCommentsB = False Then Generate_PARAGEN_FILE_NEW = Generate_PARAGEN_FILE_NEW & TEMPCODE & "* Actual field surcharges are defined for right wall." & vbCrLf
-                            If DriveSideR = -1 Then
-                                XRF1 = 0.0#
-                                SSTR = PARATIE_ADD_Surcharge(XRF1, DS.StagesR(I).SurfaceL(DS.StagesR(I).SurfaceL.GetUpperBound(0)).Y, 0.0#, DS.StagesR(I).SurfaceR(0).Y)
+                            If SSTR <> "" And WSTR = "" Then
+                                If DriveSideR = -1 Then
+                                    XRF1 = 0.0#
+                                    SSTR = PARATIE_ADD_Surcharge(XRF1, DS.StagesR(I).SurfaceL(DS.StagesR(I).SurfaceL.GetUpperBound(0)).Y, 0.0#, DS.StagesR(I).SurfaceR(0).Y)
+                                Else
+                                    XRF1 = 0.0#
+                                    SSTR = PARATIE_ADD_Surcharge(XRF1, DS.StagesR(I).SurfaceR(0).Y, 0.0#, DS.StagesR(I).SurfaceL(DS.StagesR(I).SurfaceL.GetUpperBound(0)).Y)
+                                End If
+                                Generate_PARAGEN_FILE_NEW = Generate_PARAGEN_FILE_NEW & TEMPCODE & SSTR
                             Else
-                                XRF1 = 0.0#
-                                SSTR = PARATIE_ADD_Surcharge(XRF1, DS.StagesR(I).SurfaceR(0).Y, 0.0#, DS.StagesR(I).SurfaceL(DS.StagesR(I).SurfaceL.GetUpperBound(0)).Y)
+                                Generate_PARAGEN_FILE_NEW = Generate_PARAGEN_FILE_NEW & TEMPCODE & TEMPCODE & WSTR
                             End If
-                            Generate_PARAGEN_FILE_NEW = Generate_PARAGEN_FILE_NEW & TEMPCODE & SSTR
-                        Else
-                            Generate_PARAGEN_FILE_NEW = Generate_PARAGEN_FILE_NEW & TEMPCODE & TEMPCODE & WSTR
                         End If
                     Else
                         If OptionIgnoreParatieCommentsB = False Then Generate_PARAGEN_FILE_NEW = Generate_PARAGEN_FILE_NEW & TEMPCODE & "*17.2.1: ADD RIGHT WALL SURCHARGES CALCULATED FROM PARATIE ENGINE" & vbCrLf
@@ -1786,7 +1788,7 @@ SKIPSTAGE1234567CHANGES:
                         If DS.StagesR(I).WallIsActive Then
                             If OptionIgnoreParatieCommentsB = False Then Generate_PARAGEN_FILE_NEW = Generate_PARAGEN_FILE_NEW & TEMPCODE & "*17.2.1B: ADD RIGHT WALL SURCHARGES CALCULATED OUTSIDE FROM PARATIE ENGINE, FOR LOADS NOT CONFORMING TO PARATIE APPROACH" & vbCrLf
                             For J = 0 To MyW(1).Nd - 1
-                                If MyW(1).QpresJ(J + 1, I) <> 0.0# Or MyW(1).QpresI(J, I) <> 0.0# Then
+                                If MyW(1).QpresI(J + 1, I) <> 0.0# Or MyW(1).QpresJ(J, I) <> 0.0# Then
                                     Generate_PARAGEN_FILE_NEW = Generate_PARAGEN_FILE_NEW & TEMPCODE & TEMPCODE & "dload step " & ZOUT(1) & " " & Math.Round(MyW(1).EL(J + 1), 3) & " " & Math.Round(MyW(1).QpresI(J + 1, I), 4) & " " & Math.Round(MyW(1).EL(J), 3) & " " & Math.Round(MyW(1).QpresJ(J, I), 4) & vbCrLf
                                 End If
                             Next
@@ -1822,7 +1824,7 @@ SKIPSTAGE1234567CHANGES:
                                 If DS.Surcharges(J).IsOnWall And DS.Surcharges(J).WallIndex = 1 Then
                                     If DS.Surcharges(J).IsActive(I) Then
                                         WD_LEV10 = 1.0#
-                                        WD_LEV10 = LoadFactor_StripSurcharge(I, DS.Surcharges(J), J, DS, DS.Stages(I), TempCode_DS, 0, Generate_PARAGEN_FILE_NEW, Drive10L(I), TempCode_DS.S(0).UseGlobalMultiplierInParatie, TempCode_DS.S(0).F_DriveEarth, TEMPCODE)
+                                        WD_LEV10 = LoadFactor_StripSurcharge(I, DS.Surcharges(J), J, DS, DS.StagesR(I), TempCode_DS, 0, Generate_PARAGEN_FILE_NEW, Drive10L(I), TempCode_DS.S(0).UseGlobalMultiplierInParatie, TempCode_DS.S(0).F_DriveEarth, TEMPCODE)
                                         WSTR = PAR_AddWallSurcharge(DS.Surcharges(J), TEMPCODE, I, ZOUT(1), WD_LEV10)
                                         Generate_PARAGEN_FILE_NEW = Generate_PARAGEN_FILE_NEW & WSTR
                                     End If
