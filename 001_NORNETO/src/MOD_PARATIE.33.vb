@@ -377,6 +377,9 @@ Partial Module MOD_PARATIE
             Else
                 MODgraphs.DrawLeaderAngle(g, X, Z, 0, Math.PI / 4, 2, 10, 20, tempS, MyColor, MyF)
             End If
+            MyPen.Dispose()
+            MyBrush.Dispose()
+            MyDSET.MyPen.Dispose()
         End Sub
 
         Public Sub Copy(ByRef M1 As MomentLoad, ByRef M2 As MomentLoad)
@@ -391,7 +394,12 @@ Partial Module MOD_PARATIE
                 M2.IsFavorable(i) = M1.IsFavorable(i)
                 M2.M(i) = M1.M(i)
             Next i
-            M2 = M1
+            M2.name = M1.name
+            M2.X = M1.X
+            M2.Z = M1.Z
+            M2.WallIndex = M1.WallIndex
+            M2.IsPerm = M1.IsPerm
+            M2.DetectPath = M1.DetectPath
         End Sub
 
         Public Sub Copy(ByRef M1() As MomentLoad, ByRef M2() As MomentLoad)
