@@ -428,9 +428,10 @@ Partial Module MOD_PARATIE
         If MyU >= 2 Then
             myConv = 1 / (MyI.ConvDX ^ 2)
         End If
-        ' Rfix is a percentage scaling the area. With no fallback here, an Rfix of 0 writes zero
-        ' stiffness.
+        ' Rfix is a percentage scaling the area. A zero or negative Rfix is treated as 100 percent,
+        ' as in the slab spring.
         Dim myRfix As Double = SP.Rfix / 100
+        If myRfix <= 0 Then myRfix = 1
         myACE = myRfix * SB.A / myConv '(inches^2)/(inches^2/feet^2)= ft^2        
         myACE = myACE * (1 / SP.S) 'free area/unit length
         myACE = myACE * (1 / SP.Lfree)  'EA/L        
