@@ -479,9 +479,8 @@ DXsurR:
 DXsurF:
             XXA = True
             For i = 0 To W.WpresL.GetUpperBound(0)
-                ' On this path only positive pressures are written. On the other path every
-                ' nonzero pressure is written, negatives included.
-                If W.WpresL(i, MyN) > 0 Then
+                ' On both paths every nonzero pressure is written, negatives included.
+                If W.WpresL(i, MyN) <> 0 Then
                     PAR_ADD_UTAB_FromWallPressures = PAR_ADD_UTAB_FromWallPressures & _
                         "UTAB " & Wname & " U " & Math.Round(W.EL(i), 5) & " " & Math.Round(W.WpresL(i, MyN), 5) & vbCrLf
                 End If
@@ -489,7 +488,7 @@ DXsurF:
             ' The right-pressure loops use WpresL's upper bound, so WpresR must have at least as
             ' many rows as WpresL.
             For i = 0 To W.WpresL.GetUpperBound(0)
-                If W.WpresR(i, MyN) > 0 Then
+                If W.WpresR(i, MyN) <> 0 Then
                     PAR_ADD_UTAB_FromWallPressures = PAR_ADD_UTAB_FromWallPressures & _
                         "UTAB " & Wname & " D " & Math.Round(W.EL(i), 5) & " " & Math.Round(W.WpresR(i, MyN), 5) & vbCrLf
                 End If
@@ -573,12 +572,12 @@ DXsurR:
                                 Else
                                     If HelicalAnchors(I_SupportGeo).MyTB.UseWire = True Then
                                         EI = Math.Abs(SP(J_supp).Angle)
-                                        GEN_CAL = PAR_GEN_WIRE_FromHelical(SP_NAME(i), wname, SP(J_supp), HelicalAnchors(I_SupportGeo), MRS(Tiebacks(I_SupportGeo).RebarMatIndex), SP_ADD(i), EI, MyU, MyI, retCOMMANDS, tempSpace1)
+                                        GEN_CAL = PAR_GEN_WIRE_FromHelical(SP_NAME(i), wname, SP(J_supp), HelicalAnchors(I_SupportGeo), MRS(HelicalAnchors(I_SupportGeo).MyTB.RebarMatIndex), SP_ADD(i), EI, MyU, MyI, retCOMMANDS, tempSpace1)
                                     Else
                                         'WFF
                                         EI = Math.Abs(SP(J_supp).Angle)
                                         If EI < 0 Then EI = Math.Abs(EI)
-                                        GEN_CAL = PAR_GEN_WIRE_FromHelical(SP_NAME(i), wname, SP(J_supp), HelicalAnchors(I_SupportGeo), MRS(Tiebacks(I_SupportGeo).RebarMatIndex), SP_ADD(i), EI, MyU, MyI, retCOMMANDS, tempSpace1)
+                                        GEN_CAL = PAR_GEN_WIRE_FromHelical(SP_NAME(i), wname, SP(J_supp), HelicalAnchors(I_SupportGeo), MRS(HelicalAnchors(I_SupportGeo).MyTB.RebarMatIndex), SP_ADD(i), EI, MyU, MyI, retCOMMANDS, tempSpace1)
                                     End If
                                 End If
 
@@ -671,6 +670,7 @@ DXsurR:
                 Case -1 'As truss
                     For i = 0 To SP_NAME.GetUpperBound(0)
                         retCOMMANDS = ""
+                        GEN_CAL = ""
                         I_SupportGeo = SP(SP_I(i)).Index
                         I_type = SP(SP_I(i)).Type
                         J_supp = SP_I(i)
