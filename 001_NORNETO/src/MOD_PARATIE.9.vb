@@ -27,7 +27,7 @@ Partial Module MOD_PARATIE
 
 		myStringSample = myStringSample & "soil UHLeft LeftWall -40 0 1 0" & vbCrLf
 		myStringSample = myStringSample & "soil DHLeft LeftWall -40 0 2 180" & vbCrLf
-		myStringSample = myStringSample & "*"
+		myStringSample = myStringSample & "*" & vbCrLf
 
 		myStringSample = myStringSample & "prescribe LeftWall 0 1 0 REL 3 10" & vbCrLf
 		myStringSample = myStringSample & "prescribe LeftWall -2.5 1 0 REL 3 10" & vbCrLf
@@ -109,7 +109,7 @@ Partial Module MOD_PARATIE
 		myStringSample = myStringSample & "*" & vbCrLf
 		myStringSample = myStringSample & "step 10 :  excv at -22.5, prop at -20" & vbCrLf
 		myStringSample = myStringSample & "setwall LeftWall" & vbCrLf
-		myStringSample = myStringSample & "geom 0 - 22.5" & vbCrLf
+		myStringSample = myStringSample & "geom 0 -22.5" & vbCrLf
 		myStringSample = myStringSample & "water -2.5 20" & vbCrLf
 		myStringSample = myStringSample & "endstep" & vbCrLf
 		myStringSample = myStringSample & "*" & vbCrLf
@@ -235,7 +235,7 @@ Partial Module MOD_PARATIE
 							For ii = 0 To iExc_xx
 								' Right-side driving reads soil at the wall's far face, X + W.
 								MYS = SoilAt_XYZ(MyN, (MyW.X + MyW.W), MyW.EL(ii), ST, MyB, MyW, MySoils, tempUserCode, False, DS, False, False, False)
-								If MyW.EL(ii) <= Y_SURF_LEFT Then
+								If MyW.EL(ii) <= Y_SURF_RIGHT Then
 									cT = cT + 1
 									If MYS.FR < 0 Then
 									Else
@@ -283,8 +283,8 @@ Partial Module MOD_PARATIE
 					tempY = Y_Surface(MyN, eqLR, ST, MyW)
 					eqLL = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X - DF_CL
 					tempBASEy = Y_Surface(MyN, eqLL, ST, MyW)
-					eqSlopeL = System.Math.Atan((tempY - Y_SURF_LEFT) / Math.Abs(eqLR - tempx)) * System.Math.PI / 180
-					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_LEFT) / Math.Abs(eqLL - tempx)) * System.Math.PI / 180
+					eqSlopeL = System.Math.Atan((tempY - Y_SURF_LEFT) / Math.Abs(eqLR - tempx)) * 180 / System.Math.PI
+					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_LEFT) / Math.Abs(eqLL - tempx)) * 180 / System.Math.PI
 					DF_ALPHA_L = (eqSlopeL + eqSlopeR) / 2
 				End If
 
@@ -299,8 +299,8 @@ Partial Module MOD_PARATIE
 					tempY = Y_Surface(MyN, eqLR, ST, MyW)
 					eqLL = ST.SurfaceR(0).X + DG_CL
 					tempBASEy = Y_Surface(MyN, eqLL, ST, MyW)
-					eqSlopeL = System.Math.Atan((tempY - Y_SURF_RIGHT) / Math.Abs(eqLR - tempx)) * System.Math.PI / 180
-					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_RIGHT) / Math.Abs(eqLL - tempx)) * System.Math.PI / 180
+					eqSlopeL = System.Math.Atan((tempY - Y_SURF_RIGHT) / Math.Abs(eqLR - tempx)) * 180 / System.Math.PI
+					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_RIGHT) / Math.Abs(eqLL - tempx)) * 180 / System.Math.PI
 					DG_ALPHA_L = (eqSlopeL + eqSlopeR) / 2
 				End If
 			Else
@@ -317,8 +317,8 @@ Partial Module MOD_PARATIE
 					tempY = Y_Surface(MyN, eqLR, ST, MyW)
 					eqLL = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X - DG_CL
 					tempBASEy = Y_Surface(MyN, eqLL, ST, MyW)
-					eqSlopeL = System.Math.Atan((tempY - Y_SURF_LEFT) / Math.Abs(eqLR - tempx)) * System.Math.PI / 180
-					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_LEFT) / Math.Abs(eqLL - tempx)) * System.Math.PI / 180
+					eqSlopeL = System.Math.Atan((tempY - Y_SURF_LEFT) / Math.Abs(eqLR - tempx)) * 180 / System.Math.PI
+					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_LEFT) / Math.Abs(eqLL - tempx)) * 180 / System.Math.PI
 					DG_ALPHA_L = (eqSlopeL + eqSlopeR) / 2
 				End If
 				'	right BACKFILL
@@ -330,8 +330,8 @@ Partial Module MOD_PARATIE
 					tempY = Y_Surface(MyN, eqLR, ST, MyW)
 					eqLL = ST.SurfaceR(0).X + DF_CL
 					tempBASEy = Y_Surface(MyN, eqLL, ST, MyW)
-					eqSlopeL = System.Math.Atan((tempY - Y_SURF_RIGHT) / Math.Abs(eqLR - tempx)) * System.Math.PI / 180
-					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_RIGHT) / Math.Abs(eqLL - tempx)) * System.Math.PI / 180
+					eqSlopeL = System.Math.Atan((tempY - Y_SURF_RIGHT) / Math.Abs(eqLR - tempx)) * 180 / System.Math.PI
+					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_RIGHT) / Math.Abs(eqLL - tempx)) * 180 / System.Math.PI
 					DF_ALPHA_L = (eqSlopeL + eqSlopeR) / 2
 				End If
 			End If
@@ -423,7 +423,7 @@ Partial Module MOD_PARATIE
 							'loop su strati
 							For ii = 0 To iExc_xx
 								MYS = SoilAt_XYZ(MyN, (MyW.X + MyW.W), MyW.EL(ii), ST, MyB, MyW, MySoils, tempUserCode, False, DS, False, False, False)
-								If MyW.EL(ii) <= Y_SURF_LEFT Then
+								If MyW.EL(ii) <= Y_SURF_RIGHT Then
 									cT = cT + 1
 									If MYS.FR < 0 Then
 									Else
@@ -464,8 +464,8 @@ Partial Module MOD_PARATIE
 					tempY = Y_Surface(MyN, eqLR, ST, MyW)
 					eqLL = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X - DF_CL
 					tempBASEy = Y_Surface(MyN, eqLL, ST, MyW)
-					eqSlopeL = System.Math.Atan((tempY - Y_SURF_LEFT) / Math.Abs(eqLR - tempx)) * System.Math.PI / 180
-					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_LEFT) / Math.Abs(eqLL - tempx)) * System.Math.PI / 180
+					eqSlopeL = System.Math.Atan((tempY - Y_SURF_LEFT) / Math.Abs(eqLR - tempx)) * 180 / System.Math.PI
+					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_LEFT) / Math.Abs(eqLL - tempx)) * 180 / System.Math.PI
 					DF_ALPHA_L = (eqSlopeL + eqSlopeR) / 2
 				End If
 
@@ -478,8 +478,8 @@ Partial Module MOD_PARATIE
 					tempY = Y_Surface(MyN, eqLR, ST, MyW)
 					eqLL = ST.SurfaceR(0).X + DG_CL
 					tempBASEy = Y_Surface(MyN, eqLL, ST, MyW)
-					eqSlopeL = System.Math.Atan((tempY - Y_SURF_RIGHT) / Math.Abs(eqLR - tempx)) * System.Math.PI / 180
-					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_RIGHT) / Math.Abs(eqLL - tempx)) * System.Math.PI / 180
+					eqSlopeL = System.Math.Atan((tempY - Y_SURF_RIGHT) / Math.Abs(eqLR - tempx)) * 180 / System.Math.PI
+					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_RIGHT) / Math.Abs(eqLL - tempx)) * 180 / System.Math.PI
 					DG_ALPHA_L = (eqSlopeL + eqSlopeR) / 2
 				End If
 			Else
@@ -494,8 +494,8 @@ Partial Module MOD_PARATIE
 					tempY = Y_Surface(MyN, eqLR, ST, MyW)
 					eqLL = ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X - DG_CL
 					tempBASEy = Y_Surface(MyN, eqLL, ST, MyW)
-					eqSlopeL = System.Math.Atan((tempY - Y_SURF_LEFT) / Math.Abs(eqLR - tempx)) * System.Math.PI / 180
-					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_LEFT) / Math.Abs(eqLL - tempx)) * System.Math.PI / 180
+					eqSlopeL = System.Math.Atan((tempY - Y_SURF_LEFT) / Math.Abs(eqLR - tempx)) * 180 / System.Math.PI
+					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_LEFT) / Math.Abs(eqLL - tempx)) * 180 / System.Math.PI
 					DG_ALPHA_L = (eqSlopeL + eqSlopeR) / 2
 				End If
 				'	right BACKFILL
@@ -507,8 +507,8 @@ Partial Module MOD_PARATIE
 					tempY = Y_Surface(MyN, eqLR, ST, MyW)
 					eqLL = ST.SurfaceR(0).X + DF_CL
 					tempBASEy = Y_Surface(MyN, eqLL, ST, MyW)
-					eqSlopeL = System.Math.Atan((tempY - Y_SURF_RIGHT) / Math.Abs(eqLR - tempx)) * System.Math.PI / 180
-					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_RIGHT) / Math.Abs(eqLL - tempx)) * System.Math.PI / 180
+					eqSlopeL = System.Math.Atan((tempY - Y_SURF_RIGHT) / Math.Abs(eqLR - tempx)) * 180 / System.Math.PI
+					eqSlopeR = System.Math.Atan((tempBASEy - Y_SURF_RIGHT) / Math.Abs(eqLL - tempx)) * 180 / System.Math.PI
 					DF_ALPHA_L = (eqSlopeL + eqSlopeR) / 2
 				End If
 			End If
