@@ -183,6 +183,9 @@ Module MOD_PrescribedConditions
             g.DrawLine(pn, xi, yi, xi + 20, yi)
             Call DrawLeaderAngle(g, x1, y1, 0, -P.VAL * Math.PI / 180, 2, 10, 20, myT, cl)
         End If
+        pn.Dispose()
+        br.Dispose()
+        myID.MyPen.Dispose()
     End Sub
     ''' <summary>
     ''' Later entries shift down one slot and the array shrinks. Removing the last remaining entry
@@ -220,8 +223,8 @@ Module MOD_PrescribedConditions
         Dim i As Integer
         Dim nstx As Integer = P1.IsActive.GetUpperBound(0)
 
-        ReDim Preserve P2.IsActive(nstx)
         P2 = P1
+        ReDim P2.IsActive(nstx)
 
         For i = 0 To nstx
             P2.IsActive(i) = P1.IsActive(i)
@@ -322,13 +325,13 @@ Module MOD_PrescribedConditions
         Dim Bol As Boolean = False
         Dim iC As Integer = 0
 
-        ' CInt rounds the load position to a whole number before the compare. A load at X=2.6 is
-        ' therefore matched around 3.
+        ' The compare uses the exact load position. A load at X=2.6 is
+        ' therefore matched around 2.6.
         z = CInt(MyL.Z)
         x1 = CInt(MyL.X)
 
-        If X <= x1 + er And X >= x1 - er Then
-            If Y >= z - er And Y <= z + er Then
+        If X <= MyL.X + er And X >= MyL.X - er Then
+            If Y >= MyL.Z - er And Y <= MyL.Z + er Then
                 Bol = True
             End If
         End If
