@@ -246,6 +246,7 @@ Partial Module MOD_ProjectManagement
                 ZZ = Today
                 g.DrawString(ZZ, Font1, drawBrushBlack, v1 - ZZ.Length * 3, v4 + 2)
             End If
+            path0.Dispose()
         End If
 
         '-------------------------------------------
@@ -344,7 +345,7 @@ Partial Module MOD_ProjectManagement
                     Else
                         ' The last stage's end date goes below its bar because there is no next
                         ' row to collide with.
-                        p = m - ss.Length * 5
+                        p = m - ds.Length * 5
                         g.DrawString(ds, Font1, drawBrushBlack, p, q + 2)
                     End If
                 Next
@@ -386,6 +387,11 @@ Partial Module MOD_ProjectManagement
         Catch ex As Exception
             MsgBox(ex.ToString)
         End Try
+        gHead.Dispose()
+        DrawPen.Dispose()
+        drawBrushBlack.Dispose()
+        drawBrush1.Dispose()
+        Font1.Dispose()
 
     End Sub
     ''' <summary>
@@ -451,7 +457,7 @@ Partial Module MOD_ProjectManagement
         Next
         ' ReDim Preserve can resize only the last dimension, which is why rows are the second
         ' index of MyData.
-        ReDim Preserve MyData(5, j - 1)
+        ReDim Preserve MyData(5, j)
         mr = "List of general expenses"
         DrawTableP(target, True, 0, MyData.GetUpperBound(1), 1, MyXo, MyYo, MyData, True, mr, MyFontsize)
 
@@ -592,10 +598,11 @@ Partial Module MOD_ProjectManagement
         Dim nj As Integer = CInt(S)
         If nj >= 0 Then
             ' An upper bound of -1 means no expenses. GEE then gets one default element, and n is
-            ' not advanced.
+            ' advanced past the count line.
             ReDim GEE(nj)
         Else
             ReDim GEE(0)
+            n = n + S.Length + 2
             Exit Sub
         End If
         ' Adding 2 skips vbNewLine, which is carriage return plus line feed.
