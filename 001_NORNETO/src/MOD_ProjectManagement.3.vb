@@ -17,9 +17,9 @@ Partial Module MOD_ProjectManagement
         If i >= 0 Then
             ReDim GE.EXP(i)
         Else
-            ' A negative count leaves one default record and returns with n still at the start of
-            ' the count line.
+            ' A negative count leaves one default record and returns with n past the count line.
             ReDim GE.EXP(0)
+            n = n + s.Length + 2
             Exit Sub
         End If
         ' Adding 2 skips the CrLf. Every later step adds 1 for a tab separator.
@@ -500,17 +500,19 @@ Partial Module MOD_ProjectManagement
                 i += 1
                 Content += S1 & vbCrLf
             Loop
+            FileSystem.FileClose(FF)
             ' Applied to the whole text before any field below is parsed.
             Smart_DecimalStringReplace(Content, ".")
             N = Content.Length
         Catch ex As Exception
+            Throw
         End Try
 
         Const tipo As String = "COST.CST"
         Dim vari As String = Content
         Dim CUR As MOD_COST.Currency
         Dim j As Integer = 0
-        ' If the file could not be read, Content is Nothing and this line throws. The header line
+        ' A failed read is rethrown above, so Content holds the file text here. The header line
         ' holds seven fields: the first two go into the local CUR, the third must be an integer,
         ' and the last ends on CrLf.
         Dim i1 As Integer = vari.IndexOf(ControlChars.Tab, j)
@@ -643,10 +645,11 @@ Partial Module MOD_ProjectManagement
                 i += 1
                 Content += S1 & vbCrLf
             Loop
+            FileSystem.FileClose(FF)
             Smart_DecimalStringReplace(Content, ".")
             N = Content.Length
         Catch ex As Exception
-
+            Throw
         End Try
 
 
