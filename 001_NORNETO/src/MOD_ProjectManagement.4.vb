@@ -85,7 +85,7 @@ Partial Module MOD_ProjectManagement
                 NewUnit = C.UN.ToUpper
 
                 If NewUnit = "M^3" Or NewUnit = "M3" Then
-                    NewUnit = "m^3"
+                    NewUnit = "C.Y."
                     cF = 1.307950619314392
 
                 End If
@@ -95,8 +95,8 @@ Partial Module MOD_ProjectManagement
 
                 End If
                 If NewUnit = "CF" Or NewUnit = "C.F." Or NewUnit = "FT^3" Or NewUnit = "FT3" Then
-                    NewUnit = "m^3"
-                    cF = 35.314666721488585
+                    NewUnit = C.UN
+                    cF = 1.0#
 
                 End If
                 If NewUnit = "TONS" Or NewUnit = "TON" Then
@@ -182,7 +182,7 @@ Partial Module MOD_ProjectManagement
                 NewUnit = C.UN.ToUpper
 
                 If NewUnit = "M^3" Or NewUnit = "M3" Then
-                    NewUnit = "m^3"
+                    NewUnit = "C.Y."
                     cF = 1.307950619314392
 
                 End If
@@ -192,8 +192,8 @@ Partial Module MOD_ProjectManagement
 
                 End If
                 If NewUnit = "CF" Or NewUnit = "C.F." Or NewUnit = "FT^3" Or NewUnit = "FT3" Then
-                    NewUnit = "m^3"
-                    cF = 35.314666721488585
+                    NewUnit = C.UN
+                    cF = 1.0#
 
                 End If
                 If NewUnit = "TONS" Or NewUnit = "TON" Then
