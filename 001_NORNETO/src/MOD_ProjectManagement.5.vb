@@ -292,7 +292,7 @@ DONE:
                     UB = ST(MyN).SurfaceR.GetUpperBound(0)
                     MyA = (ST(MyN).SurfaceR(UB).X - (MyW.X + MyW.W))
                 Case 1 ' left
-                    MyA = MyW.W - ST(MyN).SurfaceL(0).X
+                    MyA = MyW.X - ST(MyN).SurfaceL(0).X
             End Select
 
             ' Use_Length multiplies by Exc_L, turning a width into an area.
@@ -315,7 +315,7 @@ DONE:
                     UB = T.Crews(2).SubCrews.GetUpperBound(0)
                     iii = 0
                     Do While iii <= 2
-                        If T.Crews(2).SubCrews(iii).IsActive(MyN) Then TotalCrews = TotalCrews + T.Crews(2).SubCrews(iii).Ncrews(iii)
+                        If T.Crews(2).SubCrews(iii).IsActive(MyN) Then TotalCrews = TotalCrews + CInt(SubCrewCount(T.Crews(2).SubCrews(iii)))
                         iii = iii + 1
                     Loop
                 End If
@@ -325,7 +325,7 @@ DONE:
                     UB = T.Crews(1).SubCrews.GetUpperBound(0)
                     iii = 0
                     Do While iii <= 1
-                        If T.Crews(1).SubCrews(iii).IsActive(MyN) Then TotalCrews = TotalCrews + T.Crews(2).SubCrews(iii).Ncrews(iii)
+                        If T.Crews(1).SubCrews(iii).IsActive(MyN) Then TotalCrews = TotalCrews + CInt(SubCrewCount(T.Crews(1).SubCrews(iii)))
                         iii = iii + 1
                     Loop
 
@@ -348,6 +348,15 @@ DONE:
         End If
 
         Return EFF
+    End Function
+
+    Private Function SubCrewCount(ByRef SB As SubCrew) As Double
+        Dim n As Double = 0
+        Dim k As Integer
+        For k = 0 To SB.Ncrews.GetUpperBound(0)
+            n = n + SB.Ncrews(k)
+        Next
+        Return n
     End Function
 
     Sub Redim_ContructionTeamForStages(ByRef T As ConstructionTeam, ByRef ST() As Stage)
