@@ -310,7 +310,7 @@ Partial Module MOD_ProjectManagement
             End If
 
             If TM.SUN_WORK And TM.SHIFTS_SUN > 0 Then
-                Call ProductionRate(0, 0, iact, False, TM, effDensity, MyW, ST, C, mYI, 2, rate2, UW2, CinstWall)
+                Call ProductionRate(0, 0, iact, False, TM, effDensity, MyW, ST, C, mYI, 2, rate3, iCurveType, CinstWall)
             End If
 
 
@@ -339,7 +339,7 @@ Partial Module MOD_ProjectManagement
                 End If
 
                 If TM.SUN_WORK And TM.SHIFTS_SUN > 0 Then
-                    Call ProductionRate(0, 0, iact, False, TM, effDensity, MyW, ST, C, mYI, 2, rate2, UW2, CinstWall)
+                    Call ProductionRate(0, 0, iact, False, TM, effDensity, MyW, ST, C, mYI, 2, rate3, iCurveType, CinstWall)
                 End If
 
                 ' Rock drilling starts the day after the soil portion finishes, and its amount is
@@ -347,7 +347,7 @@ Partial Module MOD_ProjectManagement
                 dt0 = DateAdd(DateInterval.Day, 1, dtS)
                 dtS = dt0
 
-                Schedule_Task(C, Qwall, rate1, rate2, rate3, Uw, UW2, iCurveType, dt0, dtS, dtR)
+                Schedule_Task(C, Qrock, rate1, rate2, rate3, Uw, UW2, iCurveType, dt0, dtS, dtR)
             End If
             ''=============================================================
 
@@ -363,7 +363,7 @@ Partial Module MOD_ProjectManagement
             End If
 
             ST(0).Stage_EndDate = dtS
-            ST(0).Stage_Duration = CDate(dtS).ToOADate - CDate(dt0).ToOADate
+            ST(0).Stage_Duration = CDate(dtS).ToOADate - ST(0).Stage_StartDate.ToOADate
 
             Select Case MyW.WallType
                 Case 0
@@ -656,6 +656,7 @@ Partial Module MOD_ProjectManagement
             ST(MyN).Cost_S.Cwales = ST(MyN).Cost_S.Cwales_INST + ST(MyN).Cost_S.Cwales_MAT
 
 
+            ST(MyN).Cost_S.Cslab_INST_Conc = QslabS
             ST(MyN).Cost_S.Cslab_INST = ST(MyN).Cost_S.Cslab_INST_Conc + _
                                         ST(MyN).Cost_S.Cslab_INST_Rebar
             ST(MyN).Cost_S.Cslabs = ST(MyN).Cost_S.Cslab_MAT + ST(MyN).Cost_S.Cslab_INST
@@ -683,6 +684,7 @@ Partial Module MOD_ProjectManagement
             ST(MyN).Cost_S.Cwales_INST = ST(MyN - 1).Cost_S.Cwales_INST + QWLS
             ST(MyN).Cost_S.Cwales = ST(MyN).Cost_S.Cwales_INST + ST(MyN).Cost_S.Cwales_MAT
 
+            ST(MyN).Cost_S.Cslab_INST_Conc = CDbl(ST(MyN - 1).Cost_S.Cslab_INST_Conc) + QslabS
             ST(MyN).Cost_S.Cslab_INST = ST(MyN).Cost_S.Cslab_INST_Conc + ST(MyN).Cost_S.Cslab_INST_Rebar
             ST(MyN).Cost_S.Cslabs = ST(MyN).Cost_S.Cslab_MAT + ST(MyN).Cost_S.Cslab_INST
 
