@@ -176,6 +176,7 @@ Partial Module MOD_ProjectManagement
             Schedule_Task(C, DURATION, PROD_D, PROD_SAT, PROD_SUN, CC_D, CC_SAT, CC_SUN, D_START, D_END, TCOM)
             TOT_C_rock = TCOM * Minst
             D_END_ROCK2 = D_END
+            D_START = D_END
             ST(MyN).Cost_S.Cexc_Rock = TOT_C_rock
 
         End If
@@ -200,9 +201,8 @@ Partial Module MOD_ProjectManagement
 
             GET_PRODUCTIONRATES(MyN, nGEN, nSUB, EFFI, ST, MyW, mYI, C, TM, PROD_D, PROD_SAT, PROD_SUN, CC_D, CC_SAT, CC_SUN, U_CC)
 
-            ' Backfill also waits one day after any digging. Only the soil task moves D_START to a
-            ' finish date, so this day counts from the soil finish or from the day already added
-            ' for rock.
+            ' Backfill also waits one day after any digging. D_START holds the finish of the last
+            ' digging task, so this day counts from that finish.
             If SOIL_VOL > 0 Or ROCK_VOL > 0 Then
                 D_START = DateAdd(DateInterval.Day, 1, D_START)
 
@@ -370,9 +370,11 @@ Partial Module MOD_ProjectManagement
         Dim C_TOT_WORKED As Double = 0.0
         Dim D As Date
 
-        ' With no production on any day type the loop could never end. Returning here leaves TC
-        ' and D_FIN as passed in, so the caller's previous TCOM and D_END carry over.
+        ' With no production on any day type the loop could never end. Returning here books no
+        ' cost and finishes on the start date.
         If (PROD_D + PROD_SAT + PROD_SUN) <= 0 Then
+            TC = 0
+            D_FIN = D_ST
             Exit Sub
         End If
 
@@ -625,12 +627,12 @@ Partial Module MOD_ProjectManagement
         IDLE_CREW *= System.Math.Min(T.SHIFTS_REG, 1) 'only downtime during regular shift, no downtimes during off shifts (no work)
 
         D_START = D_S
-        ' Calendar days between the two dates, minus the Saturdays and Sundays counted inclusively
-        ' from D_S to D_F. Example: D_S a Friday, D_F the following Monday: 3 days minus 2 weekend
+        ' Calendar days between the two dates, minus the Saturdays and Sundays counted from D_S up
+        ' to the day before D_F. Example: D_S a Friday, D_F the following Monday: 3 days minus 2 weekend
         ' days gives 1 idle working day. CInt rounds any time-of-day fraction to whole days.
         W_DAYS = CInt(D_F.ToOADate - D_S.ToOADate)
 
-        Do While D_START <= D_F
+        Do While D_START < D_F
             If D_START.DayOfWeek = DayOfWeek.Saturday Or D_START.DayOfWeek = DayOfWeek.Sunday Then
                 COUNT += 1
             End If
