@@ -511,11 +511,6 @@ Partial Module MOD_ProjectManagement
             mySTR = mySTR & "Zero wall production efficiency at: " & Math.Round(T.Crews(0).EF0, 3) & mySTR2 & "/crew, 100% efficiency at " & Math.Round(T.Crews(0).EF1, 3) & mySTR2 & "/crew" & vbCrLf
         End If
 
-        If T.Crews(0).UseEFF = True Then
-            mySTR = mySTR & "Wall crew area efficiency option is used." & vbCrLf
-            mySTR = mySTR & "Zero wall production efficiency at: " & Math.Round(T.Crews(0).EF0, 3) & mySTR2 & "/crew, 100% efficiency at " & Math.Round(T.Crews(0).EF1, 3) & mySTR2 & "/crew" & vbCrLf
-        End If
-
         ' Efficiency thresholds are read from Crews(1) and Crews(2), so T.Crews needs at least
         ' three general crews.
         If T.Crews(1).UseEFF = True Then
@@ -570,8 +565,15 @@ Partial Module MOD_ProjectManagement
                 End If
             End If
         Next i
+        If Not ST(nStages).UseAutoSchedule AndAlso mySTR0.Length > "Stages #: ".Length Then
+            mySTR += mySTR0.TrimEnd(" "c, ","c) & vbCrLf
+        End If
 
         G.DrawString(mySTR, myFont, myBrush, MyXo, MyYo)
+        myFont.Dispose()
+        myBrush.Dispose()
+        MyBrushRgb.Dispose()
+        pn.Dispose()
 
     End Sub
 
