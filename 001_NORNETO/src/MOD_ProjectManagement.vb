@@ -513,6 +513,7 @@ Partial Module MOD_ProjectManagement
                 g.DrawString(mStr, myFont, myBrush0, CInt(p1 - mStr.Length * 3), p4 + 2)
 
             End If
+            TodayPath.Dispose()
 
         End If
 
@@ -619,7 +620,7 @@ Partial Module MOD_ProjectManagement
                         XL = Xf + 5
                         g.DrawString(strY, myFont, myBrush0, XL, Ys + 2)
                     Else
-                        XL = Xf - strX.Length * 5
+                        XL = Xf - strY.Length * 5
                         g.DrawString(strY, myFont, myBrush0, XL, Y1 + 2)
 
                     End If
@@ -667,6 +668,12 @@ Partial Module MOD_ProjectManagement
         Catch ex As Exception
             MsgBox(ex.ToString)
         End Try
+        myGraphicsPath.Dispose()
+        myPen.Dispose()
+        myBrush.Dispose()
+        myBrush0.Dispose()
+        myFont.Dispose()
+        g.Dispose()
 
 
     End Sub
