@@ -306,6 +306,7 @@ Module MOD_ScratchWriter
                             End If
 
                         Else
+                            tempname1 = BatchReadFileName(s1)
                             .WriteMSG("* Deep File " & CStr(i) & " batch test OK :" & _
                                       tempname1)
 
@@ -385,6 +386,7 @@ Module MOD_ScratchWriter
                             End If
 
                         Else
+                            tempname1 = BatchReadFileName(s1)
                             .WriteMSG("* Deep File " & CStr(i) & " batch test OK :" & _
                                       tempname1)
                             'Batch Testing indicates calculation OK
@@ -435,6 +437,23 @@ Module MOD_ScratchWriter
             ' With no <START> found, e is never assigned, and VB treats that as equal to "" when
             ' compared.
             BatchReadFromStartToEnd = e
+        End Function
+
+        ''' <summary>
+        ''' Returns the text after the &lt;FILE&gt; tag of a block, or "" when the block has none.
+        ''' </summary>
+        Private Function BatchReadFileName(ByVal e As String) As String
+            Dim ln As String
+            BatchReadFileName = ""
+            If e Is Nothing Then
+                Exit Function
+            End If
+            For Each ln In e.Split(New String() {vbNewLine}, StringSplitOptions.None)
+                If ln.StartsWith("<FILE>") Then
+                    BatchReadFileName = ln.Substring(ln.IndexOf(">") + 1)
+                    Exit Function
+                End If
+            Next
         End Function
         
 
