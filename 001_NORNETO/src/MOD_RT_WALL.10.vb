@@ -106,13 +106,14 @@ Partial Module MOD_RT_WALL
                     UseSlope = Asin(1)
                 End Try
                 For i = 0 To W.Nd
-                    ' There is no elevation range check here. Every non-horizontal segment
-                    ' overwrites all dx2 values, so the values kept come from the last such
-                    ' segment before Ibot.
-                    If x2 <> x1 Then
-                        dx2(i) = x1 + (W.EL(i) - Y1) / slope1   ' gives us x, given current Y
-                    Else
-                        dx2(i) = x1
+                    ' Only elevations inside the range of the segment are set, so each dx2
+                    ' comes from the segment that contains it.
+                    If W.EL(i) <= Max(Y1, Y2) And W.EL(i) >= Min(Y1, Y2) Then
+                        If x2 <> x1 Then
+                            dx2(i) = x1 + (W.EL(i) - Y1) / slope1   ' gives us x, given current Y
+                        Else
+                            dx2(i) = x1
+                        End If
                     End If
                 Next
             End If
@@ -140,7 +141,7 @@ Partial Module MOD_RT_WALL
         '
         Area = 0
         '
-        Mod_Math.Inter_ClosedPath_MultiYatX(R.x, R.y, Y, x, False)
+        YisOK = Mod_Math.Inter_ClosedPath_MultiYatX(R.x, R.y, Y, x, False)
         If YisOK Then
             '
             ' No moments for now, just width, so no distances are calculated
@@ -273,7 +274,7 @@ Partial Module MOD_RT_WALL
                     Soilzones = Soilzones - (YgroundAtX - ELW) * (MySoils(MyB.Layers(1)).gt - MySoils(MyB.Layers(1)).gd) / UW
                 End If
                 If ELW < Y Then
-                    Soilzones = Soilzones - (Y - ELW) * (MySoils(MyB.Layers(1)).gt - MySoils(MyB.Layers(1)).gd) / UW
+                    Soilzones = Soilzones - (YgroundAtX - Y) * (MySoils(MyB.Layers(1)).gt - MySoils(MyB.Layers(1)).gd) / UW
                     ' We do NOT account for boyancy in any layers,it is handled separately in SUM_FORCES_RTwall option flag
                     ' Earlier "Account for Buoyancy" added force to equation, so the solution returned a smaller force moment
                 End If
