@@ -119,7 +119,7 @@ Partial Module MOD_RT_WALL
                         N = MyST.SurfaceL.GetUpperBound(0)
                         MINx = MyST.SurfaceL(N).Y
                         OKSur = 1
-                    Case Is >= CInt(MyW.X = MyW.W)
+                    Case Is >= MyW.X + MyW.W
                         xRetWall = MyW.X + MyW.W
                         N = 0
                         MINx = MyST.SurfaceR(0).Y
@@ -188,7 +188,7 @@ Partial Module MOD_RT_WALL
                 MINx = MyST.SurfaceL(N).Y
                 OKSur = 1
                 Qi = Qi * 1
-            Case Is >= CInt(MyW.X = MyW.W)
+            Case Is >= MyW.X + MyW.W
                 xRetWall = MyW.X + MyW.W
                 N = 0
                 MINx = MyST.SurfaceR(0).Y
@@ -948,6 +948,11 @@ Partial Module MOD_RT_WALL
             'End of drawing Shrinkage
         End If
 
+        Pen1.Dispose()
+        MyF.Dispose()
+        Mybr.Dispose()
+        TGP.Dispose()
+
 
     End Sub
 
@@ -1059,6 +1064,8 @@ Partial Module MOD_RT_WALL
                 DL = 12
             Case 2
                 DL = 100
+            Case Is > 2
+                DL = GeneralInfo.ConvLD
         End Select
 
         ' Bar symbols are scaled by ScaleX per section unit.
