@@ -32,7 +32,7 @@ Partial Module MOD_RT_WALL
 
         Dim XScal, YScal As Integer
 
-        If Not MyG.ReverseY Then Exit Sub
+        If Not MyG.ReverseY Then p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose() : Exit Sub
 
         ip = R.RL.GetUpperBound(0)
         For i = 0 To ip
@@ -72,6 +72,7 @@ Partial Module MOD_RT_WALL
             Next i
 
         End If
+        p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose()
     End Sub
 
     ''' <summary>
@@ -98,7 +99,7 @@ Partial Module MOD_RT_WALL
         Dim xt, yt As Integer
         nPTS = 10
 
-        If Not MyG.ReverseY Then Exit Sub
+        If Not MyG.ReverseY Then p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose() : Exit Sub
 
         YScal = Yo + (MyG.Ymax - MyWW.Top) * ScaleY
         XScal = Xo + (MyWW.X - MyG.Xmin) * ScaleX
@@ -226,6 +227,7 @@ Partial Module MOD_RT_WALL
         Catch ex As Exception
 
         End Try
+        p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose()
     End Sub
 
 
@@ -254,7 +256,7 @@ Partial Module MOD_RT_WALL
         nPTS = 10
 
 
-        If Not MyG.ReverseY Then Exit Sub
+        If Not MyG.ReverseY Then p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose() : Exit Sub
 
         YScal = Yo + (MyG.Ymax - MyWW.Top) * ScaleY
         XScal = Xo + (MyWW.X - MyG.Xmin) * ScaleX
@@ -322,6 +324,7 @@ Partial Module MOD_RT_WALL
         Catch ex As Exception
 
         End Try
+        p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose()
 
     End Sub
 
@@ -356,7 +359,7 @@ Partial Module MOD_RT_WALL
         Dim evalbB(nTot) As Double : For i = 0 To nTot : evalbB(i) = B_RT_Wall(R, i) : Next i
         Dim xt, yt As Integer
 
-        If Not MyG.ReverseY Then Exit Sub
+        If Not MyG.ReverseY Then p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose() : Exit Sub
 
         YScal = Yo + (MyG.Ymax - MyWW.Top) * ScaleY
         XScal = Xo + (MyWW.X - MyG.Xmin) * ScaleX
@@ -408,6 +411,7 @@ Partial Module MOD_RT_WALL
         Catch ex As Exception
 
         End Try
+        p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose()
 
 
     End Sub
