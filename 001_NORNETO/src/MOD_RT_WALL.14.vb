@@ -99,6 +99,8 @@ Partial Module MOD_RT_WALL
                 End If
             End If
         Next i
+        Brush.Dispose()
+        Pen.Dispose()
     End Sub
 
 
@@ -200,7 +202,7 @@ Partial Module MOD_RT_WALL
         ' Every field is read the same way: find the next separator from the cursor, take the text
         ' before it, then step past the text plus one character. So DIVS must be exactly one
         ' character long, and fields that end a line step two for vbCrLf. A missing separator
-        ' makes IndexOf return -1 and Substring throw; up to the polygon block that exception
+        ' makes IndexOf return -1 and Substring throw, and that exception
         ' reaches the caller.
         k = e.IndexOf(DIVS, nI)
         s = e.Substring(nI, k - nI)
@@ -560,7 +562,7 @@ Partial Module MOD_RT_WALL
 
 
         Catch ex As Exception
-
+            Throw
         End Try
 
         'RETURN
