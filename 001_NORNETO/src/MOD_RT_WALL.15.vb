@@ -506,6 +506,8 @@ Partial Module MOD_RT_WALL
         MyStr = MyStr & " Provided Shrinkage Steel= " & Math.Round(Rtemp.REB_ShrinkAS, 3) & " " & col_REB & ", Min. Required AsMin= " & Math.Round(Rtemp.AsShrinkageMin, 2) & " " & col_REB
         ' The text is placed three rows below the last table row, assuming 25 pixels per row.
         g.DrawString(MyStr, xro, bsh, xo, MyYo + 0 + (ydata + 3) * 25)
+        xro.Dispose()
+        bsh.Dispose()
     End Sub
 
     
