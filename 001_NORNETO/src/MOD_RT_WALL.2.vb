@@ -103,6 +103,7 @@ Partial Module MOD_RT_WALL
         If THT <> 0 Then
             Rotate_CoordinatesMult(XP, YP, X1, Y1, THT)
         End If
+        ap.Dispose()
 
     End Sub
     Public Sub Recheck_StagePoints_RT_Wall(ByRef MyST() As Stage,
@@ -256,8 +257,8 @@ Repeat2:
                 ' Equal end elevations mark a horizontal line: both sides take the soil at the
                 ' point, or the soil 0.01 below when it lies on a layer change.
                 If R.RL(jj).yp(0) = R.RL(jj).yp(LastP) Then
-                    R.RL(jj).ci(ii) = C.c
-                    R.RL(jj).cj(ii) = C.c
+                    R.RL(jj).ci(ii) = C.c / ConvS
+                    R.RL(jj).cj(ii) = C.c / ConvS
                     R.RL(jj).fri(ii) = C.FR
                     R.RL(jj).frj(ii) = C.FR
 
@@ -270,9 +271,9 @@ Repeat2:
                         R.RL(jj).frj(ii) = C.FR
                     End If
                 Else
-                    ' HVB = 1 (a match with EL(1)) falls into neither branch here, so these values
-                    ' keep what they held.
-                    If HVB = -1 Then
+                    ' HVB = 1 (a match with EL(1)) is treated like no layer change, so these values
+                    ' take the soil at the point.
+                    If HVB <= 1 Then
                         R.RL(jj).ci(ii) = C.c / ConvS
                         R.RL(jj).cj(ii) = C.c / ConvS
 
@@ -668,6 +669,7 @@ Repeat2:
 
             Dim GAMA_Load As Double
             GAMA_Load = tempUserCode.S(0).F_LV
+            Dim FirstSur As Boolean = True
             NumL = DS.Surcharges.GetUpperBound(0)
             For jj = 0 To NumL
                 If DS.Surcharges(jj).IsActive(MyN) Then
@@ -704,11 +706,16 @@ Repeat2:
                                         qy = Math.Max(qy, 0)
                                         Valqy2 = Math.Max(Valqy2, 0)
 
-                                        ' qy at jjk+1 is overwritten by the next segment's start
-                                        ' value, so interior nodes keep the following segment's
-                                        ' qy. Only the last node keeps Valqy2.
-                                        R.RL(ii).qy(jjk, MyN) = qy
-                                        R.RL(ii).qy(jjk + 1, MyN) = Valqy2
+                                        ' Interior nodes take the following segment's start qy
+                                        ' and only the last node takes Valqy2. Later active
+                                        ' surcharges add to the values set by the first one.
+                                        If FirstSur = True Then
+                                            R.RL(ii).qy(jjk, MyN) = qy
+                                            R.RL(ii).qy(jjk + 1, MyN) = Valqy2
+                                        Else
+                                            R.RL(ii).qy(jjk, MyN) += qy
+                                            If jjk = NumP - 1 Then R.RL(ii).qy(jjk + 1, MyN) += Valqy2
+                                        End If
 
                                     Next
 
@@ -720,6 +727,7 @@ Repeat2:
                     Catch ex As Exception
 
                     End Try
+                    FirstSur = False
 
                 End If
             Next
