@@ -72,8 +72,8 @@ VerticalInterface:
                             XL = Math.Min(R.RL(j).xp(0), R.RL(j).xp(i))
                             If L.X >= XL And L.X <= XR Then
                                 YP = (R.RL(j).yp(i) - R.RL(j).yp(0)) / (R.RL(j).xp(i) - R.RL(j).xp(0))
-                                DX = (L.X - R.RL(j).xp(0)) * YP
-                                If Math.Round(DX, 3) = Math.Round(tempXBotCoord) Then
+                                DX = R.RL(j).yp(0) + (L.X - R.RL(j).xp(0)) * YP
+                                If Math.Round(DX, 3) = Math.Round(tempXBotCoord, 3) Then
                                     For k = 0 To i - 1
                                         If R.RL(j).xp(k) <= L.X And R.RL(j).xp(k + 1) >= L.X Then
                                             R.RL(j).QLy(k, MyN) = L.Pz(MyN) * LF
@@ -101,8 +101,8 @@ NextStep:
                         XL = Math.Min(R.RL(j).xp(0), R.RL(j).xp(i))
                         If L.X >= XL And L.X <= XR Then
                             YP = (R.RL(j).yp(i) - R.RL(j).yp(0)) / (R.RL(j).xp(i) - R.RL(j).xp(0))
-                            DX = (L.X - R.RL(j).xp(0)) * YP
-                            If Math.Round(DX, 3) = Math.Round(L.Z(MyN)) Then
+                            DX = R.RL(j).yp(0) + (L.X - R.RL(j).xp(0)) * YP
+                            If Math.Round(DX, 3) = Math.Round(L.Z(MyN), 3) Then
                                 For k = 0 To i - 1
                                     If R.RL(j).xp(k) <= L.X And R.RL(j).xp(k + 1) >= L.X Then
                                         R.RL(j).QLy(k, MyN) = L.Pz(MyN) * LF
