@@ -743,7 +743,6 @@ Partial Module MOD_RT_WALL
         NrBase_EQ = NrBase_EQ - FZup_LL * UserCodeF.S(0).F_LVfavor
         NrBase_EQ = NrBase_EQ + FZdown_LP * UserCodeF.S(0).F_LP
         NrBase_EQ = NrBase_EQ - FZup_LP * UserCodeF.S(0).F_LPfavor
-        NrBase_EQ = NrBase_EQ + FZdown_FL * UserCodeF.S(0).F_LP
         NrBase_EQ = NrBase_EQ - FY_EQwall * UserCodeF.S(0).F_EQ
         NrBase_EQ = NrBase_EQ - FY_EQsoil * UserCodeF.S(0).F_EQ
         NrBase_EQ = NrBase_EQ + FZdown_FL * UserCodeF.S(0).F_LP
@@ -821,7 +820,7 @@ Partial Module MOD_RT_WALL
         R.MyResults.Mdr_BC(MyN) = MO_EQ_dr
 
         qmaxXR = Calc_RT_Wall_BaseStresses(MyN, R, ST, DR_Side,
-                                           Mdr, MO_EQ_res, NrBase_EQ, eX_EQ, x0, y0, xaU, xbU)
+                                           MO_EQ_dr, MO_EQ_res, NrBase_EQ, eX_EQ, x0, y0, xaU, xbU)
 
 
         R.MyResults.qMax_BC(MyN) = qmaxXR
@@ -865,7 +864,7 @@ Partial Module MOD_RT_WALL
         ' These are written even when the bearing check above threw, so they hold the last values
         ' assigned, 0 where nothing was assigned.
         R.MyResults.eXX_BC(MyN) = eheelU
-        R.MyResults.qMax_BC(MyN) = BheelU
+        R.MyResults.B_BC(MyN) = BheelU
         R.MyResults.Qu_BC(MyN) = FU_heel
         R.MyResults.FSbear_BC(MyN) = FSbearU
 
