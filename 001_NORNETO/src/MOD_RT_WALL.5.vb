@@ -79,9 +79,9 @@ Partial Module MOD_RT_WALL
                 ' and eXX = 1 give Q1 = 400/6 = 66.67.
                 Q1 = 4 * Nres / (3 * (B - 2 * EXX))
                 Q2 = 0
-                ' SLOPE = Nres/(2·Q1) works out to 3·(B − 2·eXX)/8. With the numbers above it is
-                ' 100/133.33 = 0.75, so contact runs from Xmax − 0.75 to Xmax.
-                SLOPE = Nres / (2 * Q1)
+                ' SLOPE = 2·Nres/Q1 works out to 3·(B − 2·eXX)/2. With the numbers above it is
+                ' 200/66.67 = 3, so contact runs from Xmax − 3 to Xmax.
+                SLOPE = 2 * Nres / Q1
                 MaxBotX = Xmax
                 MinBotX = MaxBotX - SLOPE
                 minQ = Q2
@@ -99,7 +99,7 @@ Partial Module MOD_RT_WALL
                 Q1 = 4 * Nres / (3 * (B - 2 * Math.Abs(EXX)))
                 Q2 = 0
                 MinBotX = Xmin
-                SLOPE = Nres / (2 * Q1)
+                SLOPE = 2 * Nres / Q1
                 MaxBotX = MinBotX + SLOPE
                 ' The peak goes to the left end (MinBotX) and zero to the right end, which is the
                 ' opposite of the branch above.
@@ -119,9 +119,8 @@ Partial Module MOD_RT_WALL
             L = "    Right side is driving so left side base stress is greatest"
             MyScratch.WriteMSG(L)
 
-            ' This branch tests only the upper bound, so every eXX up to B/6 uses the trapezoid
-            ' formulas.
-            If (EXX <= (B / 6)) Then
+            ' This branch uses the trapezoid formulas for eXX between −B/6 and B/6.
+            If (EXX <= (B / 6)) And (EXX >= (-B / 6)) Then
                 Q1 = (Nres / B) * (1 + 6 * (EXX) / B)
                 Q2 = (Nres / B) * (1 - 6 * (EXX) / B)
                 ' The left end takes Q1 and the right end takes Q2.
@@ -134,11 +133,26 @@ Partial Module MOD_RT_WALL
                 MyScratch.WriteMSG(L)
                 L = "    qMin = (Nres / B) * (1 - 6 * eXX / B) = " & CStr(Math.Round(Q2, 3))
                 MyScratch.WriteMSG(L)
+            ElseIf EXX < (-B / 6) Then
+                Q1 = 4 * Nres / (3 * (B - 2 * Math.Abs(EXX)))
+                Q2 = 0
+                MaxBotX = Xmax
+                SLOPE = 2 * Nres / Q1
+                MinBotX = MaxBotX - SLOPE
+                minQ = Q2
+                maxQ = Q1
+                L = "    The reaction under the base of the wall is a triangular distributed load. The base point coordinates are: Xleft = " & _
+                CStr(MinBotX) & " and Xright = " & CStr(MaxBotX)
+                MyScratch.WriteMSG(L)
+                L = "    qMax = (4 * Nres / (3 * (B - 2 * Abs(eXX)))) = " & CStr(Math.Round(Q1, 3))
+                MyScratch.WriteMSG(L)
+                L = "    qMin = " & CStr(Q2)
+                MyScratch.WriteMSG(L)
             Else
                 Q1 = 4 * Nres / (3 * (B - 2 * EXX))
                 Q2 = 0
                 MinBotX = Xmin
-                SLOPE = Nres / (2 * Q1)
+                SLOPE = 2 * Nres / Q1
                 MaxBotX = MinBotX + SLOPE
                 minQ = Q1
                 maxQ = Q2
@@ -763,9 +777,9 @@ Partial Module MOD_RT_WALL
                 '
                 '*** Get the toe concrete weight 
                 '
-                AREA = R.Th * Math.Abs(XPI - R.x(0)) * gConc
-                Mtot = Mtot + AREA * 0.5 * Math.Abs(XPI - R.x(0))
-                AREA = R.Th * Math.Abs(X_StartTrap - R.x(0)) * gConc
+                AREA = R.Tt * Math.Abs(R.x(0) + R.B - XPI) * gConc
+                Mtot = Mtot + AREA * 0.5 * Math.Abs(R.x(0) + R.B - XPI)
+                AREA = R.Tt * Math.Abs(R.x(0) + R.B - X_StartTrap) * gConc
                 Vtot = Vtot + AREA
 
                 '*** forces already reduced based on water level
