@@ -156,6 +156,7 @@ Partial Module MOD_RT_WALL
                             ' First and last vertex share an x, so the layer has no horizontal
                             ' extent for qy.
                             If R.RL(i).xp(0) = R.RL(i).xp(K1) Then GoTo Continue1
+                            Dim Pprev As Double = 0
                             For j = 0 To K1 - 1
                                 Pk = 0
                                 Pm = 0
@@ -199,11 +200,12 @@ Partial Module MOD_RT_WALL
                                 ' Xm| = 3 gives 4 at each vertex.
                                 Pk = p00 / Math.Abs(Xk - Xm)
                                 Pm = p00 / Math.Abs(Xk - Xm)
-                                ' qy is assigned, not summed, so over several footings the last
-                                ' one with load on a segment sets it. qx at 240 is summed.
-                                R.RL(i).qy(j, MyN) = Pk
-                                R.RL(i).qy(j + 1, MyN) = Pm
+                                ' qy is summed over footings, like qx at 240. Within one
+                                ' footing a shared node keeps the following segment's value.
+                                R.RL(i).qy(j, MyN) += Pk - Pprev
+                                R.RL(i).qy(j + 1, MyN) += Pm
 Continue2:
+                                Pprev = Pm
                             Next j
 Continue1:
                         End If
