@@ -124,7 +124,7 @@ Partial Module MOD_RT_WALL
                                     ' pressure grows from zero at the top of the key. For example,
                                     ' 80 at the top and 95 at this point gives 15.
                                     PHEAD -= CASE_3
-                                    MySoil = SoilAt_XYZ(MyN, p2, R.RL(i).yp(k), ST, MyB, MyW, MySoils, tempusercode, False, DS, False, False, False)
+                                    MySoil = SoilAt_XYZ(MyN, CASE_9, R.RL(i).yp(k), ST, MyB, MyW, MySoils, tempusercode, False, DS, False, False, False)
                                     MySoil.c *= CVT
                                     If ST.Drive_Ko = True Then
                                         CASE_1 = 1.0 - System.Math.Sin(MySoil.FR * Math.PI / 180.0)
@@ -216,7 +216,7 @@ Partial Module MOD_RT_WALL
                                     DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, CASE_10, DS, MyB, MySoils)
                                 End If
 
-                                PHEAD = SVE(MyN, CASE_10, System.Math.Max(R.RL(i).yp(0), R.RL(i).yp(j)), GWT.Z(MyN), SVEP, ST, MyB, MyW, True, MyU, MySoils, DS, R, False, tempusercode, False)
+                                PHEAD = SVE(MyN, CASE_10, System.Math.Max(R.RL(i).yp(0), R.RL(i).yp(j)), GWT.Zexc(MyN), SVEP, ST, MyB, MyW, True, MyU, MySoils, DS, R, False, tempusercode, False)
                                 CASE_3 = PHEAD
                                 For k = 0 To j
                                     SVEP = R.RL(i).up(k, MyN)
@@ -286,9 +286,9 @@ Partial Module MOD_RT_WALL
                         For k = 0 To j - 1
                             jump = Math.Abs(R.RL(i).yp(k) - R.RL(i).yp(k + 1))
                             ' Each step adds 0.5 × step height × (pore pressure at both ends +
-                            ' sxi(k) + sxj(k)). For example, height 0.5, up 10 and 12, sxi = sxj =
+                            ' sxi(k) + sxj(k + 1)). For example, height 0.5, up 10 and 12, sxi = sxj =
                             ' 40 gives 0.5 × 0.5 × (10 + 12 + 40 + 40) = 25.5.
-                            EL_chk = 0.5 * jump * (R.RL(i).up(k, MyN) + R.RL(i).up(k + 1, MyN) + R.RL(i).sxi(k, MyN) + R.RL(i).sxj(k, MyN))
+                            EL_chk = 0.5 * jump * (R.RL(i).up(k, MyN) + R.RL(i).up(k + 1, MyN) + R.RL(i).sxi(k, MyN) + R.RL(i).sxj(k + 1, MyN))
                             ' uS collects the face that Calculate_ShearKeyStresses filled with
                             ' passive (resisting) pressure, and uc collects the active face. So
                             ' res below is net resistance, passive minus active. The sides swap
@@ -370,6 +370,7 @@ Partial Module MOD_RT_WALL
         Catch ex As System.Exception
 
         End Try
+        formupdate.Close()
     End Sub
     Public Sub Set_RT_Wall_Lat_Stresses(ByRef MyN As Integer, ByVal DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As Wall, ByRef R As RT_Wall, ByRef GWT As GroundWater, ByRef MyB As Boring, ByRef MyI As ProjectInformation)
         Dim i, j, k As Integer
