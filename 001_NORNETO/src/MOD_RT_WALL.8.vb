@@ -28,6 +28,7 @@ Partial Module MOD_RT_WALL
         Dim i As Integer, j As Integer, uw As Integer
         Dim KA As Double, KAx As Double, Rprev As Double, Saprev As Double, deltaA As Double, phi As Double
         Dim Bw As Double
+        Dim nJdone As Integer = -1
         'Modify soil arrays -> need to account for the interaction between wall soil layers and horizontal layers
         If DR_Side = -1 Then 'soils on left of wall have F  FIND new KAV
             Dim ZSoil As Soil
@@ -42,6 +43,7 @@ Partial Module MOD_RT_WALL
                         ZSoil = SoilAt_XYZ(MyN, R.RL(j).xp(i), R.RL(j).yp(i), MyST, MyB, MyW, MySoils, tempUserCode, False, DS, UseCustomLineMode, False, False)
                         If ZSoil.FR > 0 Then
                             phi = MyW.SpLI(i).Fr(MyN)
+                            Rprev = MyW.SpLI(i).R(MyN)
                             Saprev = R.RL(j).sxi(i, MyN)
                             If MyST.UseWallFRA Then
                                 If MyW.DFrictionType = 0 Then 'special
@@ -71,12 +73,12 @@ Partial Module MOD_RT_WALL
                             KAx *= Sin(Bw - deltaA)
                             ' KA is 1 at phi = 0 and only reaches zero at phi = 90 deg, so the Fr
                             ' > 0 guard keeps this division finite for real soil angles.
-                            MyW.SpLI(i).R(MyN) = Rprev * KAx / KA
+                            If i > nJdone Then MyW.SpLI(i).R(MyN) = Rprev * KAx / KA
                             MyW.SpLI(i).Sa(MyN) = Saprev * KAx / KA
                         End If
                     End If
                     'left
-                    If MyW.SpLJ(i).IsActive(MyN) Then
+                    If i > nJdone AndAlso MyW.SpLJ(i).IsActive(MyN) Then
                         If MyW.SpLJ(i).Fr(MyN) > 0 Then
                             phi = MyW.SpLJ(i).Fr(MyN)
                             Rprev = MyW.SpLJ(i).R(MyN)
@@ -102,6 +104,7 @@ Partial Module MOD_RT_WALL
                             MyW.SpLJ(i).Sa(MyN) = Saprev * KAx / KA
                         End If
                     End If
+                    nJdone = Max(nJdone, i)
                 Next i
             Next j
         End If 'side=-1
