@@ -163,7 +163,7 @@ Partial Module MOD_RT_WALL
                 ' Negative pressures from the cohesion term are cut off at zero. Example: K =
                 ' 0.33, σ' = 30, c = 10 gives 9.9 - 2·10·0.574 = -1.6, so 0.
                 Pai = Max(ACT_Pa_Surch(i) * B(i) + FAactive * 2 * Ka(i) * Sqrt(ACT_Pa_Surch(i)), 0)
-                Paii = Max(ACT_Pa_Surch(iip) * B(iip) + FAactive * 2 * Ka(i) * Sqrt(ACT_Pa_Surch(i)), 0)
+                Paii = Max(ACT_Pa_Surch(iip) * B(iip) + FAactive * 2 * Ka(iip) * Sqrt(ACT_Pa_Surch(iip)), 0)
                 ' Water is added after the cutoff, so cohesion never reduces it.
                 If AddWaterB = True Then
                     Pai = Pai + ACT_P(i)
@@ -200,7 +200,7 @@ Partial Module MOD_RT_WALL
             If Pa <> 0 Then
                 Ycenter = DF_StepI1 / Pa
             Else
-                Ycenter = yt + (yt - ys) / 2.0#
+                Ycenter = ys + (yt - ys) / 2.0#
             End If
             If TESTTIME Then
             End If
@@ -386,7 +386,7 @@ Outahere:
         ' Layer data use indices 1 to nR; index 0 of RXact and FX stays zero.
         Dim nR As Integer = MyB.EL.GetUpperBound(0)
         Dim uNL As Integer
-        Dim zAexcav(nR) As Double
+        Dim zAexcav(nR + 1) As Double
         ReDim RXact(nR)
         Dim uto As Double, Ub As Double, Uy As Double
         Dim UHNB As Double = 0.01
@@ -431,6 +431,7 @@ Outahere:
         End If
         uGTop = zminA
         Dim BOTTOM_Y As Double = ys
+        zAexcav(nR + 1) = BOTTOM_Y
         myaaret = -1
         iwall = DS.Stages.GetUpperBound(0)
         ' If the ground at xs is above the first boring elevation, the first layer top is raised
@@ -467,17 +468,19 @@ Outahere:
                   + "*End active wedge Layer " + CStr(i) + ". Total wedge forces with factors RXact = " + CStr(Round(RXact(i), 2)) + vbCrLf
         'calculate increment in force
         ReDim FX(nR)
+        Dim uPrevR As Double = 0.0#
         For i = 1 To nR
             ' Example: RXact 40, 95, 150 gives FX 40, 55, 55. A deeper wedge with less force gives
             ' a zero increment instead of a negative one.
-            FX(i) = RXact(i) - RXact(i - 1)
+            FX(i) = RXact(i) - uPrevR
             FX(i) = Max(FX(i), 0.0#)
+            If RXact(i) <> 0 Then uPrevR = RXact(i)
         Next i
         ReDim ua(nR)
         ' i is nR + 1 after the loop above, so y_FX gets nR + 2 entries.
         ReDim y_FX(i)
         Uai = 0
-        For i = 1 To nR - 1
+        For i = 1 To nR
             Uai = Uai + 1
             If FX(i) > 0 Then
                 If (zAexcav(i) > BOTTOM_Y) And (zAexcav(i + 1) <= uGTop) Then
@@ -491,13 +494,14 @@ Outahere:
                     ' The quadratic is built from the effective stresses at the layer top and
                     ' bottom, the cohesion, and the increment spread over the full layer
                     ' thickness, so consecutive boring elevations must differ. The larger root,
-                    ' floored at zero, is used as ua.
+                    ' floored at zero, is the square root of ua.
                     QuadA = SvB + Fx_PG
                     QuadC = -4.0 * MyS.c
                     QuadB = -2.0 * FX(i) / Abs(zAexcav(i) - zAexcav(i + 1))
                     Solve_Quadratic(UT1, uTING2, QuadA, QuadC, QuadB)
                     ua(i) = Max(UT1, uTING2)
                     ua(i) = Max(ua(i), 0)
+                    ua(i) = ua(i) * ua(i)
                     FX_PG_A = ua(i) * SvB - 2.0 * MyS.c * Sqrt(ua(i))
                     FX_PG_b = ua(i) * Fx_PG - 2.0 * MyS.c * Sqrt(ua(i))
                     If FX_PG_A >= 0 And FX_PG_b >= 0 Then
@@ -506,8 +510,8 @@ Outahere:
                         ' 2c/sqrt(ua) is the effective stress at which ua·σ' - 2c·sqrt(ua) reaches
                         ' zero, the bottom of the tension zone.
                         ugu = 2.0 * MyS.c * Sqrt(ua(i)) / ua(i)
-                        Uz = ugu * Adi / SvB
-                        Uyz = (ULi - Uz) / 3.0#
+                        Uz = Adi - (ugu - SvB) * (Adi - ULi) / (Fx_PG - SvB)
+                        Uyz = (Uz - ULi) / 3.0#
                         y_FX(i) = ULi + Uyz
                     End If
                 End If
