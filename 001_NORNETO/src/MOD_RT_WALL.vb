@@ -502,7 +502,7 @@ Partial Module MOD_RT_WALL
                 If MyB.Nlayers <= 1 Then
                 ElseIf k >= MyB.Nlayers Then
 
-                ElseIf i + 1 >= im Then
+                ElseIf i + 1 > im Then
 
                 Else
                     If R.RL(j).yp(i) > R.RL(j).yp(i + 1) Then
