@@ -288,8 +288,8 @@ Module MOD_Redesign
                 R.WL_MinBar = RebarFrom(MOD_Concrete.Rebars, "D10")
                 R.WL_MaxBar = RebarFrom(MOD_Concrete.Rebars, "D28")
 
-                R.SLB_MinBar = RebarFrom(MOD_Concrete.Rebars, "D6")
-                R.SLB_MaxBar = RebarFrom(MOD_Concrete.Rebars, "D11")
+                R.SLB_MinBar = RebarFrom(MOD_Concrete.Rebars, "D10")
+                R.SLB_MaxBar = RebarFrom(MOD_Concrete.Rebars, "D20")
             Else
                 R.WL_MinBar = RebarFrom(MOD_Concrete.Rebars, "#6")
                 R.WL_MaxBar = RebarFrom(MOD_Concrete.Rebars, "#11")
@@ -544,7 +544,7 @@ DesignSections(nDES).DEEP_RED(0).STR_TP_DT, DesignSections(nDES).MyInfo, DesignS
                 msg = msg & "The old support properties will be replaced" & vbCrLf
                 msg = msg & "Do you want to proceed?"
                 iAns = MsgBox(msg, MsgBoxStyle.YesNo, "DEEP: WARNING")
-                oldstrSec = Struts(iSP).Section
+                oldstrSec = Struts(DS(nDES).Supports(iSP).Index).Section
 
                 If iAns = vbYes Then
                     Renamed = Redesign_StrutSupports(iSP, DesignSections(nDES).Supports, Struts, msg, SteelCodes(DesignSections(nDES).MySupportSteelCodeALL), _
