@@ -79,9 +79,9 @@ Partial Module MOD_ResultsFile
                     ST.Pwp(i, j).n = GetTextToCharNew(e, nC, D)
                     ' A count field is followed by MAXk + 1 Fr values on the same line.
                     MAXk = GetTextToCharNew(e, nC, D)
-                    ' When MAXk is 0 or less, no Fr fields are consumed and Fr is not
+                    ' When MAXk is less than 0, no Fr fields are consumed and Fr is not
                     ' redimensioned.
-                    If MAXk > 0 Then
+                    If MAXk >= 0 Then
                         ReDim ST.Pwp(i, j).Fr(MAXk)
                         For k = 0 To MAXk
                             ST.Pwp(i, j).Fr(k) = GetTextToCharNew(e, nC, D)
@@ -287,12 +287,12 @@ Partial Module MOD_ResultsFile
             LineString = LineString & SL.Index & D
             LineString = LineString & SL.ParametersUsed & D
             LineString = LineString & SL.GeneralType & D
-            If MAXis > 0 Then
+            If MAXis >= 0 Then
                 For i = 0 To MAXis
                     LineString = LineString & SL.IndexST(i) & D
                 Next i
             End If
-            If MAXpt > 0 Then
+            If MAXpt >= 0 Then
                 For i = 0 To MAXpt
                     ' Each point is written as an X, Y pair, so PT contributes twice as many
                     ' fields as it has points.
@@ -300,17 +300,17 @@ Partial Module MOD_ResultsFile
                     LineString = LineString & SL.PT(i).Y & D
                 Next i
             End If
-            If MAXp1 > 0 Then
+            If MAXp1 >= 0 Then
                 For i = 0 To MAXp1
                     LineString = LineString & SL.Property1(i) & D
                 Next i
             End If
-            If MAXp2 > 0 Then
+            If MAXp2 >= 0 Then
                 For i = 0 To MAXp2
                     LineString = LineString & SL.Property2(i) & D
                 Next i
             End If
-            If MAXp3 > 0 Then
+            If MAXp3 >= 0 Then
                 For i = 0 To MAXp3
                     LineString = LineString & SL.Property3(i) & D
                 Next i
