@@ -64,10 +64,9 @@ Partial Module MOD_ResultsFile
 			WriteSurfaceLine(S.SoilNailMassLine, MyVER, D, nFILE)
 			
 			
-			' When there are no nails, the marker text is appended to the summary line already
-			' built and that line is printed again.
+			' When there are no nails, a single marker line is printed in place of the nail lines.
 			If iNAIL < 0 Then
-				Line = Line & " NO NAILS EXIST"
+				Line = " NO NAILS EXIST"
 				PrintLine(nFILE, Line)
 			Else
 				For j = 0 To iNAIL
