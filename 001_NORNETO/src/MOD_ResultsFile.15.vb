@@ -58,9 +58,9 @@ Partial Module MOD_ResultsFile
             Catch ex As Exception
                 ReadFileLineAndResetN(e, nFILE, nC)
                 Throw_away = NORNETO.GetTextToCharNew(e, nC, Chr(13))
-                ' This adds the class field nST plus one, not the local counts, so the bar's total
-                ' must be built from the same field.
-                PVAL += nST + 1
+                ' This adds the class field nST plus one, less the stages already counted, not the
+                ' local counts, so the bar's total must be built from the same field.
+                PVAL += nST + 1 - iST
                 UpdateProgressBar(PG, PVAL)
                 PG.Refresh()
             End Try
