@@ -40,6 +40,8 @@ Partial Module MOD_ResultsFile
             ' The arrays run from 0 to N, so they hold N+1 entries. For example, N = 10 gives 11
             ' rows.
             ReDim MyW.EL(N)
+            ReDim MyW.MenvN(N)
+            ReDim MyW.MenvP(N)
             ReDim MyW.MenvNglobal(N)
             ReDim MyW.MenvPglobal(N)
 
@@ -82,8 +84,9 @@ Partial Module MOD_ResultsFile
             Next
 
             ReadFileLineAndResetN(e, nFILE, nC)
-            ' The summary line opens with one field that is skipped, followed by 16 values.
+            ' The summary heading line is skipped; the 18 values follow on the next line.
             sGet = GetTextToCharNew(e, nC)
+            ReadFileLineAndResetN(e, nFILE, nC)
 
 
             MyW.MmaxN = GetTextToCharNew(e, nC, D)
@@ -201,12 +204,14 @@ Partial Module MOD_ResultsFile
 
             For i = 0 To InDS
 
+                eFILE = ""
                 ' With no nodes, a notice line is written and the node values are skipped. The
                 ' per-combination values are still written.
                 If InNODE < 0 Then
 
                     eFILE = "NO NODES EXIST"
                     PrintLine(nFILE, eFILE)
+                    eFILE = ""
                     GoTo D0708
                 End If
 
