@@ -256,6 +256,7 @@ Partial Module MOD_ResultsFile
             'get the list showing wall results only to designer
 
             Dim s As String
+            Dim sb As New System.Text.StringBuilder
             ' Writes one block per stage: a title, a heading row, a units row, then one row per
             ' element, with each column taken from W at (element, stage). Adds nST + 1 to PVAL on
             ' both the result and the no-result path.
@@ -288,7 +289,7 @@ Partial Module MOD_ResultsFile
                 ' The order here is stages then elements, the reverse of the count line written in
                 ' WriteWallResults.
                 s &= nST & D & nEL
-                PrintLine(nFILE, s)
+                sb.Append(s).Append(vbNewLine)
                 s = ""
 
                 'write information to designer
@@ -303,7 +304,7 @@ Partial Module MOD_ResultsFile
                 End If
 
                 s &= MYB & D
-                PrintLine(nFILE, s)
+                sb.Append(s).Append(vbNewLine)
                 s = ""
 
                 'VERIFY THAT UPPER GRIDS ARE OF THE BOTTOM GRIDS PROPER SIZE
@@ -379,6 +380,7 @@ Partial Module MOD_ResultsFile
                     s = s & tU & D
                     s = s & tU & D
                     s = s & lD & D
+                    If MYB Then s = s & lD & D
                     s = s & tU & D
                     s = s & LS & D
                     s = s & LS & D
@@ -426,7 +428,7 @@ Partial Module MOD_ResultsFile
                     s = s & "-" & D
 
                     s &= "-"
-                    PrintLine(nFILE, s)
+                    sb.Append(s).Append(vbNewLine)
                     s = ""
 
                     ' nEL + 1 rows per stage, starting with element 0.
@@ -492,7 +494,7 @@ Partial Module MOD_ResultsFile
 
                         s = s & W.FIC(iEL, iSt) & D
                         s &= W.FIS(iEL, iSt)
-                        PrintLine(nFILE, s)
+                        sb.Append(s).Append(vbNewLine)
                         s = ""
 
                     Next
@@ -501,8 +503,10 @@ Partial Module MOD_ResultsFile
                     UpdateProgressBar(PG, PVAL)
                     PG.Refresh()
                 Next
+                Print(nFILE, sb.ToString())
             Catch ex As Exception
                 ' The -1 pair uses the same stage-then-element order as a valid count line.
+                s = ""
                 nST = -1
                 nEL = -1
                 s = s & nST & D & nEL & vbNewLine
@@ -541,6 +545,7 @@ Partial Module MOD_ResultsFile
             'refers to each of the stages within the Max Stage bounds
             'Lag values are values between nominal and iExc=nST (last/deepest stage bounds)
             e = e & "* Wall " & W.Name & ", table of summary and other results" & vbNewLine
+            Dim nStart As Integer = e.Length
 
             Try
                 'write stage and whether results exist
@@ -597,6 +602,7 @@ Partial Module MOD_ResultsFile
                     e &= W.LagP(i) & vbNewLine
                 Next
             Catch ex As Exception
+                e = e.Substring(0, nStart)
                 nST = -1
                 e &= nST & vbNewLine
                 e &= "* results for this wall do not exist." & vbNewLine
