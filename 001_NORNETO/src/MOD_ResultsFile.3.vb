@@ -18,6 +18,7 @@ Partial Module MOD_ResultsFile
             UnitL = GeneralInfo.UnitL
 
             e = e & "* Wall " & MyW.Name & ", Envelope and other results for wall spacing " & MyW.S & ControlChars.CrLf
+            Dim nStart As Integer = e.Length
 
             Try
                 ' Dimension 0 of M sets the row count written here. Dimension 1 is only checked
@@ -63,12 +64,12 @@ Partial Module MOD_ResultsFile
                     ' before it. If BL was more than one entry short, the entries in between stay
                     ' at their default.
                     ReDim Preserve MyW.BL(MCOL)
-                    MyW.BL(MCOL) = MyW.BL(MCOL - 1)
+                    If MCOL > 0 Then MyW.BL(MCOL) = MyW.BL(MCOL - 1)
                 End If
                 ' Same resize-and-copy rule as BL, so every row has a BR value.
                 If MyW.BR.GetUpperBound(0) <> MCOL Then
                     ReDim Preserve MyW.BR(MCOL)
-                    MyW.BR(MCOL) = MyW.BR(MCOL - 1)
+                    If MCOL > 0 Then MyW.BR(MCOL) = MyW.BR(MCOL - 1)
                 End If
 
                 For j = 0 To MCOL
@@ -77,7 +78,7 @@ Partial Module MOD_ResultsFile
                     e = e & MyW.MenvP(j) & D
                     e = e & MyW.MenvNglobal(j) & D
                     e = e & MyW.MenvPglobal(j) & D
-                    e = e & MyW.Mcrack(MCOL) & D
+                    e = e & MyW.Mcrack(j) & D
                     e = e & MyW.VIenvN(j) & D
                     e = e & MyW.VJenvN(j) & D
                     e = e & MyW.VIenvP(j) & D
@@ -136,6 +137,7 @@ Partial Module MOD_ResultsFile
                 e = e & MyW.i_STRmaxV & ControlChars.CrLf
 
             Catch exI As Exception
+                e = e.Substring(0, nStart)
                 ' -1 is the marker for missing results. The reader bails when it finds a negative
                 ' count.
                 MCOL = -1
@@ -155,6 +157,7 @@ Partial Module MOD_ResultsFile
             Dim l As String
             Dim j, SS, MCOL As Integer
             Dim i As Integer
+            Dim sb As New System.Text.StringBuilder
             Dim UnitF, UnitM, UnitD, UnitS, UnitKS, UnitL As String
 
             UnitF = GeneralInfo.UnitF
@@ -182,12 +185,12 @@ Partial Module MOD_ResultsFile
                 ' Count line format is "MCOL<D>SS", two integers that the reader splits on D and
                 ' CrLf.
                 l = l & MCOL & D & SS
-                PrintLine(nFILE, l)
+                sb.Append(l).Append(ControlChars.CrLf)
                 l = ""
 
                 For j = 0 To MCOL
 
-                    ' The embedded CrLf plus PrintLine's own newline puts the stage caption and
+                    ' The embedded CrLf plus the appended CrLf puts the stage caption and
                     ' the column names on separate lines.
                     l = l & "* Wall Soil Spring Results: " & MyW.Name & ", Stage " & j & ControlChars.CrLf
                     l = l & "Elev." & D
@@ -275,7 +278,7 @@ Partial Module MOD_ResultsFile
                     l = l & "RJ.xMax" & D
                     ' No trailing delimiter on the last name. Each row has 1 + 4 × 20 = 81 fields.
                     l += "RJ.OCR"
-                    PrintLine(nFILE, l)
+                    sb.Append(l).Append(ControlChars.CrLf)
                     l = ""
 
                     ' One row per spring point. EL(i) pairs each row with the elevation at the
@@ -368,7 +371,7 @@ Partial Module MOD_ResultsFile
                         l = l & MyW.SpRJ(i).xMax(j) & D
                         ' No trailing delimiter, matching the 81-column header.
                         l &= MyW.SpRJ(i).OCR(j)
-                        PrintLine(nFILE, l)
+                        sb.Append(l).Append(ControlChars.CrLf)
                         l = ""
 
                     Next i
@@ -378,9 +381,11 @@ Partial Module MOD_ResultsFile
                     PG.Refresh()
 
                 Next j
+                Print(nFILE, sb.ToString())
 
             Catch exI As Exception
 
+                l = ""
                 MCOL = -1
                 SS = -1
                 l = l & MCOL & D & SS & ControlChars.CrLf
