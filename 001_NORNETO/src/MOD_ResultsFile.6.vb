@@ -38,7 +38,7 @@ Partial Module MOD_ResultsFile
                 dt = GetTextToCharNew(e, nC, vbCr)
 
                 ' With nP = 5, each array runs from index 0 to 5.
-                ReDim MyW.EL(nP), MyW.MenvNglobal(nP), MyW.MenvPglobal(nP)
+                ReDim MyW.EL(nP), MyW.MenvN(nP), MyW.MenvP(nP), MyW.MenvNglobal(nP), MyW.MenvPglobal(nP), MyW.Mcrack(nP), MyW.nPoissonI(nP), MyW.nPoissonJ(nP), MyW.BL(nP), MyW.BR(nP)
                 ReDim MyW.VIenvN(nP), MyW.VJenvN(nP), MyW.VIenvP(nP), MyW.VJenvP(nP), MyW.VIenvGlobalN(nP), MyW.VJenvGlobalN(nP), MyW.VIenvGlobalP(nP), MyW.VJenvGlobalP(nP), MyW.DXenvN(nP), MyW.DXenvP(nP), MyW.DXenvNglobal(nP), MyW.DXenvPglobal(nP)
 
                 ' Each elevation is one line of 22 fields read by position, so reordering fields
@@ -79,6 +79,7 @@ Partial Module MOD_ResultsFile
                 'printing 
                 ReadFileLineAndResetN(e, nFILE, nC)
                 dt = GetTextToCharNew(e, nC, vbCr)
+                ReadFileLineAndResetN(e, nFILE, nC)
                 MyW.MmaxN = CDbl(GetTextToCharNew(e, nC, D))
                 MyW.MmaxP = CDbl(GetTextToCharNew(e, nC, D))
                 MyW.MmaxNglobal = CDbl(GetTextToCharNew(e, nC, D))
