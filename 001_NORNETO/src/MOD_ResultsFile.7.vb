@@ -58,11 +58,12 @@ Partial Module MOD_ResultsFile
 
         ' This is written before the Try, so even a support without results gets its heading line.
         e = e & "* Support " & Name & ", at EL= " & MySP.Z & "x= " & MySP.X & ", table of results" & vbCrLf
+        count = e.Length
 
         Try
             ' The length of Fx sets the stage count for every other per-stage array, and each of
             ' them needs at least n+1 entries. If one is shorter, the exception lands in the outer
-            ' catch after part of the table has already been appended.
+            ' catch, which drops the part of the table already appended.
             n = MySP.Fx.GetUpperBound(0)
             ' An empty Fx array is sent to the catch, so it is written as -1 with the no-results
             ' message.
@@ -150,8 +151,9 @@ Partial Module MOD_ResultsFile
                 ' If FxST or FxEND cannot be read, Fx is written in their place so the row keeps
                 ' its field count.
                 Try
-                    e = e & MySP.FxST(I) & D
-                    e = e & MySP.FxEND(I) & D
+                    st = MySP.FxST(I) & D
+                    st = st & MySP.FxEND(I) & D
+                    e = e & st
                 Catch ex As Exception
                     e = e & MySP.Fx(I) & D
                     e = e & MySP.Fx(I) & D
@@ -216,6 +218,7 @@ Partial Module MOD_ResultsFile
         Catch ex As Exception
             ' -1 replaces the stage count so a reader finds no table rows for this support.
             n = -1
+            e = e.Substring(0, count)
             e = e & n & vbCrLf
             e = e & "* results for this wall do not exist." & vbCrLf
         End Try
