@@ -130,6 +130,7 @@ Partial Module MOD_ResultsFile
             Try
                 ua = SL.GetUpperBound(0)
             Catch ex As Exception
+                ua = -1
             End Try
 
             e = e & "* SLAB SECTION COMBINED ENVELOPES, IF CALCULATED" & vbNewLine
@@ -173,7 +174,7 @@ Partial Module MOD_ResultsFile
 
             Try
 				'check for the upper bound of the array first to make sure it exists!
-				ua = SL.Menv.GetUpperBound(0)
+				ua = Math.Min(SL.Menv.GetUpperBound(0), SL.Nenv.GetUpperBound(0))
 				e = e & "* M-P Envelope exists for slab section: " & iSL & ":" & SL.Name & vbNewLine
 			Catch ex As Exception
 				e = e & "* M-P Envelope does not exist for slab section: " & iSL & ":" & SL.Name & vbNewLine
