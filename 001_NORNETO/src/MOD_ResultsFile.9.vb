@@ -35,7 +35,10 @@ Partial Module MOD_ResultsFile
                     SL.Nenv(i) = GetTextToCharNew(e, nC, vbCr)
                 Next
             Catch ex As Exception
-
+                ' Consume the remaining row lines so that the closing line is the next one read.
+                For i = i + 1 To nE
+                    ReadFileLineAndResetN(e, nFILE, nC)
+                Next
             End Try
 
             ' The closing line is read even after a parse failure partway through the rows.
@@ -146,6 +149,9 @@ Partial Module MOD_ResultsFile
             e = e & "ToeFSrot" & D
             e = e & "ToeFSrot_Mdr" & D
             e = e & "ToeFSrot_Mres" & D
+            e = e & "WallBottomActive" & D
+            e = e & "WallIsActive" & D
+            e = e & "WallTopActive" & D
             ' The DR_Side column appears only when MyVER >= 9.043. The reader must be given the
             ' same MyVER to stay aligned with the columns.
             If MyVER >= 9.043 Then e = e & "DR_Side" & D
@@ -188,6 +194,9 @@ Partial Module MOD_ResultsFile
             e = e & "-" & D
             e = e & u2 & D
             e = e & u2 & D
+            e = e & "(T/F)" & D
+            e = e & "(T/F)" & D
+            e = e & "(T/F)" & D
             If MyVER >= 9.043 Then e = e & "-" & D
             e = e & "-" & vbCrLf
 
