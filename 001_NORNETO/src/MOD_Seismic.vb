@@ -417,7 +417,7 @@ myNEXT:
 
         ax = Math.Abs(ST.EQ_ax)
         ay = ST.EQ_ay
-        TH = ax / (1 - ay)
+        TH = Math.Atan(ax / (1 - ay))
 
 
         tempScaleFactor = 1.0#
@@ -941,6 +941,12 @@ myLEAVE:
                     tempComment = "Building Code"
                 Case 3
                     tempComment = "User Specified"
+                Case 4
+                    tempComment = "Wood"
+                Case 5
+                    tempComment = "Mononobe-Okabe"
+                Case 6
+                    tempComment = "Wood, Manual"
 
             End Select
             mystr(2, i) = tempComment
@@ -1350,7 +1356,7 @@ myLEAVE:
             tempWater2 = GWT.Z(MyN)
             If GWT.UseCustomSurface(MyN) = True Then tempWater2 = GWT.CustomSurface(MyN).Y_Surface(MyW.X)
         End If
-        msgSurface = "Ground surface at EL= " & Math.Round(MyW.EL(j1), 3) & GeneralInfo.UnitL
+        msgSurface = "Ground surface at EL= " & Math.Round(If(DR_SIDE <= 0, ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).Y, ST.SurfaceR(0).Y), 3) & GeneralInfo.UnitL
         If ST.EQ_Hexc = True Then
             iBottom = iExc
             msgBottom = "Seismic pressures are applied to the excavation at EL= " & Math.Round(MyW.EL(iBottom), 3) & GeneralInfo.UnitL
@@ -1987,7 +1993,7 @@ mySkipOut:
         If ST.EQ_Hexc = True Then
             MyW.EQJ(iBottom, MyN) = 0.0#
             For tempInit = iBottom + 1 To MyW.Nd
-                If tempInit < MyW.Nd Then
+                If tempInit <= MyW.Nd Then
                     MyW.EQI(tempInit, MyN) = 0.0#
                     MyW.EQJ(tempInit, MyN) = 0.0#
                 End If
@@ -2131,6 +2137,7 @@ mySkipOut:
         End If
 
         ' RIGHT SIDE WATER
+        tempP = 0.0#
         For tempInit = 0 To iBottom
             If MyW.EL(tempInit) < tempWaterR Then
                 If ST.WaterIsPluggedRight = True And MyW.EL(tempInit) >= tempSurfR Then
@@ -2143,7 +2150,7 @@ mySkipOut:
                         Select Case kFlag
                             Case -1
                                 If MyW.EL(tempInit) <= tempSurfR Then
-                                    tempSoil = SoilAt_XYZ(MyN, MyW.X, MyW.EL(tempInit), ST, MyB, MyW, Soils, tempUserCode, False, DS, False, False, False)
+                                    tempSoil = SoilAt_XYZ(MyN, MyW.X + MyW.W, MyW.EL(tempInit), ST, MyB, MyW, Soils, tempUserCode, False, DS, False, False, False)
                                     tempKx = tempSoil.Kx
                                     If tempKx < tempKlimit Then tempP = 0.0#
                                 End If
@@ -2269,6 +2276,7 @@ mySkipOut:
         MyST.EQ_ITA_beta = BETA1
         MyST.EQ_B = 1.0#
 
+        Dim KeepAyB As Boolean = (MyST.EQ_ax = 0.0#)
         If (MyST.EQ_ax = 0.0#) Then
             YS = 1.0#
         Else
@@ -2280,7 +2288,7 @@ mySkipOut:
         MyST.EQ_ax = Math.Round(MyST.EQ_aHbase * MyST.EQ_S * MyST.EQ_St * Math.Max(BETA1 * XS, 0.2) * MyST.EQ_Gamma, 3)
 
         'So AY is Y*AX
-        MyST.EQ_ay *= YS
+        If KeepAyB = False Then MyST.EQ_ay = YS * MyST.EQ_ax
 
         MyST.EQ_ay = Math.Round(MyST.EQ_ay, 3)
     End Sub
