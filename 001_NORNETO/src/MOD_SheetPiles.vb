@@ -1240,6 +1240,13 @@ Module MOD_SheetPiles
 
         g.DrawPath(MyPen, Path1)
 
+        MyPen.Dispose()
+        MyBrush.Dispose()
+        MyBrush2.Dispose()
+        Path1.Dispose()
+        Path2.Dispose()
+        FONT1.Dispose()
+
 
     End Sub
 
