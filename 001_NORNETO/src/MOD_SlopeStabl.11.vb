@@ -45,10 +45,10 @@ Partial Module MOD_SlopeStabl
 
         If S.UtF(nI) <> 0 Then
             'surface water forces
-            x(0) = 0
-            Y(0) = 0
-            x(1) = -S.UtF(nI) * Math.Sin(beta)
-            Y(1) = -S.UtF(nI) * Math.Cos(beta)
+            x(0) = x(1)
+            Y(0) = Y(1)
+            x(1) = x(0) - S.UtF(nI) * Math.Sin(beta)
+            Y(1) = Y(0) - S.UtF(nI) * Math.Cos(beta)
             L0 = New correlationControl.GraphCurve("Top water force= " & Math.Round(S.UtF(nI), 3) & strUf, Color.Blue, x, Y)
             graph.addCurve(L0)
         End If
@@ -349,6 +349,8 @@ Partial Module MOD_SlopeStabl
 
 
         g.DrawPath(MyPen, gp)
+        gp.Dispose()
+        MyPen.Dispose()
 
     End Sub
     ''' <summary>
@@ -418,6 +420,10 @@ Partial Module MOD_SlopeStabl
                 Else
                     rSmall = SL.rSingle
                     yStep = 0.0#
+                    SmallX = L
+                    bigX = Z - rSmall
+                    SmallY = L
+                    BigY = Z - rSmall
                 End If
             End If
         End If
@@ -458,6 +464,7 @@ Partial Module MOD_SlopeStabl
             g.DrawString(str1, MyFont, Brushes.Black, SmallX + 5, bigX)
             g.DrawString(str2, MyFont, Brushes.Black, SmallY + 5, BigY)
         End If
+        MyPen2.Dispose()
 
 
 
@@ -504,6 +511,7 @@ Partial Module MOD_SlopeStabl
             str1 = "(" & Math.Round(SL.BL_PT2.X, 3) & ", " & Math.Round(SL.BL_PT2.Y, 3) & ")"
             g.DrawString(str1, MyFont, Brushes.Black, bigX + 5, BigY + 5)
         End If
+        MyPen.Dispose()
     End Sub
     ''' <summary>
     ''' Draws nothing unless stage MyN analyses slope stability, SlopeSR(0) uses a user surface and
@@ -532,6 +540,7 @@ Partial Module MOD_SlopeStabl
         For k = 0 To nSurf
             DS.Stages(MyN).CustomSlopeSurface(k).Draw(g, Xo, Yo, MyG, MyPen)
         Next
+        MyPen.Dispose()
     End Sub
     ''' <summary>
     ''' Places the critical-surface assumption labels next to the search grid or the single centre.
