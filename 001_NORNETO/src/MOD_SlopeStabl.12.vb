@@ -56,7 +56,7 @@ Partial Module MOD_SlopeStabl
                 If SS.Sweep_ActUse Then S2 = "Active wedge: " & Math.Round(SF.Act_Angle, 3) & " deg"
             End If
             If SS.IncludePas Then '--- passive wedge
-                If SS.IncludeAct Then S2 = S2 + ", "
+                If S2 <> "" Then S2 = S2 + ", "
                 S2 = S2 & "passive wedge: " & Math.Round(SF.Pas_Angle, 3) & " deg"
             End If
             ' The wedge angle line is written only when some wedge text was built, so no blank
