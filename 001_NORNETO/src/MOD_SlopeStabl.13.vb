@@ -97,7 +97,7 @@ Partial Module MOD_SlopeStabl
             Dim NumberofintervalsP As Integer = 0
 
             MessageString = "Circle"
-            If SL.IncludeAct Then MessageString = "+ACT"
+            If SL.IncludeAct Then MessageString = MessageString & "+ACT"
             If SL.Sweep_ActUse = True Then
                 NumberofintervalsA = SL.Sweep_ActN
                 A_t_L_start = A_t - SL.Sweep_Act
@@ -436,7 +436,7 @@ Partial Module MOD_SlopeStabl
                 NumberofintervalsP = SL.Sweep_PasN
                 A_t_U_start = a_tu - SL.Sweep_Pas
                 A_t_U_fin = a_tu + SL.Sweep_Pas
-                MessageString = MessageString + "+ACTsweep"
+                MessageString = MessageString + "+PASsweep"
             End If
             TypeDescribe = MessageString
             '-------------------------------------------------------------
@@ -522,7 +522,7 @@ Partial Module MOD_SlopeStabl
                                     DS.Stages(MyN).SlopeStabIsCalculated = True             '----False value can appear for one of the following points 
 
                                     If DS.Stages(MyN).OptionStoreIntermediateSlopes Then PassSlicesToTemporarySurface(Me, DS.Stages(MyN).SlopeSurfaceIntermediate(Hhi), TempFS)
-                                    CallSoilNailMobilization(MyN, DS, tempUserCode, DR_Side, MyB, MySoils, SL, MySlopePoint, rTemp, Windex, UserSoilCase1, Xground, Zground, UseCustomLineMode, BLP1, BLP2, A_t, a_tu, TempSF, UseSlopeCodeB, y3Dmin, y3Dmax, ShortBeam)
+                                    CallSoilNailMobilization(MyN, DS, tempUserCode, DR_Side, MyB, MySoils, SL, MySlopePoint, rTemp, Windex, UserSoilCase1, Xground, Zground, UseCustomLineMode, WedgeLeft, WedgeRight, A_t, a_tu, TempSF, UseSlopeCodeB, y3Dmin, y3Dmax, ShortBeam)
 
                                     If TempFS < minTempFS Then
                                         MessageString = "Stage " & MyN & ": Slope Stability => "
