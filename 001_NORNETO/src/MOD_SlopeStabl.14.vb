@@ -411,8 +411,8 @@ Partial Module MOD_SlopeStabl
                 For I = iStart To NConcs Step 1
                     DFX = S.Slices(I).DX * (S.Slices(I).EiR + S.Slices(I).EiL) * Math.Tan(S.Slices(I).anDIR)
                     DFX += S.Slices(I).Ax * S.Slices(I).Wn * 2.0 * (S.Slices(I).Zcw - 0.5 * (S.Slices(I).Zs1 + S.Slices(I).Zs2))
-                    DFX += 2.0 * Slices(I).UtF * Math.Sin(S.Slices(I).aTdir) * S.Slices(I).Hi
-                    DFX += 2.0 * Slices(I).MFX
+                    DFX += 2.0 * S.Slices(I).UtF * Math.Sin(S.Slices(I).aTdir) * S.Slices(I).Hi
+                    DFX += 2.0 * S.Slices(I).MFX
                     SumNum += DFX
                     DEN = S.Slices(I).DX * (S.Slices(I).MP_F_xL * S.Slices(I).EiL + S.Slices(I).MP_F_xR * S.Slices(I).EiR)
                     SumDen += DEN
@@ -421,8 +421,8 @@ Partial Module MOD_SlopeStabl
                 For I = iStart To 0 Step -1
                     DFX = S.Slices(I).DX * (S.Slices(I).EiR + S.Slices(I).EiL) * Math.Tan(S.Slices(I).anDIR)
                     DFX += Math.Abs(S.Slices(I).Ax) * S.Slices(I).Wn * 2.0 * (S.Slices(I).Zcw - 0.5 * (S.Slices(I).Zs1 + S.Slices(I).Zs2))
-                    DFX += 2.0 * Slices(I).UtF * Math.Sin(S.Slices(I).aTdir) * S.Slices(I).Hi
-                    DFX += 2.0 * Slices(I).MFX
+                    DFX += 2.0 * S.Slices(I).UtF * Math.Sin(S.Slices(I).aTdir) * S.Slices(I).Hi
+                    DFX += 2.0 * S.Slices(I).MFX
                     SumNum += DFX
                     DEN = S.Slices(I).DX * (S.Slices(I).MP_F_xL * S.Slices(I).EiL + S.Slices(I).MP_F_xR * S.Slices(I).EiR)
                     SumDen += DEN
