@@ -166,7 +166,7 @@ Partial Module MOD_SlopeStabl
 
                             MyAngle = DS.Supports(i).Fx(MyN) / DS.Supports(i).S
 
-                            S.Slices(Tb).Force_GenerateMomentsForcesToSlices(MyAngle, DS.Supports(i).X, DS.Supports(i).Z, 0.0#, DR_Side)
+                            S.Slices(Tb).Force_GenerateMomentsForcesToSlices(MyAngle, DS.Supports(i).X, DS.Supports(i).Z, Math.PI / 2.0#, DR_Side)
 
                         ' Other support types add no force.
                         Case Else
@@ -403,10 +403,10 @@ Partial Module MOD_SlopeStabl
                     End If
 
                     'Wall is to the left
-                    If Xs1 > DS.MyWall(0).X Then Continue For
+                    If Xs1 > DS.MyWall(i).X Then Continue For
 
                     'Wall is to the right
-                    If Xs2 < DS.MyWall(0).X Then Continue For
+                    If Xs2 < DS.MyWall(i).X Then Continue For
 
                     'Wall is outside the slice
                     If Rw < Xs1 Then Continue For
