@@ -474,7 +474,7 @@ Line0:
                     ' Driving moment about the center is R·sinα·(ΣFy + UbF·cosα).
                     Fw = S.Slices(k).R * sinA(k) * (S.Slices(k).SUM_FY + S.Slices(k).UbF * alpha(k))
                     FresistingB(k) = S.Slices(k).c * S.Slices(k).L + S.Slices(k).N * tanFR(k)
-                    S.Slices(k).tB = FresistingB(k) / (tempUserCode.S(0).F_Slope * FSrot)
+                    S.Slices(k).tB = FresistingB(k) / (FS_FACTOR * FSrot)
                     ' Resisting moment is R·(c·L + N·tanφ) plus the tieback base force times
                     ' cosα·R.
                     MResisting = MResisting + 0.0# * Ubv + S.Slices(k).R * FresistingB(k) + S.Slices(k).tBtiebacks * alpha(k) * S.Slices(k).R
@@ -653,7 +653,7 @@ Line0:
                                 ' The shear direction is the nail direction turned by 90°
                                 ' according to DR_Side.
                                 alphaRad = alphaRad + DR_Side * PI / 2.0#
-                                C1 = Fint * Cos(alphaRad) * (SLP.X - Xint)
+                                C1 = Fshear * Cos(alphaRad) * (SLP.X - Xint)
                                 Bishop_PlaceSoilNailFxFyMXY = Bishop_PlaceSoilNailFxFyMXY + Abs(C1)
                             End If
                         End If
