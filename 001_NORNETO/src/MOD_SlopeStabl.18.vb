@@ -149,6 +149,7 @@ Partial Module MOD_SlopeStabl
                 Dim LoadFactor2 As Double = TempUserCode.S(0).F_LV
                 iMax2 = S.Slices.GetUpperBound(0)
                 For MyK = 0 To iMax
+                    Try
                     If DS.Surcharges(MyK).IsActive(MyN) = True Then
 
                         LoadFactor2 = LoadFactorSlope_StripSurcharge(MyN, DS.Surcharges(MyK), MyK, UseSoilCode, DS, TempUserCode, SoilCase1, LoadCase1, DRside, UseStandardFactorB, StandardFactor, SLP.X, SLP.Y)
@@ -160,6 +161,8 @@ Partial Module MOD_SlopeStabl
                             S.Slices(MyJ).QsurY += q
                         Next MyJ
                     End If
+                    Catch ex2 As Exception
+                    End Try
                 Next MyK
             Catch ex As Exception
             End Try
@@ -374,7 +377,7 @@ WithinValues:
                     If t = 1 Then GoTo ContinueLoad4
                 End If
 
-                InvertedSlope = LineSegmentsIntesect(xs1, ys1, xs2, ys1, SUR.X(0), SUR.Z(0, MyN), SUR.X(1), SUR.Z(1, MyN), yTmin1, yTmin2)
+                InvertedSlope = LineSegmentsIntesect(xs1, ys1, xs2, ys2, SUR.X(0), SUR.Z(0, MyN), SUR.X(1), SUR.Z(1, MyN), yTmin1, yTmin2)
                 If InvertedSlope = True Then
                     'setzt schnittpunkte
                     t = t + 1
@@ -383,7 +386,7 @@ WithinValues:
                     If t = 1 Then GoTo ContinueLoad4
                 End If
 
-                InvertedSlope = LineSegmentsIntesect(xs2, yt2, xs2, yt2, SUR.X(0), SUR.Z(0, MyN), SUR.X(1), SUR.Z(1, MyN), yTmin1, yTmin2)
+                InvertedSlope = LineSegmentsIntesect(xs1, yt1, xs2, yt2, SUR.X(0), SUR.Z(0, MyN), SUR.X(1), SUR.Z(1, MyN), yTmin1, yTmin2)
                 If InvertedSlope = True Then
                     'setzt schnittpunkte
                     t = t + 1
