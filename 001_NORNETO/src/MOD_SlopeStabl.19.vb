@@ -86,7 +86,7 @@ Partial Module MOD_SlopeStabl
                         If L.IsSurface = True Then
                             DX3 = SLP.Y - L.Z(MyN)
                         Else
-                            ySup = CInt(Y_SurfaceGeneral(MyN, L.X, DS))
+                            ySup = Y_SurfaceGeneral(MyN, L.X, DS)
                             If L.Z(MyN) <= ySup Then
                                 For i = 0 To JJ
                                     If L.X >= S.Slices(i).Xs1 And L.X <= S.Slices(i).Xs2 Then
@@ -94,7 +94,7 @@ Partial Module MOD_SlopeStabl
                                         ' chord. Example: Xs1 = 10, DX = 2, Zs1 = 4, Zs2 = 6, X =
                                         ' 11 gives 5. Exit For takes the first matching slice, so
                                         ' a shared edge belongs to the left slice.
-                                        Ytemp = CInt(S.Slices(i).Zs1 + (L.X - S.Slices(i).Xs1) * (S.Slices(i).Zs2 - S.Slices(i).Zs1) / (S.Slices(i).DX))
+                                        Ytemp = S.Slices(i).Zs1 + (L.X - S.Slices(i).Xs1) * (S.Slices(i).Zs2 - S.Slices(i).Zs1) / (S.Slices(i).DX)
                                         If L.Z(MyN) > Ytemp Then DX3 = SLP.Y - L.Z(MyN)
                                         Exit For
                                     End If
@@ -172,7 +172,7 @@ Partial Module MOD_SlopeStabl
                                 ' 10, q1 = 30 over a width of 8 gives 2.5.
                                 DZ2 = DZ2 / (S.X(1) - S.X(0))
 
-                                For j = 0 To steps
+                                For j = 1 To steps
                                     X2 = Xav + DX
                                     qav = DZ + DZ2 * DX
                                     Zbase = ModMain.Y_SurfaceGeneral(MyN, X2, DS)
@@ -184,11 +184,14 @@ Partial Module MOD_SlopeStabl
                                     Mrx = (DZ + qav) * DX2 / 2.0
                                     IsOK = Mod_Math.Find_Centroid_TrapezoidVals(Xav, Zav, X2, DZ, Zbase, qav, Xc, ZS)
                                     If IsOK = True Then
-                                        If Xc >= SF.Slices(j).Xs1 And Xc <= SF.Slices(JJ).Xs2 Then
+                                        If Xc >= SF.Slices(0).Xs1 And Xc <= SF.Slices(JJ).Xs2 Then
                                             DX3 = SLP.Y - ZS
                                             MQx_StripLoad += DX3 * Mrx
                                         End If
                                     End If
+                                    Xav = X2
+                                    Zav = Zbase
+                                    DZ = qav
                                 Next
                             End If
                         Else
@@ -201,10 +204,10 @@ Partial Module MOD_SlopeStabl
                                 DZ2 = S.qX(1, MyN) - S.qX(0, MyN)
                                 DZ2 = DZ2 / (S.X(1) - S.X(0))
 
-                                For j = 0 To steps
+                                For j = 1 To steps
                                     X2 = Xav + DX
                                     qav = DZ + DZ2 * DX
-                                    Zbase = CDbl(Zav = DZstep)
+                                    Zbase = Zav + DZstep
                                     DX2 = Math.Sqrt(DX ^ 2 + (Zbase - Zav) ^ 2)
                                     Mrx = (DZ + qav) * DX2 / 2.0
                                     IsOK = Mod_Math.Find_Centroid_TrapezoidVals(Xav, Zav, X2, DZ, Zbase, qav, Xc, ZS)
@@ -221,6 +224,9 @@ Partial Module MOD_SlopeStabl
                                             End If
                                         End If
                                     End If
+                                    Xav = X2
+                                    Zav = Zbase
+                                    DZ = qav
                                 Next
 
                             Else
@@ -232,7 +238,9 @@ Partial Module MOD_SlopeStabl
                                 Zav = S.Z(0, MyN)
                                 DZ = S.qX(0, MyN)
                                 DX2 = Math.Abs(DZstep)
-                                For j = 0 To steps
+                                For j = 1 To steps
+                                    qav = DZ + (S.qX(1, MyN) - S.qX(0, MyN)) / steps
+                                    Zbase = Zav + DZstep
                                     Mrx = (DZ + qav) * DX2 / 2.0
                                     IsOK = Mod_Math.Find_Centroid_TrapezoidVals(Xav, Zav, X2, DZ, Zbase, qav, Xc, ZS)
                                     If Xc >= SF.Slices(0).Xs1 And Xc <= SF.Slices(JJ).Xs2 Then
@@ -245,6 +253,8 @@ Partial Module MOD_SlopeStabl
                                             End If
                                         End If
                                     End If
+                                    Zav = Zbase
+                                    DZ = qav
 
                                 Next
                             End If
@@ -294,11 +304,11 @@ Line1000:
                         If L.IsSurface = True Then
                             DX3 = SLP.Y - L.Z(mn)
                         Else
-                            ySup = CInt(Y_SurfaceGeneral(mn, L.X, DS))
+                            ySup = Y_SurfaceGeneral(mn, L.X, DS)
                             If L.Z(mn) <= ySup Then
                                 For i = 0 To JJ
                                     If L.X >= S.Slices(i).Xs1 And L.X <= S.Slices(i).Xs2 Then
-                                        Ytemp = CInt(S.Slices(i).Zs1 + (L.X - S.Slices(i).Xs1) * (S.Slices(i).Zs2 - S.Slices(i).Zs1) / (S.Slices(i).DX))
+                                        Ytemp = S.Slices(i).Zs1 + (L.X - S.Slices(i).Xs1) * (S.Slices(i).Zs2 - S.Slices(i).Zs1) / (S.Slices(i).DX)
                                         If L.Z(mn) > Ytemp Then DX3 = SLP.Y - L.Z(mn)
                                         Exit For
                                     End If
@@ -374,11 +384,11 @@ Line1000:
                 JJ = S.Slices.GetUpperBound(0)
                 If L.Y >= YlimMIN And L.Y <= YlimMax Then
                     If L.X >= S.Slices(0).Xs1 And L.X <= S.Slices(JJ).Xs2 Then
-                        ySup = CInt(Y_SurfaceGeneral(mn, L.X, DS))
+                        ySup = Y_SurfaceGeneral(mn, L.X, DS)
                         If L.Z(mn) <= ySup Then
                             For i = 0 To JJ
                                 If L.X >= S.Slices(i).Xs1 And L.X <= S.Slices(i).Xs2 Then
-                                    Ytemp = CInt(S.Slices(i).Zs1 + (L.X - S.Slices(i).Xs1) * (S.Slices(i).Zs2 - S.Slices(i).Zs1) / (S.Slices(i).DX))
+                                    Ytemp = S.Slices(i).Zs1 + (L.X - S.Slices(i).Xs1) * (S.Slices(i).Zs2 - S.Slices(i).Zs1) / (S.Slices(i).DX)
                                     If L.Z(mn) > Ytemp Then DX3 = SLP.Y - L.Z(mn)
                                     Exit For
                                 End If
@@ -458,8 +468,6 @@ Line1000:
                 Dim ym As Double
                 ' The bounds are passed as maximum x, minimum x, then maximum y, minimum y.
                 aTEMP = Mod_Math.Path_Area_WithinBoundaries(L.X, L.Y, S.Slices(JJ).Xs2, S.Slices(0).Xs1, YlimMax, YlimMIN, xm, ym)
-                ym = CInt(ym)
-                xm = CInt(xm)
 
                 If aTEMP > 0.0 Then
                     MQx_UniformAreaSurcharge = aTEMP * L.qZ(mn) * LF * (SLP.X - xm) / DeltaY
@@ -676,7 +684,7 @@ Line1000:
                             F = 0.0
                             Mresist_Support = 0.0
                             Exit Function
-                        ElseIf SP.X >= x1 And (SP.X - SP.Lfree * Math.Cos(SP.Angle * Math.PI / 180)) >= x0 Then
+                        ElseIf SP.X <= x1 And (SP.X - SP.Lfree * Math.Cos(SP.Angle * Math.PI / 180)) >= x0 Then
                             F = 0.0
                             Mresist_Support = 0.0
                             Exit Function
