@@ -80,6 +80,7 @@ CheckActiveWedge:
             LeftLine = Find_Line_StageIntersection(True, xis1, yis1, tmp_slope, ST, XisL, YisL)
             If LeftLine = False Then
                 myLine += ("Left intersection wedge point not found" & vbCrLf)
+                Fmode = False
                 GoTo TheEnd
             End If
         Else
@@ -117,6 +118,7 @@ CheckRoofModeWedge:
             RightLine = Find_Line_StageIntersection(False, xis2, yis2, tmp_slope, ST, XisR, YisR)
             If RightLine = False Then
                 myLine += ("Right intersection wedge point not found" & vbCrLf)
+                Fmode = False
                 GoTo TheEnd
             End If
         Else
@@ -277,7 +279,10 @@ TheEnd:
             Dim tmp As Integer = xR.GetUpperBound(0)
             ' At least two circle–ground intersections are needed. Their angles about the centre
             ' are recomputed from the points themselves.
-            If tmp < 1 Then GoTo TheEnd
+            If tmp < 1 Then
+                Fmode = False
+                GoTo TheEnd
+            End If
             ZR(0) = FindAnglefromX(xR(0), yR(0), Xc, Yc)
             ZR(1) = FindAnglefromX(xR(1), yR(1), Xc, Yc)
         Else
@@ -341,6 +346,7 @@ CheckActiveWedge:
             LeftWedgeExists = Find_Line_SurfaceIntersection(xis1, yis1, tmp_slope, XisL, YisL, Xground, Zground, True)
             If LeftWedgeExists = False Then
                 myLine += "Left intersection wedge point not found" & vbCrLf
+                Fmode = False
                 GoTo TheEnd
             End If
         End If
@@ -485,6 +491,7 @@ CreateRLsSurface:
             If xs(i) <= xs(i - 1) Then
                 Array_RemoveItem(xs, i)
                 Array_RemoveItem(ys, i)
+                Array_RemoveItem(narm, i - 1)
             End If
         Next
 TheEnd:
@@ -564,7 +571,7 @@ PointNOT_InBetween:
             'Finally Calculate Tension Crack Depth
             If TmpS.gt = 0.0# Then Exit Sub
             ' With phi = 0 this reduces to 2c/gt, so c = 20 and gt = 20 give a depth of 2.
-            Crack_Depth0 = 2.0 * TmpC * (Math.Tan(Math.PI / 4 + TmpPhi / 2)) ^ 2 / TmpS.gt
+            Crack_Depth0 = 2.0 * TmpC * Math.Tan(Math.PI / 4 + TmpPhi / 2) / TmpS.gt
 
         End If
         Dim Tj As Integer = Xs.GetUpperBound(0)
@@ -619,13 +626,13 @@ ToSetinFirstPoint:
 CrackFoundRight:
             ' When the last segment crosses, no points are removed.
             If Tempj = Tj - 1 Then GoTo SetInLastPoint
-            Tempj -= 1
+            Tempj += 1
             ReDim Preserve Xs(Tempj), Ys(Tempj)
 SetInLastPoint:
             ' Tj is read again because ReDim Preserve may have shortened the arrays.
             Tj = Xs.GetUpperBound(0)
-            Tdy = (yc1 - Ys(Tj - 1))
-            Tdx = (yc2 - Ys(Tj))
+            Tdy = (yc2 - Ys(Tj - 1))
+            Tdx = (yc1 - Ys(Tj))
             TXi = Find_VALinBetweenX(Crack_Depth0, Tdy, Xs(Tj - 1), Tdx, Xs(Tj))
             TYi = Find_VALinBetweenX(Crack_Depth0, Tdy, Ys(Tj - 1), Tdx, Ys(Tj))
             Xs(Tj) = TXi
@@ -682,7 +689,7 @@ SetInLastPoint:
             If Ypas >= Yright Then
                 SrLastActRightSide = False
             End If
-            If Xact < XisL_Test And XisL_Test < Xpas Then GoTo FindRightIntersection
+            If Not (Xact < XisL_Test And XisL_Test < Xpas) Then GoTo FindRightIntersection
             If DR_Side <= 0 Then
                 If SrLastActLeftSide = True And SrLastActRightSide = True Then
                     Xact = XisL_Test
