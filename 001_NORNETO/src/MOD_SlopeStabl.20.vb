@@ -110,7 +110,7 @@ Partial Module MOD_SlopeStabl
                     GoTo Last
                 End If
             End If
-            For A = 0 To Iszz - 1
+            For A = 0 To Iszz
                 SURF = LineSegmentsIntesect(S.Slices(A).Xs1, S.Slices(A).Zs1, S.Slices(A).Xs2, S.Slices(A).Zs2, XST, YST, XT2P, YT2P, Xp, Yp)
                 If SURF = True Then
                     Xint = Xp
