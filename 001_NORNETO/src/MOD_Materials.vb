@@ -58,8 +58,8 @@ Partial Module MOD_Materials
         Public Function DeleteStage(ByVal MyN) As Boolean
             Dim DelMe As Boolean = False
             Try
-                If MyN < ActStage Then ActStage -= 1
                 If MyN = ActStage Then DelMe = True
+                If MyN < ActStage Then ActStage -= 1
             Catch ex As Exception
             End Try
             Return DelMe
@@ -242,7 +242,7 @@ lb1:            tmp = M.GetUpperBound(0)
                 Evalue = Ebase
                 For i As Integer = 0 To M.GetUpperBound(0)
                     If MatT = M(i).MatType And MatN = M(i).MatIndex Then
-                        If M(i).ActStage >= lastStage And M(i).ActStage Then
+                        If M(i).ActStage >= lastStage And M(i).ActStage <= MyN Then
                             Evalue = M(i).Enew
                             lastStage = M(i).ActStage
                         End If
