@@ -203,7 +203,7 @@ Partial Module ModMain
 
                 ' Point 3 is added before point 2 so the joined line stays in order. Point 3
                 ' goes in only when it is not above the last left point.
-                If R.y(1) = R.y(2) And R.y(2) > MyW.X Then
+                If R.y(1) = R.y(2) And R.x(2) > MyW.X Then
                     If R.y(3) <= MyPNT(nL).Y Then
                         nL = nL + 1
                         ReDim Preserve MyPNT(nL)
