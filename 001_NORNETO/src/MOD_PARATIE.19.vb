@@ -541,7 +541,7 @@ Partial Module MOD_PARATIE
                         MyKpEqU = Caquot_Kp(MyFRU, 0, 0, False, True)
                     Else
                         MySKPU = GetKpString("Butee_", MyFRU, 0, 0, 0, 0, True)
-                        MyKpEqU = Kp_ButteeTable(MyFRU, 0, temp1, False, True)
+                        MyKpEqU = Kp_ButteeTable(0, 0, MyFRU, False, True)
                     End If
 
                 End If
@@ -586,6 +586,7 @@ Partial Module MOD_PARATIE
                         WallDFR = MyW.DFR
                 End Select
             End If
+            If Not EnableWallFrictionAdjust Then WallDFR = 0
             MySKAD = GetKaString("Rankine_", temp1, 0, 0, 0, 0, True)
             ' tempC1, the reference Ka, is always Rankine at the unfactored angle, whatever method
             ' gives the numerator.
@@ -704,7 +705,7 @@ Partial Module MOD_PARATIE
                             MyKPEQU = Caquot_Kp(MyFRU, 0, 0, False, True)
                         Else
                             MySKPU = GetKpString("Butee_", MyFRU, 0, 0, 0, 0, True)
-                            MyKPEQU = Kp_ButteeTable(MyFRU, 0, temp1, False, True)
+                            MyKPEQU = Kp_ButteeTable(0, 0, MyFRU, False, True)
                         End If
                     End If
                 End If
@@ -735,7 +736,7 @@ Partial Module MOD_PARATIE
                 End If
 
                 '----------------- KA ----------------
-                If Not UseWallFRP Then
+                If Not UseWallFRA Then
                     WallDFR = 0
                 Else
                     Select Case MyW.DFrictionType
@@ -748,6 +749,7 @@ Partial Module MOD_PARATIE
                             WallDFR = MyW.DFR
                     End Select
                 End If
+                If Not EnableWallFrictionAdjust Then WallDFR = 0
                 MySKAD = GetKaString("Rankine_", temp1, 0, 0, 0, 0, True)
                 tempC1 = (1 - Sin(temp1 * PI / 180)) / (1 + Sin(temp1 * PI / 180))
 
@@ -759,11 +761,11 @@ Partial Module MOD_PARATIE
                 ElseIf BetaUphill <> 0 And WallDFR = 0 Then
                     MySKAU = GetKaString("Coulomb_", MyFRD, 0, BetaDownHill, 0, 0, True)
                     MyKPEQD = Coulomb_Ka(MyFRD, 90, BetaDownHill, WallDFR, False, True)
-                    If Round(Abs(BetaDownHill), 3) >= MyFRD Then WarningSlopeExceedsFrictionUpB = True
+                    If Round(Abs(BetaDownHill), 3) >= MyFRD Then WarningSlopeExceedsFrictionDownB = True
                 Else
                     MySKAU = GetKaString("Coulomb_", MyFRD, WallDFR, BetaDownHill, 0, 0, True)
                     MyKPEQD = Coulomb_Ka(MyFRD, 90, BetaDownHill, WallDFR, False, True)
-                    If Round(Abs(BetaDownHill), 3) >= MyFRD Then WarningSlopeExceedsFrictionUpB = True
+                    If Round(Abs(BetaDownHill), 3) >= MyFRD Then WarningSlopeExceedsFrictionDownB = True
                 End If
 
 
