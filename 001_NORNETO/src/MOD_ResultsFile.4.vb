@@ -109,8 +109,8 @@ Partial Module MOD_ResultsFile
                 ReadFileLineAndResetN(e, nFILE, nC)
                 T = GetTextToCharNew(e, nC, vbNewLine)
 
-                ' This adds the same as a full table when M equals nST.
-                PVAL = PVAL + (nST + 1)
+                ' This adds the same as a full table when M equals nST, less the stages already counted.
+                PVAL = PVAL + (nST + 1 - item)
                 UpdateProgressBar(PG, PVAL)
                 PG.Refresh()
             End Try
