@@ -44,16 +44,16 @@ Partial Module MOD_ResultsFile
             SL.Index = ModMain.GetTextToCharNew(e, nC, D)
             SL.ParametersUsed = ModMain.GetTextToCharNew(e, nC, D)
             SL.GeneralType = ModMain.GetTextToCharNew(e, nC, D)
-            ' IndexST is never resized here, so it must already hold at least I + 1 entries.
-            If I > 0 Then
+            If I >= 0 Then
+                ReDim SL.IndexST(I)
                 For J As Integer = 0 To I
                     SL.IndexST(J) = ModMain.GetTextToCharNew(e, nC, D)
                 Next J
             End If
 
-            ' A bound of 0 or less reads no values and leaves the existing array untouched. The
+            ' A negative bound reads no values and leaves the existing array untouched. The
             ' reader then moves on to the next field group on the same line.
-            If iP > 0 Then
+            If iP >= 0 Then
                 ReDim SL.PT(iP)
                 For J As Integer = 0 To iP
                     SL.PT(J).X = ModMain.GetTextToCharNew(e, nC, D)
@@ -61,21 +61,21 @@ Partial Module MOD_ResultsFile
                 Next J
             End If
 
-            If iProp1 > 0 Then
+            If iProp1 >= 0 Then
                 ReDim SL.Property1(iProp1)
                 For J As Integer = 0 To iProp1
                     SL.Property1(J) = ModMain.GetTextToCharNew(e, nC, D)
                 Next J
             End If
 
-            If iProp2 > 0 Then
+            If iProp2 >= 0 Then
                 ReDim SL.Property2(iProp2)
                 For J As Integer = 0 To iProp2
                     SL.Property2(J) = ModMain.GetTextToCharNew(e, nC, D)
                 Next J
             End If
 
-            If iProp3 > 0 Then
+            If iProp3 >= 0 Then
                 ReDim SL.Property3(iProp3)
                 For J As Integer = 0 To iProp3
                     SL.Property3(J) = ModMain.GetTextToCharNew(e, nC, D)
