@@ -75,6 +75,7 @@ Partial Public Class ResultsFile
                                                ByRef PVAL As Integer,
                                                ByRef nFILE As Integer)
         Dim S As String
+        Dim sb As New System.Text.StringBuilder
         Dim ST, EL, e, j As Integer
         Dim UnitForce As String = MODprojectInfo.GeneralInfo.UnitF
         Dim UnitMoment As String = MODprojectInfo.GeneralInfo.UnitM
@@ -91,9 +92,9 @@ Partial Public Class ResultsFile
             If ST < 0 Or EL < 0 Then Throw New Exception
             ' The stage bound comes first and the element bound second, which is the reverse of
             ' the wall header line ("nEL D nST").
-            S = S & ST & D & EL : PrintLine(nFILE, S) : S = ""
+            S = S & ST & D & EL : sb.Append(S).Append(vbCrLf) : S = ""
             For e = 0 To ST
-                ' The embedded vbCrLf lets one PrintLine emit the stage title, the column names
+                ' The embedded vbCrLf lets one line append emit the stage title, the column names
                 ' and the units as separate lines.
                 S = S & "* Wall element Results: " & W.Name & ", Stage " & (e) & vbCrLf
                 S = S & "EL" & D : S = S & "MI" & D : S = S & "MJ" & D
@@ -113,7 +114,7 @@ Partial Public Class ResultsFile
                 S = S & "-" & D
                 S = S & "-" & D
                 S = S & "-"
-                PrintLine(nFILE, S) : S = ""
+                sb.Append(S).Append(vbCrLf) : S = ""
                 '2) next, write results for each element
                 For j = 0 To EL
                     ' Result arrays are indexed (element, stage). The field order must match the
@@ -130,13 +131,14 @@ Partial Public Class ResultsFile
                     S = S & CStr(W.StressCheckV(j, e)) & D
                     S = S & CStr(W.FIC(j, e)) & D
                     S = S & CStr(W.FIS(j, e))
-                    PrintLine(nFILE, S) : S = ""
+                    sb.Append(S).Append(vbCrLf) : S = ""
                 Next j
                 ' The bar advances once per stage, giving ST + 1 steps for this table.
                 PVAL = PVAL + 1 : UpdateProgressBar(PG, PVAL) : PG.Refresh()
             Next e
+            Print(nFILE, sb.ToString())
         Catch ex As Exception
-            ST = -1 : EL = -1 : S = S & ST & D & EL & vbCrLf
+            ST = -1 : EL = -1 : S = ST & D & EL & vbCrLf
             S = S & "* results for this wall element do not exist."
             PrintLine(nFILE, S) : S = ""
             ' The progress bar moves by the class field nST + 1, not by the local ST, which is -1
@@ -162,6 +164,7 @@ Partial Public Class ResultsFile
         Dim UnitStress As String = MODprojectInfo.GeneralInfo.UnitF & "/" & MODprojectInfo.GeneralInfo.UnitL
         Dim UnitLength As String = MODprojectInfo.GeneralInfo.UnitL
         e = e & "* Wall " & W.Name & ", table of summary and other results" & vbCrLf
+        Dim nStart As Integer = e.Length
         Try
             ST = W.IsActive.GetUpperBound(0)
             If ST < 0 Then Throw New Exception
@@ -186,6 +189,7 @@ Partial Public Class ResultsFile
                 e = e & CStr(W.LagFSm(j)) & D : e = e & CStr(W.LagP(j)) & vbCrLf
             Next j
         Catch ex As Exception
+            e = e.Substring(0, nStart)
             ST = -1 : e = e & CStr(ST) & vbCrLf
             e = e & "* results for this wall do not exist." & vbCrLf
         End Try
@@ -233,6 +237,7 @@ Partial Public Class ResultsFile
         Dim UnitStress As String = MODprojectInfo.GeneralInfo.UnitF & "/" & MODprojectInfo.GeneralInfo.UnitL
         Dim UnitLength As String = MODprojectInfo.GeneralInfo.UnitL
         e = e & "* Wall element" & MyW.Name & ", Envelope and other results " & vbCrLf
+        Dim nStart As Integer = e.Length
         Try
             EL = MyW.EL.GetUpperBound(0)
             ST = MyW.IsActive.GetUpperBound(0)
@@ -266,6 +271,7 @@ Partial Public Class ResultsFile
             e = e & CStr(MyW.STRmax) & D : e = e & CStr(MyW.STRmaxM) & D : e = e & CStr(MyW.STRmaxV) & D
             e = e & CStr(MyW.i_STRmax) & D : e = e & CStr(MyW.i_STRmaxM) & D : e = e & CStr(MyW.i_STRmaxV) & vbCrLf
         Catch ex As Exception
+            e = e.Substring(0, nStart)
             EL = -1 : e = e & CStr(EL) & vbCrLf
             e = e & "* results for this wall do not exist." & vbCrLf
         End Try
