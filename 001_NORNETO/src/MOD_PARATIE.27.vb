@@ -64,7 +64,7 @@ Partial Module MOD_PARATIE
             ' CHANGE inequilibrium
             FXmissing = FX - FXnow
             ' The tolerance band is relative. FX 100 with TOLERANCE 0.05 accepts 95 to 105.
-            If FXnow >= FX * (1 - TOLERANCE) And FXnow <= FX * (1 + TOLERANCE) Then
+            If FXnow >= FX - Math.Abs(FX) * TOLERANCE And FXnow <= FX + Math.Abs(FX) * TOLERANCE Then
 
                 'convergence achieved, no need for rebalance
                 'MOVED BEFORE RESETKA (before iteration we still have a negative KA)
