@@ -116,14 +116,14 @@ Partial Module ModMain
             FR_T(i) = tSoil.FR * Math.PI / 180
             Vix(i) = SVE(MyN, Xi(i), Yi(i), El(i), 0, MyST, MyB, MyW, False, MyU, MySoils, DS, True, UseCustomLineMode, tempUserCode, True)
 
-            If X1 >= 0 Then
+            If X1 >= X0 Then
                 UuB(i) = Water_UatXYZ(MyN, GWT, MyW, MyST, MySTF, Math.Min(Xi(i), tX), Yi(i), 0, MyU, DS.ProjectInfo, DS)       'bottom line's uplift
             Else
                 UuB(i) = Water_UatXYZ(MyN, GWT, MyW, MyST, MySTF, Math.Max(Xi(i), tX), Yi(i), 0, MyU, DS.ProjectInfo, DS)       'bottom line's uplift
             End If
 
             Y_Terr(i) = Y_Surface(MyN, Xi(i), MyST, MyW)
-            If X1 >= 0 Then
+            If X1 >= X0 Then
                 UuY(i) = Math.Max(0, Water_U(MyN, GWT, Math.Min(Xi(i), tX), Y_Terr(i), MyW.X, MyU, DS.ProjectInfo, DS))
             Else
                 UuY(i) = Math.Max(0, Water_U(MyN, GWT, Math.Max(Xi(i), tX), Y_Terr(i), MyW.X, MyU, DS.ProjectInfo, DS))
@@ -136,7 +136,7 @@ Partial Module ModMain
             nDx = Xi(i) - Xi(i - 1)
             Dy(i - 1) = Math.Atan((Yi(i) - Yi(i - 1)) / nDx)
             Uyy(i - 1) = Math.Atan((Y_Terr(i) - Y_Terr(i - 1)) / nDx) 'terrain's slope
-            If X1 >= 0 Then
+            If X1 >= X0 Then
                 UixS(i) = Water_LineF(MyN, GWT, MyW, MySTF, Math.Min(Xi(i), tX), Yi(i), Math.Min(Xi(i), tX), Y_Terr(i), 1, MyU, DS.ProjectInfo, DS)  'side face's seepage
             Else
                 UixS(i) = Water_LineF(MyN, GWT, MyW, MySTF, Math.Max(Xi(i), tX), Yi(i), Math.Max(Xi(i), tX), Y_Terr(i), 1, MyU, DS.ProjectInfo, DS)  'side face's seepage
