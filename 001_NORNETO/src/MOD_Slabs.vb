@@ -84,8 +84,8 @@ Module MOD_Slabs
         End Try
 
         Ieff = Math.Max(Ieff, 0.0)
-        ' The result is floored at zero and then at Fmax, so it is never below Fmax.
-        Ieff = Math.Max(Ieff, MySL.Fmax)
+        ' The result is floored at zero and then capped at Fmax, so it never exceeds Fmax.
+        Ieff = Math.Min(Ieff, MySL.Fmax)
         Return Ieff
 
     End Function
@@ -247,6 +247,7 @@ Module MOD_Slabs
             V(i_iR) = 40
         Next
         '-------------------------
+        MyFont.Dispose()
         MyFont = New Font("Times New Roman", 12, FontStyle.Underline)
         s = "Table: Concrete Slab Data"
         ev.Graphics.DrawString(s, MyFont, MyBrush, Xpos, Ypos)
@@ -256,18 +257,20 @@ Module MOD_Slabs
         ' V(0) = 0 keeps the first column at Xpos. Column i starts at Xpos plus the widths of
         ' columns 1 to i−1: 0, 80, 120, 160 and so on.
         V(0) = 0
-        For i_iR = 1 To 14
+        For i_iR = 1 To 15
             W = V(i_iR)
             H = 40
             TextX = TextX + V(i_iR - 1)
             X = TextX
             Y = Ypos
             ev.Graphics.DrawRectangle(MyPen, X, Y, W, H)
+            MyFont.Dispose()
             MyFont = New Font("Times New Roman", 8, FontStyle.Italic)
             ' Centring is approximate, using about 2.5 units per character in headers and 3 in
             ' data cells.
             PosX = X + W / 2 - st(i_iR, 0).Length * 2.5
             ev.Graphics.DrawString(st(i_iR, 0), MyFont, MyBrush, PosX, Ypos + 10)
+            MyFont.Dispose()
             MyFont = New Font("Times New Roman", 8, FontStyle.Regular)
             PosX = X + W / 2 - st(i_iR, 1).Length * 2.5
             ev.Graphics.DrawString(st(i_iR, 1), MyFont, MyBrush, PosX, Ypos + 25)
@@ -282,6 +285,9 @@ Module MOD_Slabs
 
             Next
         Next
+        MyFont.Dispose()
+        MyPen.Dispose()
+        MyBrush.Dispose()
         Return H + 20 * nR
     End Function
 
@@ -868,6 +874,7 @@ RvLines:
                 Ylabel = (Y3f + Y3s) / 2 - 12
                 MyBrush.Color = System.Drawing.Color.Black
                 g.DrawString(MyText, MyFontPS, MyBrush, Xlabel, Ylabel)
+                MyFontPS.Dispose()
 
 
             End If
@@ -899,6 +906,9 @@ RvLines:
             End If
 
         End If
+        MyPen.Dispose()
+        MyBrush.Dispose()
+        MyPath.Dispose()
     End Sub
 
     ''' <summary>
