@@ -41,8 +41,8 @@ Partial Module MOD_SlopeStabl
             End If
 
             If S.UtF <> 0 Then
-                xx(0) = 0 : yy(0) = 0
-                xx(1) = -S.UtF * Math.Sin(angle) : yy(1) = -S.UtF * Math.Cos(angle)
+                xx(0) = xx(1) : yy(0) = yy(1)
+                xx(1) = xx(0) - S.UtF * Math.Sin(angle) : yy(1) = yy(0) - S.UtF * Math.Cos(angle)
                 CV = New correlationControl.GraphCurve("Top water force= " & Math.Round(S.UtF, 3) & pole_B, Color.Blue, xx, yy)
                 graph.addCurve(CV)
             End If
