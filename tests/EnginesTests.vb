@@ -119,4 +119,26 @@ Public Class EnginesTests
         Assert.True(Math.Abs(Mu(2) * 1.356 / Mu(0) - 1) < 0.01)
     End Sub
 
+
+    ' Spring model with "write temporary files in My Documents" switched off (Settings) after the
+    ' temporary folders were set up: the .d is still written where the caller puts it
+    ' (PARATIE_TemporaryDirectory & job name), so wgen, PMain and ppara must run in that folder
+    ' and every stage gets results. Fails on the original (TempPath empty: setting the working
+    ' folder throws) and on the mend as committed (TempPath = program folder: wgen finds no .d).
+    <Fact>
+    Public Sub SpringModel_TempFilesNotInMyDocuments_EngineStillRuns()
+        TiebackModel(6, 1)
+        ModMain.Tiebacks(0).UseWire = False
+        ModMain.WriteTemporaryFilesInMyDocuments = False
+        Try
+            ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Finally
+            ModMain.WriteTemporaryFilesInMyDocuments = True
+        End Try
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        For iST As Integer = 0 To 2
+            Assert.True(DS.Stages(iST).SpringIsCalculated)
+            Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).M, iST) > 0)
+        Next
+    End Sub
 End Class

@@ -152,4 +152,24 @@ Public Class ImportTests
         Assert.True(DS.Surcharges(k).IsActive(1))
         Assert.Equal(10.0, DS.Surcharges(k).qZ(0, 1), 6)
     End Sub
+
+    ' An engine project in kips and inches (MeasUnit 5 1 3 1) goes into english units, where
+    ' lengths are in feet: the wall from -180 to 0 in is 15 ft long, and a layer in inches
+    ' (LengthUnit 3) with permeability 0.12 in/s gets 0.01 ft/s, horizontal and vertical.
+    <Fact>
+    Public Sub ImportProject_InchFileIntoEnglish_GivesFeet()
+        Dim T As String = String.Join(vbCrLf, {"Project", "MeasUnit 5 1 3 1", "bLW_Active 1", "LW_Horiz_Coordinate 0",
+            "LW_Bottom_Elevation -180", "LW_Top_Elevation 0", "bRW_Active 0", "ProblemType 0", "End",
+            "Layer", "Id ""Clay""", "LengthUnit 3", "Permeability 0.12", "End",
+            "Soil", "Idx 1", "TopElevation 0", "Id ""L1""", "LayerId ""Clay""", "End",
+            "Step", "IdxLC 0", "Note ""Initial""", "LeftZField 0", "LeftZEscav 0", "End",
+            "Step", "IdxLC 1", "Note ""Dig""", "LeftZField 0", "LeftZEscav -60", "End"})
+        TestProject.MainWindow(1)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Assert.True(MOD_ImportParatie.WINPARA_ImportProject(T, DS))
+        Assert.Equal(1, DS.ProjectInfo.UnitSystem)
+        Assert.Equal(15.0, DS.MyWall(0).L, 6)
+        Assert.Equal(0.01, MODsoils.Soils(1).Kx, 9)
+        Assert.Equal(0.01, MODsoils.Soils(1).Kz, 9)
+    End Sub
 End Class

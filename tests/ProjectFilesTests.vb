@@ -222,4 +222,43 @@ Public Class ProjectFilesTests
             Try : IO.File.Delete(F) : Catch : End Try
         End Try
     End Sub
+
+    ' Saved results of a section with two soil nails come back nail by nail (each nail is one line of the file).
+    <Fact>
+    Public Sub SaveAndOpenResults_KeepsEachSoilNail()
+        TestProject.MainWindow(1)
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Dim nST As Integer = ModMain.DesignSections(0).Stages.GetUpperBound(0)
+        ReDim ModMain.DesignSections(0).SoilNails(1)
+        For i As Integer = 0 To 1
+            Dim N As New MOD_SlopeStabl.SoilNail(nST, i, 0.0, 100.0 - i, 8.0, 96.0 - i, 0)
+            N.ResetStageResults(nST)
+            N.ResetSkinElementResults(nST, 2)
+            ReDim N.Xi(2)
+            ReDim N.Zi(2)
+            N.Fi(2, nST) = 5.5 + i
+            N.Fx(nST) = 10.25 + i
+            N.Rmax = 7 + i
+            ModMain.DesignSections(0).SoilNails(i) = N
+        Next
+        Dim F As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c) & "\ProjectFilesNails.DEEPR"
+        Dim R As New MOD_ResultsFile.ResultsFile, PG As New ProgressBar, Ok As Boolean
+        Try
+            TestUi.Messages.Clear()
+            R.SaveToFile(F, ModMain.DesignSections, vbTab, ModMain.MyVersion, "T0", PG)
+            For i As Integer = 0 To 1
+                ModMain.DesignSections(0).SoilNails(i).Fx(nST) = 0
+                ModMain.DesignSections(0).SoilNails(i).Rmax = 0
+            Next
+            R.OpenFile(F, ModMain.DesignSections, vbTab, ModMain.MyVersion, "T0", PG, Ok)
+            Assert.Equal("", String.Join("|", TestUi.Messages))
+            For i As Integer = 0 To 1
+                Assert.Equal(5.5 + i, ModMain.DesignSections(0).SoilNails(i).Fi(2, nST))
+                Assert.Equal(10.25 + i, ModMain.DesignSections(0).SoilNails(i).Fx(nST))
+                Assert.Equal(7.0 + i, ModMain.DesignSections(0).SoilNails(i).Rmax)
+            Next
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
 End Class

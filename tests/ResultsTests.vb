@@ -248,4 +248,26 @@ Public Class ResultsTests
             End Sub)
     End Sub
 
+
+    ' J33: Richards-Shi at 0.55 g on the new project's 30 deg soil: the acceleration angle
+    ' atan(0.55) = 28.8 deg is below the friction angle, so the method runs and loads the wall.
+    <Fact>
+    Public Sub Seismic_RichardsShiAcceptsAnAccelerationBelowTheFrictionAngle()
+        SyncLock TestUi.Messages
+            TestUi.Messages.Clear()
+        End SyncLock
+        Dim DS As DesignSection = Analyse(15,
+            Sub(W)
+                TestUi.Press(W.CHK_UseSeismic)
+                TestUi.Press(W.RBTM__EQ_RichardsShi)
+                W.RTXT_EQ_Ax.Text = "0.55"
+                GetType(DeepMainElegant).GetMethod("RTXT_EQ_Ax_KeyDown", TestProject.AllInstance).Invoke(W, New Object() {W.RTXT_EQ_Ax, New KeyEventArgs(Keys.Enter)})
+            End Sub)
+        Assert.Equal(1, DS.Stages(0).EQ_Method)
+        Assert.Equal(0.55, DS.Stages(0).EQ_ax)
+        SyncLock TestUi.Messages
+            Assert.DoesNotContain(TestUi.Messages, Function(m) m.Contains("outside permissible limits"))
+        End SyncLock
+        Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).EQI, 0) > 0)
+    End Sub
 End Class
