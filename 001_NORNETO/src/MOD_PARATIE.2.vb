@@ -88,7 +88,12 @@ Partial Module MOD_PARATIE
         Try
             FILE1 = ModMain.ParentDirectory
             ' With the setting off, the tools run in the folder the caller wrote s into.
-            If ModMain.WriteTemporaryFilesInMyDocuments Then TempPath = PARATIE_TemporaryDirectory Else TempPath = IO.Path.GetFullPath(s).Substring(0, IO.Path.GetFullPath(s).Length - MyJobName.Length)
+            If ModMain.WriteTemporaryFilesInMyDocuments Then
+                TempPath = PARATIE_TemporaryDirectory
+            Else
+                TempPath = IO.Path.GetFullPath(s)
+                TempPath = TempPath.Substring(0, TempPath.Length - MyJobName.Length)
+            End If
             ' These folder-based paths replace the RPath defaults before any tool runs, so only
             ' PARATIE_FOLDER decides which executables are used.
             wgen = PARATIE_FOLDER & "wgen.exe"
