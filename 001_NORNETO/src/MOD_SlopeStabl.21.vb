@@ -157,9 +157,10 @@ Partial Module MOD_SlopeStabl
                             MyLen = MyW * S.Slices(nSlice).UbF
                             If MyLen <> 0 Then
                                 MyStr = Math.Round(S.Slices(nSlice).UbF, 1)
-                                ' This must stay after the normal block. It reuses myAngle and Sx
-                                ' set there, so the water leader takes the normal's direction and
-                                ' is offset by the normal's length.
+                                ' This must stay after the normal block. It reuses Sx set there,
+                                ' so the water leader takes the normal's direction and is offset
+                                ' by the normal's length.
+                                myAngle = S.Slices(nSlice).an - Math.PI / 2
                                 DrawLeader(g, TeXb + 2, Zsmed, MyLen, myAngle, 5, Sx, MyStr, System.Drawing.Pens.Blue, MyFontSmall)
                             End If
                         Catch ex As Exception
@@ -304,6 +305,12 @@ Partial Module MOD_SlopeStabl
 
             End If
 
+            myPen.Dispose()
+            myPen2.Dispose()
+            myFont.Dispose()
+            myBrush.Dispose()
+            myBrush2.Dispose()
+
         End Sub
         Sub Draw_SlipSurface(ByRef g As Graphics, ByRef s As SlidingSurface, ByRef MyG As GraphSetting, _
                            ByVal Xo As Double, ByVal Yo As Double)
@@ -354,17 +361,22 @@ Partial Module MOD_SlopeStabl
 
             'disegnamo il SoilNailMassLine:
             Try
-                Dim mmPen As New Pen(Color.Green)
+                Using mmPen As New Pen(Color.Green)
                 mmPen.DashStyle = Drawing2D.DashStyle.Dash
 
                 ' SurfaceLine is a reference type. A Nothing line throws, and the Catch skips only
                 ' the dashed line.
                 s.SoilNailMassLine.Draw(g, Xo, Yo, MyG, mmPen)
+                End Using
 
             Catch ex As Exception
 
             End Try
 
+            myPen.Dispose()
+            myFont.Dispose()
+            myBrush.Dispose()
+            myBrush2.Dispose()
 
         End Sub
 
@@ -429,6 +441,7 @@ Partial Module MOD_SlopeStabl
                 End If
             Next
 SkipDraw:
+            If myPen2 IsNot Nothing Then myPen2.Dispose()
             nToDraw = nToDraw
 
         End Sub
@@ -513,6 +526,7 @@ SkipDraw:
             Else
                 Try
                     ' This Try swallows any error, so Copy goes on to the reinforcement arrays.
+                    S2.NailForcesMOB = Nothing
                     S2.NailForces = Nothing
                     S2.NailIint = Nothing
                     S2.NailXint = Nothing
@@ -575,7 +589,7 @@ SkipDraw:
 
         Sub CopySlices(ByRef S1 As SlidingSurface, ByRef S2 As SlidingSurface)
 
-            Dim i As Integer, nDims As Integer
+            Dim i As Integer, nDims As Integer = -1
 
             Try
                 nDims = S1.Slices.GetUpperBound(0)
