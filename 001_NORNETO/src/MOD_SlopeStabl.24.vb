@@ -5,10 +5,10 @@ Partial Module MOD_SlopeStabl
 
         ''' <summary>
         ''' Fills TL/TR (shear resistance) and FL/FR (lateral soil thrust) on the vertical faces at
-        ''' both ends of surface S; VER_Type 0 leaves all four at zero. FR is ByVal, so assigning it
-        ''' here does not reach the caller.
+        ''' both ends of surface S; VER_Type 0 leaves all four at zero. All four are returned to
+        ''' the caller by reference.
         ''' </summary>
-        Sub Calc_Tvertical_EndSlice(ByRef SL As SlopeSearch, ByRef ST As Stage, ByVal MyN As Integer, ByRef DR_Side As Integer, ByRef S As SlidingSurface, ByRef GWT As MODwater.GroundWater, ByRef MyB As Boring, ByRef MyW As Wall, ByRef TL As Double, ByRef TR As Double, ByRef FL As Double, ByVal FR As Double, ByRef MyU As Integer, ByRef MySoils() As Soil, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean)
+        Sub Calc_Tvertical_EndSlice(ByRef SL As SlopeSearch, ByRef ST As Stage, ByVal MyN As Integer, ByRef DR_Side As Integer, ByRef S As SlidingSurface, ByRef GWT As MODwater.GroundWater, ByRef MyB As Boring, ByRef MyW As Wall, ByRef TL As Double, ByRef TR As Double, ByRef FL As Double, ByRef FR As Double, ByRef MyU As Integer, ByRef MySoils() As Soil, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean)
 
 
 
