@@ -449,11 +449,11 @@ L0:
                 If ForceIsActiveB Then
                     tanD = Math.Abs(tanD)
                 Else
-                    tanD = -Math.Abs(tanD)
+                    tanD = Math.Abs(tanD)
                 End If
             Else
                 If ForceIsActiveB Then
-                    tanD = -Math.Abs(tanD)
+                    tanD = Math.Abs(tanD)
                 Else
                     tanD = Math.Abs(tanD)
                 End If
