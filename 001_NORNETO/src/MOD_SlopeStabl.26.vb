@@ -183,8 +183,8 @@ Partial Module MOD_SlopeStabl
             Me.Zs2 = YsRright
             Me.ZT1 = Y_SurfaceGeneral(MyN, Me.Xs1, DS)
             Me.ZT2 = Y_SurfaceGeneral(MyN, Me.Xs2, DS)
-            ' Reduces to (ZT1 + ZT2) / 2: ZT 10,10 over Zs 0,0 gives 10.
-            Me.Zcw = (ZT1 + ZT2 - Zs1 - Zs2) / 2 + (Zs1 + Zs2) / 2
+            ' Mid-height of the slice: ZT 10,10 over Zs 0,0 gives 5.
+            Me.Zcw = (ZT1 + ZT2 - Zs1 - Zs2) / 4 + (Zs1 + Zs2) / 2
 
 
             Me.DX = XRight - XLeft
@@ -558,16 +558,16 @@ NEXT_1:
 
         Public Sub SetSumFx()
 
-            ' Uses the CosAn field, not Math.Cos(an), so CosAn must hold a value before this call.
+            ' Uses Math.Sin(an) for the horizontal part of UbF.
             ' ULF adds in +X and URF subtracts.
-            Me.SUM_FX = FsupX + Me.FEQ_X + QsurX + UbF * CosAn + UtF * Math.Sin(aT) + ULF - URF
+            Me.SUM_FX = FsupX + Me.FEQ_X + QsurX + UbF * Math.Sin(an) + UtF * Math.Sin(aT) + ULF - URF
         End Sub
 
         ''' <summary>
         ''' Same sum as SetSumFx but without FsupX.
         ''' </summary>
         Public Sub SetSumFxNoSupports()
-            Me.SUM_FX = Me.FEQ_X + QsurX + UbF * CosAn + UtF * Math.Sin(aT) + ULF - URF
+            Me.SUM_FX = Me.FEQ_X + QsurX + UbF * Math.Sin(an) + UtF * Math.Sin(aT) + ULF - URF
         End Sub
 
         Public Sub Draw(ByRef g As System.Drawing.Graphics, ByRef MyG As MODgraphs.GraphSetting, ByVal Xo As Double, ByVal Yo As Double)
