@@ -559,7 +559,8 @@ AddAndExit:
                 g.DrawLine(BasePen, BROKEN_ARROWxSTART, BROKEN_ARROWySTART, BROKEN_ARROWxEND, BROKEN_ARROWyEND)
 
                 ' Side water is drawn only when ULF is positive, as a horizontal triangle from
-                ' YWL_EL down to the base at the left edge, ubL*SCL wide.
+                ' YWL_EL down to the base at the left edge, ubL*SCL wide, or as a trapezoid
+                ' from the slice top, utL*SCL wide there, when utL is positive.
                 If OPT_ShowLeftWaterB = True Then
 
                     If ULF > 0 Then
@@ -575,6 +576,13 @@ AddAndExit:
                             BROKEN_ARROWxEND = XsN - NormalOffSetSigma2
                             BROKEN_ARROWyEND = YsN
                         Else
+                            NormalOffSetSigma1 = utL * SCL
+                            NormalOffSetSigma2 = ubL * SCL
+
+                            BROKEN_ARROWxSTART = XsN - NormalOffSetSigma1
+                            BROKEN_ARROWySTART = YsN - ((Me.ZT1 - Me.Zs1) * MyG.ScaleY)
+                            BROKEN_ARROWxEND = XsN - NormalOffSetSigma2
+                            BROKEN_ARROWyEND = YsN
                         End If
 
                         ' Vertical pixel count; the loop below includes the last step, so an arrow
@@ -623,6 +631,13 @@ AddAndExit:
                             BROKEN_ARROWxEND = XeN + NormalOffSetSigma2
                             BROKEN_ARROWyEND = YeN
                         Else
+                            NormalOffSetSigma1 = utR * SCL
+                            NormalOffSetSigma2 = ubR * SCL
+
+                            BROKEN_ARROWxSTART = XeN + NormalOffSetSigma1
+                            BROKEN_ARROWySTART = YeN - ((Me.ZT2 - Me.Zs2) * MyG.ScaleY)
+                            BROKEN_ARROWxEND = XeN + NormalOffSetSigma2
+                            BROKEN_ARROWyEND = YeN
                         End If
 
                         tPIXELS_Side = Int((BROKEN_ARROWyEND - BROKEN_ARROWySTART) / DXPIXELS)
@@ -637,7 +652,7 @@ AddAndExit:
 
                             For I As Integer = 1 To tPIXELS_Side
 
-                                Xs_STEPDW = XeN + ((PX_ON_STEP * I) / tPIXELS_Side)
+                                Xs_STEPDW = BROKEN_ARROWxSTART + ((PX_ON_STEP * I) / tPIXELS_Side)
                                 Ys_STEPDW = BROKEN_ARROWySTART + ((STEP_CAPTION * I) / tPIXELS_Side)
                                 Xs1_STEPDW = XeN
                                 Ys1_STEPDW = Ys_STEPDW
@@ -705,6 +720,7 @@ AddAndExit:
 
             End If
 
+            BasePen.Dispose()
 
         End Sub
 
