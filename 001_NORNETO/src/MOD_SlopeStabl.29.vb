@@ -272,8 +272,10 @@ Partial Module MOD_SlopeStabl
                 Try
                     If SetLeftSideB = False Then
                         Me.EiR = (Me.EiL - Math.Tan(Me.an) * Me.TL - tempF) / (1 - Math.Tan(Me.an) * Me.MP_F_xR)
+                        Me.TR = Me.EiR * Me.MP_F_xR
                     Else
                         Me.EiL = (tempF + Me.EiR - Math.Tan(Me.an) * Me.TR) / (1 + Math.Tan(Me.an) * Me.MP_F_xL)
+                        Me.TL = Me.EiL * Me.MP_F_xL
                     End If
                 Catch ex As Exception
                     If SetLeftSideB = False Then
