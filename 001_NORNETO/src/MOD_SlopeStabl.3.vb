@@ -39,7 +39,7 @@ Partial Module MOD_SlopeStabl
         For i = Iin + JdxL To iL Step JdxL
             If DAt(i) < 0 Then Iout = i : Exit For
         Next i
-        If Iin < 0 And Iout < 0 Then Exit Function
+        If Iin < 0 Then Exit Function
         ' Swapping keeps Iin < Iout for the backward scan, so the loops below always run in
         ' ascending index.
         If Iin > Iout Then SwapValues(Iin, Iout)
@@ -60,8 +60,8 @@ Partial Module MOD_SlopeStabl
                     ys = New Double(ns) {}
                     xs(0) = Xin : ys(0) = Yin
                     For j = 1 To nsLast - 1
-                        xs(j) = CS.PT(i).X + (((CS.PT(i + 1).X - Xin) * (j - iL)) / (ns - iL))
-                        ys(j) = CS.PT(i).Y + (((CS.PT(i + 1).Y - Yin) * (j - iL)) / (ns - iL))
+                        xs(j) = Xin + (((CS.PT(i + 1).X - Xin) * (j - iL)) / (ns - iL))
+                        ys(j) = Yin + (((CS.PT(i + 1).Y - Yin) * (j - iL)) / (ns - iL))
                     Next j
                     xs(ns) = CS.PT(i + 1).X : ys(ns) = CS.PT(i + 1).Y
                     iL = ns
@@ -231,6 +231,7 @@ FinExit:
             End If
             '''''''''''''''''''''''''''''''''''''
 FinLeft:
+            If XC1 Is Nothing OrElse XC1.GetUpperBound(0) < 1 Then GoTo FinExit
             Xin = XC1(0) : Xout = XC1(XC1.GetUpperBound(0))
         End If
         If DR_Side > 0 Then
@@ -276,13 +277,14 @@ FinLeft:
             End If
             '''''''''''''''''''''''''''''''''''''
 FinRight:
+            If XC1 Is Nothing OrElse XC1.GetUpperBound(0) < 1 Then GoTo FinExit
             Xin = XC1(0) : Xout = XC1(XC1.GetUpperBound(0))
         End If
         If DR_Side > 0 Then
             If Xin > Xout Then
                 ' Scanning right to left collects crossings in descending x. Swapping the first
-                ' pair restores Xin < Xout for the even spacing below.
-                SwapValues(Xin, Xout) : SwapValues(ZC1(0), ZC1(1)) : SwapValues(XC1(0), XC1(1))
+                ' and last crossings restores Xin < Xout for the even spacing below.
+                SwapValues(Xin, Xout) : SwapValues(ZC1(0), ZC1(ZC1.GetUpperBound(0))) : SwapValues(XC1(0), XC1(XC1.GetUpperBound(0)))
             End If
         End If
 
@@ -300,14 +302,15 @@ FinRight:
         ' so it can drift past Xc + R.
         If Math.Abs(xs(nP) - Xc) > R Then If Math.Round(Math.Abs(xs(nP) - Xc), 3) = Math.Round(R, 3) Then ys(nP) = Yc
 
-        ' Both ends are snapped to the first two collected crossings, so the slip starts and ends
+        ' Both ends are snapped to the first and last collected crossings, so the slip starts and ends
         ' exactly on the ground line rather than on the computed arc value.
-        nP = xs.GetUpperBound(0) : ys(0) = ZC1(0) : ys(nP) = ZC1(1)
-        xs(0) = XC1(0) : xs(nP) = XC1(1)
+        nP = xs.GetUpperBound(0) : ys(0) = ZC1(0) : ys(nP) = ZC1(ZC1.GetUpperBound(0))
+        xs(0) = XC1(0) : xs(nP) = XC1(XC1.GetUpperBound(0))
         ReDim narm(nP)
         For j = 0 To nP
             narm(j) = 0
         Next
+        GenerateSimpleCircleSlip = True
 FinExit:
         Exit Function
     End Function
@@ -349,7 +352,7 @@ FinExit:
                 IdxL = -1 : IdxR = -1
                 ' A face already present to 3 decimals is not inserted again. For the right face,
                 ' the matching x is snapped to the rounded face value. xs(0) is not checked.
-                For iP = 1 To xPL
+                For iP = 1 To xs.GetUpperBound(0)
                     If Math.Round(xs(iP), 3) = Xa Then InsertL = False
                     If Math.Round(xs(iP), 3) = Math.Round(Xb, 3) Then InsertR = False : xs(iP) = Math.Round(Xb, 3)
                 Next
@@ -379,8 +382,8 @@ FinExit:
                     If IsCircularB = True Then GoTo Fin1
 FinArc:
                     If IdxL >= 1 Then
-                        Dim a1 As Double = System.Math.Sqrt(((xs(IdxL - 1) - Xc) ^ 2) + ((ys(IdxL - 1) ^ 2)))
-                        Dim a2 As Double = System.Math.Sqrt(((xs(IdxL + 1) - Xc) ^ 2) + ((ys(IdxL + 1) ^ 2)))
+                        Dim a1 As Double = System.Math.Sqrt(((xs(IdxL - 1) - Xc) ^ 2) + ((ys(IdxL - 1) - Yc) ^ 2))
+                        Dim a2 As Double = System.Math.Sqrt(((xs(IdxL + 1) - Xc) ^ 2) + ((ys(IdxL + 1) - Yc) ^ 2))
                         ' When a1 and a2 agree to 3 decimals, the circle value is kept.
                         If Math.Round(a1, 3) = Math.Round(a2, 3) Then GoTo Fin1
                         ys(IdxL) = Find_VALinBetweenX(xs(IdxL), xs(IdxL - 1), ys(IdxL - 1), xs(IdxL + 1), ys(IdxL + 1))
@@ -408,8 +411,8 @@ Fin1:
                     If IsCircularB = True Then GoTo Fin2
 FinArc1:
                     If IdxR >= 1 Then
-                        Dim a1 As Double = System.Math.Sqrt(((xs(IdxR - 1) - Xc) ^ 2) + ((ys(IdxR - 1) ^ 2)))
-                        Dim a2 As Double = System.Math.Sqrt(((xs(IdxR + 1) - Xc) ^ 2) + ((ys(IdxR + 1) ^ 2)))
+                        Dim a1 As Double = System.Math.Sqrt(((xs(IdxR - 1) - Xc) ^ 2) + ((ys(IdxR - 1) - Yc) ^ 2))
+                        Dim a2 As Double = System.Math.Sqrt(((xs(IdxR + 1) - Xc) ^ 2) + ((ys(IdxR + 1) - Yc) ^ 2))
                         If Math.Round(a1, 3) = Math.Round(a2, 3) Then Continue For
                         ys(IdxR) = Find_VALinBetweenX(xs(IdxR), xs(IdxR - 1), ys(IdxR - 1), xs(IdxR + 1), ys(IdxR + 1))
                     End If
