@@ -177,6 +177,8 @@ Partial Module MOD_SlopeStabl
             If B1 = False Then
                 'SLOPING DOWN OUTSIDE THE SLOPE.....FULLY EMBEDDED
                 CAP_SoilNail_GEO = 1
+                RgeoALL = SP.PallGEO(MyN)
+                RgeoULT = SP.PultGEO(MyN)
                 AllEmbedB = True
                 xi1 = SP.X
                 zi1 = SP.Z
@@ -280,14 +282,10 @@ DONEchk1:
             End If
 DONE1:
 
-            ' With AllEmbedB the function keeps its flag value of 1 and no embedment length is
-            ' computed.
-            If AllEmbedB = True Then
-                'NO NEED TO WORK ON EMBEDMENT LENGTH....TOTAL LENGTH EMBEDED IN SLAB AND BOND GT OF SLAB
-            Else
-                'GET THE LENGTH BEYOND THE SLIDING SURFACE.  ITS SECTION LENGTH DETERMINES SKIN FRICITONS
-                CAP_SoilNail_GEO = ReturnNailCapTN(MyN, DR_Side, Xint, Yint, AllEmbedB, DS.MyInfo, iIntNail)
-            End If
+            ' With AllEmbedB the whole bonded length is integrated, otherwise the length beyond the
+            ' sliding surface counts.
+            'GET THE LENGTH BEYOND THE SLIDING SURFACE.  ITS SECTION LENGTH DETERMINES SKIN FRICITONS
+            CAP_SoilNail_GEO = ReturnNailCapTN(MyN, DR_Side, Xint, Yint, AllEmbedB, DS.MyInfo, iIntNail)
         End Function
         Public Function ReturnNailCapTN(ByRef MyN As Integer, ByRef DR_Side As Integer, ByRef Xi1 As Double, ByRef Zi1 As Double, ByRef NoIntersectFixB As Boolean, ByRef MyI As ProjectInformation, ByRef iIntNail As Double) As Double
             Dim i As Integer, n As Integer
@@ -350,6 +348,7 @@ DONE1:
                             ReturnNailCapTN = Min(NodeSharpX, Length2embx + SFu(0, MyN) - NodeSharpX)
                         Else
                             'negtive dip; sliding surface below and above the wall
+                            ReturnNailCapTN = Min(NodeSharpX, Length2embx + SFu(0, MyN) - NodeSharpX)
                         End If
                     Else
                         'inside the body
@@ -529,7 +528,7 @@ ExitPlease:
         Public Function CriterionC4(ByRef MyPu As Double, ByRef MyPo As Double, ByRef Mo As Double, ByRef Dfix As Double, ByRef Lo As Double, ByRef Tn As Double, ByRef Rn As Double, ByRef MyI As ProjectInformation) As Double
             Dim TC0 As Double = ReturnNailTco(Mo, Lo, Tn, Rn)
             CriterionC4 = ReturnNailTc4max(MyPu, Mo, Lo, Tn, Rn, Dfix, MyI)
-            CriterionC4 = Min(TC0, TC0)
+            CriterionC4 = Min(TC0, CriterionC4)
         End Function
         Public Sub ApplyExternalInternalAnalyis(ByRef SL() As SoilNail, ByVal UseInternalB As Boolean)
             Dim i As Integer
