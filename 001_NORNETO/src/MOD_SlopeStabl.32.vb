@@ -77,7 +77,7 @@ Partial Module MOD_SlopeStabl
             angFacing = 0.0
 
             If MyFC.ReferenceRight = True Then angFacing = Math.PI
-            iFound = Find_Line_SurfaceIntersection(NL.X, NL.Z, angFacing, NewX, NewZ, X, Z, True, FIndexA, FIndexB)
+            iFound = Find_Line_SurfaceIntersection(NL.X, NL.Z, 0.0, NewX, NewZ, X, Z, True, FIndexA, FIndexB)
 
             If iFound = True Then
 
@@ -500,7 +500,7 @@ Partial Module MOD_SlopeStabl
                     W1(i).PlateRATMmaxGlobal = Max(W1(i).PlateRATMmaxGlobal, W2(i).PlateRATMmax)
                     W1(i).PlateRATPmaxGlobal = Max(W1(i).PlateRATPmaxGlobal, W2(i).PlateRATPmax)
                     W1(i).RmaxGlobal = Max(W1(i).RmaxGlobal, W2(i).Rmax)
-                    W1(i).RminGlobal = Max(W1(i).RminGlobal, W2(i).Rmin)
+                    W1(i).RminGlobal = Min(W1(i).RminGlobal, W2(i).Rmin)
                     W1(i).FheadMaxGlobal = Max(W1(i).FheadMaxGlobal, W2(i).FheadMax)
                 Next
             Catch ex As Exception
@@ -681,7 +681,7 @@ Partial Module MOD_SlopeStabl
 
             cF = ((MySP.gd * Math.Tan(bangle) * Math.Exp(W1)) / W2)
 
-            PlateBearingGEO = (Aplate ^ 3) * cF
+            PlateBearingGEO = ((BearingPlates(PlateIndex).B * (DS.ProjectInfo.ConvDX)) ^ 3) * cF
 
         End Function
 
