@@ -151,7 +151,7 @@ eh:
                     P(ii).B = B1 + i * DB
                     ' Each plate is square, so the name repeats B; with MyU = 1 the first
                     ' plate is named PL8x8x0.5.
-                    P(ii).Btop = P(i).B
+                    P(ii).Btop = P(ii).B
                     P(ii).t1 = Tp2 + j * DT
                     P(ii).Name = "PL" & (P(ii).B) & "x" & (P(ii).B) & "x" & (P(ii).t1)
                 Next
@@ -353,6 +353,8 @@ eh:
                     TRD_si = Find_VALinBetweenX(FC_si, 40, 0.41, 45, 0.44)
                 Case 45 To 50
                     TRD_si = Find_VALinBetweenX(FC_si, 45, 0.44, 50, 0.48)
+                Case Is > 50
+                    TRD_si = 0.48
             End Select
             Return_T_RD = TRD_si * UnitConvert(1).fc / UnitConvert(MyI.UnitSystem - 1).fc
         End Function
