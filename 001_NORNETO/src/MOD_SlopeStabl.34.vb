@@ -109,11 +109,16 @@ Partial Module MOD_SlopeStabl
                     Next
                     g.DrawPath(MyP1, path1)
                 End If
+                path1.Dispose()
+                MyP1.Dispose()
             End If
             ' The outline is drawn last so it sits over the fill; inactive stages get only a gray
             ' dashed outline.
             g.DrawPath(MyP, path)
 L0:
+            If Not path Is Nothing Then path.Dispose()
+            If Not MyP Is Nothing Then MyP.Dispose()
+            If Not MyB Is Nothing Then MyB.Dispose()
         End Sub
         ''' <summary>
         ''' Per-stage arrays are sized by the stage count and per-nail arrays by nails by stages;
@@ -277,8 +282,8 @@ L0:
             ' n is taken before AddStage, so it is the old last index.
             Dim I As Integer, n As Integer = Me.IsActive.GetUpperBound(0)
             AddStage()
-            For I = n - 1 To MyN + 1 Step -1
-                CopyStage(I, I - 1, False)
+            For I = n To MyN + 1 Step -1
+                CopyStage(I - 1, I, False)
             Next
         End Sub
         Public Sub Copy(ByRef F1() As SoilNailFacing, ByRef F2() As SoilNailFacing)
