@@ -201,6 +201,8 @@ Partial Module MOD_SlopeStabl
             MyTopLoads(MyN).My = 0
             MyBotLoads(MyN).Mx = 0
             MyBotLoads(MyN).My = 0
+            VmaxXX(MyN) = 0
+            VmaxYY(MyN) = 0
 
             BM_CheckXX(MyN).StressCheckM = 0
             BM_CheckYY(MyN).StressCheckM = 0
@@ -335,8 +337,8 @@ Partial Module MOD_SlopeStabl
                         VshearH(I, MyN) = c(I)
                         VshearV(I, MyN) = ch(I)
 
-                        ' Unlike the moments, the shear envelopes are not reset in this sub, so
-                        ' they only grow across calls for the same stage.
+                        ' Like the moments, the shear envelopes are reset at the start of this
+                        ' sub, so they hold the largest values of this call.
                         VmaxXX(MyN) = Max(c(I), VmaxXX(MyN))
                         VmaxYY(MyN) = Max(ch(I), VmaxYY(MyN))
 
@@ -489,7 +491,7 @@ Partial Module MOD_SlopeStabl
             'Bending about y
             Try
                 Mp = Abs(MyTopLoads(MyN).My / BM_CheckYY(MyN).McapYtop)
-                Mt = Abs(MyTopLoads(MyN).My / BM_CheckYY(MyN).McapYbot) 'Not a bug
+                Mt = Abs(MyBotLoads(MyN).My / BM_CheckYY(MyN).McapYbot)
                 BM_CheckYY(MyN).StressCheckM = Max(Mp, Mt)
             Catch ex2 As Exception
                 BM_CheckYY(MyN).StressCheckM = 100
@@ -628,11 +630,13 @@ Partial Module MOD_SlopeStabl
                 nI = W1.GetUpperBound(0)
                 Dim I As Integer
                 ' W1 and W2 are matched by index and must hold the same number of facings. The
-                ' checks combine W1's own max values, while the moment and shear envelopes take
-                ' W2's local values.
+                ' checks combine W1's own and W2's max values, and the moment and shear
+                ' envelopes take W2's local values.
                 For I = 0 To nI
                     ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckXXGlobal, W1(I).BM_CheckXXmax)
                     ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckYYglobal, W1(I).BM_CheckYYmax)
+                    ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckXXGlobal, W2(I).BM_CheckXXmax)
+                    ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckYYglobal, W2(I).BM_CheckYYmax)
                     ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckGlobal, W1(I).BM_CheckXXGlobal)
                     ConcreteCheck_PassMaxChecksToC1(W1(I).BM_CheckGlobal, W1(I).BM_CheckYYglobal)
                     W1(I).MmaxXXglobal = Max(W1(I).MmaxXXglobal, W2(I).MmaxXXlocal)
