@@ -75,6 +75,7 @@ Partial Module MOD_SlopeStabl
                         o = xs(i1)
                         p = ys(i1)
                         q = (ys(i1) - ys(i1 - 1)) / (xs(i1) - xs(i1 - 1))
+                        xo = xs(i1 - 1)
                         ' The interval is split in thirds. Example: xs(i1-1)=10, xs(i1)=13 gives
                         ' dXint=3. PT.X=10.5 moves xs(i1-1) to 10.5, PT.X=11.5 inserts a new
                         ' point, and PT.X=12.5 moves xs(i1). The i1 >= 2 test keeps xs(0) from
@@ -111,7 +112,7 @@ Partial Module MOD_SlopeStabl
                         ' q is the slope of the original segment, worked out before xs was
                         ' changed. For an inserted point this gives the linear y between its two
                         ' neighbours, which replaces the y inserted above.
-                        ys(ips) = ys(i1 - 1) + q * (PT(j).X - xs(i1 - 1))
+                        ys(ips) = ys(i1 - 1) + q * (PT(j).X - xo)
                         If (IsCircularB = True) Then
                             If xs(ips) > XwL And xs(ips) < Xwr Then
                                 ' This is the lower half of the circle: y = Yc - Sqrt(R^2 - (Xc -
@@ -170,6 +171,10 @@ L1:
             y3 = Yo + (MyG.Ymax - s.ytR(s.xs.GetUpperBound(0))) * Yscale
             g.DrawLine(Myp, x2, y3, x2, ytLi1)
         End If
+        Myp.Dispose()
+        MyF.Dispose()
+        Mysb.Dispose()
+        Mystb.Dispose()
     End Sub
 
 #End Region
@@ -220,6 +225,7 @@ L1:
 
         ' The band step is 0.1, or a sixth of the FS range when that range is under 0.6.
         dF = System.Math.Min(0.1, (FSmini - FSmaxi) / 6)
+        If dF = 0 Then dF = 0.1
 
         ' Both limits are floored to a multiple of dF and pushed out by one step, then widened to
         ' cover at least 1.0 to 1.5. Example: FS from 1.23 to 1.87 with dF=0.1 gives 1.0 to 1.9.
@@ -233,7 +239,7 @@ L1:
         Next
         ' NF is capped so that (ncolor+1)*NF <= 255, which keeps 255-(1+j)*NF at zero or above for
         ' every j. Example: ncolor=30 gives NF=255/31, about 8.23.
-        If NF * ncolor > 255.0 Then NF = 255.0 / (ncolor + 1)
+        If NF * (ncolor + 1) > 255.0 Then NF = 255.0 / (ncolor + 1)
 
         ' FIND Left and Right bounds of Contour interval, as a function of the ith line
         '===================================================================================================================
@@ -554,6 +560,9 @@ L1:
             g.FillPath(s, MyGPSolid)
 
         End If
+        Mypenx.Dispose()
+        MyGPSolid.Dispose()
+        s.Dispose()
 
 
     End Sub
@@ -649,6 +658,9 @@ L1:
                 x = x1 - 25
                 y = y1 - 10
                 g.DrawString(CStr(Math.Round(Pw(N, M).FSrot, 2)), myf, Mystb, x, y)
+                Mypen.Dispose()
+                Mystb.Dispose()
+                myf.Dispose()
                 Exit Sub
 
             End If
@@ -679,6 +691,9 @@ L1:
                 End If
             Next M
         Next N
+        Mypen.Dispose()
+        Mystb.Dispose()
+        myf.Dispose()
 
 
     End Sub
@@ -812,6 +827,11 @@ L1:
             Next i
 
         End If
+
+        Myp.Dispose()
+        MyF.Dispose()
+        Mysb.Dispose()
+        Mystb.Dispose()
 
     End Sub
 
