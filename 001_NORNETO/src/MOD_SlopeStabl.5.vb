@@ -53,6 +53,7 @@ Partial Module MOD_SlopeStabl
 
         Dim xx1, xx2, yy1, yy2 As Double
         Dim IX1, IX2, IY1, IY2 As Integer
+        MyP.Dispose() : MyB.Dispose() : MyF.Dispose()
     End Sub
 
     Public Sub Draw_SlopePointsFSShadesP(ByRef ev As System.Drawing.Printing.PrintPageEventArgs, ByRef myW As Wall, ByRef Pw(,) As SlopePoint, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef DS As DesignSection)
@@ -103,6 +104,7 @@ Partial Module MOD_SlopeStabl
         ' The band width is at most 0.1, and smaller when the spread is narrow, so that about six
         ' bands cover the existing values.
         LineIv = Math.Min(0.1, (V2 - V1) / 6)
+        If LineIv = 0 Then LineIv = 0.1
         ' Levels are snapped to multiples of the band width with one spare band each side. For
         ' example, values from 1.23 to 1.87 with width 0.1 give levels 1.1 to 1.9.
         V1 = Int(V1 / LineIv) * LineIv - LineIv
@@ -300,7 +302,10 @@ NextSegment:
             GraphicsPath.AddLine(vv1, vv2, vv3, vv4)
             MyB = New System.Drawing.SolidBrush(MyColor)
             g.FillPath(MyB, GraphicsPath)
+            MyB.Dispose()
         End If
+        GraphicsPath.Dispose()
+        MyP.Dispose()
     End Sub
     Public Sub Draw_SlopeFSGridP(ByRef ev As System.Drawing.Printing.PrintPageEventArgs, ByRef Pw(,) As SlopePoint, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer)
         Dim g As System.Drawing.Graphics = ev.Graphics
@@ -374,7 +379,15 @@ NextSegment:
         Dim ScaleX As Double = MyG.ScaleX
         Dim ScaleY As Double = MyG.ScaleY
 
-        Dim Xd As Integer, Yd As Integer
+        If MyG.UseAutoScale Then
+            ScaleX = (MyWidth - 40) / (Math.Abs(MyG.Xmax - MyG.Xmin)) : ScaleY = (MyHeight - 50) / (Math.Abs(MyG.Ymax - MyG.Ymin))
+        End If
+        Dim Xd As Integer, Yd As Integer, Xwmin As Double
+        If MyG.ReverseX = False Then
+            Xd = 1 : Xwmin = MyG.Xmin
+        Else
+            Xd = -1 : Xwmin = MyG.Xmax
+        End If
 
         ' Slices are drawn only when ReverseY is set; otherwise this routine draws nothing.
         If MyG.ReverseY Then
@@ -383,8 +396,8 @@ NextSegment:
             For i = 0 To n - 1
                 Y1 = Yo + (MyG.Ymax - S.ytL(i)) * ScaleY
                 y2 = Yo + (MyG.Ymax - S.ys(i)) * ScaleY
-                x1 = Xo + (S.xs(i) - MyG.Xmin) * ScaleX
-                x2 = Xo + (S.xs(i + 1) - MyG.Xmin) * ScaleX
+                x1 = Xo + (S.xs(i) - Xwmin) * Xd * ScaleX
+                x2 = Xo + (S.xs(i + 1) - Xwmin) * Xd * ScaleX
                 ' Vertical line at the left edge of the slice, from its base ys up to its top ytL.
                 g.DrawLine(MyP, x1, y2, x1, Y1)
                 ym = (y2 + Y1) / 2
