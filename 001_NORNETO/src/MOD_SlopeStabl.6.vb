@@ -129,6 +129,7 @@ Partial Module MOD_SlopeStabl
         ' Last filled row is ii + 1; e.g. 51 slices fill rows 2 to 52, hence the cap of 52.
         MxR = 1 + ii
         MxR = System.Math.Min(MxR, 52)
+        myFont.Dispose()
         myFont = New Font("Times New Roman", 12, FontStyle.Underline)
 
         Dim T50 As String = "Stage " & CStr(MyN) & ": Slope Stability Critical Slice Results, Rotation Point x= " & CStr(Math.Round(SLP.X, 2)) & " y= " & CStr(Math.Round(SLP.Y, 2)) & " FS= " & CStr(Math.Round(SLP.FSrot, 2))
@@ -157,16 +158,19 @@ Partial Module MOD_SlopeStabl
             y1 = Yo
             ev.Graphics.DrawRectangle(myPen, x1, y1, ColumnWidth, RowHeight)
 
+            myFont.Dispose()
             myFont = New Font("Times New Roman", 8, FontStyle.Italic)
             ' Centres text assuming about 2.5 units per character; e.g. "Node" in a 45-wide column
             ' starts at x1 + 12.5.
             tX = x1 + ColumnWidth / 2 - SlopeTable(iRow, 0).Length * 2.5
             ev.Graphics.DrawString(SlopeTable(iRow, 0), myFont, myBrush, tX, Yo + 10)
 
+            myFont.Dispose()
             myFont = New Font("Times New Roman", 8, FontStyle.Regular)
             tX = x1 + ColumnWidth / 2 - SlopeTable(iRow, 1).Length * 2.5
             ev.Graphics.DrawString(SlopeTable(iRow, 1), myFont, myBrush, tX, Yo + 25)
 
+            myFont.Dispose()
             myFont = New Font("Times New Roman", 6, FontStyle.Regular)
 
             For iCol = 2 To MxR
@@ -179,6 +183,9 @@ Partial Module MOD_SlopeStabl
         Next iRow
 
         ' Height reported to the caller counts 20 per row; e.g. MxR = 52 gives 40 + 1040 = 1080.
+        myFont.Dispose()
+        myPen.Dispose()
+        myBrush.Dispose()
         PrintSlopeSliceResults = RowHeight + 20 * MxR
     End Function
 
@@ -284,6 +291,8 @@ Partial Module MOD_SlopeStabl
             If S.UseWallVult Then
                 Ts2 = Ts2 & vbCrLf & "Ultimate wall shear capacity is used."
             End If
+        Else
+            Ts2 = "Wall shear capacity is not included in slope stability."
         End If
         tS = tS & Ts2 & vbCrLf
         Select Case S.VER_Type
