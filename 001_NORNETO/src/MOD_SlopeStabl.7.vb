@@ -130,7 +130,7 @@ Partial Module MOD_SlopeStabl
                 3
                 ' A support whose head and free-length end both fall within the slip circle span
                 ' (xL to xr) adds nothing. Otherwise its full force acts with S_FacePSI = -1.
-                If SP.X >= xL And (SP.X - SP.Lfree * Math.Cos(SP.Angle * Math.PI / 180)) <= xr Then
+                If SP.X >= xL And (SP.X - SP.Lfree * Math.Cos(SP.Angle * Math.PI / 180)) <= xr And (SP.X - SP.Lfree * Math.Cos(SP.Angle * Math.PI / 180)) >= xL Then
                     MeSupport = 0
                     R1 = 0
                     GoTo skipRESIST
@@ -207,7 +207,7 @@ skiprest:
                 End If
                 If Y_ytL >= MySP.Z And Y <= MySP.Z Then
 
-                    If iSliceInt <> j Then
+                    If iSliceInt <> j - 1 Then
                         S.PySUP(j - 1) += MySP.Fx(MyN) * Math.Sin(MySP.Angle * Math.PI / 180.0) / MySP.S
                         iSlice = j - 1
                         Exit For
