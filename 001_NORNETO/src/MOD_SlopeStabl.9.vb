@@ -34,7 +34,7 @@ Partial Module MOD_SlopeStabl
                           ByRef WaterFDR As Double, _
                           ByRef WaterFRES As Double, _
                           ByRef UseNetWaterForceMethodB As Boolean) As Double
-        Dim iSeg, iWall As Integer, iElv As Integer
+        Dim iSeg, iWall As Integer, iElv As Double
         Dim MM As Double, M As Double
         ' A surface that does not cross the wall at its X gets no wall resistance.
         If Y_SpecificSurface(S.xs, S.ys, MyW.X, iElv) = False Then Return 0
