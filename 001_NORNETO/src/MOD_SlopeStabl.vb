@@ -294,7 +294,7 @@ Partial Module MOD_SlopeStabl
                     If Math.Round(xs(i2_0w), 3) = Math.Round(DS.StagesR(MyN).SurfaceR(0).X, 3) Then
                         ' Matching the right wall surface also skips the ground clipping of this
                         ' endpoint.
-                        xs(i2_0w) = Math.Round(DS.StagesR(MyN).SurfaceR(0).X, 3)
+                        xs(i2_0w) = DS.StagesR(MyN).SurfaceR(0).X
                         GoTo Skip_Attach
                     End If
                 End If
@@ -482,7 +482,7 @@ skipThisGuy:
         Dim Nsurf As Integer
         Dim i As Integer
         Dim iClockWise As Boolean
-        Dim x1 As Integer, y1 As Integer, x2 As Integer, y2 As Integer
+        Dim x1 As Double, y1 As Double, x2 As Double, y2 As Double
         Dim ok As Boolean
         Dim SurfaceGotIt As Boolean = False
 
