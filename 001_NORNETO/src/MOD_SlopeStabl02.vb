@@ -285,7 +285,10 @@ Partial Module MOD_SlopeStabl
             MyPen.Color = Color.DarkGreen
             If IsActive(MyStage) = False Then MyPen.Color = Color.LightGray
             If (IsActive(MyStage) = True) And (ShowStressCheckB = True) Then
-                MyPen.Color = SupportStressColor(MyStage, 1, ResultOptionB)
+                Try
+                    MyPen.Color = SupportStressColor(MyStage, 1, ResultOptionB)
+                Catch
+                End Try
             End If
             If (IsActive(MyStage) = True) And (ShowStressCheckB = True) Then
                 ' This replaces the colour set just above. The global envelope wins over the
@@ -341,6 +344,8 @@ Partial Module MOD_SlopeStabl
                     g.DrawString(TXT, MyFont, TxtBrush, ix, iy)
                 End If
             End If
+            MyPen.Dispose()
+            TxtBrush.Dispose()
         End Sub
 
         Public Sub DrawResult(ByRef g As Graphics, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByRef MyFont As Font, ByRef SCLdraw As Double)
@@ -473,6 +478,8 @@ SheafStress:
                 End If
             Catch
             End Try
+            MyPen.Dispose()
+            TxtBrush.Dispose()
         End Sub
 
         Public Sub DrawDistribution(ByRef g As Graphics, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByRef MyFont As Font, ByRef SCLdraw As Double, ByRef TranLevel As Integer)
@@ -490,48 +497,63 @@ SheafStress:
             Dim SF As Double
             Dim path1 As New System.Drawing.Drawing2D.GraphicsPath()
             Dim path2 As New System.Drawing.Drawing2D.GraphicsPath()
+            Dim x0 As Double, z0 As Double
             sc1 = MyG.ScaleX
             sc2 = MyG.ScaleY
+            If MyG.ReverseX = False Then
+                sx = 1
+                x0 = MyG.Xmin
+            Else
+                sx = -1
+                x0 = MyG.Xmax
+            End If
+            If MyG.ReverseY = False Then
+                sy = 1
+                z0 = MyG.Ymin
+            Else
+                sy = -1
+                z0 = MyG.Ymax
+            End If
             'DISEGNA IL TIEBACK
             Angtmp = Angle * Math.PI / 180
             ' Turns the direction so its cosine is not negative. This puts the distribution
             ' offsets on the same side of the bar whichever way the bar points.
             If Math.Cos(Angtmp) < 0 Then Angtmp += -Math.PI
-            ' This drawing ignores ReverseX and ReverseY. Y is always flipped as Ymax - Z.
-            xP1 = Xo + (X - MyG.Xmin) * sc1
-            yP1 = Yo + (MyG.Ymax - Z) * sc2
+            ' This drawing uses the same axis mapping as the nail, including ReverseX and ReverseY.
+            xP1 = Xo + (X - x0) * sx * sc1
+            yP1 = Yo + (Z - z0) * sy * sc2
             With path1
                 ' Xi and Zi must already be sized by SetNailElements. Each outline starts at the
                 ' head, runs through the offset node points, returns to the bar end and is closed.
                 For i = 0 To Xi.GetUpperBound(0)
                     SF = SFdistribute(i, MyStage) * SCLdraw / S
-                    xP2 = Xo + (Xi(i) - MyG.Xmin) * sc1 - SF * Math.Sin(Angtmp)
-                    yP2 = Yo + (MyG.Ymax - Zi(i)) * sc2 - SF * Math.Cos(Angtmp)
+                    xP2 = Xo + (Xi(i) - x0) * sx * sc1 - SF * Math.Sin(Angtmp) * sx
+                    yP2 = Yo + (Zi(i) - z0) * sy * sc2 + SF * Math.Cos(Angtmp) * sy
                     .AddLine(xP1, yP1, xP2, yP2)
                     xP1 = xP2
                     yP1 = yP2
                 Next i
-                xP2 = Xo + (X2 - MyG.Xmin) * sc1
-                yP2 = Yo + (MyG.Ymax - Z2) * sc2
+                xP2 = Xo + (X2 - x0) * sx * sc1
+                yP2 = Yo + (Z2 - z0) * sy * sc2
                 .AddLine(xP1, yP1, xP2, yP2)
                 .CloseFigure()
             End With
             TxtBrush.Color = Color.FromArgb(TranLevel, TxtBrush.Color.R, TxtBrush.Color.G, TxtBrush.Color.B)
             g.FillPath(TxtBrush, path1)
 
-            xP1 = Xo + (X - MyG.Xmin) * sc1
-            yP1 = Yo + (MyG.Ymax - Z) * sc2
+            xP1 = Xo + (X - x0) * sx * sc1
+            yP1 = Yo + (Z - z0) * sy * sc2
             With path2
                 For i = 0 To Xi.GetUpperBound(0)
                     SF = SFdistributeMOB(i, MyStage) * SCLdraw / S
-                    xP2 = Xo + (Xi(i) - MyG.Xmin) * sc1 - SF * Math.Sin(Angtmp)
-                    yP2 = Yo + (MyG.Ymax - Zi(i)) * sc2 - SF * Math.Cos(Angtmp)
+                    xP2 = Xo + (Xi(i) - x0) * sx * sc1 - SF * Math.Sin(Angtmp) * sx
+                    yP2 = Yo + (Zi(i) - z0) * sy * sc2 + SF * Math.Cos(Angtmp) * sy
                     .AddLine(xP1, yP1, xP2, yP2)
                     xP1 = xP2
                     yP1 = yP2
                 Next i
-                xP2 = Xo + (X2 - MyG.Xmin) * sc1
-                yP2 = Yo + (MyG.Ymax - Z2) * sc2
+                xP2 = Xo + (X2 - x0) * sx * sc1
+                yP2 = Yo + (Z2 - z0) * sy * sc2
                 .AddLine(xP1, yP1, xP2, yP2)
                 .CloseFigure()
             End With
@@ -539,6 +561,10 @@ SheafStress:
             TxtBrush.Color = Color.DarkGreen
             TxtBrush.Color = Color.FromArgb(TranLevel, TxtBrush.Color.R, TxtBrush.Color.G, TxtBrush.Color.B)
             g.FillPath(TxtBrush, path2)
+            path1.Dispose()
+            path2.Dispose()
+            MyPen.Dispose()
+            TxtBrush.Dispose()
 
         End Sub
 
@@ -576,10 +602,11 @@ SheafStress:
                                 CR = StressCheckMaxGEOGlobal
                         End Select
                 End Select
-                ' An unmatched Type or StressResultB leaves CR at 0. On an exception nothing is
-                ' assigned and the default Color.Empty is returned.
+                ' An unmatched Type or StressResultB leaves CR at 0. An exception is passed on to
+                ' the caller.
                 SupportStressColor = interpolatedColor(CR)
             Catch ex As Exception
+                Throw
             End Try
         End Function
 
