@@ -421,11 +421,11 @@ Module MOD_SlurryTrench
                 Try
                     ' A MyMesh of 0 is replaced by 1 so the division is defined.
                     If SL(i).MyMesh = 0 Then SL(i).MyMesh = 1
+                    ' The trench depth is taken from the length of wall 0 of the section.
+                    SL(i).Dtrench = DS(SL(i).DSindex).MyWall(0).L
                     ' nD is the step count, rounded to Integer: Dtrench 15 with MyMesh 0.25 gives
                     ' 60 steps.
                     SL(i).nD = (SL(i).Dtrench / SL(i).MyMesh)
-                    ' The trench depth is taken from the length of wall 0 of the section.
-                    SL(i).Dtrench = DS(SL(i).DSindex).MyWall(0).L
                     SL(i).SetTrenchElevations(SL(i), i, SL(i).nD, DS(SL(i).DSindex), SL(i).MyStage)
                     ' Sections in custom line mode use the slope-surface solver.
                     If DS(SL(i).DSindex).UseCustomLineMode = False Then
@@ -733,7 +733,6 @@ Module MOD_SlurryTrench
                         If Soils(MyB.Layers(ubottomTab)).IsClay = True Then
                             Select Case DS.Stages(MyStage1).UndrainedAnalysis
                                 Case 0
-                                    dF = 0
                                 Case 1
                                     dF = 0
                                     cP = Soils(MyB.Layers(ubottomTab)).Su
@@ -756,7 +755,7 @@ Module MOD_SlurryTrench
                         ' The surcharge side term applies only to slices within Lpanel of the top.
                         ' It tapers linearly to 0 at that depth.
                         If MySLcomb.EL(uwlef) >= MySLcomb.EL(0) - Lpanel Then
-                            If SelectCustomQ = False Then Active2dINDV = Active2dINDV + qStart * Ycut(0) * (wYinf + Wyup) * Ztopvarwater * (Lpanel - (MySLcomb.EL(0) - MySLcomb.EL(uwlef))) / Lpanel / 2
+                            If SelectCustomQ = False Then Active2dINDV = Active2dINDV + qStart * Ycut(ubottomTab) * (wYinf + Wyup) * Ztopvarwater * (Lpanel - (MySLcomb.EL(0) - MySLcomb.EL(uwlef))) / Lpanel / 2
                             If SelectCustomQ = True Then
                                 Qbuffer = Qsurf / (Lpanel * DeltaY1 * Math.Tan(ThetaA * Math.PI / 180.0#))
                                 Active2dINDV = Active2dINDV + Qbuffer * Ycut(0) * (wYinf + Wyup) * (Lpanel - (MySLcomb.EL(0) - MySLcomb.EL(uwlef))) / Lpanel / 2
@@ -1193,7 +1192,7 @@ Module MOD_SlurryTrench
                     FreeWater = 0
                     'We want to override the side resistance function and provide the cut specified
                     Gr1 = SC1.IntegrateSideResistance(True, WsideMax, CredFactor, False, gRESIST_slurry, BoringstockL)
-                    TnomaV = SC1.IntegrateBaseCohesion(Ls)
+                    TnomaV = SC1.IntegrateBaseCohesion(Lpanel)
                     If MySLcomb.ApplyCreductionToBase = True Then TnomaV = TnomaV * CredFactor
                     For iii = 0 To SC1.Slices.GetUpperBound(0)
                         SC1.Slices(iii).EiL = 0
@@ -1201,9 +1200,9 @@ Module MOD_SlurryTrench
                         ' Its left side force is cleared.
                         SC1.Slices(iii).EiR = SC1.Slices(iii).FluidForceAtBase(SlurryTop, Gslurry, Lpanel)
                     Next
-                    Gr1 = SC1.IntergrateAndCalculateNormalReactions(Ls)
-                    TnomaVA = SC1.IntegrateBaseFrictionalResistance(Ls)
-                    Qsurf = SC1.IntegrateDrivingForcesInSliceDirection(Ls)
+                    Gr1 = SC1.IntergrateAndCalculateNormalReactions(Lpanel)
+                    TnomaVA = SC1.IntegrateBaseFrictionalResistance(Lpanel)
+                    Qsurf = SC1.IntegrateDrivingForcesInSliceDirection(Lpanel)
                     ' The net water minus slurry thrust is projected on the base angle of slice 0
                     ' and added to the driving force.
                     Qsurf = Qsurf + (Pwh - PFk) * Math.Cos(SC1.Slices(0).an)
@@ -1340,7 +1339,9 @@ L1:
             Return Qx
         End Function
         Public Function CompareSlurryCombs(ByVal MyComb1() As SlurryCombination, ByVal MyComb2() As SlurryCombination) As Boolean
-            Return MyComb1.Equals(MyComb2)
+            Dim MyVER As Double = 9.058
+            Dim DIVS As String = ","
+            Return SaveCombsToString(MyComb1, MyVER, DIVS) = SaveCombsToString(MyComb2, MyVER, DIVS)
         End Function
         ''' <summary>
         ''' The return value is the height used: PaneH + 20 per column + 20. Three combinations with
@@ -1469,10 +1470,12 @@ L1:
                 ev.Graphics.DrawRectangle(Pen, PaneLeft, PaneUP, PaneW, PaneH)
 
                 'Print Title in Italic
+                GraphP.Dispose()
                 GraphP = New Font("Times New Roman", 8, FontStyle.Italic)
                 ' Text is centered at 2.5 pixels per character for headers and 3 for values.
                 Xs = CInt(PaneLeft + (PaneW / 2) - Sstring(iLine, 0).Length * 2.5)
                 ev.Graphics.DrawString(Sstring(iLine, 0), GraphP, Brush1, Xs, GraphH + 10)
+                GraphP.Dispose()
                 GraphP = New Font("Times New Roman", 8, FontStyle.Regular)
                 Xs = CInt(PaneLeft + (PaneW / 2) - Sstring(iLine, 1).Length * 2.5)
                 ev.Graphics.DrawString(Sstring(iLine, 1), GraphP, Brush1, Xs, GraphH + 25)
@@ -1487,12 +1490,14 @@ L1:
             Next
             ' The notes follow the settings of the first combination only.
             If MySL(0).UseActive2D = True Then
+                GraphP.Dispose()
                 GraphP = New Font("Times New Roman", 8, FontStyle.Regular)
                 Ystring = "Active pressure method used for 2D-Solutions."
                 PaneDown = PaneDown + 20
                 ev.Graphics.DrawString(Ystring, GraphP, Brush1, GraphX, PaneDown)
             End If
             If MySL(0).UseFSNoWater = True Then
+                GraphP.Dispose()
                 GraphP = New Font("Times New Roman", 8, FontStyle.Regular)
                 Ystring = "NOTE: FACTOR OF SAFETY DEFINITION = (Pfluid-Pwater)/ Pdrive, Pdrive does not include Pwater"
                 PaneDown = PaneDown + 20
@@ -1501,6 +1506,10 @@ L1:
             End If
 
             'the ratio for the tables is 20 pix per each row
+            GraphP.Dispose()
+            Pen.Dispose()
+            Brush1.Dispose()
+            Brush2.Dispose()
             Return CInt(PaneH + 20 * MaxCol + 20)
         End Function
         ''' <summary>
@@ -1799,7 +1808,7 @@ L1:
                 End If
                 If n < j Then
                     For i = n To j - 1
-                        Copy(S1(i + 1), S1(i))
+                        S1(i) = S1(i + 1)
                     Next
                 Else
                 End If
@@ -1866,6 +1875,9 @@ L1:
                 Call Draw_NewSingleArrayGraph(g, FSpanel, EL, 1, MyG, SeriesST, SCLDraw, X, Xo, Yo, Show_MinMax, TextStr, 2, DrawResultsSettings(35).MyFillBrush, False, MyGS, DeltaPac, MyFont)
             End If
             TAllY = TAllY
+            AcZ.Dispose()
+            HTB.Dispose()
+            brush2.Dispose()
             Exit Sub
 L0:
         End Sub
