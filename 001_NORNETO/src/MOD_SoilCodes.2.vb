@@ -1742,8 +1742,8 @@ Partial Module MOD_SoilCodes
         S1(i).S(c).UseWallFS = True
         S1(i).S(c).AllowFSgeoUSER = False
         S1(i).S(c).IsService = False
-        S1(i).S(c).F_Qskin = S1(i).S(1).F_Su * 1
-        S1(i).S(c).F_QskinNails = S1(i).S(1).F_Qskin
+        S1(i).S(c).F_Qskin = S1(i).S(c).F_Su * 1
+        S1(i).S(c).F_QskinNails = S1(i).S(c).F_Qskin
         S1(i).S(c).RcombPiles = 0
         S1(i).S(c).RcombHelical = 0
         S1(i).S(c).F_Slope = 1
@@ -3893,6 +3893,10 @@ Partial Module MOD_SoilCodes
             S1(i).S(c).FS_Geosynthetics_Static = 1
             S1(i).S(c).FS_Geosynthetics_Eq = 1
         End If
+
+        For c = 0 To S1(i).S.GetUpperBound(0)
+            S1(i).S(c).F_QskinNailsTests = S1(i).S(c).F_QskinNails
+        Next
 
     End Sub
 
