@@ -139,6 +139,8 @@ Partial Module MOD_SoilCodes
         S1.S(0).F_Bearing = 1.0
         S1.S(0).F_Sliding = 1.0
         S1.S(0).F_QskinNailsTests = 1.0
+        S1.S(0).UseFS_STR_Nails = False
+        S1.S(0).FS_STR_NAILS = 1.0
         S1.S(0).UseCustomFS_DriveActive = False
         S1.S(0).FS_DriveActive = 1.0
         S1.S(0).UseCustomFS_DriveAtRest = False
@@ -394,7 +396,7 @@ Partial Module MOD_SoilCodes
 
 
         Try
-            Call DrawTableGR(g, True, 0, Lim2, 1, Xo, Yo, TAB, True, "Multiple/Strength Design Codes", MyFsize, MyPGwidth, MyFontTitle, MyFontCells, False)
+            Call DrawTableGR(g, True, 0, Lim2 + 2, 1, Xo, Yo, TAB, True, "Multiple/Strength Design Codes", MyFsize, MyPGwidth, MyFontTitle, MyFontCells, False)
         Catch Wex As Exception
         End Try
 
