@@ -299,7 +299,13 @@ Partial Module MOD_SoilCodes
             ReDim UC2.PileR(u)
             For i = 0 To u
                 UC2.PileR(i) = New PileResistanceFactors(UC1.PileR(i).GammaB.GetUpperBound(0))
-                UC2.PileR(i) = UC1.PileR(i)
+                UC2.PileR(i).Name = UC1.PileR(i).Name
+                UC2.PileR(i).PileType = UC1.PileR(i).PileType
+                UC1.PileR(i).NameR.CopyTo(UC2.PileR(i).NameR, 0)
+                UC1.PileR(i).GammaB.CopyTo(UC2.PileR(i).GammaB, 0)
+                UC1.PileR(i).GammaS.CopyTo(UC2.PileR(i).GammaS, 0)
+                UC1.PileR(i).GammaT.CopyTo(UC2.PileR(i).GammaT, 0)
+                UC1.PileR(i).GammaST.CopyTo(UC2.PileR(i).GammaST, 0)
             Next
 
         Catch ex As Exception
