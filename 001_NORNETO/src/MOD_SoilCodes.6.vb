@@ -84,9 +84,9 @@ Partial Module MOD_SoilCodes
 
                         Call UserSoilCodeApplyIndexToDesignSection(DS(I), S, False)
 
-                        If UseCombB(I) = False Then
+                        If I > UseCombB.GetUpperBound(0) OrElse UseCombB(I) = False Then
 
-                            Call UserSoilCodeApplyIndexToDesignSection(DS(iSelect(I)), 0, True)
+                            Call UserSoilCodeApplyIndexToDesignSection(DS(I), 0, True)
 
                         End If
 
@@ -661,7 +661,7 @@ Partial Module MOD_SoilCodes
 
                 II = DS.Stages.GetUpperBound(0)
                 DS.Crack_AllowWidth_LongTerm = ConcreteCodes(GC.CodeIndex_SupportALL_CONC).Crack_AllowWidth_LongTerm
-                DS.Crack_AllowWidth_ShortTerm = ConcreteCodes(GC.CodeIndex_SupportALL_CONC).Crack_AllowWidth_LongTerm
+                DS.Crack_AllowWidth_ShortTerm = ConcreteCodes(GC.CodeIndex_SupportALL_CONC).Crack_AllowWidth_ShortTerm
 
 
                 Dim iSo, iSC As Integer
