@@ -774,6 +774,8 @@ Module MOD_SoilReinforcement
                 TOPy = ycAT - 1 / 2 * g.MeasureString(tmpSTRING, MyFont, 200).ToSize.Height
                 g.DrawString(tmpSTRING, MyFont, SB, TOPx, TOPy)
             End If
+            pn.Dispose()
+            SB.Dispose()
 
 
         End Sub
@@ -876,7 +878,9 @@ Module MOD_SoilReinforcement
             End If
             DrawLeader(g, xc, yc, Fxans * SCLdraw, InteractionAngleRad + Math.PI - ANGLErad, 10, 0, tmpSTRING, pn, MyFont, True)
 
-1:      End Sub
+1:          pn.Dispose()
+            SB.Dispose()
+        End Sub
         ' Type 0 is the overall check, 1 structural and 2 pullout. StressResultB 0 is the stage
         ' value, 1 the stage envelope and 2 the global envelope. Other values colour as 0.
         Public Function SupportStressColor(ByRef MyN As Integer, ByRef Type As Integer, ByRef StressResultB As Integer) As Color
@@ -1456,8 +1460,8 @@ Module MOD_SoilReinforcement
 1:
             ' The safety factor multiplies the result only when the code enables it, and never
             ' when ReinfComp is set.
+            Rgeo = ReturnReinfCapTN(MyN, DR_Side, Xint, Yint, ReinfComp, DS.MyInfo, iIntSoilR, DS, SP)
             If Not ReinfComp Then
-                Rgeo = ReturnReinfCapTN(MyN, DR_Side, Xint, Yint, ReinfComp, DS.MyInfo, iIntSoilR, DS, SP)
                 FSsr = Return_FS_SoilReinforcement(DS, tempUserCode, MyN)
                 If tempUserCode.S(0).UseSoilReinf_FS Then Rgeo = Rgeo * FSsr
             End If
@@ -1638,7 +1642,7 @@ Module MOD_SoilReinforcement
                     W1(i).StressCheckMaxGEOGlobal = Math.Max(W1(i).StressCheckMaxGEO, W2(i).StressCheckMaxGEO)
                     W1(i).StressCheckMaxSTRGlobal = Math.Max(W1(i).StressCheckMaxSTR, W2(i).StressCheckMaxSTR)
                     W1(i).RmaxGlobal = Math.Max(W1(i).Rmax, W2(i).Rmax)
-                    W1(i).RminGlobal = Math.Max(W1(i).Rmin, W2(i).Rmin)
+                    W1(i).RminGlobal = Math.Min(W1(i).Rmin, W2(i).Rmin)
                 Next
             Catch ex As Exception
             End Try
@@ -1780,7 +1784,7 @@ Module MOD_SoilReinforcement
                     Return_b_Geo = SteelStrips(MySPT.Index).b * (DS.ProjectInfo.ConvDX)
                     ' b_Geo is capped by the spacing S, and 0 means full spacing. For example,
                     ' 0.05 with S = 1.8 gives 0.05.
-                    Return_b_Geo = Math.Min(MySPT.b_Geo, MySPT.S)
+                    Return_b_Geo = Math.Min(Return_b_Geo, MySPT.S)
                     If Return_b_Geo = 0 Then Return_b_Geo = MySPT.S
                 Case 1, 2 'geotextiles
                     If Not MySPT.IsContinuous Then
