@@ -78,7 +78,7 @@ Module MOD_SpringMethods
                 Rm = RA0
                 ReleaseSpring = True
             ElseIf Rm >= RA0 And Rm < Rp0 Then
-                dX = -Rm / SP.kLinA(MyN)
+                dX = -(SP.So(MyN) - Rm / (LY * SP.bA(MyN))) / SP.kLinA(MyN)
 
             ElseIf Rm >= Rp0 And Rm <= Rpm Then
                 dxp = (SP.Sp(MyN) - SP.So(MyN)) / SP.kLinP(MyN)
@@ -99,7 +99,7 @@ Module MOD_SpringMethods
                     dX = Math.Max(dx1, dx2)
                 End If
 
-            ElseIf R >= Rpm Then
+            ElseIf Rm >= Rpm Then
                 Rm = Rpm
                 ReleaseSpring = True
             End If
