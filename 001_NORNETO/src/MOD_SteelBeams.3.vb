@@ -50,7 +50,7 @@ Partial Module MOD_SteelBeams
         If MyS.IsCustom = True Then Comment = Comment & "Section is custom" & vbCrLf
         Comment = Comment & MyS.Section & vbCrLf
         Result = Result & Comment & vbCrLf
-        Comment = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL) & " k-ft"
+        Comment = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL, 2) & " k-ft"
         Result = Result & Comment & vbCrLf
         'KL/R
         Comment = Check_KLR(MyS, MyL, MyB)
@@ -172,7 +172,7 @@ Partial Module MOD_SteelBeams
         If MyS.IsPipe = True Then
             lam = MyS.D / MyS.tP
             lamP = 3330 / MyS.Fy
-            If lam <= lamP Then WebIsCompact = 0 : FlangeIsCompact = 0
+            If lam <= lamP Then WebIsCompact = 0 : FlangeIsCompact = 0 Else WebIsCompact = 2 : FlangeIsCompact = 2
         End If
         ' Returns the worst of the three codes.
         LRFD_2_IsCompact = Math.Max(WebIsCompact, FlangeIsCompact)
@@ -312,7 +312,7 @@ Partial Module MOD_SteelBeams
                     Dim lamdaf, lamdaw, lamdap, lamdar As Double
                     Mrx = MyS.Sxx * (MyS.Fy - CSkip) / 12 'Lateral Torsional Buckling Mnx, F2-2,F2-3
                     lamdaf = MyS.bf / (2 * MyS.tf)
-                    lamdap = 65 / MyS.Fy
+                    lamdap = 65 / MyS.Fy ^ 0.5
                     lamdar = 141 / (MyS.Fy - 10) ^ 0.5
                     ' Jumps past the pipe code to the ASD-based fallback at slnd.
                     If lamdaf > lamdar Then GoTo slnd
@@ -336,13 +336,18 @@ Partial Module MOD_SteelBeams
                             MyEQ = "LRFD 2nd: Local web buckling, Non-compact Lb<=Lp', Cb=1.0"
                         End If
                     ElseIf MyB.Lb > Lp2 And MyB.Lb <= Lr Then
-                        MnF = MPx - (MPx - Mrx) * (lamdaw - lamdap) / (lamdar - lamdap)
+                        MnF = Math.Min(MPx, MnF)
                         MnW = MPx - (MPx - Mrx) * (lamdaw - lamdap) / (lamdar - lamdap)
                         Mx = MPx - (MPx - Mrx) * (MyB.Lb - Lp) / (Lr - Lp)
-                        Mx = Math.Min(MnF, MnW)
+                        Mx = Math.Min(Mx, MnW)
                         Mx = Math.Min(MnF, Mx)
                         Mx = Math.Min(Mx, MPx)
                         MyEQ = "LRFD 2nd: Lr< Lb <=Lp', Cb=1.0"
+                    Else
+                        Mcrx = (Math.PI / (MyB.Lb * 12)) * ((MyS.E * MyS.Iyy * LmReq * MyS.J + MyS.Iyy * MyS.Cw * (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5)
+                        Mcrx = Mcrx / 12 'IN k-ft 
+                        Mx = Math.Min(Math.Min(Mcrx, Mrx), Math.Min(MnF, MnW))
+                        MyEQ = "LRFD 2nd: Non-compact Lb > Lr= " & Math.Round(Lr, 2) & " ft, Cb=1.0"
                     End If
                 End If
 
@@ -358,7 +363,7 @@ Partial Module MOD_SteelBeams
                     Mnwbp = Lp + (MyB.Cb * MPx - MPx) * (Lr - Lp) / (MyB.Cb * (MPx - Mrx))
 
                     lamdamin = (MyS.E * MyS.Iyy * LmReq * MyS.J / 2) ^ 0.5
-                    Lm3 = (1 + (1 + 4 * MyS.Cw * MPx * MPx / (MyS.Iyy * MyB.Cb * MyB.Cb * LmReq * LmReq * Lr2 * Lr2)) ^ 0.5) ^ 0.5
+                    Lm3 = (1 + (1 + 4 * MyS.Cw * MPx * MPx / (MyS.Iyy * MyB.Cb * MyB.Cb * LmReq * LmReq * MyS.J * MyS.J)) ^ 0.5) ^ 0.5
                     Lm2 = MyB.Cb * Math.PI / MPx * lamdamin * Lm3
                     Lm = Math.Min(Mnwbp, Lm2)
                     ' Writes a new Cb back into MyB, so the caller sees the changed value.
@@ -379,7 +384,8 @@ Partial Module MOD_SteelBeams
                     End If
 
                     If (MyS.FlangeIsCompactB = 1 Or MyS.WebIsCompact = 1) Then
-                        Mercx = (Math.PI / MyB.Lb) * ((MyS.E * MyS.Iyy * LmReq * MyS.J + MyS.Iyy * MyS.Cw * (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5)
+                        Mercx = (Math.PI / (MyB.Lb * 12)) * ((MyS.E * MyS.Iyy * LmReq * MyS.J + MyS.Iyy * MyS.Cw * (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5)
+                        Mercx = Mercx / 12 'IN k-ft 
                         Mercx = Math.Min(Mercx, Mrx)
                         LmP = Lp2 + (MyB.Cb * Mercx - Mercx) * (Lr - Lp) / (MyB.Cb * (MPx - Mrx))
                         If MyB.Lb <= LmP Then
@@ -418,13 +424,13 @@ Partial Module MOD_SteelBeams
                 ' The RbX factor from the code object is applied to every returned nominal moment.
                 Return MyC.RbX * Mx
             End If
-            If lam <= LamdaR Then
+            If lam <= LamdaP Then
                 Mx = MyS.Fy * MyS.Zxx / 12
                 MyEQ = "LRFD 2nd: Mnx Lamda<= LamdaP"
-            ElseIf lam > LamdaR And lam <= LamdaP Then
+            ElseIf lam > LamdaP And lam <= LamdaR Then
                 Mx = (0.0207 * MyS.E / (MyS.D * MyS.Fy / MyS.tP) + 1) * MyS.Fy * MyS.Sxx / 12
                 MyEQ = "LRFD 2nd: Mnx LamdaP < Lamda <= LamdaR"
-            ElseIf lam > LamdaP And lam <= LamdaP2 Then
+            ElseIf lam > LamdaR And lam <= LamdaP2 Then
                 Mx = 0.33 * MyS.E * MyS.Sxx / (MyS.D / MyS.tP) / 12
                 MyEQ = "LRFD 3rd: Mnx Lamda> LamdaR"
             End If
@@ -471,7 +477,7 @@ slnd:
                 Mr = MyS.Syy * (MyS.Fy - CSkip) / 12
                 Mp = MyS.Zyy * MyS.Fy / 12
                 lamP = MyS.bf / (2 * MyS.tf)
-                lamr = 65 / MyS.Fy
+                lamr = 65 / MyS.Fy ^ 0.5
                 LamFr = 141 / (MyS.Fy - 10) ^ 0.5
                 MnF = Mp - (Mp - Mr) * (lamP - lamr) / (LamFr - lamr)
                 MnF = Math.Min(MnF, Mp)
@@ -494,7 +500,7 @@ slnd:
                         MyEQ = "LRFD 2nd: Local web buckling, Non-compact Lb<=Lp', Cb=1.0"
                     End If
                 ElseIf MyB.Lb > Lm And MyB.Lb <= Lr Then
-                    MnF = Mp - (Mp - Mr) * (lamP - lamr) / (LamFr - lamr)
+                    MnF = Math.Min(MnF, Mp)
                     MnW = Mp - (Mp - Mr) * (lamP - lamr) / (LamFr - lamr)
                     Ly = Mp - (Mp - Mr) * (MyB.Lb - Lp) / (Lr - Lp)
                     Ly = Math.Min(MnF, MnW)
@@ -502,6 +508,9 @@ slnd:
 
                     Mny = Ly
                     MyEQ = "LRFD 2nd: Lr< Lb <=Lp', Cb=1.0"
+                Else
+                    Mny = Math.Min(MnF, MnW)
+                    MyEQ = "LRFD 2nd: Non-compact Lb > Lr, Cb=1.0"
                 End If
             End If
             ' Beam, channel and custom sections return here. Only pipes, the GoTo jumps and
@@ -531,13 +540,13 @@ slnd:
                 MyEQ = "LRFD 2nd: Pipe Section Lamda>limit Lamda"
             Else
 
-                If lamR <= LrW Then
+                If lamR <= LrF Then
                     Mny = MyS.Fy * MyS.Zyy / 12
                     MyEQ = "LRFD 2nd: Mny Lamda<= LamdaP"
-                ElseIf lamR > LrW And lamR <= LrF Then
+                ElseIf lamR > LrF And lamR <= LrW Then
                     Mny = (0.0207 * MyS.E / (MyS.D * MyS.Fy / MyS.tP) + 1) * MyS.Fy * MyS.Sxx / 12
                     MyEQ = "LRFD 2nd: Mny LamdaP < Lamda <= LamdaR"
-                ElseIf lamR > LrF And lamR <= Lp Then
+                ElseIf lamR > LrW And lamR <= Lp Then
                     Mny = 0.33 * MyS.E * MyS.Syy / (MyS.D / MyS.tP) / 12
                     MyEQ = "LRFD 3rd: Mny Lamda> LamdaR"
                 End If
