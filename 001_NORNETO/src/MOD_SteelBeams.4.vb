@@ -29,7 +29,7 @@ Partial Module MOD_SteelBeams
         If MyS.IsCustom = True Then Section += "Section is custom" & vbCrLf
         Section += MyS.Section & vbCrLf
         Result = Result & Section & vbCrLf
-        Details = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL) & " k-ft"
+        Details = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL, 2) & " k-ft"
         Result = Result & Details & vbCrLf
         Details = Check_KLR(MyS, MyL, MyB)
         Result += Details
@@ -100,7 +100,7 @@ Partial Module MOD_SteelBeams
         Else
             MyB.Fa = Fu_Tens_LRFD_3(MyS)
             MyB.Pa = MyB.Fa * MyS.A
-            Result = Result & "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & " k"
+            Result = Result & "All. Tension Cap f Pn= " & Math.Round(MyB.Pa, 2) & " k" & vbCrLf
         End If
 
         MyB.MaX = MuX_LRFD_3(MyS, MyB, MyC, Eqtn)
@@ -174,7 +174,7 @@ Partial Module MOD_SteelBeams
             ' Pipe limits use E/Fy without a square root. With Fy=50 these are 63.8, 40.6 and
             ' 179.8.
             v = 0.11 * MyS.E / MyS.Fy
-            If u <= v Then WebIsCompact = 1 : FlangeIsCompact = 1
+            If u > v Then WebIsCompact = 2 : FlangeIsCompact = 2
             v = 0.07 * MyS.E / MyS.Fy
             w = 0.31 * MyS.E / MyS.Fy
             If u <= v Then
@@ -317,6 +317,8 @@ Partial Module MOD_SteelBeams
                 c1 = 4 * (MyS.Cw / MyS.Iyy) * (MyS.Sxx / (Fcr * MyS.J)) ^ 2
                 c2 = Math.Sqrt(1 + c1 * Fl ^ 2)
                 Lr = (MyS.rY * rhox / Fl) * Math.Sqrt(1 + c2) : Lr /= 12
+                Mnl = MnX1 - (MnX1 - MnX2) * (WlamSlen - wp) / (wr - wp)
+                LpNC = Lp + (Lr - Lp) * (MnX1 - Mnl) / (MnX1 - MnX2)
             Else
                 Lp = 1.76 * MyS.rY * (MyS.E / MyS.Fy) ^ 0.5
                 Lp /= 12
@@ -336,15 +338,15 @@ Partial Module MOD_SteelBeams
                 End If
 
                 'NOW THE INTERMEDIATE LENGTHS FOR NON COMPACT SECTIONS
+                Mnl = MnX1 - (MnX1 - MnX2) * (WlamSlen - wp) / (wr - wp)
                 LpNC = Lp + (Lr - Lp) * (MnX1 - Mnl) / (MnX1 - MnX2)
                 Fltb = LpNC + (Lr - Lp) * (Mnl * (MyB.Cb - 1) / (MyB.Cb * (MnX1 - MnX2)))
                 If Fltb > Lr Then Fltb = Lm
-                Mnl = MnX1 - (MnX1 - MnX2) * (WlamSlen - wp) / (wr - wp)
 
             End If
 
             ' The compact branch needs both flexure codes at 0. Otherwise the noncompact branch
-            ' runs when either code is 1. Every later limit-state check only lowers MnXfinal, so
+            ' runs. Every later limit-state check only lowers MnXfinal, so
             ' the smallest capacity governs and MyEQ names that limit state.
             If (MyS.WebIsCompactB = 0 And MyS.FlangeIsCompactB = 0) Then
                 If MyB.Lb <= Lr Then
@@ -363,7 +365,7 @@ Partial Module MOD_SteelBeams
                     MyEQ = "LRFD 3rd: F1-13 Compact Lb> Lr= " & Math.Round(Lr, 2) & " ft"
                     MnXfinal = Math.Min(FcrX, MnX1)  'Limited by yielding
                 End If
-            ElseIf MyS.WebIsCompactB = 1 Or MyS.FlangeIsCompactB = 1 Then
+            Else
                 If MyB.Lb <= Lr Then
                     FcrX = MyB.Cb * (MnX1 - (MnX1 - MnX2) * (MyB.Lb - LpNC) / (Lr - LpNC))
                     MnXfinal = Math.Min(FcrX, MnX1)
@@ -441,13 +443,13 @@ Partial Module MOD_SteelBeams
             If Pt > FcrX Then
                 MnXfinal = 0
                 MyEQ = "LRFD 3rd: Pipe Section Lamda>limit Lamda Pg. 16.2-4"
-            ElseIf Pt <= PTL Then
+            ElseIf Pt <= PTp Then
                 MnXfinal = MyS.Fy * MyS.Zxx
                 MyEQ = "LRFD 3rd: Mnx Lamda < LamdaP Eq 5.1-1 pg 16.2-6"
-            ElseIf Pt > PTL And Pt <= PTp Then
+            ElseIf Pt > PTp And Pt <= PTL Then
                 MnXfinal = (0.0207 * MyS.E / (MyS.D * MyS.Fy / MyS.tP) + 1) * MyS.Fy * MyS.Sxx
                 MyEQ = "LRFD 3rd: Mnx LamdaP < Lamda < LamdaR Eq 5.1-2 pg 16.2-6"
-            ElseIf Pt > PTp And Pt <= FcrX Then
+            ElseIf Pt > PTL And Pt <= FcrX Then
                 MnXfinal = 0.33 * MyS.E * MyS.Sxx / (MyS.D / MyS.tP)
                 MyEQ = "LRFD 3rd: Mnx Lamda > LamdaR Eq 5.1-3 pg 16.2-7"
             End If
@@ -536,13 +538,13 @@ Partial Module MOD_SteelBeams
             If Pt > FcrY Then
                 MnY1 = 0
                 MyEQ = "LRFD 3rd: Pipe Section Lamda>limit Lamda Pg. 16.2-4"
-            ElseIf Pt <= PTL Then
+            ElseIf Pt <= PTp Then
                 MnY1 = MyS.Fy * MyS.Zyy
                 MyEQ = "LRFD 3rd: Mny Lamda < LamdaP Eq 5.1-1 pg 16.2-6"
-            ElseIf Pt > PTL And Pt <= PTp Then
+            ElseIf Pt > PTp And Pt <= PTL Then
                 MnY1 = (0.0207 * MyS.E / (MyS.D * MyS.Fy / MyS.tP) + 1) * MyS.Fy * MyS.Syy
                 MyEQ = "LRFD 3rd: Mny LamdaP < Lamda < LamdaR Eq 5.1-2 pg 16.2-6"
-            ElseIf Pt > PTp And Pt <= FcrY Then
+            ElseIf Pt > PTL And Pt <= FcrY Then
                 MnY1 = 0.33 * MyS.E * MyS.Syy / (MyS.D / MyS.tP)
                 MyEQ = "LRFD 3rd: Mny Lamda > LamdaR Eq 5.1-3 pg 16.2-7"
             End If
@@ -622,7 +624,7 @@ Partial Module MOD_SteelBeams
         If MyS.IsCustom = True Then Section += "Section is custom" & vbCrLf
         Section += MyS.Section & vbCrLf
         Result = Result & Section & vbCrLf
-        Details = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL) & " k-ft"
+        Details = "Dead Load Moments: MxDL= " & Math.Round(MyL.MxDL, 2) & " k-ft, MyDL= " & Math.Round(MyL.MyDL, 2) & " k-ft"
         Result = Result & Details & vbCrLf
 
         'DETERMINE THE MAX SECTION VALUES... SLENDER, NON COMPACT OR COMPACT
@@ -677,7 +679,7 @@ Partial Module MOD_SteelBeams
             Result = Result & "All. Compression Fa= " & Math.Round(MyB.Fa, 2) & " ksi, Eq. " & Eqtn & vbCrLf
         Else
             MyB.Fa = Fa_Tens_AASHTO_ALL(MyS, MyB, MyC)
-            Result = Result & "All. Tension Fa= " & Math.Round(MyB.Fa, 2) & " ksi"
+            Result = Result & "All. Tension Fa= " & Math.Round(MyB.Fa, 2) & " ksi" & vbCrLf
         End If
 
         MyB.Fbx = FbX_AASHTO_ALL(MyS, MyB, MyC, Eqtn)
