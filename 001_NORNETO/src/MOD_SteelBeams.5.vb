@@ -76,6 +76,9 @@ Partial Module MOD_SteelBeams
             If bt <= LP Then
                 WebIsCompact = 0
                 FlangeIsCompact = 0
+            Else
+                WebIsCompact = 1
+                FlangeIsCompact = 1
             End If
         End If
         ' The overall class is the worse of the web and flange results.
@@ -96,7 +99,7 @@ Partial Module MOD_SteelBeams
             Dim Iyc As Double = MOD_Struts.Iyc_Beam(MyS.Iyy, MyS.A, MyS.tw, MyS.T, MyS.D, MyS.k, MyS.bf)
             Dim Sxc As Double = MyS.Sxx
 
-            ud = 50000000.0# * MyB.Cb * (Iyc / (Sxc * Lb)) * Math.Sqrt(0.722 * MyS.J / Iyc + 9.87 * (MyS.D / Lb) ^ 2)
+            ud = 50000000.0# * MyB.Cb * (Iyc / (Sxc * Lb)) * Math.Sqrt(0.772 * MyS.J / Iyc + 9.87 * (MyS.D / Lb) ^ 2)
             ' Dividing by 1000 brings the buckling stress to the scale of Fy before the cap below.
             ud = ud / 1000.0#
             ' The result is capped at 0.55 Fy, for example 19.8 for Fy = 36.
@@ -155,11 +158,12 @@ Partial Module MOD_SteelBeams
         Dim KL_ry, KL_rx As Double
         'EQN 7-89
         Dim lambda_end As Double = 0.0#
-        ' Only KL/r about y enters Lambda_C. Because lambda_end starts at 0, a negative ratio
+        ' The larger KL/r about x or y enters Lambda_C. Because lambda_end starts at 0, a negative ratio
         ' gives 0.
         KL_ry = MyB.Ky * MyB.Ly * 12.0# / MyS.rY
         KL_rx = MyB.Kx * MyB.Lx * 12.0# / MyS.rX
         lambda_end = System.Math.Max(lambda_end, KL_ry)
+        lambda_end = System.Math.Max(lambda_end, KL_rx)
 
         Dim Lambda_C As Double = lambda_end
 
@@ -322,7 +326,7 @@ Partial Module MOD_SteelBeams
         t1 += MyS.Section + vbCrLf
         MyEquation += t1 + vbCrLf
 
-        t1 = "Dead Load Moments: MxDL= " + CStr(Math.Round(MyL.MxDL, 2)) + " k-ft, MyDL= " + CStr(Math.Round(MyL.MyDL, 0)) + " k-ft"
+        t1 = "Dead Load Moments: MxDL= " + CStr(Math.Round(MyL.MxDL, 2)) + " k-ft, MyDL= " + CStr(Math.Round(MyL.MyDL, 2)) + " k-ft"
         MyEquation += t1 + vbCrLf
 
         t1 = MOD_SteelBeams.Check_KLR(MyS, MyL, MyB)
@@ -381,7 +385,7 @@ Partial Module MOD_SteelBeams
         Else
             MyB.Fa = MOD_SteelBeams.Fu_AASHTO_2000_LRFD_Tension(MyS)
             MyB.Pa = MyB.Fa * MyS.A
-            MyEquation += "All. Tension Cap f Pn= " + CStr(Math.Round(MyB.Pa, 2)) + " k"
+            MyEquation += "All. Tension Cap f Pn= " + CStr(Math.Round(MyB.Pa, 2)) + " k" + vbCrLf
         End If
 
         'PP ACCOUNTS FOR LATERAL-TORSIONAL BUCKLING
@@ -419,7 +423,7 @@ Partial Module MOD_SteelBeams
             'assumes internal element (i.e. flange with 2 supports)
 
             bt = MyS.bf / (MyS.tf)
-            LP_f = 4110.0# / Math.Sqrt(MyS.Fy)
+            LP_f = 4110.0# / Math.Sqrt(MyS.Fy * 1000.0#)
             If (bt <= LP_f) Then
                 FlangeIsCompact = 0
             Else
@@ -427,7 +431,7 @@ Partial Module MOD_SteelBeams
             End If
             'lambdas web = d/tw
             bt_w = (MyS.D) / MyS.tw
-            LP = 19230 / Math.Sqrt(MyS.Fy)
+            LP = 19230 / Math.Sqrt(MyS.Fy * 1000.0#)
             If (bt_w <= LP) Then
                 WebIsCompact = 0 'if web compact and flange compact bending reduction factor is 1 
             Else
@@ -454,7 +458,7 @@ Partial Module MOD_SteelBeams
         If (MyS.IsPipe) Then
             bt = MyS.D / MyS.tP
             Lambda_r = 0.11 * MyS.E / MyS.Fy
-            If bt <= Lambda_r Then
+            If bt > Lambda_r Then
                 WebIsCompact = 1
                 FlangeIsCompact = 1
             End If
@@ -644,12 +648,14 @@ Partial Module MOD_SteelBeams
                 Dim Fmax As Double
                 Fmax = 0.0#
                 If (S1 / MyS.tw) <= (lambda_maxu / Math.Sqrt(MyS.Fy)) Then
-                    Fmax = 91000000.0# * MyB.Cb * (K12 / (MyB.Lb * 12.0#)) * Math.Sqrt(0.772 * MyS.J / K12 + 9.87 * (MyS.D / (MyB.Lb * 12.0#) ^ 2.0#))
+                    Fmax = 91000000.0# * MyB.Cb * (K12 / (MyB.Lb * 12.0#)) * Math.Sqrt(0.772 * MyS.J / K12 + 9.87 * (MyS.D / (MyB.Lb * 12.0#)) ^ 2.0#)
                     'elastic buckling eq. 3.4.2
                     Fmax = Math.Min(Fmax, MyS.Sxx * MyS.Fy)
                     MyEQ = "AASHTO 2000 Strength: Eq. 10-103c"
                 Else
                     Lb = MyB.Lb * 12.0#
+                    Lambda_p = lr
+                    Lambda_r = Math.Sqrt(Fcr_M3 / (MyS.Fy * Menter_Bot))
                     If Lb <= Lambda_p Then
                         Fmax = MyS.Sxx * MyS.Fy
                         MyEQ = "AASHTO 2000 Strength: Eq. 10-103d"
@@ -688,8 +694,8 @@ Partial Module MOD_SteelBeams
             'USING LRFD 3RD EDITION
             'lambds_radius=d/t; lambda_p=3300/Fy; lambda_r=8970/fy; lambda_y=14580/Fy
             Lambda = MyS.D / MyS.tP
-            Lambda_max = 0.0714 * MyS.E / MyS.Fy
-            Lambda_r = 0.309 * MyS.E / MyS.Fy
+            Lambda_max = 0.309 * MyS.E / MyS.Fy
+            Lambda_r = 0.0714 * MyS.E / MyS.Fy
             Lmax = 0.448 * MyS.E / MyS.Fy
 
             If (Lambda > Lmax) Then
@@ -709,6 +715,7 @@ Partial Module MOD_SteelBeams
                     Mu = 0.33 * MyS.E * MyS.Sxx / (MyS.D / MyS.tP)
                     MyEQ = "LRFD 3rd: Mnx Lamda > LamdaR Eq 5.1-3 pg 16.2-7"
                 End If
+                Mu = Mu * 1000.0#
                 MyEQ = "NO Pipe provisions for AASHTO 2000 Strength, LRFD 3rd APPLIED" & vbCrLf & MyEQ
             End If
         End If
@@ -757,7 +764,7 @@ Partial Module MOD_SteelBeams
                 'reduced in elastic region
             ElseIf Lambda > lp Then
                 Dim Kc As Double = 0.69 * MyS.E / (Lambda ^ 2.0#)
-                Dim Mny_4 As Double = Kc * MyS.Sxx
+                Dim Mny_4 As Double = Kc * MyS.Syy
                 If Mny_4 < Mny Then
                     MyEQ = "LRFD 3rd: Eq. Mny A-F1-4 Local Flange Buckling"
                     Mny = Mny_4
@@ -790,8 +797,8 @@ Partial Module MOD_SteelBeams
             'USING LRFD 3RD EDITION
             'lambds_radius=d/t; lambda_p=3300/Fy; lambda_r=8970/fy; lambda_y=14580/Fy
             Lambda = MyS.D / MyS.tP
-            Lambda_max = 0.0714 * MyS.E / MyS.Fy
-            Lambda_r = 0.309 * MyS.E / MyS.Fy
+            Lambda_max = 0.309 * MyS.E / MyS.Fy
+            Lambda_r = 0.0714 * MyS.E / MyS.Fy
             lr = 0.448 * MyS.E / MyS.Fy
 
             If (Lambda > lr) Then
