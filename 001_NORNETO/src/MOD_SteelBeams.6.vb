@@ -153,55 +153,54 @@ Partial Module MOD_SteelBeams
         Dim n As Integer = (e.Length - 1)
         Dim myTN As Integer = nST
 
-        B.AnA = GetTextToChar(e, myTN, n, DIVS, True)
-        MySTR = B.AnA.ToString
-        ' Advancing by the length of B.AnA.ToString only lands on the next field when the stored
-        ' text equals the value's own ToString, as BeamCheckToString writes it; text such as
-        ' "1.50" read back as 1.5 shifts every later field.
+        MySTR = GetTextToChar(e, myTN, n, DIVS, True)
+        B.AnA = MySTR
+        ' MySTR keeps the raw text, so the advance matches the characters actually read, even
+        ' where the value would print differently.
         myTN = myTN + MySTR.Length + 1
 
-        B.AnB = GetTextToChar(e, myTN, n, DIVS, True)
-        MySTR = B.AnB.ToString
+        MySTR = GetTextToChar(e, myTN, n, DIVS, True)
+        B.AnB = MySTR
         myTN = myTN + MySTR.Length + 1
 
-        B.UseAngleA = GetTextToChar(e, myTN, n, DIVS, True)
-        MySTR = B.UseAngleA.ToString
+        MySTR = GetTextToChar(e, myTN, n, DIVS, True)
+        B.UseAngleA = MySTR
         myTN = myTN + MySTR.Length + 1
 
-        B.Cb = GetTextToChar(e, myTN, n, DIVS, True)
-        MySTR = B.Cb.ToString
+        MySTR = GetTextToChar(e, myTN, n, DIVS, True)
+        B.Cb = MySTR
         myTN = myTN + MySTR.Length + 1
 
-        B.CmX = GetTextToChar(e, myTN, n, DIVS, True)
-        MySTR = B.CmX.ToString
+        MySTR = GetTextToChar(e, myTN, n, DIVS, True)
+        B.CmX = MySTR
         myTN = myTN + MySTR.Length + 1
 
-        B.CmY = GetTextToChar(e, myTN, n, DIVS, True)
-        MySTR = B.CmY.ToString
+        MySTR = GetTextToChar(e, myTN, n, DIVS, True)
+        B.CmY = MySTR
         myTN = myTN + MySTR.Length + 1
 
-        B.IncludeWeight = GetTextToChar(e, myTN, n, DIVS, True)
-        MySTR = B.IncludeWeight.ToString
+        MySTR = GetTextToChar(e, myTN, n, DIVS, True)
+        B.IncludeWeight = MySTR
         myTN = myTN + MySTR.Length + 1
 
-        B.Kx = GetTextToChar(e, myTN, n, DIVS, True)
-        MySTR = B.Kx.ToString
+        MySTR = GetTextToChar(e, myTN, n, DIVS, True)
+        B.Kx = MySTR
         myTN = myTN + MySTR.Length + 1
 
-        B.Ky = GetTextToChar(e, myTN, n, DIVS, True)
-        MySTR = B.Ky.ToString
+        MySTR = GetTextToChar(e, myTN, n, DIVS, True)
+        B.Ky = MySTR
         myTN = myTN + MySTR.Length + 1
 
-        B.Lb = GetTextToChar(e, myTN, n, DIVS, True)
-        MySTR = B.Lb.ToString
+        MySTR = GetTextToChar(e, myTN, n, DIVS, True)
+        B.Lb = MySTR
         myTN = myTN + MySTR.Length + 1
 
-        B.Lx = GetTextToChar(e, myTN, n, DIVS, True)
-        MySTR = B.Lx.ToString
+        MySTR = GetTextToChar(e, myTN, n, DIVS, True)
+        B.Lx = MySTR
         myTN = myTN + MySTR.Length + 1
 
-        B.Ly = GetTextToChar(e, myTN, n, vbCrLf, True)
-        MySTR = B.Ly.ToString
+        MySTR = GetTextToChar(e, myTN, n, vbCrLf, True)
+        B.Ly = MySTR
         ' Two characters are skipped here because the line ends with vbCrLf rather than a
         ' one-character DIVS; the return value is the start of the next line.
         myTN = myTN + MySTR.Length + 2
@@ -494,6 +493,7 @@ Partial Module MOD_SteelBeams
         sFnt = 12
 
         'FONT
+        myF1.Dispose()
         myF1 = New Font("Times New Roman", sFnt, FontStyle.Underline)
 
         MyString = "Table: Steel Design Code and Beam Factors"
@@ -522,6 +522,7 @@ Partial Module MOD_SteelBeams
 
             '1ST LINE
             sFnt = 8
+            If myFu IsNot Nothing Then myFu.Dispose()
             myFu = New Font("Times New Roman", sFnt, FontStyle.Italic)
 
             ' Rough centring: about 2.5 points per character at 8 pt for the header and 3 for the
@@ -531,6 +532,7 @@ Partial Module MOD_SteelBeams
 
             '2SD LINE
             sFnt = 8
+            myFu.Dispose()
             myFu = New Font("Times New Roman", sFnt, FontStyle.Regular)
 
             t = CInt(bx + sf / 2 - aStrTDATA(u, 1).Length * 2.5)
@@ -548,6 +550,10 @@ Partial Module MOD_SteelBeams
         Next u
 
         'UPDATE
+        myF1.Dispose()
+        If myFu IsNot Nothing Then myFu.Dispose()
+        MyPen.Dispose()
+        MyBrush.Dispose()
         PrintBeamCheckData = CInt(Y1)
     End Function
 
