@@ -142,6 +142,7 @@ KLLL(16) = 30
 KLLL(18) = 30
 
 
+MyFonte.Dispose()
 MyFonte = New Font("Times New Roman", 12, FontStyle.Underline)
 Dim MyW As Single, MyH As Single
 MyTXT = MyTITL
@@ -162,12 +163,14 @@ For i = 1 To 18
     MyW = j
     MyH = MyHDY
         ev.Graphics.DrawRectangle(MyPEN, MyW, MyH, MyDX, MyStartX)
+    MyFonte.Dispose()
     MyFonte = New Font("Times New Roman", 8, FontStyle.Italic)
     Dim MyL As Integer
     ' Text is centred by guessing 2.5 units per header character. Example: "Ixx" in a 40-wide
     ' column starts at MyW + 20 - 7.5.
     MyL = MyW + MyDX / 2 - Mynum(i, 0).Length * 2.5
     ev.Graphics.DrawString(Mynum(i, 0), MyFonte, MyBrush, MyL, MyHDY + 10)
+    MyFonte.Dispose()
     MyFonte = New Font("Times New Roman", 8, FontStyle.Regular)
     MyL = MyW + MyDX / 2 - Mynum(i, 1).Length * 2.5
     ev.Graphics.DrawString(Mynum(i, 1), MyFonte, MyBrush, MyL, MyHDY + 25)
@@ -184,6 +187,9 @@ Next i
 
 
 ' Returns the y just below the last data row so the caller can keep printing beneath the table.
+MyFonte.Dispose()
+MyPEN.Dispose()
+MyBrush.Dispose()
 PrintSteelBeamData = MyHDY2
 
     End Function
@@ -302,6 +308,8 @@ SXMIN = 1.0E+09
 NextBEAM:
                 Next i
             Else
+                MyMIND = MyS.D - Dminus
+                MyMAXD = MyS.D + Dplus
                 For i = 0 To SsmAX Step 1  'check only beams within limits
                     If eD(i) >= MyMIND And eD(i) <= MyMAXD Then
                         ' In the window searches eW keeps the weights returned by the database
@@ -361,7 +369,7 @@ NextBEAM:
         If SMINPoint >= 0 Then
             ' The winner is loaded and analysed again so that MyB and MyResult describe the chosen
             ' section and not the last one tried.
-            GetSteelBeamFromDataBaseNew(eBEAM(SMINPoint), MyBEAM, ReadMetricSteelMemberDatabase, MyU, UA3, False)
+            GetSteelBeamFromDataBaseNew(eBEAM(SMINPoint), MyBEAM, ReadMetricSteelMemberDatabase, MyU, UB3, False)
             MyBEAM.E = MyS.E
             MyBEAM.Fy = MyS.Fy
             Analyze_SteelBeamComb(MyBEAM, MyL, MyB, MyResult, MyC, MyU, SteelMatIndex, IsDoubleChannelB)
@@ -416,6 +424,7 @@ NextBEAM:
                 TMAXP = Tmax
                 TVAR = DT
                 For TTHKX = TMINP To TMAXP Step TVAR
+                    MyS2 = MyS
                     MyS2.tP = TTHKX
                     MyS2.D = DMAXX
                     MyS2.Sxx = PipeSxx(DMAXX, TTHKX, MODprojectInfo.GeneralInfo.RoundSX)
@@ -438,8 +447,8 @@ NextBEAM:
                         eCFY(SsmAX) = MyB.StressCheck
                         eYV(SsmAX) = True
                         eW(SsmAX) = MyS2.W
-                        eRADIUS(SsmAX) = MyS2.D
-                        eTHK(SsmAX) = MyS2.tP
+                        eRADIUS(SsmAX) = DMAXX
+                        eTHK(SsmAX) = TTHKX
                     Catch ex As Exception
                         eYV(SsmAX) = False
                     End Try
@@ -467,6 +476,7 @@ NextBEAM:
         If SMINPoint >= 0 Then
             TTHKX = eTHK(SMINPoint)
             DMAXX = eRADIUS(SMINPoint)
+            MyS2 = MyS
             MyS2.tP = TTHKX
             MyS2.D = DMAXX
             MyS2.DES = eBEAM(SMINPoint)
