@@ -68,6 +68,7 @@ Partial Module MOD_SteelBeams
             Ho.AddLine(XO2(12), YO2(12), XO2(0), YO2(0))    'Closing
             g.FillPath(MyBr, Ho)
             g.DrawPath(MyPen, Ho)
+            Ho.Dispose()
         ElseIf S.IsPipe Then
             Dim n As Integer = 0
             Dim X(n), Y(n) As Double
@@ -95,6 +96,7 @@ Partial Module MOD_SteelBeams
             ' leaves a ring. A pipe gets no MyPen outline.
             g.FillEllipse(MyBr, XO2(2), YO2(2), YO2(1), YO2(1))
             g.FillEllipse(MyBr2, XO2(0), YO2(0), XO2(1), XO2(1))
+            Ho.Dispose()
 
         ElseIf S.IsChannel Then
             Dim n As Integer = 8
@@ -196,8 +198,12 @@ Partial Module MOD_SteelBeams
                 g.DrawPath(MyPen, Ho)
 
             End If
+            Ho.Dispose()
 
         End If
+        MyPen.Dispose()
+        MyBr.Dispose()
+        MyBr2.Dispose()
 
     End Sub
 
@@ -554,7 +560,7 @@ Partial Module MOD_SteelBeams
                     NumOfTabs = 0
                     NumOfEntries += 1
                     If FoundPipeB Then
-                        MyBM.Cw = CDbl(BitOfText)
+                        If BitOfText <> "" Then MyBM.Cw = CDbl(BitOfText) Else MyBM.Cw = 0
                         Exit For
                     End If
                     BitOfText = ""
@@ -565,8 +571,9 @@ Partial Module MOD_SteelBeams
 
         Catch ex As Exception
             ' numoflines is set to 1 only once parsing begins, so the message appears only for
-            ' failures before that, such as a missing file. Later errors are swallowed, and MyBM
-            ' keeps whatever was read.
+            ' failures before that, such as a missing file. Later errors show nothing, and the
+            ' result is False.
+            FoundPipeB = False
             If numoflines = 0 Then
                 If Not ReadMetricDB Then
                     MsgBox("Steel Database file Databasev3_MOD.txt not found.")
