@@ -183,7 +183,7 @@ Partial Module MOD_SteelBeams
                     NtabAct = 0
                     ntabTEST = ntabTEST + 1
                     If GetSteelBeamFromDataBaseNew = True Then
-                        MyBM.Cw = CDbl(MyTxt)
+                        If MyTxt <> "" Then MyBM.Cw = CDbl(MyTxt) Else MyBM.Cw = 0
                         GoTo FINE
                     Else
                         MyTxt = "" : LastLetter = ""
@@ -193,8 +193,9 @@ Partial Module MOD_SteelBeams
 FINE:       'ALTRIMENTI arriva alla fine del file database
         Catch ex As Exception
             ' aI becomes 1 only when scanning starts, so the message appears only for failures
-            ' while opening or reading the file. Later errors show nothing, and the result keeps
-            ' what was found so far.
+            ' while opening or reading the file. Later errors show nothing, and the result is
+            ' False.
+            GetSteelBeamFromDataBaseNew = False
             If aI = 0 Then
                 If ReadMetricDB = False Then
                     MsgBox("Steel Database file Databasev3_MOD.txt not found.")
