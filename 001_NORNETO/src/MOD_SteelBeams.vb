@@ -619,6 +619,7 @@ Partial Module MOD_SteelBeams
                                         BM_D = Nothing
                                         BM_Sxx = Nothing
                                         BM_INCLUDE = Nothing
+                                        CAI = -1
                                     Else
 
                                         CAI = CAI - 1
@@ -962,7 +963,7 @@ SKIPUNITCONV2:
 
                 Dim CHECKTHIS As Double
 
-                CHECKTHIS = (1 - TEMPE / (0.6 * MyS.Fy * MyS.A)) * MyB.Fbx * MyS.Sxx / 12
+                CHECKTHIS = (1 - TEMPE / (0.6 * MyS.Fy)) * MyB.Fbx * MyS.Sxx / 12
 
                 ' When P / Pa is above 0.15, the smaller of the amplified and the unamplified
                 ' limit governs.
