@@ -329,7 +329,7 @@ Module MOD_SteelCodes
                 MyCODE = "BS"
                 UseSteelWorld = 1
             Case 9
-                MyCODE = "EC3"
+                MyCODE = "EC3-92"
                 UseSteelWorld = 1
             Case 10
                 MyCODE = "CM66"
