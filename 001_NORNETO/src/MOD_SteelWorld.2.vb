@@ -208,6 +208,7 @@ Partial Module MOD_SteelWorld
                 Try
                     ' Length factors are unbraced length over free length, to 3 places: Lfree = 10
                     ' and LuV = 7 give KX = 0.7.
+                    If SP.Lfree = 0 Then Throw New DivideByZeroException()
                     KX(j) = Math.Round(ULx / SP.Lfree, 3)
                     KY(j) = Math.Round(ULy / SP.Lfree, 3)
                     KlGross(j) = Math.Round(kR / SP.Lfree, 3)
@@ -357,6 +358,7 @@ Again:
             'Going to the next line as long as the first one will be moved in place
             For i = 0 To 14
                 PAGEIDX = S.IndexOf(vbCrLf, IDX1)
+                If PAGEIDX < 0 Then GoTo Paylast
                 IDX1 = PAGEIDX + 2
             Next i
 
