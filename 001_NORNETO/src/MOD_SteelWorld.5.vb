@@ -213,7 +213,7 @@ Partial Module MOD_SteelWorld
 					BeamChecks(f).Cb = MyB.Cb
 					BeamChecks(f).CmX = MyB.CmX
 					BeamChecks(f).CmY = MyB.CmY
-					If MyB.IncludeWeight = True Then DL_Moments(BeamChecks(f), MyS.W * MyI.ConvWLtoF * FS_DL, MyLoad(f).MxDL, MyLoad(f).MyDL)
+					If MyB.IncludeWeight = True Then DL_Moments(BeamChecks(f), SteelPipes(f).W * MyI.ConvWLtoF * FS_DL, MyLoad(f).MxDL, MyLoad(f).MyDL)
 					Try
 						SteelPipes(f).DES = CStr(f + 1)
 						SteelPipes(f).Name = CStr(f + 1)
@@ -480,6 +480,8 @@ Partial Module MOD_SteelWorld
 						End If
 					Next
 				Else
+					D2 = MyS.D - Dminus
+					d1 = MyS.D + Dplus
 					For j = 0 To UB
 						If Myd(j) >= D2 And Myd(j) <= d1 And (SteelMember(j).IsChannel = MyS.IsChannel) Then
 							If BeamChecks(j).StressCheck <= 1.0# And BeamChecks(j).StressCheck > 0.0# Then
