@@ -620,7 +620,7 @@ L1:
             j = MyBM.GetUpperBound(0)
             For i = 0 To j
                 Mpass = True
-                If MyCH(i).StressCheck > 1 Then
+                If MyCH(i).StressCheck > 1 Or MyCH(i).StressCheck <= 0 Then
                     Mpass = False
                     GoTo L0
                 End If
