@@ -180,7 +180,10 @@ Module MOD_Tiebacks
             xx = (x3 + x2) / 2 - st.Length * 5
             yy = (y3 + y2) / 2 - 6
             g.DrawString(st, myfont, txtbrush, xx, yy)
+            myfont.Dispose()
         End If
+        Sezpen.Dispose()
+        txtbrush.Dispose()
 
 
     End Sub
@@ -306,6 +309,7 @@ Module MOD_Tiebacks
         Next
 
         'write Table title
+        myfont.Dispose()
         myfont = New Font("Times New Roman", 12, FontStyle.Underline) 'actually a substitution of sloping letters
         mystring = "Table: Tieback Data"
         ev.Graphics.DrawString(mystring, myfont, mysolidbrush, x, y)
@@ -326,12 +330,14 @@ Module MOD_Tiebacks
             ev.Graphics.DrawRectangle(mypen, x1, y1, w1, w2)
 
             'first write the name of table
+            myfont.Dispose()
             myfont = New Font("Times New Roman", 8, FontStyle.Italic) 'actually a substitution of sloping letters
             ' Text is centred approximately, at 2.5 pixels per character for headers and 3 for
             ' values.
             ii = x1 + w1 / 2 - ncell(ir, 0).Length * 2.5
             ev.Graphics.DrawString(ncell(ir, 0), myfont, mysolidbrush, ii, y + 10)
 
+            myfont.Dispose()
             myfont = New Font("Times New Roman", 8, FontStyle.Regular)
             'second write the unit of table
             ii = x1 + w1 / 2 - ncell(ir, 1).Length * 2.5
@@ -344,6 +350,9 @@ Module MOD_Tiebacks
                 ev.Graphics.DrawString(ncell(ir, nr), myfont, mysolidbrush, ii, y3 + 5)
             Next
         Next
+        myfont.Dispose()
+        mypen.Dispose()
+        mysolidbrush.Dispose()
         Return w2 + 20 * (numcol)
 
     End Function
@@ -416,13 +425,13 @@ Module MOD_Tiebacks
         End If
 
         Try
-            If SPS(RED_SP(nSP)).WallIndex >= 0 And SPS(RED_SP(nSP)).WallIndexEnd < 0 Then
+            If SPS(nSP).WallIndex >= 0 And SPS(nSP).WallIndexEnd < 0 Then
                 'IF THE NEW SUPPORT SCTION IS OK THEN CALCULATE GEOTECHICAL CAPACITY
                 If Math.Abs(MaxF0) > 0 Then
-                    If SPS(RED_SP(nSP)).WallIndex = 0 Then
+                    If SPS(nSP).WallIndex = 0 Then
                         Tieback_GEO_Redesign(SPS(nSP), nSP, TB(SPS(nSP).Index), ST, GWT, MyB, MyW, MyI, True, MySoils, tempUserCode, DS, UseCustomLineMode)
                     End If
-                    If SPS(RED_SP(nSP)).WallIndex = 1 Then
+                    If SPS(nSP).WallIndex = 1 Then
                         Tieback_GEO_Redesign(SPS(nSP), nSP, TB(SPS(nSP).Index), DS.StagesR, GWT, MyB, DS.MyWall(1), MyI, True, MySoils, tempUserCode, DS, UseCustomLineMode)
                     End If
                     'Traspongo categoria capacità delle travi ai puntoni
@@ -437,8 +446,12 @@ Module MOD_Tiebacks
 
                 End If
             Else  'Support is on the right wall. Copy Active forces and pressurest from left to right
-                SPS(RED_SP(nSP)).PallGEO(nst) = TB(SPS(nSP).Index).Fall
-                SPS(RED_SP(nSP)).PultGEO(nst) = TB(SPS(nSP).Index).Fmax
+                For nst = 0 To NumST
+                    SPS(nSP).PallSTR(nst) = TB(SPS(nSP).Index).Fall
+                    SPS(nSP).PultSTR(nst) = TB(SPS(nSP).Index).Fmax
+                    SPS(nSP).PallGEO(nst) = TB(SPS(nSP).Index).Fall
+                    SPS(nSP).PultGEO(nst) = TB(SPS(nSP).Index).Fmax
+                Next
             End If
 
 
@@ -1038,7 +1051,7 @@ Module MOD_Tiebacks
         End Try
         If Math.Abs(MaxSTR) > 0 Then   'IF NECESSARY, CALL THE SUBROUTINE FORE TO RE-DIMENSION THE SUPPORT
             nST_Para = DS(USED_DS).Supports(ST_max).WallIndex
-            If DS(nDS).Stages(0).UseMultipleCodes = True Then
+            If DS(USED_DS).Stages(0).UseMultipleCodes = True Then
                 For nst3 = 0 To DS(USED_DS).Stages(0).Mult_Codes.GetUpperBound(0)
                     If DS(USED_DS).Stages(0).Mult_Codes(nst3) = True Then
                         nCode = nst3
@@ -1050,8 +1063,8 @@ Module MOD_Tiebacks
             ' nCode stays 0 when no code flag is set.
             Return_TempUserCode(USED_ST, DS(USED_DS), nCode, TempUserCode1)
 
-            If DS(USED_DS).Supports(ST_max).WallIndex = 0 Then Tieback_GEO_Redesign(DS(USED_DS).Supports(ST_max), USED_ST, TB(DS(USED_DS).Supports(ST_max).Index), DS(USED_DS).Stages, DS(USED_DS).Water(0), MyB, DS(USED_DS).MyWall(nST_Para), MyI, True, MySoils, TempUserCode1, DS(USED_DS), DS(USED_DS).UseCustomLineMode)
-            If DS(USED_DS).Supports(ST_max).WallIndex = 1 Then Tieback_GEO_Redesign(DS(USED_DS).Supports(ST_max), USED_ST, TB(DS(USED_DS).Supports(ST_max).Index), DS(USED_DS).StagesR, DS(USED_DS).Water(1), MyB, DS(USED_DS).MyWall(nST_Para), MyI, True, MySoils, TempUserCode1, DS(USED_DS), DS(USED_DS).UseCustomLineMode)
+            If DS(USED_DS).Supports(ST_max).WallIndex = 0 Then Tieback_GEO_Redesign(DS(USED_DS).Supports(ST_max), ST_max, TB(DS(USED_DS).Supports(ST_max).Index), DS(USED_DS).Stages, DS(USED_DS).Water(0), MyB, DS(USED_DS).MyWall(nST_Para), MyI, True, MySoils, TempUserCode1, DS(USED_DS), DS(USED_DS).UseCustomLineMode)
+            If DS(USED_DS).Supports(ST_max).WallIndex = 1 Then Tieback_GEO_Redesign(DS(USED_DS).Supports(ST_max), ST_max, TB(DS(USED_DS).Supports(ST_max).Index), DS(USED_DS).StagesR, DS(USED_DS).Water(1), MyB, DS(USED_DS).MyWall(nST_Para), MyI, True, MySoils, TempUserCode1, DS(USED_DS), DS(USED_DS).UseCustomLineMode)
 
             ' The new length is rounded to 3 decimals before it is copied.
             Dim FF As Double = Math.Round(DS(USED_DS).Supports(ST_max).Lfix, 3)
