@@ -24,8 +24,8 @@ Module MOD_WaleBeams
         e = e & "* Walebeam " & MyW.Name & vbCrLf
         Try
             a = MyW.IsActive.GetUpperBound(0)
-            If a < 0 Then
-                ' A beam with no stages takes the catch path and is written as -1.
+            If a < 0 OrElse MyW.Mxx Is Nothing OrElse MyW.Mxx.GetUpperBound(0) < a Then
+                ' A beam with no stages or no results takes the catch path and is written as -1.
                 Throw New Exception
             End If
             ' Writes the stage upper bound, not the count: three stages write 2.
@@ -500,6 +500,7 @@ Module MOD_WaleBeams
                         DS.Supports(iSUP).WaleBeamIndexEnd = a
                     Else
                         DS.WaleBeams(a).Wallindex = DS.Supports(iSUP).WallIndex
+                        DS.Supports(iSUP).WaleBeamIndex = a
                     End If
                     If DS.WaleBeams(a).Wallindex = 0 Then
                         DS.WaleBeams(a).x = DS.MyWall(DS.WaleBeams(a).Wallindex).X
@@ -1162,10 +1163,10 @@ L0:
             ReDim FS_DL(a)
             ReDim FS_DL_Found(a)
             For sp = 0 To SCMAX
-                WB(sp).ResetResults(a, True)
+                WB(sp).ResetResults(a)
             Next
-            ' One Try covers all stages. An error in any stage stops the remaining stages, and
-            ' those stages keep the results they had before.
+            ' An error while solving one beam in one stage is logged, and the remaining beams and
+            ' stages are still solved.
             Try
                 For ST = 0 To a
                     Return_TempUserCode(ST, DS, SoilCodeIndex1, tempUserCode)
@@ -1187,7 +1188,11 @@ L0:
                         ' flags are overwritten here.
                         WB(sp).IsActive(ST) = DS.Supports(WB(sp).Supportindex).IsActive(ST)
                         If WB(sp).IsActive(ST) = True Then
-                            WB(sp).SolveWaleBeam(ST, DS, WLS, tempUserCode)
+                            Try
+                                WB(sp).SolveWaleBeam(ST, DS, WLS, tempUserCode)
+                            Catch ex As Exception
+                                MyScratch.WriteMSG("            " & WB(sp).Name & ", stage " & ST & ": " & ex.Message)
+                            End Try
                         End If
 
                     Next
@@ -1309,8 +1314,8 @@ L0:
                 W_X = Part1 * Abs(Cos(AA1))
                 W_Y = Part1 * Abs(Sin(AA1))
                 MyScratch.WriteMSG("            Uniform Load Magnitude: w= " & Part1)
-                MyScratch.WriteMSG("            Horizontal Uniform Load Magnitude: Wx= w * cos(B-A)= " & PL_X)
-                MyScratch.WriteMSG("            Horizontal Uniform Load Magnitude: Wy= w * sin(B-A)= " & PL_Y)
+                MyScratch.WriteMSG("            Horizontal Uniform Load Magnitude: Wx= w * cos(B-A)= " & W_X)
+                MyScratch.WriteMSG("            Horizontal Uniform Load Magnitude: Wy= w * sin(B-A)= " & W_Y)
             End If
             MyScratch.WriteMSG("            Safety Factors for Live and Dead Loads: FS_LL= " & FS_LL & " , FS_DL= " & FS_DL)
             ' The strong-axis span is the wall spacing for a point load and the support spacing
@@ -1577,7 +1582,7 @@ L0:
             If temp1 = 0 Then
                 PL_AXIAL = 0.0#
             ElseIf temp1 = 1 Then
-                PL_AXIAL = DS.Supports(Me.Index).Fx(MyN) * Me.Npercent / 100
+                PL_AXIAL = DS.Supports(Me.Supportindex).Fx(MyN) * Me.Npercent / 100
             ElseIf temp1 = 2 Then
                 PL_AXIAL = Me.Nuser
             End If
@@ -1667,6 +1672,7 @@ L0:
 
             ReDim SC(R)
             Dim tempResult As String
+            Dim FSJ As Double
 
             '=====================================================
             For J = 0 To Lsu
@@ -1677,18 +1683,18 @@ L0:
                 SC(T) = "SPAN" & J
                 nsteel(T) = WS.SteelMatIndex
                 indexMATA(T) = T
+                FSJ = FS_DL(J)
                 If MyC.IsService = True Then
-                    ' Arrays are references, so this 1 is written into the caller's factor array.
-                    ' Later beams in SolveWaleBeams also use that array. MyFS already holds the
-                    ' original value.
-                    If MyC.UsesSteelWorld = False Then FS_DL(J) = 1
+                    ' The factor of 1 is kept in FSJ, so the caller's factor array, which later
+                    ' beams in SolveWaleBeams also use, keeps the original value.
+                    If MyC.UsesSteelWorld = False Then FSJ = 1
                 End If
                 'LOADS
-                bll(T).Mx = FS_DL(J) * Mxx(J) / Lst
-                bll(T).My = FS_DL(J) * Myy(J) / Lst
-                bll(T).P = FS_DL(J) * P(J) / Lst
-                bll(T).Vx = FS_DL(J) * Vxx(J) / Lst
-                bll(T).Vy = FS_DL(J) * Vyy(J) / Lst
+                bll(T).Mx = FSJ * Mxx(J) / Lst
+                bll(T).My = FSJ * Myy(J) / Lst
+                bll(T).P = FSJ * P(J) / Lst
+                bll(T).Vx = FSJ * Vxx(J) / Lst
+                bll(T).Vy = FSJ * Vyy(J) / Lst
                 ck(T).Ltotal = Ltotal
                 ck(T).Ly = LunbracedY 'to avoid torsional effects
                 ck(T).Lx = Lx
@@ -1705,8 +1711,8 @@ L0:
                 ck(T).CmX = 1
                 ck(T).CmY = 1
                 aa(T).DES = "W" & T
-                aa(T).Name = aa(J).DES
-                aa(T).Section = aa(J).Name
+                aa(T).Name = aa(T).DES
+                aa(T).Section = aa(T).Name
 
                 'for the support
 
@@ -1717,11 +1723,11 @@ L0:
                 nsteel(T) = WS.SteelMatIndex
                 indexMATA(T) = T
                 SC(T) = "SUP" & J
-                bll(T).Mx = FS_DL(J) * MxLLsup(J) / Lst
-                bll(T).My = FS_DL(J) * MyLLsup(J) / Lst
-                bll(T).P = FS_DL(J) * P(J) / Lst
-                bll(T).Vx = FS_DL(J) * Vxx(J) / Lst
-                bll(T).Vy = FS_DL(J) * Vyy(J) / Lst
+                bll(T).Mx = FSJ * MxLLsup(J) / Lst
+                bll(T).My = FSJ * MyLLsup(J) / Lst
+                bll(T).P = FSJ * P(J) / Lst
+                bll(T).Vx = FSJ * Vxx(J) / Lst
+                bll(T).Vy = FSJ * Vyy(J) / Lst
                 ' The support check uses fixed lengths of 0.5 instead of the beam's spans.
                 ck(T).Ltotal = 0.5
                 ck(T).Ly = 0.5 'to avoid torsional effects
@@ -1739,8 +1745,8 @@ L0:
                 ck(T).CmX = 1
                 ck(T).CmY = 1
                 aa(T).DES = "W" & T
-                aa(T).Name = aa(J).DES
-                aa(T).Section = aa(J).Name
+                aa(T).Name = aa(T).DES
+                aa(T).Section = aa(T).Name
 
             Next
             'ANALYSIS--------------
@@ -1907,13 +1913,13 @@ L0:
                     End If
                     StressCheck(J) = ck(tr2).StressCheck
                     StressCheckV(J) = Max(ck(T).StressCheckVX, ck(T2).StressCheckVX)
-                    PULT(J) = ck(tr2).Pcap / FS_DL(J)
-                    MxULT(J) = ck(tr2).McapXbot / FS_DL(J)
+                    PULT(J) = ck(tr2).Pcap
+                    MxULT(J) = ck(tr2).McapXbot
                     MyULT(J) = ck(tr2).McapYbot / FS_DL(J)
                     stt1 = 100.0
                     stt2 = 100.0
                     If MxULT(J) <> 0 Then stt1 = Abs((Mxx(J)) / (MxULT(J)))
-                    If MxULT(J) <> 0 Then stt2 = (Myy(J)) / (MxULT(J))
+                    If MyULT(J) <> 0 Then stt2 = Abs((Myy(J)) / (MyULT(J)))
                     StressCheckM(J) = Max(stt1, stt2)
                     ' The stage ratio is the larger of the section check and the moment ratio.
                     StressCheck(J) = Max(StressCheck(J), StressCheckM(J))
@@ -2376,7 +2382,7 @@ label_1:
 
             Me.z = DS.Supports(ck).Z + EE2 * Sin(BB)
 
-            Me.tempXface = Me.x + EE * Cos(Me.Angle) / Abs(Cos(Me.Angle)) / 2
+            Me.tempXface = Me.x + EE * Cos(BB) / Abs(Cos(BB)) / 2
             Try
                 ' Records the beam on the support end whose wall it bears on. A wall matching
                 ' neither end leaves the support unchanged.
@@ -2768,7 +2774,7 @@ L0:
                     If IsActive(a) = True Then
                         StressCheckMmax = Max(StressCheckMmax, StressCheckM(a))
                         StressCheckmax = Max(StressCheckmax, StressCheck(a))
-                        StressCheckmax = Max(StressCheckMmax, StressCheck(a))
+                        StressCheckmax = Max(StressCheckmax, StressCheckMmax)
                         StressCheckVmax = Max(StressCheckVmax, StressCheckV(a))
 
                         empCheck = Max(StressCheck(a), StressCheckM(a))
