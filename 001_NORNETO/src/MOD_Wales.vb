@@ -175,9 +175,6 @@ Module MOD_Wales
         P.Beta = CType(s, Double)
         n = n + s.Length + 1
 
-        ' A stored Beta of exactly 90 is loaded as 0.
-        If P.Beta = 90.0# Then P.Beta = 0.0#
-
         I = sLine.IndexOf(DIVS, n)
         s = sLine.Substring(n, I - n)
         P.Cclear = CType(s, Double)
