@@ -178,7 +178,7 @@ Partial Module MOD_WallElements
             For i = 0 To WEL.GetUpperBound(0)
                 If Not WEL(i).WallIndex = Windex Then Continue For
                 If Not WEL(i).IsActive(MyN) Then Continue For
-                WallElementBottomCurrentStage = Math.Min(WallElementBottomCurrentStage, WEL(i).Top)
+                WallElementBottomCurrentStage = Math.Min(WallElementBottomCurrentStage, WEL(i).Bottom)
                 TopElFound = True
             Next
             If Not TopElFound Then WallElementBottomCurrentStage = MyW.Top - MyW.L
@@ -409,7 +409,7 @@ Partial Module MOD_WallElements
 
                     Try  'envelope stresses
                         MyW.PmaxST(i) = Math.Max(MyW.P(m, i), MyW.PmaxST(i))
-                        MyW.PminST(i) = Math.Max(MyW.P(m, i), MyW.PminST(i))
+                        MyW.PminST(i) = Math.Min(MyW.P(m, i), MyW.PminST(i))
                         If MyW.ServiceStressesExistB(i) Then
                             MyW.FICmaxST(i) = Math.Max(MyW.FICmaxST(i), MyW.FIC(m, i))
                             MyW.FISmaxST(i) = Math.Max(MyW.FISmaxST(i), MyW.FIS(m, i))
@@ -422,7 +422,7 @@ Partial Module MOD_WallElements
 CopyStageEnvelopes:
                 'copy data from stage envelopes to overall envelopes
                 MyW.Pmax = Math.Max(MyW.Pmax, MyW.PmaxST(i))
-                MyW.Pmin = Math.Max(MyW.Pmin, MyW.PminST(i))
+                MyW.Pmin = Math.Min(MyW.Pmin, MyW.PminST(i))
                 If MyW.ServiceStressesExistB(i) Then
                     MyW.FICmaxENV = Math.Max(MyW.FICmaxST(i), MyW.FICmaxENV)
                     MyW.FISmaxENV = Math.Max(MyW.FISmaxST(i), MyW.FISmaxENV)
@@ -547,7 +547,7 @@ CopyStageEnvelopes:
                     End If
                     If Double.IsNaN(VJCrit) Then
                         VJCrit = 0
-                        MyW.VI(j, i) = 0
+                        MyW.VJ(j, i) = 0
                     End If
 
                     VuLCrit = (MyW.VultL(j, i))
@@ -611,9 +611,9 @@ CopyStageEnvelopes:
             End If
 
             ' These fall back to the capacities of the last element and stage checked when that
-            ' last check had no demand on the side.
-            If VdiffJ = 0.0# Then VCritFSJ = VuRCrit
-            If VdiffI = 0.0# Then VCritFSI = VuLCrit
+            ' side never had demand.
+            If SR_aux_V = 0.0# Then VCritFSJ = VuRCrit
+            If BummerV = 0.0# Then VCritFSI = VuLCrit
 
             MyW.VcapCritL = VCritFSI
             MyW.VcapCritR = VCritFSJ
