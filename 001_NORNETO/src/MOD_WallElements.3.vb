@@ -104,6 +104,7 @@ Partial Module MOD_WallElements
             ' An inactive element gets only a dark gray dashed outline, with no fill and no
             ' reinforcement.
             If Not IsActive(MyN) Then
+                coul.Dispose()
                 coul = New Pen(Color.DarkGray, 1)
                 coul.DashStyle = Drawing2D.DashStyle.Dash
             End If
@@ -432,9 +433,9 @@ nextsheet:
                                     Next
 
                                 Else 'spiral
-                                    If MyWW(iD).Diaphragm(ic).Sv <= 0 Then Exit For 'no transv reinf.
+                                    If MyWW(iD).Diaphragm(ic).Sv <= 0 Then GoTo NextDiaphragmRT 'no transv reinf.
                                     db = MyWW(iD).Diaphragm(ic).Rv.D * sy / Ratio
-                                    If db < 0.5 Then Exit For
+                                    If db < 0.5 Then GoTo NextDiaphragmRT
                                     xs = X + Pileoffset + (MyWW(iD).Diaphragm(ic).Ctop(0) - MyWW(iD).Diaphragm(ic).RTop(0).D) / Ratio
                                     xe = X + Pileoffset + MyWW(iD).W - (MyWW(iD).Diaphragm(ic).Cbot(0) - MyWW(iD).Diaphragm(ic).RBot(0).D) / Ratio
                                     xg0 = Xo + (xs - MyG.Xmin) * sx
@@ -608,6 +609,9 @@ nextelement:
                 End If
             End If
 
+            coul.Dispose()
+            bb.Dispose()
+            bb2.Dispose()
 
         End Sub
 
