@@ -109,7 +109,7 @@ Partial Module MOD_WallElements
                     For Ind = 1 To UBound(Me.MI, 1)
                         yA = CInt(Yo + (MyG.Ymax - Me.EL(Ind)) * ScaleY)
                         ' The band is at least 3 pixels high so that short segments stay visible.
-                        Hei0 = Math.Max(yC - yA, 3)
+                        Hei0 = Math.Max(Math.Abs(yC - yA), 3)
 
                         Try
                             ' A non-positive moment is compared with the right capacity and a
@@ -128,7 +128,7 @@ Partial Module MOD_WallElements
                         Catch ex As Exception
                             SBlue.Color = Color.Red
                         End Try
-                        g.FillRectangle(SBlue, x, yC, span, Hei0)
+                        g.FillRectangle(SBlue, x, Math.Min(yA, yC), span, Hei0)
                         ' The next band starts where this one ended, so bands run node to node
                         ' from EL(0).
                         yC = yA
@@ -170,6 +170,7 @@ Partial Module MOD_WallElements
 
                 ' When capacity is hidden, the jump to 1998 also skips the min/max labels, because
                 ' they label capacity values.
+                PLine.Dispose()
                 If Show_CapacityM = False Then GoTo 1998
                 'search maxima and minima for legend
                 If Show_MinMax Then
@@ -258,6 +259,10 @@ Partial Module MOD_WallElements
 
 
 1998:
+            PEN1.Dispose()
+            SBlack.Dispose()
+            SRed.Dispose()
+            SBlue.Dispose()
         End Sub
 
         ''' <summary>
@@ -393,6 +398,13 @@ Partial Module MOD_WallElements
             Catch ex As Exception
 
             End Try
+            PathN.Dispose()
+            PathP.Dispose()
+            PEN1.Dispose()
+            PEN3.Dispose()
+            SBLutespP.Dispose()
+            SBLutespN.Dispose()
+            SRed.Dispose()
 
 
         End Function
