@@ -71,6 +71,9 @@ Partial Module MOD_WallElements
             ' This restore must stay outside the Try. Otherwise an exception would leave line mode
             ' off for every later shear-envelope diagram.
             ModMain.DrawResultsSettings(DIAGRAMtypes.Shear_ENV).UseLine = fillArea
+            PenElement.Dispose()
+            BrushText.Dispose()
+            BrushArea.Dispose()
 
         End Sub
 
@@ -224,8 +227,13 @@ Partial Module MOD_WallElements
                     yr = Yo + (MyG.Ymax - hc) * SL - 5
                     g.DrawString(Math.Round(PminDeep, 3), MyFont, BrushText, (y2 + 5), yr)
                 End If
+                path.Dispose()
 
             End If
+            PenElement.Dispose()
+            BrushText.Dispose()
+            BrushArea.Dispose()
+            MyBrush.Dispose()
 
 
         End Sub
@@ -303,8 +311,13 @@ Partial Module MOD_WallElements
                     yr = Yo + (MyG.Ymax - PminDeep) * SL - 5
                     g.DrawString(Math.Round(Pmin, 3), MyFont, BrushText, (y2 + 5), yr)
                 End If
+                path.Dispose()
 
             End If
+            PenElement.Dispose()
+            BrushText.Dispose()
+            BrushArea.Dispose()
+            MyBrush.Dispose()
 
 
         End Sub
@@ -382,8 +395,13 @@ Partial Module MOD_WallElements
                     yr = Yo + (MyG.Ymax - PminDeep) * SL - 5
                     g.DrawString(Math.Round(Pmin, 3), MyFont, BrushText, (y2 + 5), yr)
                 End If
+                path.Dispose()
 
             End If
+            PenElement.Dispose()
+            BrushText.Dispose()
+            BrushArea.Dispose()
+            MyBrush.Dispose()
 
 
         End Sub
