@@ -377,6 +377,7 @@ Partial Module MOD_WallElements
                         WY(i) = P(i, iST)
                     Next
 
+                    WpropIndex = WallProperty(iST)
                     Call CopyWall(WallSections(WpropIndex), TempWall, 0, False, False, False, False, False, DS, False, 0, False, False, False, 0, False)
                     ''-----------------------------------------------------------------------------------------------------------------
                     PassWallMat(TempWall, Steel, Concrete, RebarSteel)
@@ -405,11 +406,12 @@ Partial Module MOD_WallElements
                         FS_temp = UserCode_Temp.S(0).F_Wall
                     End If
 
-                    TempWall.iExc(iST) = Find_iExc(TempWall, DS.Stages(iST))
+                    TempWall.iExc(iST) = Find_iExc(TempWall, DS.StagesR(iST))
                     For i = 0 To NWPTS
                         WY(i) = P(i, iST)
                     Next
 
+                    WpropIndex = WallProperty(iST)
                     Call CopyWall(WallSections(WpropIndex), TempWall, 0, False, False, False, False, False, DS, False, 0, False, False, False, 1, False)
                     ''-----------------------------------------------------------------------------------------------------------------
                     PassWallMat(TempWall, Steel, Concrete, RebarSteel)
