@@ -406,6 +406,7 @@ Partial Module MOD_WallElements
                 CV = CV + 1
             Next JJ
             '
+            MyBrush1.Dispose()
         End Sub
         'Care must be used when using this function - where the wall index may be changed
         Public Sub ReturnWallElementArraysWithShearR(ByRef WEL() As MOD_WallElements.WallElement, ByRef Windex As Integer, ByRef iWEL() As Integer)
@@ -465,11 +466,12 @@ Partial Module MOD_WallElements
             ' Iag starts at -1, so the first stage that passes spacing brings it to 0 and still
             ' writes the spacing details. From the second passing stage on, they are skipped.
             Iag = -1
-            Iac = 0
+            Iac = -1
 
             '
             For iBS = 0 To MyW.IsActive.GetUpperBound(0)
                 ' for each stage
+                If iBS > 0 Then iX = iX + 1
                 For iC = 0 To 10
                     ' Columns 0 to 10 are everything a stage writes: label 0, status 1, spacing
                     ' 2-5, area 6-8 and size 9-10. S needs at least 11 columns.
