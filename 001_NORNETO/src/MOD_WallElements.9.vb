@@ -463,20 +463,20 @@ Partial Module MOD_WallElements
                     Try
                         If OptionAdjustMoments Then
                             For j = i1 To i1 + i15
-                                ' Element results are indexed by wall node number. They start at
-                                ' the wall node at the element top and span as many nodes as the
-                                ' element has elevations.
-                                WEL(iw).MI(j, MyN) = MyW.M(j, MyN) * MultM(j, iw)
+                                ' Element results are indexed by element node number j - i1. The
+                                ' wall nodes start at the wall node at the element top and span as
+                                ' many nodes as the element has elevations.
+                                WEL(iw).MI(j - i1, MyN) = MyW.M(j, MyN) * MultM(j, iw)
                                 ' The element moment is one value per node, so both ends get the
                                 ' same share of the wall moment M.
-                                WEL(iw).MJ(j, MyN) = WEL(iw).MI(j, MyN)
-                                WEL(iw).VI(j, MyN) = MyW.VI(j, MyN) * MultM(j, iw)
-                                WEL(iw).VJ(j, MyN) = MyW.VJ(j, MyN) * MultM(j, iw)
+                                WEL(iw).MJ(j - i1, MyN) = WEL(iw).MI(j - i1, MyN)
+                                WEL(iw).VI(j - i1, MyN) = MyW.VI(j, MyN) * MultM(j, iw)
+                                WEL(iw).VJ(j - i1, MyN) = MyW.VJ(j, MyN) * MultM(j, iw)
                             Next
                         End If
                         If OptionAdjustAxial Then
                             For j = i1 To i1 + i15
-                                WEL(iw).P(j, MyN) = MyW.P(j, MyN) * MultP(j, iw)
+                                WEL(iw).P(j - i1, MyN) = MyW.P(j, MyN) * MultP(j, iw)
                             Next
                         End If
                     Catch ex As Exception
