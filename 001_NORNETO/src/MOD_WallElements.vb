@@ -524,6 +524,7 @@ Partial Module MOD_WallElements
         Next iST
         If Si < 0 Then
             'There is an error!
+            Exit Sub
         End If
         For i = 0 To W.GetUpperBound(0)
 
