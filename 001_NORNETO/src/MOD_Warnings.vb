@@ -1082,7 +1082,7 @@ Module MOD_Warnings
 				If DS.Stages(0).UseConventional Then
 					Warnings_ClassicalAssumptions(k, DS.Stages(k), DS.MyWarnings, STW, DS_Index, 0, DS)
 					If DS.UseRightWall Then
-						Warnings_ClassicalAssumptions(k, DS.StagesR(k), DS.MyWarnings, STW, DS_Index, 0, DS)
+						Warnings_ClassicalAssumptions(k, DS.StagesR(k), DS.MyWarnings, STW, DS_Index, 1, DS)
 					End If
 				End If
 			Catch ex As Exception
@@ -1241,7 +1241,7 @@ Module MOD_Warnings
 				End If
 
 				CurrentValue = S.Su
-				nW = 33 'Undrained Shear Strength zero
+				nW = 34 'Undrained Shear Strength zero
 				B = STW(nW).CompareToValue(STW(nW), CurrentValue)
 				If B Then
 					STW(nW).AddFromStandardWarning(W, STW(nW), DS_Index, -1, -1, SoilIndex, StrT, CurrentValue, StrT)
@@ -1399,7 +1399,7 @@ Module MOD_Warnings
 					STW(nW).AddFromStandardWarning(W, STW(nW), DS_Index, -1, -1, SoilIndex, StrT, CStr(S.KpCV), StrT)
 					W(W.GetUpperBound(0)).ValueRec = CStr(Math.Round(RanK_KpT, 3))
 				End If
-				If Not Math.Round(RanK_KaT, 3) = Math.Round(S.KaP, 3) Then
+				If Not Math.Round(RanK_KaT, 3) = Math.Round(S.KaCV, 3) Then
 					nW = 76
 					STW(nW).AddFromStandardWarning(W, STW(nW), DS_Index, -1, -1, SoilIndex, StrT, CStr(S.KaCV), StrT)
 					W(W.GetUpperBound(0)).ValueRec = CStr(Math.Round(RanK_KaT, 3))
@@ -1666,7 +1666,7 @@ EndLoop1:
 								If DS.Supports(nW).WallIndex = 0 Or DS.Supports(nW).WallIndexEnd = 0 Then
 									If DS.Supports(nW).IsActive(i) Then
 										B = True
-										GoTo EndOfLoop
+										Exit For
 									End If
 								End If
 							Next
@@ -1761,7 +1761,7 @@ EndOfLoop:
 			i = 70 'Nd!=Nu
 			B = STW(i).CompareToValue(STW(i), CurrentValue)
 			If B Then
-				STW(i).AddFromStandardWarning(W, STW(i), DS_Index, 1, -1, False, " (1st Wall)", CurrentValue, "(1st Wall)")
+				STW(i).AddFromStandardWarning(W, STW(i), DS_Index, 0, -1, False, " (1st Wall)", CurrentValue, "(1st Wall)")
 			End If
 			If DS.UseRightWall Then
 				CurrentValue = DS.MyWall(1).Nd
@@ -1793,7 +1793,7 @@ EndOfLoop:
 				i = 72 'NdbigMultU
 				B = STW(i).CompareToValue(STW(i), CurrentValue)
 				If B Then
-					STW(i).AddFromStandardWarning(W, STW(i), DS_Index, 1, -1, 0, " (1st Wall)", CurrentValue, " (1st Wall)")
+					STW(i).AddFromStandardWarning(W, STW(i), DS_Index, 0, -1, 0, " (1st Wall)", CurrentValue, " (1st Wall)")
 				End If
 			Else
 				i = 71 'NdSmall
@@ -1906,7 +1906,7 @@ EndLoop:
 					If DS.StagesR(MyS).SETTL_Calc Then
 						If DS.StagesR(MyS).Clough_Factors = False Then
 							nW = 66 'ButNoClouphFactorsForSettelement
-							STW(nW).AddFromStandardWarning(W, STW(nW), DS_Index, False, MyS, MyS, " (Right Wall)", "Clouph Factors for stage settlements not used", " (Right Wall)")
+							STW(nW).AddFromStandardWarning(W, STW(nW), DS_Index, 1, MyS, MyS, " (Right Wall)", "Clouph Factors for stage settlements not used", " (Right Wall)")
 						End If
 						If dEx > 0 Then 'Risc of basal heave
 							dy = dEx * 1.5 / 15
@@ -2282,7 +2282,7 @@ EndLoop1:
 								vP = Math.Abs(MyW.VI(j, i))
 							End If
 
-						ElseIf MyW.VI(j, i) > 0 Then
+						ElseIf MyW.VI(j, i) < 0 Then
 							n = -1
 							If MyW.VultL(j, i) > 0 Then
 								x = Math.Abs(MyW.VI(j, i) / MyW.VultR(j, i))
@@ -2315,7 +2315,7 @@ EndLoop1:
 								vP = Math.Abs(MyW.VJ(j, i))
 							End If
 
-						ElseIf MyW.VJ(j, i) > 0 Then
+						ElseIf MyW.VJ(j, i) < 0 Then
 							n = -1
 							If MyW.VultL(j, i) > 0 Then
 								x = Math.Abs(MyW.VJ(j, i) / MyW.VultR(j, i))
@@ -2632,6 +2632,7 @@ EndLoop1:
 				Else
 					d1 = -2
 				End If
+				d2 = -2
 				If DS.UseRightWall Then
 					If DS.StagesR(j).Calculate_BasalFS And DS.StagesR(j).FS_BasalIsCalculated Then
 						B2 = True
@@ -2805,6 +2806,7 @@ EndLoop1:
 							End If
 
 							If SagP < x Then
+								YmaxP = i
 								SagP = Math.Max(SagP, x)
 								stP = Math.Abs(MyW.MI(j, i))
 							End If
@@ -2850,6 +2852,7 @@ EndLoop1:
 								End If
 
 								If SagN < x Then
+									YmaxN = i
 									SagN = Math.Max(SagN, x)
 									stN = Math.Abs(MyW.MJ(j, i))
 								End If
@@ -2873,7 +2876,7 @@ EndLoop1:
 								vP = Math.Abs(MyW.VI(j, i))
 							End If
 
-						ElseIf MyW.VI(j, i) > 0 Then
+						ElseIf MyW.VI(j, i) < 0 Then
 							n = -1
 							If MyW.VultL(j, i) > 0 Then
 								x = Math.Abs(MyW.VI(j, i) / MyW.VultR(j, i))
@@ -2903,11 +2906,12 @@ EndLoop1:
 							End If
 
 							If tagP < x Then
+								YVmaxP = i
 								tagP = Math.Max(tagP, x)
 								vP = Math.Abs(MyW.VJ(j, i))
 							End If
 
-						ElseIf MyW.VJ(j, i) > 0 Then
+						ElseIf MyW.VJ(j, i) < 0 Then
 							n = -1
 							If MyW.VultL(j, i) > 0 Then
 								x = Math.Abs(MyW.VJ(j, i) / MyW.VultR(j, i))
@@ -2916,6 +2920,7 @@ EndLoop1:
 							End If
 
 							If tagN < x Then
+								YVmaxN = i
 								tagN = Math.Max(tagN, x)
 								vN = Math.Abs(MyW.VJ(j, i))
 							End If
