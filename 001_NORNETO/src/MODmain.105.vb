@@ -669,6 +669,9 @@ Partial Module ModMain
                 End If
             Next j
         End If
+        PathGraph.Dispose()
+        ABrush.Dispose()
+        APen.Dispose()
     End Sub
 
     ''' <summary>
