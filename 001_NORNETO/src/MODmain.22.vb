@@ -99,6 +99,8 @@ Partial Module ModMain
         g.FillEllipse(brushh, X1, Y1, DX, DX)
         g.DrawEllipse(spen, X1, Y1, DX, DX)
 
+        spen.Dispose()
+        brushh.Dispose()
     End Sub
     ''' <summary>
     ''' Draws a spring support: a zigzag turned to the support angle, a centre circle and an
@@ -239,6 +241,7 @@ Partial Module ModMain
             brushh.Color = Color.Black
             If ShowTransparentB Then brushh.Color = Color.FromArgb(TranLevel, CType(brushh.Color.R, Integer), CType(brushh.Color.G, Integer), CType(brushh.Color.B, Integer))
             g.DrawString(ss, fnt, brushh, qX1, qY1)
+            fnt.Dispose()
 
         End If
 
@@ -308,6 +311,8 @@ Partial Module ModMain
         Y2 = Yo + (MySP.Z - MySP.Lfree * Math.Sin(MySP.Angle * Math.PI / 180) - ymin) * cy * sy1
 
         alpha = (MySP.Angle) * Math.PI / 180
+        x = X1
+        Y = Y1
         Dim tmpGraphicsPath2 As New System.Drawing.Drawing2D.GraphicsPath
 
         ' Half strut width in pixels, at least 2. Example: D 60, sx1 5, DD 100 gives 1.5, so lw0 =
@@ -672,7 +677,7 @@ Partial Module ModMain
             For i = 0 To nPoints - 1
                 ' Extra arrows are added only when a segment is wider than dxMin (100 px) on
                 ' screen.
-                qzh = (Xa(i + 1) - Xa(i)) * cx * sx1
+                qzh = Math.Abs((Xa(i + 1) - Xa(i)) * cx * sx1)
                 If qzh > dxMin Then
                     slope = (Za(i + 1) - Za(i)) / (Xa(i + 1) - Xa(i))
                     ' Example: with sx1 = 20 px per unit, dz0 = 2.5 units, so a segment from 0 to
@@ -694,6 +699,8 @@ Partial Module ModMain
 
         End If
 
+        spen.Dispose()
+        brushh.Dispose()
     End Sub
 
 End Module
