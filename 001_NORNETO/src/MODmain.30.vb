@@ -151,6 +151,14 @@ Partial Module ModMain
 
         End Try
 
+        DrawP.Dispose()
+        DrawTraj.Dispose()
+        DrawBrush.Dispose()
+        DrawBrushX.Dispose()
+        DrawBrushFont.Dispose()
+        Myp.Dispose()
+        MyP2.Dispose()
+
     End Function
 
 
@@ -259,6 +267,11 @@ Partial Module ModMain
 
 ' Any error jumps here and the routine ends without drawing the rest.
 LBLERR:
+        If DrawP IsNot Nothing Then DrawP.Dispose()
+        If DrawTraj IsNot Nothing Then DrawTraj.Dispose()
+        If DrawBSq IsNot Nothing Then DrawBSq.Dispose()
+        If DrawBrush IsNot Nothing Then DrawBrush.Dispose()
+        If DrawBrushX IsNot Nothing Then DrawBrushX.Dispose()
 
 
     End Sub
