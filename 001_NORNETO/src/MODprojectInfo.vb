@@ -367,8 +367,10 @@ Module MODprojectInfo
         sb.Width = 1
 
         ' This font replaces the Arial one before anything is drawn, so Arial is never used.
+        hf.Dispose()
         hf = New Font("Times New Roman", 18, FontStyle.Bold)
         ev.Graphics.DrawString(MyI.Company, hf, mybrush, bl, bh)
+        hf.Dispose()
         hf = New Font("Times New Roman", 10, FontStyle.Bold)
         ev.Graphics.DrawString("Page: " & MyPGN, hf, mybrush, 600, bh)
         bh = bh + 14
@@ -391,6 +393,10 @@ Module MODprojectInfo
         ' Save 
         y = CSng(bh)
         bh = bh + 10
+
+        hf.Dispose()
+        sb.Dispose()
+        mybrush.Dispose()
 
         PrintHeader = bh - MyYo
 
