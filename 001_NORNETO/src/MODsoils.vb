@@ -817,7 +817,7 @@ Module MODsoils
 
                 ' The last column shows the soil colour as a filled box inside the cell.
                 If I2 = 16 Then
-                    SBR.Color = Soils(II - 1).Color
+                    SBR.Color = MySL(II - 1).Color
                     ev.Graphics.FillRectangle(SBR, XX + 2, YI + 5, W1 - 5, 15)
                 End If
             Next
@@ -917,7 +917,7 @@ Module MODsoils
                     kAs = (1 - Math.Sin((S2.yAngle + S2.FR) * Math.PI / 180)) / (1 + Math.Sin((S2.yAngle + S2.FR) * Math.PI / 180))
                     KPs = (1 - Math.Sin((S1.yAngle + S1.FR) * Math.PI / 180)) / (1 + Math.Sin((S1.yAngle + S1.FR) * Math.PI / 180))
 
-                    S2.KaCV = S1.KaP * kAs / KPs
+                    S2.KaCV = S1.KaCV * kAs / KPs
 
                     kAs = (1 + Math.Sin(S2.FR * Math.PI / 180)) / (1 - Math.Sin(S2.FR * Math.PI / 180))
                     KPs = (1 + Math.Sin(S1.FR * Math.PI / 180)) / (1 - Math.Sin(S1.FR * Math.PI / 180))
@@ -1041,7 +1041,7 @@ Module MODsoils
                     kAs = (1 - Math.Sin((S2.yAngle + S2.FR) * Math.PI / 180)) / (1 + Math.Sin((S2.yAngle + S2.FR) * Math.PI / 180))
                     KPs = (1 - Math.Sin((S1.yAngle + S1.FR) * Math.PI / 180)) / (1 + Math.Sin((S1.yAngle + S1.FR) * Math.PI / 180))
 
-                    S2.KaCV = S1.KaP * kAs / KPs
+                    S2.KaCV = S1.KaCV * kAs / KPs
 
                     kAs = (1 + Math.Sin(S2.FR * Math.PI / 180)) / (1 - Math.Sin(S2.FR * Math.PI / 180))
                     KPs = (1 + Math.Sin(S1.FR * Math.PI / 180)) / (1 - Math.Sin(S1.FR * Math.PI / 180))
@@ -1168,7 +1168,7 @@ Module MODsoils
         End If
         If MyVER >= 7.05 Then e &= S.MinSh & vbCrLf
 
-        If MyVER > 7.07 Then
+        If MyVER >= 7.07 Then
             e &= S.Use_Percentages & vbCrLf
             e &= S.STD_c & DIVS & S.STD_E & DIVS & S.STD_Fr & DIVS & S.STD_K & DIVS & S.STD_mE & DIVS & S.STD_Rur & DIVS & S.STD_Su & vbCrLf
             e &= S.VAR_C & DIVS & S.VAR_E & DIVS & S.VAR_FR & DIVS & S.VAR_K & DIVS & S.VAR_mE & DIVS & S.VAR_Rur & DIVS & S.VAR_Su & vbCrLf
@@ -1515,7 +1515,7 @@ Module MODsoils
             S.LIMmD_mE = -5
             S.LIMmD_Rur = -5
             S.LIMmD_Su = -5
-            S.LIMmU_c = -5
+            S.LIMmU_c = 5
             S.LIMmU_E = 5
             S.LIMmU_Fr = 5
             S.LIMmU_K = 5
@@ -1698,7 +1698,7 @@ Module MODsoils
         S.LIMmD_mE = -5.0
         S.LIMmD_Rur = -5.0
         S.LIMmD_Su = -5.0
-        S.LIMmU_c = -5.0
+        S.LIMmU_c = 5.0
         S.LIMmU_E = 5.0
         S.LIMmU_Fr = 5.0
         S.LIMmU_K = 5.0
@@ -1917,7 +1917,7 @@ Module MODsoils
             MyBSur = Math.Min(Fr2, MyBSur)
 
         ElseIf Bsurface < 0 Then
-            MyBSur = Math.Max(MyBSur, Fr2)
+            MyBSur = Math.Max(MyBSur, -Fr2)
 
         End If
 
@@ -2272,8 +2272,8 @@ go10:
             MyFilePath &= "TXTdata\TABBUTEE_Table.TXT"
 
             Try
-                ' Any earlier handle on file number 11 is closed first, since nothing later in
-                ' this function closes it and FileOpen fails on a number that is still open.
+                ' Any earlier handle on file number 11 is closed first, since FileOpen fails on a
+                ' number that is still open.
                 FileClose(FN)
             Catch ex As Exception
             End Try
@@ -2292,6 +2292,7 @@ go10:
                     Exit Do
                 End If
             Loop
+            FileClose(FN)
 
             '*********************************************************************
             'CHECK IF BETA=0-----------------------------------------
@@ -2310,9 +2311,9 @@ go10:
             rangeFr = Math.Min(rangeFr, 1.0#)
 
             'FIND DOWN BOUNDS: As multiple of 0.1
-            IB1 = CInt(dFr1 / 0.1)
-            ' IB1 above comes from CInt, which rounds to nearest, half to even, so |d/fr| = 0.67
-            ' gives IB1 7, DFA 0.7 and DFB 0.8. Both are capped at step 10 (ratio 1), where DFA
+            IB1 = CInt(Math.Floor(dFr1 / 0.1))
+            ' IB1 above is rounded down to the lower step, so |d/fr| = 0.67
+            ' gives IB1 6, DFA 0.6 and DFB 0.7. Both are capped at step 10 (ratio 1), where DFA
             ' equals DFB and only the first block's value is used.
             IB2 = IB1 + 1
             IB1 = Math.Min(IB1, 10)
@@ -2324,7 +2325,7 @@ go10:
             ' Friction columns are 2 degrees apart and read as tab field ID + 2. Example: fr 30
             ' gives ID1 15, so the columns for 30 and 32 degrees are used. ID1 is capped at 24 and
             ' ID2 at 25, so 48 and 50 degrees are the last columns.
-            ID1 = CInt(fr / 2)
+            ID1 = CInt(Math.Floor(fr / 2))
             ID1 = Math.Min(ID1, 24)
 
             Fr1a = ID1 * 2
@@ -2665,8 +2666,8 @@ go10:
                     gMin = 105
                     A1 = Math.Min(A1, 1.1)
                 Case Is = 1 'SANDY
-                    gMax = 100
-                    gMin = 140
+                    gMax = 140
+                    gMin = 100
                     A1 = Math.Min(A1, 1)
                 Case Is = 2 'PEATS PEAT FREE
                     gMax = 140
@@ -3009,6 +3010,7 @@ go10:
         S.Kz *= U.L
         S.Pa *= U.S
         S.E *= U.S
+        S.Eoed *= U.S
         S.Eu *= U.S
         S.Eur *= U.S
         S.Pref *= U.S
