@@ -61,7 +61,7 @@ Partial Module MODwater
                 DYS = YS
                 DXS = DXS
                 For JJt = 1 To NSG
-                    XE = XS + Slope
+                    XE = XS + Slope / NSG
                     Fi1 = Water_UatXYZ(MyN, GWT, MyW, MyST, MyST, XE, DYS, 0, MyU, MyI, DS1)
                     Fc = Fc + (Fi1 + Fi) * DXS / 2
                     XS = XE
@@ -72,8 +72,8 @@ Partial Module MODwater
                 Grad = (Y2 - Y1) / (X2 - X1)
                 Slope = (X2 - X1)
                 For JJt = 1 To NSG
-                    XE = X1 + JJt * Slope
-                    DYS = YS + Grad * (XE - X1)
+                    XE = X1 + JJt * Slope / NSG
+                    DYS = Y1 + Grad * (XE - X1)
                     Fi1 = Water_UatXYZ(MyN, GWT, MyW, MyST, MyST, XE, DYS, 0, MyU, MyI, DS1)
                     Fc = Fc + (Fi1 + Fi) * DXS / 2
                     XS = XE
@@ -442,7 +442,7 @@ Partial Module MODwater
                 DYS = YS
                 DXS = DXS
                 For JJt = 1 To NSG
-                    XE = XS + Slope
+                    XE = XS + Slope / NSG
                     Fi1 = Water_UatXYZ(MyN, GWT, MyW, MyST, MyST, XE, DYS, 0, MyU, MyI, DS1)
                     Fc += (Fi1 + Fi) * DXS / 2
                     XS = XE
@@ -453,8 +453,8 @@ Partial Module MODwater
                 Grad = (Y2 - Y1) / (X2 - X1)
                 Slope = (X2 - X1)
                 For JJt = 1 To NSG
-                    XE = X1 + JJt * Slope
-                    DYS = YS + Grad * (XE - X1)
+                    XE = X1 + JJt * Slope / NSG
+                    DYS = Y1 + Grad * (XE - X1)
                     Fi1 = Water_UatXYZ(MyN, GWT, MyW, MyST, MyST, XE, DYS, 0, MyU, MyI, DS1)
                     Fc += (Fi1 + Fi) * DXS / 2
                     XS = XE
