@@ -387,7 +387,7 @@ Partial Module MODwater
                             Pw(ix, j + 1).H = temp3                             'assign initial piezometric head
                             Ny_A(ix) = j + 1
                         ElseIf Math.Round((k - Pw(ix, j + 1).Y), 3) = 0 Then
-                            Pw(ix, j + 1).Y = temp3
+                            Pw(ix, j + 1).Y = k
                             Pw(ix, j + 1).DefinedHead = True
                             Pw(ix, j + 1).H = temp3                             'assign initial piezometric head
                             Ny_A(ix) = j + 1
@@ -637,17 +637,17 @@ Partial Module MODwater
             Next
 
             'drain point 
-            Pw(nxW1R, nyW).ClosedFlow = True
-            Pw(nxW1R, nyW).DefinedHead = False
-            Pw(nxW1R, nyW).H = eqz
-            Pw(nxW1R, nyW).Ho = eqz
+            Pw(nxW1R, nyWR).ClosedFlow = True
+            Pw(nxW1R, nyWR).DefinedHead = False
+            Pw(nxW1R, nyWR).H = eqzLeft
+            Pw(nxW1R, nyWR).Ho = eqzLeft
             Set_StandardGWTboundary(Pw, nxW1R, j, 7)
 
             'side boundaries on wall 1 -----------------------------------------------
-            Pw(nxW2, j).ClosedFlow = True
-            Pw(nxW2, j).DefinedHead = False
-            Pw(nxW2, j).H = eqzRight
-            Pw(nxW2, j).Ho = eqzRight
+            Pw(nxW2R, j).ClosedFlow = True
+            Pw(nxW2R, j).DefinedHead = False
+            Pw(nxW2R, j).H = eqzRight
+            Pw(nxW2R, j).Ho = eqzRight
             Set_StandardGWTboundary(Pw, nxW2R, j, 8)
 
         End If
