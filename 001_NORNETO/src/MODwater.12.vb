@@ -208,9 +208,8 @@ Partial Module MODwater
                     For j = 0 To JAR
                         If Pw(Kw1, j).Y >= (BTML - 0.25) And Pw(Kw1, j).Y <= (BTML + 0.25) Then
                             IndxW = j
-                            ' Continue Do repeats the exact search. IndxW is not reset there, so a
-                            ' tolerance match in a row other than 0 ends the loop at Exit Do.
-                            Continue Do
+                            ' Exit Do ends the search on the first tolerance match.
+                            Exit Do
                         End If
                     Next j
                 End If
@@ -257,7 +256,7 @@ Partial Module MODwater
                 h2 = GWT.Z(MyN)
                 For i = 0 To MyW(0).Nd
                     If MyW(0).EL(i) < h1 Then Exit For
-                    MyW(0).WpresL(i, MyN) = Math.Max(MyI.ConvG * GWT.g * (h2 - MyW(0).EL(i)), 0)
+                    MyW(0).WpresL(i, MyN) = Math.Max(GWT.g * (h2 - MyW(0).EL(i)) / Conv, 0)
                 Next i
             End If
         End If
