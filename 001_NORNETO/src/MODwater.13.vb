@@ -142,18 +142,26 @@ Partial Module MODwater
         'Calculate The UniformAreaSurcharges
         Try
             ' A Nothing collection throws at GetUpperBound and is skipped as a whole. An exception
-            ' in one surcharge also stops the surcharges after it.
+            ' in one surcharge does not stop the surcharges after it.
             For ii = 0 To UniformAreaSurcharges.GetUpperBound(0)
-                Calc_SZ3D_DueToUniformAreaSurcharge(MyN1:=MyN, MyW:=MyW, GP:=GP,
+                Try
+                    Calc_SZ3D_DueToUniformAreaSurcharge(MyN1:=MyN, MyW:=MyW, GP:=GP,
                                                     U:=UniformAreaSurcharges(ii), ST:=ST, tempUserCode:=tempUserCode)
+                Catch ex As Exception
+
+                End Try
             Next ii
         Catch ex As Exception
 
         End Try
         Try
             For ii = 0 To PointLoads.GetUpperBound(0)
-                Calc_SZ3D_DuePointLoadSurcharge(MyN1:=MyN, MyW:=MyW, GP:=GP,
+                Try
+                    Calc_SZ3D_DuePointLoadSurcharge(MyN1:=MyN, MyW:=MyW, GP:=GP,
                                                     U:=PointLoads(ii), ST:=ST, tempUserCode:=tempUserCode)
+                Catch ex As Exception
+
+                End Try
             Next ii
         Catch ex As Exception
 
@@ -233,9 +241,10 @@ Partial Module MODwater
 
 
             'Wall on the left and surcharge on the right: Skip this surcharge
-            If U.X(0) <= MyW.X And GP(0, NBx).X <= MyW.X Then
+            If NBx > UBx Then Continue For
+            If U.X(0) <= MyW.X And GP(NBz, NBx).X <= MyW.X Then
                 'OK
-            ElseIf U.X(0) >= MyW.X + (MyW.W + PileOffset) And GP(0, NBx).X >= MyW.X + (MyW.W + PileOffset) Then
+            ElseIf U.X(0) >= MyW.X + (MyW.W + PileOffset) And GP(NBz, NBx).X >= MyW.X + (MyW.W + PileOffset) Then
                 'OK
             Else
                 Continue For
@@ -327,9 +336,10 @@ Partial Module MODwater
 
 
             'Wall on the left and surcharge on the right: Skip this surcharge
-            If U.X <= MyW.X And GP(0, NBx).X <= MyW.X Then
+            If NBx > UBx Then Continue For
+            If U.X <= MyW.X And GP(NBz, NBx).X <= MyW.X Then
                 'OK
-            ElseIf U.X >= MyW.X + (MyW.W + PileOffset) And GP(0, NBx).X >= MyW.X + (MyW.W + PileOffset) Then
+            ElseIf U.X >= MyW.X + (MyW.W + PileOffset) And GP(NBz, NBx).X >= MyW.X + (MyW.W + PileOffset) Then
                 'OK
             Else
                 Continue For
@@ -417,9 +427,10 @@ Partial Module MODwater
 
 
             'Wall on the left and surcharge on the right: Skip this surcharge
-            If U.X(myN) <= MyW.X And GP(0, NBx).X <= MyW.X Then
+            If NBx > UBx Then Continue For
+            If U.X(myN) <= MyW.X And GP(NBz, NBx).X <= MyW.X Then
                 'OK
-            ElseIf U.X(myN) >= MyW.X + (MyW.W + PileOffset) And GP(0, NBx).X >= MyW.X + (MyW.W + PileOffset) Then
+            ElseIf U.X(myN) >= MyW.X + (MyW.W + PileOffset) And GP(NBz, NBx).X >= MyW.X + (MyW.W + PileOffset) Then
                 'OK
             Else
                 Continue For
@@ -441,16 +452,16 @@ Partial Module MODwater
             Next ss
 
             For num = 0 To U.AxleOffset.GetUpperBound(0)
-                PointLoadT.X = U.xA(NBz, 0, myN)
-                PointLoadT.Y = U.yA(NBz, 0, myN)
-                PointLoadT.Z(myN) = U.zA(NBz, 0, myN)
-                PointLoadT.Pz(myN) = U.AxleLoad(myN) * 0.5
+                PointLoadT.X = U.xA(num, 0, myN)
+                PointLoadT.Y = U.yA(num, 0, myN)
+                PointLoadT.Z(myN) = U.zA(num, 0, myN)
+                PointLoadT.Pz(myN) = U.AxleLoad(num) * 0.5
                 PointLoadT.IsActive(myN) = True
                 CALC_PointLoadQz(N:=myN, f:=yValues, xT:=xTValues, zT:=xValues, yT:=yTValues, zLoad:=QGPerm, U:=PointLoadT, LoadFactor:=Perm)
-                PointLoadT.X = U.xA(NBz, 1, myN)
-                PointLoadT.Y = U.yA(NBz, 1, myN)
-                PointLoadT.Z(myN) = U.zA(NBz, 1, myN)
-                PointLoadT.Pz(myN) = U.AxleLoad(NBz) * 0.5
+                PointLoadT.X = U.xA(num, 1, myN)
+                PointLoadT.Y = U.yA(num, 1, myN)
+                PointLoadT.Z(myN) = U.zA(num, 1, myN)
+                PointLoadT.Pz(myN) = U.AxleLoad(num) * 0.5
                 CALC_PointLoadQz(N:=myN, f:=yValues, xT:=xTValues, zT:=xValues, yT:=yTValues, zLoad:=QGPerm, U:=PointLoadT, LoadFactor:=Perm)
             Next
 
@@ -634,6 +645,7 @@ Partial Module MODwater
             ' Errors are shown in a message box and not rethrown.
             MsgBox(ex.ToString, , )
             MyST.FlowNetIsCalculated = False
+            Exit Sub
         End Try
         MyST.FlowNetIsCalculated = True
     End Sub
