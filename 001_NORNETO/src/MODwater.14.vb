@@ -739,25 +739,25 @@ Retry:
         bol_cnd = Pw(IW1, JW).IsActive
 
 
-        If GWT.Zexc(MyN) > R.x(0) + R.Tt Then
+        If GWT.Zexc(MyN) > R.y(0) + R.Tt Then
             closed_flow = MOD_RT_WALL.Find_RT_Xlimits_AtEL(R, GWT.Zexc(MyN), X_A, X_B)
 
             'redefine active flows for I=ny_a(Nx1),Nynw
             For I = Math.Min(nx, Ny_A.GetUpperBound(0)) To 1 Step -1
 
+                J = Ny_A(I)
+
                 If Pw(I - 1, J).X <= tempMax Then
                     Exit Sub
                 End If
-
-                J = Ny_A(I)
 
                 If Pw(I, J).Y > GWT.Zexc(MyN) Then
                     Pw(I, J).Y = GWT.Zexc(MyN)
                     Pw(I, J).DefinedHead = True
                     Pw(I, J).IsActive = True
                     Pw(I, J).ClosedFlow = False
-                    Pw(I, J).Ho = GWT.Z(MyN)
-                    Pw(I, J).H = GWT.Z(MyN)
+                    Pw(I, J).Ho = GWT.Zexc(MyN)
+                    Pw(I, J).H = GWT.Zexc(MyN)
                 End If
 
 
