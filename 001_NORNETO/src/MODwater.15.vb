@@ -243,12 +243,14 @@ buscar_fuga:
 
                 Next
             Next
-            Lx = Pw(11, 11).X
-            Ly = Pw(11, 11).Y
-            Rx = Pw(11, 12).X
-            Ry = Pw(11, 12).Y
+            If ubGeo1 >= 11 And ubY >= 12 Then
+                Lx = Pw(11, 11).X
+                Ly = Pw(11, 11).Y
+                Rx = Pw(11, 12).X
+                Ry = Pw(11, 12).Y
 
-            hp = Pw(11, 10).Y
+                hp = Pw(11, 10).Y
+            End If
             i = i
 
             For i = 0 To ubGeo1
@@ -441,7 +443,7 @@ buscar_fuga:
         Next
         ' This must follow the loop above, because each zero is filled from positive values on the
         ' same line.
-        Refine_RT_U_wall(MyN, R, GWT, MyW.X)
+        Refine_RT_U_wall(MyN, R, GWT, L_Wall)
         For j = 0 To ubR
             size = R.RL(j).yp.GetUpperBound(0)
             ' Lines with equal end elevations are skipped. a2 ends up as the lower end elevation
@@ -677,6 +679,7 @@ salir:
         Dim ubR As Integer
         ubR = R.RL.GetUpperBound(0)
         Dim Yp, x1, x2, y1, y2, v1, v2 As Double
+        Dim f1, f2 As Boolean
         For j = 0 To ubR
             size = R.RL(j).xp.GetUpperBound(0)
             For i = 0 To size
@@ -693,12 +696,15 @@ salir:
                     ' The search goes backward and then forward for the nearest positive pressure
                     ' at or below the water level. Interpolation is by elevation, or by x when
                     ' both found points share an elevation.
+                    f1 = False
+                    f2 = False
                     For xm = i To 0 Step -1
 
                         If R.RL(j).up(xm, MyN) > 0 And R.RL(j).yp(xm) <= Yp Then
                             y1 = R.RL(j).yp(xm)
                             x1 = R.RL(j).xp(xm)
                             v1 = R.RL(j).up(xm, MyN)
+                            f1 = True
 
                             Exit For
                         End If
@@ -710,15 +716,17 @@ salir:
                             x2 = R.RL(j).xp(xm)
 
                             v2 = R.RL(j).up(xm, MyN)
+                            f2 = True
                             Exit For
                         End If
                     Next
-                    ' The bracketing values are not reset between points, so a side with no
-                    ' positive pressure keeps whatever an earlier search left.
-                    If y1 <> y2 Then
-                        R.RL(j).up(i, MyN) = Find_VALinBetweenX(R.RL(j).yp(i), y1, v1, y2, v2)
-                    Else
-                        R.RL(j).up(i, MyN) = Find_VALinBetweenX(R.RL(j).xp(i), x1, v1, x2, v2)
+                    ' A point is filled only when a positive pressure is found on both sides.
+                    If f1 And f2 Then
+                        If y1 <> y2 Then
+                            R.RL(j).up(i, MyN) = Find_VALinBetweenX(R.RL(j).yp(i), y1, v1, y2, v2)
+                        Else
+                            R.RL(j).up(i, MyN) = Find_VALinBetweenX(R.RL(j).xp(i), x1, v1, x2, v2)
+                        End If
                     End If
                 End If
             Next
