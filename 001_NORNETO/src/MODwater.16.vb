@@ -90,10 +90,12 @@ Partial Module MODwater
             ' - Header box
             If y1 > 700 Then ev.HasMorePages = True
             ev.Graphics.DrawRectangle(myPen, x1, y1, dX, dY)
+            F.Dispose()
             F = New Font("Times New Roman", 8, FontStyle.Italic)
             ' Centres the text assuming about 2.5 px per character at 8 pt. Data cells use 3 px.
             myTextWidth = CInt(x1 + dX / 2 - myText(i, 0).Length * 2.5)
             ev.Graphics.DrawString(myText(i, 0), F, myBrush, CSng(myTextWidth), CSng(myYS + 10))
+            F.Dispose()
             F = New Font("Times New Roman", 8, FontStyle.Regular)
             myTextWidth = CInt(x1 + dX / 2 - myText(i, 1).Length * 2.5)
             ev.Graphics.DrawString(myText(i, 1), F, myBrush, CSng(myTextWidth), CSng(myYS + 25))
@@ -108,6 +110,7 @@ Partial Module MODwater
             Next k
         Next i
         ' Height used by the table, for placing what follows. MyNg 4 gives 40 + 80 + 5 = 125.
+        F.Dispose()
         Return CInt(dY + 20 * MyNg + 5)
 
 
@@ -189,6 +192,8 @@ Partial Module MODwater
 
         Dim alfa As Double
         Dim alfaP As Double
+        myPen.Dispose()
+        myBrush.Dispose()
 
     End Sub
 
@@ -232,6 +237,9 @@ Partial Module MODwater
             g.DrawLine(myPen, x1, y1, x2, y1)
 
         Next
+        myPath.Dispose()
+        myBrush.Dispose()
+        myPen.Dispose()
 
     End Sub
 
@@ -326,6 +334,9 @@ Partial Module MODwater
                 End If
             Next k
         Next i
+        myFont.Dispose()
+        myBrush.Dispose()
+        myPen.Dispose()
     End Sub
     ''' <summary>
     ''' Draw shades of Ground Water passing through Grid Points
