@@ -414,6 +414,9 @@ Partial Module MODwater
             MyPath.AddLine(xa, ya, xb, yb)
             g.FillPath(MyBrush, MyPath)
         End If
+        MyPath.Dispose()
+        MyBrush.Dispose()
+        MyPen.Dispose()
     End Sub
 
     ''' <summary>
