@@ -829,13 +829,12 @@ LblErr:
 
         Dim iSlab(3) As Integer
         Dim iw As Integer
-        Dim iWatercharacteristic As Integer
-        ' gammaW is an Integer, so CInt rounds the unit weight to a whole number, for example 9.81
-        ' becomes 10.
-        Dim gammaW As Integer
+        Dim iWatercharacteristic As Integer = 1
+        ' gammaW is a Double, so the unit weight keeps its fraction, for example 9.81 stays 9.81.
+        Dim gammaW As Double
 
         'initialize gammaW at tempWstring.g * MyI.ConvG
-        gammaW = CInt(DS.Water(0).g * DS.ProjectInfo.ConvG)
+        gammaW = DS.Water(0).g * DS.ProjectInfo.ConvG
 
         'calculate coordinates of each end of the slab and the absolute stresses
         xSlab(0) = DS.Stages(MyN).SurfaceL(DS.Stages(MyN).SurfaceL.GetUpperBound(0)).X
