@@ -123,6 +123,8 @@ Partial Module MODwater
                             stri = CStr(i) & ", " & CStr(j) & "=" & CStr(Math.Round(Pw(i, j).SVE, GeneralInfo.RoundF))
                         Case 4
                             stri = CStr(i) & ", " & CStr(j) & "=" & CStr(Math.Round(Pw(i, j).FShyd, 2))
+                        Case Else
+                            stri = CStr(i) & ", " & CStr(j) & "=" & CStr(Pw(i, j).OnWallIndex)
                     End Select
                     g.DrawString(stri, f1, sb2, X, Y)
                 Else
@@ -143,6 +145,11 @@ Partial Module MODwater
                 End If
             Next
         Next i
+
+        pn.Dispose()
+        sb2.Dispose()
+        f1.Dispose()
+        myPen.Dispose()
 
     End Sub
 
@@ -201,6 +208,10 @@ ByRef MyG As GraphSetting, MyI As ProjectInformation, ByVal Xo As Integer, ByVal
 
 
         g.DrawString(CStr(Math.Round(MyVal, RoundDig)), f1, sb2, X, Y)
+
+        pn.Dispose()
+        sb2.Dispose()
+        f1.Dispose()
 
 
     End Sub
