@@ -263,6 +263,9 @@ Public Sub Draw_GridShade(ByRef g As Graphics,
         MYpath.AddLine(X1, Y1, x2, y2)
         g.FillPath(MySB, MYpath)
     End If
+    MYpath.Dispose()
+    Mypen.Dispose()
+    MySB.Dispose()
 
 End Sub
 
@@ -369,9 +372,10 @@ Public Sub DrawGroundWaterGrid_RT_Wal_POS(ByRef g As Graphics,
                 g.DrawString(MyString, MyFont, sB, TX, TY)
                 '////////////////////////////////////////////////////////////////////////////////////
 
+                If j < Pw.GetUpperBound(1) Then
                 x = i : y = j + 1
-                ' The node Pw(i, j+1) must exist. A matching node in the last j column makes this
-                ' index go out of range. The neighbour's colour follows the centre node's
+                ' A matching node in the last j column has no Pw(i, j+1), so no neighbour is
+                ' marked there. The neighbour's colour follows the centre node's
                 ' IsActive, not its own.
                 x1 = Xo + (Pw(x, y).X - mXx) * mMx * ScaleX
                 y1 = Yo + (MyG.YMax - Pw(x, y).Y) * ScaleY
@@ -383,13 +387,16 @@ Public Sub DrawGroundWaterGrid_RT_Wal_POS(ByRef g As Graphics,
 
                 g.DrawLine(P, x1 - 1, y1 - 3, x1 + 1, y1 + 3)
                 g.DrawLine(P, x1 - 1, y1 + 3, x1 + 1, y1 - 3)
+                End If
 
             End If
         Next j
 
     Next i
 
-
+    MyFont.Dispose()
+    sB.Dispose()
+    P.Dispose()
 End Sub
 
 ''' <summary>
@@ -658,6 +665,9 @@ Public Function DrawGroundWaterGrid_RT_Wal_NODE(ByRef g As Graphics,
     End If
 
     ' Neighbours are listed in visiting order: i-1, then j+1, i+1, j-1, and then the diagonals.
+    MyFont.Dispose()
+    sB.Dispose()
+    P.Dispose()
     Return MyInfo
 End Function
 
