@@ -144,6 +144,24 @@ Partial Module MODwater
                 If System.Math.Round(Pw(i, 0).X, 2) = System.Math.Round(DS.MyWall(1).X + DS.MyWall(1).W, 2) Then iwmaxR = i
             Next
 
+            If iw = 0 Then
+                For i = 0 To iMax
+                    If Pw(i, 0).X >= DS.MyWall(1).X - d And Pw(i, 0).X <= DS.MyWall(1).X + d Then
+                        iw = i
+                        Exit For
+                    End If
+                Next i
+            End If
+
+            If iwmaxR = 0 Then
+                For i = 0 To iMax
+                    If Pw(i, 0).X >= DS.MyWall(1).X + DS.MyWall(1).W - d And Pw(i, 0).X <= DS.MyWall(1).X + DS.MyWall(1).W + d Then
+                        iwmaxR = i
+                        Exit For
+                    End If
+                Next i
+            End If
+
             For j = 0 To jMax
                 If Pw(iw, j).Y = DS.MyWall(1).Top - DS.MyWall(1).L Then j0R = j
             Next j
