@@ -300,14 +300,14 @@ Partial Module MODwater
         Dim my_ARGB_positive As Color, my_ARGB_Negative As Color
         Try
             i1 = 0 : r = i1 * n_Height : b = n_Height * i1 / 2
-            color1 = Color.FromArgb(255, r, b)
-            color1 = Color.FromArgb(255, r, b)
+            my_ARGB_positive = Color.FromArgb(255, r, b)
+            my_ARGB_Negative = Color.FromArgb(255, r, b)
             If FsHYD_Maximum < 1 Then
                 For i = 0 To nIntervals : Fs1 = FsHYD_Maximum + (i) * interval
                     If Fs1 >= 1 Then Exit For
                 Next
                 i1 = i : r = i1 * n_Height : b = n_Height * i1 / 2
-                color1 = Color.FromArgb(255, r, b)
+                my_ARGB_Negative = Color.FromArgb(255, r, b)
             End If
 
             i1 = nIntervals : r = i1 * n_Height : b = n_Height * i1 / 2
@@ -396,6 +396,7 @@ Partial Module MODwater
             g.DrawString(myTitle, FontTest, sbText, MyX - 5, MyY - 20)
         Catch ex As Exception
         End Try
+        m.Dispose() : sb.Dispose() : sbText.Dispose() : FontTest.Dispose()
 
     End Sub
     Public Sub DrawShadeMeasureWithLowerLimit(ByRef g As Graphics, ByRef MyX As Integer, ByRef MyY As Integer, ByRef MyW As Integer, ByRef MyH As Integer, ByRef VAL1 As Double, ByRef VAL2 As Double, ByRef nINT As Integer, ByRef myTitle As String, ByRef Fsize As Single, ByRef R1 As Integer, ByRef R2 As Integer, ByRef G1 As Integer, ByRef G2 As Integer, ByRef B1 As Integer, ByRef B2 As Integer, ByRef LowLimit As Double, ByRef MyCL1 As System.Drawing.Color, ByRef MyCL2 As System.Drawing.Color)
@@ -474,6 +475,7 @@ Partial Module MODwater
             g.DrawString(myTitle, FontTest, sbText, MyX - 5, MyY - 20)
         Catch ex As Exception
         End Try
+        m.Dispose() : sb.Dispose() : sbText.Dispose() : FontTest.Dispose()
 
     End Sub
     ''' <summary>
@@ -545,6 +547,7 @@ Partial Module MODwater
             g.DrawString(myTitle, MyFont, sbText, MyX - 5, MyY - 20)
         Catch ex As Exception
         End Try
+        m.Dispose() : sb.Dispose() : sbText.Dispose()
     End Sub
 
     ''' <summary>
