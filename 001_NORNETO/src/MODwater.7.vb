@@ -164,7 +164,7 @@ Partial Module MODwater
                 Pw(iX, jY).I(0) = iX + 1
                 Pw(iX, jY).J(0) = jY
 
-                Pw(iX, jY).I(1) = iX + 1
+                Pw(iX, jY).I(1) = iX - 1
                 Pw(iX, jY).J(1) = jY
 
                 Pw(iX, jY).I(2) = iX
