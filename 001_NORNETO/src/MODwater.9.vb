@@ -171,7 +171,7 @@ Partial Module MODwater
                                 If HWr <= MyBR.EL(i + 1) Then dr(i) = 0
                                 If HWr > MyBR.EL(i) And MyBR.EL(i + 1) >= MyWtop Then dr(i) = MyBR.EL(i) - MyBR.EL(i + 1)
                                 If HWr <= MyBR.EL(i) And HWr > MyBR.EL(i + 1) And HWr > MyWtop And MyWtop > MyBR.EL(i + 1) Then dr(i) = HWr - MyWtop
-                                If HWr >= MyBR.EL(i) And MyBR.EL(i + 1) <= MyWtop Then dr(i) = MyBR.EL(i) - MyWtop
+                                If HWr >= MyBR.EL(i) And MyBR.EL(i + 1) <= MyWtop And MyWtop <= MyBR.EL(i) Then dr(i) = MyBR.EL(i) - MyWtop
                             Else
                                 i = i
                             End If
@@ -585,7 +585,7 @@ Partial Module MODwater
                         End If
                     ElseIf ST.UPRESSL.Y(i) = ST.UPRESSL.Y(i + 1) Then
                         ' Fill in water pressures if Z is in between the two specified layer
-                        If ST.UPRESSL.Y(i) <= Z And ST.UPRESSL.Y(i) > Z Then
+                        If ST.UPRESSL.Y(i) = Z Then
                             wpres = ST.UPRESSL.P(i)
                         End If
                     End If
@@ -620,7 +620,7 @@ Partial Module MODwater
                         End If
                     ElseIf ST.UPRESSR.Y(i) = ST.UPRESSR.Y(i + 1) Then
                         ' Fill in water pressures if Z is in between the two specified layer
-                        If ST.UPRESSR.Y(i) <= Z And ST.UPRESSR.Y(i) > Z Then
+                        If ST.UPRESSR.Y(i) = Z Then
                             wpres = ST.UPRESSR.P(i)
                         End If
                     End If
