@@ -125,7 +125,7 @@ Partial Module MODwater
                         W2.CustomSurface(n) = New SurfaceLine
                         W1.CustomSurface(n).Copy(W1.CustomSurface(n), W2.CustomSurface(n)) 'copies surface N from W1 onto W2
                     Catch ex As Exception
-                        W2.CustomSurface = Nothing
+                        W2.CustomSurface(n) = Nothing
                     End Try
                     W2.UsePorePressureLines(n) = W1.UsePorePressureLines(n)
                 Next
@@ -213,6 +213,7 @@ Partial Module MODwater
         Dim PenWT As Pen = New Pen(Color.DimGray)
         Dim BrushWT As SolidBrush = New SolidBrush(Color.LightBlue)
         Dim BrushFontW As SolidBrush = New SolidBrush(Color.Blue)
+        Try
         Dim ScaleX As Double = MyG.ScaleX
         Dim ScaleY As Double = MyG.ScaleY
         Dim SxG As Integer, SyG As Integer, XoO, YoO As Double
@@ -299,6 +300,11 @@ Partial Module MODwater
             Dim MyText As String = CStr(Math.Round(MyWT.Zexc(MyStage), 1)) & " " & MyI.UnitL
             g.DrawString(MyText, MyFontC, BrushFontW, CSng((XLefO + XRigO) / 2.0 + 20), CSng(YLefO - 10))
         End If
+        Finally
+            PenWT.Dispose()
+            BrushWT.Dispose()
+            BrushFontW.Dispose()
+        End Try
 
     End Sub
 
@@ -349,6 +355,9 @@ Partial Module MODwater
             XRig = CType(MyX + MySSA / 2.0 - 3 * k, Integer)
             g.DrawLine(PenWT, XLef, YLef, XRig, YLef)
         Next
+        PenWT.Dispose()
+        BrushWT.Dispose()
+        MyPath.Dispose()
     End Sub
     ''' <summary>
     ''' Same marker as the overload above, but the outline and hatch use MyC. The fill stays
@@ -392,6 +401,9 @@ Partial Module MODwater
             XRig = CType(MyX + MySSA / 2.0 - 3 * k, Integer)
             g.DrawLine(PenWT, XLef, YLef, XRig, YLef)
         Next
+        PenWT.Dispose()
+        BrushWT.Dispose()
+        MyPath.Dispose()
     End Sub
 
 End Module
