@@ -66,11 +66,12 @@ Partial Module ModBorings
                             MyZ2 = 0
                             MyZstrUnd(i) = " (UND.)"
                         Case 2 'VARIABLE
-                            MyText = "Su= "
-                            MyZ = MODsoils.Soils(MyB.Layers(i)).Su
-                            ' In a variable stage a drained clay keeps the friction angle rounded
-                            ' above, while an undrained one shows it as zero.
+                            MyText = "c'= "
+                            ' In a variable stage a drained clay keeps c' and the friction angle
+                            ' rounded above, while an undrained one shows Su and a zero angle.
                             If MODsoils.Soils(MyB.Layers(i)).IsUndrained Then
+                                MyText = "Su= "
+                                MyZ = MODsoils.Soils(MyB.Layers(i)).Su
                                 MyZ2 = 0
                                 MyZstrUnd(i) = " (UND.)"
                             Else
@@ -213,7 +214,7 @@ Partial Module ModBorings
                         End If
 
                         If DS.Stages(0).UseSprings Then
-                            g.DrawString(MyZstrE(i), MyFontC, myBrushC, GraphicX - 10 + MygraphicDX / 2 - 0.5 * g.MeasureString(MyZstrFr(i), MyFontC).Width, GraphicY)
+                            g.DrawString(MyZstrE(i), MyFontC, myBrushC, GraphicX - 10 + MygraphicDX / 2 - 0.5 * g.MeasureString(MyZstrE(i), MyFontC).Width, GraphicY)
                             ' Each modulus string holds two lines split by CR LF, hence the
                             ' advance of two line heights.
                             GraphicY = GraphicY + 2 * MyHeightC
@@ -243,6 +244,9 @@ Partial Module ModBorings
             End If
 
         End If
+        myPen.Dispose()
+        myBrush.Dispose()
+        myBrushC.Dispose()
     End Sub
 
     Function CompareBorings(ByVal MyB1 As Boring, ByVal MyB2 As Boring) As Boolean
@@ -465,6 +469,7 @@ Partial Module ModBorings
                 MyBlockHeight = 40 + (NmyL - 1) * 25
             End If
 
+            MyFontTitle.Dispose()
             MyFontTitle = New System.Drawing.Font("Arial", 10, System.Drawing.FontStyle.Bold)
             ' MyTall(0) is never set and stays 0, so the first column starts at XB2.
             Xt2 = (XB2 + MyTall(0))
@@ -476,9 +481,11 @@ Partial Module ModBorings
                 X = XB2 : Zt = (Zo + 20)
                 ev.Graphics.DrawRectangle(myPen, X, Zt, Xb, Zb)
 
+                MyFontTitle.Dispose()
                 MyFontTitle = New System.Drawing.Font("Times New Roman", 8, System.Drawing.FontStyle.Italic)
                 Xt2 = (X + Xb / 2 - MyT(il, 0).Length * 2.5)
                 ev.Graphics.DrawString(MyT(il, 0), MyFontTitle, myBrush_Black, Xt2, Zo + 30)
+                MyFontTitle.Dispose()
                 MyFontTitle = New System.Drawing.Font("Times New Roman", 8, System.Drawing.FontStyle.Regular)
                 Xt2 = (X + Xb / 2 - MyT(il, 1).Length * 2.5)
                 ev.Graphics.DrawString(MyT(il, 1), MyFontTitle, myBrush_Black, Xt2, Zo + 45)
@@ -497,6 +504,9 @@ Partial Module ModBorings
             ' for the return value.
             MyBlockHeight = Math.Max(MyBlockHeight, 40 + (NmyL - 1) * 30)
         Next ib
+        MyFontTitle.Dispose()
+        myPen.Dispose()
+        myBrush_Black.Dispose()
         Return Zo - MyYo + MyBlockHeight + 30
     End Function
 
