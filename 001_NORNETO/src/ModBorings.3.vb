@@ -85,7 +85,7 @@ Partial Module ModBorings
                     Dim TmpStr2 As String = "c= "
                     If MODsoils.Soils(MyB.Layers(i)).IsClay Then
                         ' Clay label: 0 shows effective c' and friction; 1 shows Su with zero
-                        ' friction; 2 shows Su and zeroes friction only for undrained clay.
+                        ' friction; 2 shows Su and zero friction for undrained clay, c' otherwise.
                         ' Non-clay layers keep c and FR rounded.
                         Select Case DS.Stages(MyN).UndrainedAnalysis
                             Case 0
@@ -97,9 +97,10 @@ Partial Module ModBorings
                                 Cu = MODsoils.Soils(MyB.Layers(i)).Su
                                 FRu = 0
                             Case 2
-                                TmpStr2 = "Su"
-                                Cu = MODsoils.Soils(MyB.Layers(i)).Su
+                                TmpStr2 = "c'= "
                                 If MODsoils.Soils(MyB.Layers(i)).IsUndrained Then
+                                    TmpStr2 = "Su"
+                                    Cu = MODsoils.Soils(MyB.Layers(i)).Su
                                     FRu = 0
                                 End If
 
@@ -114,6 +115,11 @@ Partial Module ModBorings
 
             Next
         End If
+
+        TempPen.Dispose()
+        TmpFont.Dispose()
+        TempSolidBrush1.Dispose()
+        TempSolidBrush2.Dispose()
 
     End Function
 
@@ -304,7 +310,7 @@ L0:
             t = Sl + 1
 
             For i = t To Sl + 1 + Sr
-                PT(i).X = DS.StagesR(MyN).SurfaceL(i - t).X
+                PT(i).X = DS.Stages(MyN).SurfaceR(i - t).X
                 PT(i).Y = NewEL
             Next i
 
@@ -464,7 +470,7 @@ L0:
             t = Sl + 1
 
             For i = t To Sl + 1 + Sr
-                PT(i).X = DS.StagesR(MyN).SurfaceL(i - t).X
+                PT(i).X = DS.Stages(MyN).SurfaceR(i - t).X
                 PT(i).Y = ZR
             Next i
 
@@ -763,6 +769,7 @@ L0:
             g.DrawPath(MyPen, FigP)
 
 L0:
+            FigP.Dispose()
         End Sub
 
     End Class
