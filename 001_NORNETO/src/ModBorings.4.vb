@@ -585,7 +585,7 @@ Partial Module ModBorings
             If NHL = 0 Then
                 GeneratePolygonAndBottomEL(XS, YS, XP, YP, ELbot)
                 J = DS.LayerLines(0).ReturnMyIndex(DS.LayerLines(0), MyN)
-                BrushFill = New SolidBrush(MySoils(J).Color)
+                BrushFill.Color = MySoils(J).Color
                 ' Color.FromArgb throws unless TranLevel is within 0 to 255.
                 If ShowTransparentB Then BrushFill.Color = Color.FromArgb(TranLevel, CInt(BrushFill.Color.R), CInt(BrushFill.Color.G), CInt(BrushFill.Color.B))
                 FillRegion(g, BrushFill, XP, YP, MyG, Xo, Zo)
@@ -613,7 +613,7 @@ Partial Module ModBorings
                     For I = 1 To NHL - 1
                         GenerateRegionPolygon(DS.LayerLines(I), DS.LayerLines(I + 1), XS, YS, XP, YP, Xstar)
                         J = DS.LayerLines(0).ReturnMyIndex(DS.LayerLines(I), MyN)
-                        BrushFill = New SolidBrush(MySoils(J).Color)
+                        BrushFill.Color = MySoils(J).Color
                         If ShowTransparentB Then BrushFill.Color = Color.FromArgb(TranLevel, CInt(BrushFill.Color.R), CInt(BrushFill.Color.G), CInt(BrushFill.Color.B))
                         FillRegion(g, BrushFill, XP, YP, MyG, Xo, Zo)
                     Next
@@ -621,10 +621,11 @@ Partial Module ModBorings
 
                 GenerateRegionPolygonOneLineWithEL(DS.LayerLines(NHL), ELbot, XS, YS, XP, YP, Xstar)
                 J = DS.LayerLines(0).ReturnMyIndex(DS.LayerLines(NHL), MyN)
-                BrushFill = New SolidBrush(MySoils(J).Color)
+                BrushFill.Color = MySoils(J).Color
                 If ShowTransparentB Then BrushFill.Color = Color.FromArgb(TranLevel, CInt(BrushFill.Color.R), CInt(BrushFill.Color.G), CInt(BrushFill.Color.B))
                 FillRegion(g, BrushFill, XP, YP, MyG, Xo, Zo)
             End If
+            BrushFill.Dispose()
 
         End Sub
         ''' <summary>
@@ -655,6 +656,7 @@ Partial Module ModBorings
             ' still fills.
             MyPath.CloseFigure()
             g.FillPath(MyBrush, MyPath)
+            MyPath.Dispose()
 
         End Sub
     End Class
