@@ -240,7 +240,19 @@ Partial Module ModBorings
             NumberZones = MaxLayerLinesNew / 2
 
             For I = 0 To MaxLayerLinesNew - 1 Step 2
+                Dim ELc() As Double = CType(EL.Clone(), Double())
+                Dim Pos(EL.GetUpperBound(0)) As Integer
+                Dim K As Integer
+                For K = 0 To Pos.GetUpperBound(0)
+                    Pos(K) = K
+                Next K
+                InsertZone(ELc, Pos, Zint(I), Zint(I + 1), -1)
                 InsertZone(EL, LI, Zint(I), Zint(I + 1), IndexNew1)
+                Dim OCRn(EL.GetUpperBound(0)) As Double
+                For K = 0 To EL.GetUpperBound(0)
+                    If Pos(K) < 0 Then OCRn(K) = OCRVal Else OCRn(K) = OCR1(Pos(K))
+                Next K
+                OCR1 = OCRn
             Next I
             If IsEven(MaxLayerLinesNew) Then
                 SetZoneBelowEL(EL, LI, Zint(MaxLayerLinesNew), IndexNew1, OCRVal, OCR1)
@@ -271,13 +283,14 @@ Partial Module ModBorings
 
                 For I = 0 To NP - 1
                     If EL(I) >= ZTOP And EL(I + 1) < ZTOP Then
-                        Array_InsertPoint(EL, ZTOP, I)
-                        Array_InsertPoint(LI, IndexN1, I)
-                        iTop = I
+                        Array_InsertPoint(EL, ZTOP, I + 1)
+                        Array_InsertPoint(LI, IndexN1, I + 1)
+                        iTop = I + 1
                         Exit For
                     End If
                 Next I
             End If
+            NP = EL.GetUpperBound(0)
             'now set bottom one
             If ZBOT >= EL(0) Then
                 Array_InsertPoint(EL, ZBOT, 0)
@@ -295,9 +308,9 @@ Partial Module ModBorings
 
                 For I = 0 To NP - 1
                     If EL(I) >= ZBOT And EL(I + 1) < ZBOT Then
-                        Array_InsertPoint(EL, ZBOT, I)
-                        Array_InsertPoint(LI, -1, I)
-                        iBottom = I
+                        Array_InsertPoint(EL, ZBOT, I + 1)
+                        Array_InsertPoint(LI, -1, I + 1)
+                        iBottom = I + 1
                         Exit For
                     End If
                 Next I
