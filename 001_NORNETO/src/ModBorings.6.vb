@@ -113,6 +113,7 @@ Partial Module ModBorings
 
 Calc:
       If X = PT(nL + 1).X Or X = PT(nL).X Then Exit Sub
+      iP = nL + 1
       Y = Y_Surface(X)
 
       'Redim Place
@@ -489,6 +490,10 @@ L0:
       End If
 
       Call DrawTableGR(g, True, 0, 0, 1, MyXo, MyZo, str, False, "Soil properties", 6, 300, MyFont, MySmallFont, True, Colors, MyFcolor, DS.CustomSoilLineTablePosition)
+      MySmallFont.Dispose()
+      For i = 0 To Colors.GetUpperBound(0)
+        If Colors(i) IsNot Nothing Then Colors(i).Dispose()
+      Next i
 
 
     End Sub
@@ -517,6 +522,8 @@ L0:
       Catch ex As Exception
 
       End Try
+      cBrushBlack.Dispose()
+      cBrushSoilArea.Dispose()
 
     End Sub
 
