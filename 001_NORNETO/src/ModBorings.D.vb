@@ -62,7 +62,7 @@ Partial Module ModBorings
                             DS.LayerLines(Ic).ReverseIfRequired()
                         Catch ex As Exception
                             Ic -= 1
-                            If Ic > 0 Then
+                            If Ic >= 0 Then
                                 ReDim Preserve DS.LayerLines(Ic)
                             Else
                                 DS.LayerLines = Nothing
@@ -120,7 +120,7 @@ Partial Module ModBorings
                             DS.Water(0).CustomSurface(0).Copy(DS.Water(0).CustomSurface(0), DS.Water(0).CustomSurface(K))
                             DS.Water(0).CustomSurface(K).MyName = "Water stage " & K
                             DS.Water(0).UseCustomSurface(K) = True
-                            DS.Water(0).CustomSurface(K).Index = System.Math.Min(I, Iu_max)
+                            DS.Water(0).CustomSurface(K).Index = 0
                         Next K
                     End If
                 End If
@@ -133,20 +133,22 @@ Partial Module ModBorings
                         jj = MyLayers(I).Length - 1
                         Layer = MyLayers(I).Substring(6, jj - 5)
                         ' The text after "WATER_" is taken as a stage number. For example
-                        ' "WATER_3" gives Substring(6, 1) = "3", which is stage 3. It must convert
-                        ' to an integer from 0 to Ist for the indexing below.
-                        Ic = Layer
+                        ' "WATER_3" gives Substring(6, 1) = "3", which is stage 3. Layers whose
+                        ' suffix is not an integer from 0 to Ist are skipped.
+                        If Not Integer.TryParse(Layer, Ic) OrElse Ic < 0 OrElse Ic > Ist Then Continue For
                         ' Without a "WATER" layer there are no stage surfaces yet, so one blank
                         ' line is made for each stage.
                         If DS.Water(0).CustomSurface Is Nothing Then
                             ReDim Preserve DS.Water(0).CustomSurface(Ist)
                             For K = 0 To Ist : DS.Water(0).CustomSurface(K) = New SurfaceLine : Next
+                            Redim_WaterStages(DS.Water(0), Ist)
                         End If
                         MyIndex = I
                         ' The slot is replaced only when the polyline is found. Otherwise it keeps
                         ' the copied or blank surface.
                         ImportPolylineDXFtoSurfaceLine(D, MyLayers(I), MyIndex, DS.Water(0).CustomSurface(Ic))
                         DS.Water(0).CustomSurface(Ic).ReverseIfRequired()
+                        DS.Water(0).UseCustomSurface(Ic) = True
                         DS.Water(0).CustomSurface(Ic).MyName = MyLayers(I)
                         DS.Water(0).CustomSurface(Ic).ResetPropertyNamesIndexST(Ist)
                         DS.Water(0).CustomSurface(Ic).GeneralType = 0
@@ -276,7 +278,7 @@ Partial Module ModBorings
                             DS.Stages(0).SurfaceL(I + 1).X = Xwall1
                             DS.Stages(0).SurfaceL(I + 1).Y = DS.LayerLines(0).Y_Surface(Xwall1)
                             DS.MyWall(0).X = DS.Stages(0).SurfaceL(I + 1).X
-                            DS.MyWall(0).Top = DS.Stages(0).SurfaceL(I).Y
+                            DS.MyWall(0).Top = DS.Stages(0).SurfaceL(I + 1).Y
                             Exit For
                         End If
                     Next I
@@ -356,7 +358,7 @@ Partial Module ModBorings
                     Redim_WaterStages(DS.Water(1), Istn)
                     DS.Water(1).CustomSurface(0) = New SurfaceLine
                     Call CopyWater(DS.Water(0), DS.Water(1), True, True)
-                    DS.Water(0).CustomSurface(0).Copy(DS.Water(0).CustomSurface(0), DS.Water(1).CustomSurface(0))
+                    If DS.Water(0).CustomSurface IsNot Nothing Then DS.Water(0).CustomSurface(0).Copy(DS.Water(0).CustomSurface(0), DS.Water(1).CustomSurface(0))
                     DS.Water(1).UseCustomSurface(0) = DS.Water(0).UseCustomSurface(0)
                     For I = 0 To Istp - 1
                         ' Cuts the strip at the right wall. The first vertex past Xwall2 is
