@@ -81,6 +81,7 @@ Partial Module ModBorings
         For NB = 1 To Nborings
 2:
             For L = 1 To Borings(NB).Nlayers
+                If L > Borings(NB).Nlayers Then Exit For
                 Dim TyPE As Integer = Borings(NB).Layers(L)
                 For j = 1 To Nsoils
 
@@ -124,10 +125,11 @@ Partial Module ModBorings
                         ReDim Preserve Borings(NB).LayerName(Borings(NB).Nlayers)
 
                         TempStr = TempStr & "Boring " & NB & " Layer " & L & ", Type= " & TyPE & "  DELETED: Layer type does not exist i.e" & vbCrLf
-                        ' Restarts at layer 1 of this boring, because the For bound was fixed when
-                        ' the loop began and Nlayers has just shrunk. Earlier layers are matched
-                        ' again on the restart.
-                        GoTo 2
+                        ' Steps back so the layer now shifted into position L is checked next. The
+                        ' For bound was fixed when the loop began and Nlayers has just shrunk, so
+                        ' the check at the top of the loop stops once L passes Nlayers.
+                        L = L - 1
+                        GoTo 1
 
                     ElseIf L = 1 Then
 
@@ -272,9 +274,12 @@ Partial Module ModBorings
                                 cc = MODsoils.Soils(MyB.Layers(i)).Su
                                 Fr = 0
                             Case 2
-                                tempStr2 = "Su"
-                                cc = MODsoils.Soils(MyB.Layers(i)).Su
-                                If MODsoils.Soils(MyB.Layers(i)).IsUndrained = True Then Fr = 0
+                                tempStr2 = "c'= "
+                                If MODsoils.Soils(MyB.Layers(i)).IsUndrained = True Then
+                                    tempStr2 = "Su"
+                                    cc = MODsoils.Soils(MyB.Layers(i)).Su
+                                    Fr = 0
+                                End If
                         End Select
                     End If
 
@@ -332,6 +337,9 @@ Partial Module ModBorings
 
         End If
 
+        myPen.Dispose()
+        mysolidbrush.Dispose()
+        mysolidbrush2.Dispose()
 
     End Sub
 
