@@ -55,9 +55,8 @@ Partial Module ModMain
             End Select
         Next
         ' The three extra rows cover rows 0 to 2 ahead of the data. Example: Detail = {0, 4, 6}
-        ' gives CC = 4 and NR = 7. The row upper bound is capped at 14.
+        ' gives CC = 4 and NR = 7.
         NR = CC + 3
-        NR = Math.Min(NR, 14)
         ' Nodes run from 0 to Nd and sit in columns 2 to Nd + 2, so NC is exactly the last node
         ' column.
         NC = Int(MyWW.Nd) + 2
@@ -377,6 +376,7 @@ Partial Module ModMain
             ' including rows whose cell became "N/C".
             CCol = CCol + 1
         Next
+        BackBrush.Dispose()
     End Sub
 
 
