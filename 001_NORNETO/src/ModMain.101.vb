@@ -696,6 +696,7 @@ Partial Module ModMain
             ' the loop.
             j = j + 1
         Next [iN]
+        MyBrush.Dispose()
     End Sub
 
 End Module
