@@ -266,6 +266,7 @@ Partial Module ModMain
             ' Only the row advances here; counter is reset at the top of the next node.
             counter2 = counter2 + 1
         Next
+        TextBrush.Dispose()
     End Sub
 
 
@@ -301,6 +302,9 @@ Partial Module ModMain
         y = Zo + 30
         MyText = "Stage : " & MyN
         MyF.Graphics.DrawString(MyText, MyFont, TextBrush, x, y)
+        TextBrush.Dispose()
+        MyPen.Dispose()
+        MyFont.Dispose()
         ' Zo is ByRef, so the caller's vertical origin also moves down 20. The page extents below
         ' are computed from the moved origin.
         Zo = Zo + 20
