@@ -256,7 +256,7 @@ Partial Module ModMain
         Try
             ' Vehicles use a narrower band of half the wall length on each side of the wall Y.
             bb = 0.5 * DS.MyWall(0).L
-            MOD_Surcharges.Vehicles_DrawSection(G, MyN, MOD_Surcharges.Vehicles, DS.GlobalXY, Zo, Zo, -1, -1, DS.MyInfo, DS.MyWall(0).Y - bb, DS.MyWall(0).Y + bb)
+            MOD_Surcharges.Vehicles_DrawSection(G, MyN, MOD_Surcharges.Vehicles, DS.GlobalXY, Xo, Zo, -1, -1, DS.MyInfo, DS.MyWall(0).Y - bb, DS.MyWall(0).Y + bb)
 
         Catch ex As Exception
         End Try
@@ -354,6 +354,9 @@ Partial Module ModMain
                 DS.GlobalXY.MajorGridY = 3
                 DS.GlobalXY.MinorGridY = 0.5
         End Select
+        MyfontB.Dispose()
+        Myfont.Dispose()
+        MyFont2.Dispose()
 
     End Sub
 
@@ -451,10 +454,13 @@ Partial Module ModMain
             'Draw line to connect the start to the end of the curve
             myPath.AddLine(Xold, Yold, StartX, StartY)
             ev.Graphics.FillPath(MySolidBrush1, myPath)
+            myPath.Dispose()
 
         Catch ex As Exception
             ' Errors are shown in a message box and nothing is filled.
             MsgBox(ex.ToString)
+        Finally
+            MySolidBrush1.Dispose()
         End Try
     End Sub
 
@@ -500,7 +506,7 @@ Partial Module ModMain
         Dim ibc As Integer, Ubc As Integer, MyStageX() As Double, MyStageY() As Double, MyNst As Integer
 
         MyNst = DS.StageCur
-        Ubc = DS.Surfaces(MyNst).Px.GetUpperBound(0)
+        Ubc = DS.Surfaces(0).Px.GetUpperBound(0)
         ReDim MyStageX(Ubc), MyStageY(Ubc)
         For ibc = 0 To Ubc
             MyStageX(ibc) = DS.Surfaces(0).Px(ibc)
