@@ -25,6 +25,7 @@ Partial Module ModMain
         Dim Br As New System.Drawing.SolidBrush(Drawing.Color.Black)
         Dim PenAxisPGConsolidometr As New System.Drawing.Pen(Drawing.Color.Red)
         PenAxisPGConsolidometr.Width = 3
+        Try
 
         If MyG.UseAutoScale = True Then
             ' Example: width 440 with Xmin 0 and Xmax 20 gives ScaleX = (440 - 40) / 20 = 20. If
@@ -704,5 +705,10 @@ Partial Module ModMain
                 End If
             Next j
         End If
+        Finally
+            P1.Dispose()
+            Br.Dispose()
+            PenAxisPGConsolidometr.Dispose()
+        End Try
     End Sub
 End Module
