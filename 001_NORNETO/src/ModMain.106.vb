@@ -128,7 +128,7 @@ Partial Module ModMain
         For i = 0 To MyNPZ
             Px = MyS.Px(i)
 
-            For j = 0 To MyNRight + MyNLeft + 1
+            For j = 0 To MyNF - 1
                 ' The comparison is strict, so a breakpoint that equals a profile X adds no
                 ' duplicate point. Exit For below allows at most one insertion per breakpoint.
                 If Px > MyCX(j) And Px < MyCX(j + 1) Then
@@ -386,6 +386,9 @@ Partial Module ModMain
 
 
         Next i
+        myPath.Dispose()
+        myBrush.Dispose()
+        myPen1.Dispose()
     End Sub
 
     Public Sub DrawSupportsP(ByRef ev As System.Drawing.Printing.PrintPageEventArgs, ByVal MyN As Integer, ByVal MySP() As Support, ByRef MyG As MODgraphs.GraphSetting, ByVal MyI As MODprojectInfo.ProjectInformation, ByVal MyXo As Integer, ByVal MyYo As Integer, ByVal MyWidth As Integer, _
@@ -527,9 +530,12 @@ Partial Module ModMain
             FY = (Z3 + Z2) / 2 - 6
 
             myGraph.DrawString(MyS, myFont, mybrush, FX, FY)
+            myFont.Dispose()
 
         End If
 
+        myPen.Dispose()
+        mybrush.Dispose()
 
     End Sub
 
@@ -636,12 +642,15 @@ Partial Module ModMain
             FY = (Zind + Z2) / 2 - 12
 
             myGraph.DrawString(myStr, myFont, mybrush, FX, FY)
+            myFont.Dispose()
 
         End If
 
 
         myPen.Width = 2
         myPen.Color = System.Drawing.Color.DimGray
+        myPen.Dispose()
+        mybrush.Dispose()
 
 
     End Sub
@@ -701,6 +710,10 @@ Partial Module ModMain
         Zind = Yo + ((MySP.Z - MyY) * Diry) * MyScaleY - 4
 
         X2 = Xo + ((MySP.X + MySP.Lfree - MyX) * Dirx) * MyScaleX
+        If MySP.Angle = 0 Then
+            Xind = Xo + ((MySP.X - MySP.Lfree - MyX) * Dirx) * MyScaleX
+            X2 = Xo + ((MySP.X - MyX) * Dirx) * MyScaleX
+        End If
 
         Z2 = Zind + 4
 
@@ -822,12 +835,16 @@ Partial Module ModMain
             mybrush.Color = Color.Black
 
             myGraph.DrawString(mystr, myFont, mybrush, FX2, FY2)
+            myFont.Dispose()
 
         End If
 
 
         myPen.Width = 2
         myPen.Color = System.Drawing.Color.DimGray
+        myPath.Dispose()
+        myPen.Dispose()
+        mybrush.Dispose()
     End Sub
 
 
