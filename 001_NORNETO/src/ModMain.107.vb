@@ -107,6 +107,8 @@ Partial Module ModMain
         MyGraph.FillEllipse(MyBrush, X0, Y0, Radius, Radius)
         MyGraph.DrawEllipse(MyPen, X0, Y0, Radius, Radius)
 
+        MyPen.Dispose()
+        MyBrush.Dispose()
     End Sub
     Public Sub DrawSpringSupportP(ByRef ev As Printing.PrintPageEventArgs, _
                             ByVal MySP As Support, ByVal MyStage As Integer, _
@@ -214,6 +216,7 @@ Partial Module ModMain
         MyPath.AddLine(X2, Y2, X2, Y1)
 
         MyGraph.DrawPath(MyPen, MyPath)
+        MyPath.Dispose()
 
         ' DRAWS THE Top NODE of the spring
         X0 = X0 - Radius / 2.0
@@ -244,8 +247,11 @@ Partial Module ModMain
             VH = Y1 - 10
             MyBrush.Color = Color.Black
             MyGraph.DrawString(StrP, MyFont, MyBrush, VW, VH)
+            MyFont.Dispose()
         End If
 
+        MyPen.Dispose()
+        MyBrush.Dispose()
     End Sub
     Public Sub DrawRakerP(ByRef ev As Printing.PrintPageEventArgs, _
                           ByVal MySP As Support, ByVal MyST As Strut, _
@@ -325,6 +331,8 @@ Partial Module ModMain
         Y = Yo + (MySP.Z - MySP.Lfree * Sin(MySP.Angle * pi / 180.0) - MinY) * SignY * MyScaleY
         ' global Y coordinate of the Bottom of the RAKER
         Dim MyAngle As Double = MySP.Angle * pi / 180.0
+        Xf = X0
+        dY = Y0
 
         Dim MyPath As New Drawing2D.GraphicsPath()
 
@@ -375,6 +383,7 @@ Partial Module ModMain
             MyGraph.FillPath(MyBrush, MyPath)
             MyGraph.DrawPath(MyPen, MyPath)
         End If
+        MyPath.Dispose()
         ' For an inactive raker the pen is still the dashed grey one at width MyThickness, so only
         ' this line is drawn.
         MyGraph.DrawLine(MyPen, X0, Y0, X, Y)
@@ -393,7 +402,10 @@ Partial Module ModMain
             xx = (Xf + X) / 2.0 - StrP.Length * 5
             yy = (dY + Y) / 2.0 - 6.0
             MyGraph.DrawString(StrP, MyFont, MyBrush, xx, yy)
+            MyFont.Dispose()
         End If
+        MyPen.Dispose()
+        MyBrush.Dispose()
     End Sub
     Public Sub DrawSurchargesP(ByRef target As Printing.PrintPageEventArgs, ByVal MySUR() As Surcharge, _
                  ByVal MyStage As Integer, _
@@ -664,6 +676,8 @@ Partial Module ModMain
             Next
         End If
 
+        MyPen.Dispose()
+        MyBrush.Dispose()
     End Sub
     '------------------------------------------------------------------------
     '*** OK
@@ -813,6 +827,8 @@ Partial Module ModMain
             Next
         End If
 
+        MyPen.Dispose()
+        MyBrush.Dispose()
     End Sub
     '------------------------------------------------------------------------
     '*** OK
@@ -963,5 +979,7 @@ Partial Module ModMain
         End If
 
 
+        MyPen.Dispose()
+        MyBrush.Dispose()
     End Sub
 End Module
