@@ -81,7 +81,7 @@ Partial Module ModMain
         Next
         TextHeight(1) = 80
         For j = 2 To MaxRow : TextHeight(j) = 55 : Next
-        MyFont = New Font("Times New Roman", 12, FontStyle.Underline)
+        MyFont.Dispose() : MyFont = New Font("Times New Roman", 12, FontStyle.Underline)
         PrintText = "Table: Summary of Support Stress Checks"
         ev.Graphics.DrawString(PrintText, MyFont, myBrush, XO, YO)
         YO = YO + 25
@@ -96,12 +96,12 @@ Partial Module ModMain
             iLeft += TextHeight(j - 1)
             Left = iLeft : Top = YO
             ev.Graphics.DrawRectangle(myPen, Left, Top, MyWidth, MyHeight)
-            MyFont = New Font("Times New Roman", 8, FontStyle.Italic)
+            MyFont.Dispose() : MyFont = New Font("Times New Roman", 8, FontStyle.Italic)
             ' Centring is approximate at 2.5 units per header character (3 per cell character).
             ' For example, Left=100, width 55 and "0.85" give 127.5 - 12 = 115.5.
             iWidth = ((Left + (MyWidth / 2)) - (PText(j, 0).Length * 2.5))
             ev.Graphics.DrawString(PText(j, 0), MyFont, myBrush, iWidth, YO + 10)
-            MyFont = New Font("Times New Roman", 8, FontStyle.Regular)
+            MyFont.Dispose() : MyFont = New Font("Times New Roman", 8, FontStyle.Regular)
             iWidth = ((Left + (MyWidth / 2)) - (PText(j, 1).Length * 2.5))
             ev.Graphics.DrawString(PText(j, 1), MyFont, myBrush, iWidth, YO + 25)
             For m2 = 2 To MaxCol
@@ -115,6 +115,7 @@ Partial Module ModMain
 
         ' This is 40 + 20*MaxCol. For example, MaxCol=7 returns 180. It does not include the 25
         ' used by the title.
+        MyFont.Dispose() : myPen.Dispose() : myBrush.Dispose()
         PrintSupportChecks = CInt((MyHeight + (20 * MaxCol)))
     End Function
     ''' <summary>
@@ -227,7 +228,7 @@ Partial Module ModMain
         ' All twelve columns are 45 wide.
         TextHeight(1) = 45
         For j = 2 To MaxRow : TextHeight(j) = 45 : Next
-        MyFont = New Font("Times New Roman", 12, FontStyle.Underline)
+        MyFont.Dispose() : MyFont = New Font("Times New Roman", 12, FontStyle.Underline)
         PrintText = "Table: Summary of Support Structural & Geotechnical Capacities"
         ev.Graphics.DrawString(PrintText, MyFont, myBrush, XO, YO)
         YO = YO + 25
@@ -238,10 +239,10 @@ Partial Module ModMain
             iLeft += TextHeight(j - 1)
             Left = iLeft : Top = YO
             ev.Graphics.DrawRectangle(myPen, Left, Top, MyWidth, MyHeight)
-            MyFont = New Font("Times New Roman", 8, FontStyle.Italic)
+            MyFont.Dispose() : MyFont = New Font("Times New Roman", 8, FontStyle.Italic)
             iWidth = ((Left + (MyWidth / 2)) - (PText(j, 0).Length * 2.5))
             ev.Graphics.DrawString(PText(j, 0), MyFont, myBrush, iWidth, YO + 10)
-            MyFont = New Font("Times New Roman", 8, FontStyle.Regular)
+            MyFont.Dispose() : MyFont = New Font("Times New Roman", 8, FontStyle.Regular)
             iWidth = ((Left + (MyWidth / 2)) - (PText(j, 1).Length * 2.5))
             ev.Graphics.DrawString(PText(j, 1), MyFont, myBrush, iWidth, YO + 25)
             For m2 = 2 To MaxCol
@@ -251,6 +252,7 @@ Partial Module ModMain
                 ev.Graphics.DrawString(PText(j, m2), MyFont, myBrush, iWidth, RowTop + 5)
             Next
         Next
+        MyFont.Dispose() : myPen.Dispose() : myBrush.Dispose()
         PrintSupportCapacities = CInt((MyHeight + (20 * MaxCol)))
     End Function
 
@@ -341,7 +343,7 @@ Partial Module ModMain
         TextHeight(1) = 80
         TextHeight(2) = 80
         For j = 3 To 7 : TextHeight(j) = 80 : Next
-        MyFont = New System.Drawing.Font("Times New Roman", 12, System.Drawing.FontStyle.Underline)
+        MyFont.Dispose() : MyFont = New System.Drawing.Font("Times New Roman", 12, System.Drawing.FontStyle.Underline)
         PrintText = "Table: Summary of Toe Stability and Slope Stability Analyses"
         ev.Graphics.DrawString(PrintText, MyFont, myBrush, XO, YO)
         YO = YO + 25
@@ -352,10 +354,10 @@ Partial Module ModMain
             iLeft += TextHeight(j - 1)
             Left = iLeft : Top = YO
             ev.Graphics.DrawRectangle(myPen, Left, Top, MyWidth, MyHeight)
-            MyFont = New System.Drawing.Font("Times New Roman", 8, System.Drawing.FontStyle.Italic)
+            MyFont.Dispose() : MyFont = New System.Drawing.Font("Times New Roman", 8, System.Drawing.FontStyle.Italic)
             iWidth = ((Left + (MyWidth / 2)) - (PText(j, 0).Length * 2.5))
             ev.Graphics.DrawString(PText(j, 0), MyFont, myBrush, iWidth, YO + 10)
-            MyFont = New System.Drawing.Font("Times New Roman", 8, System.Drawing.FontStyle.Regular)
+            MyFont.Dispose() : MyFont = New System.Drawing.Font("Times New Roman", 8, System.Drawing.FontStyle.Regular)
             iWidth = ((Left + (MyWidth / 2)) - (PText(j, 1).Length * 2.5))
             ev.Graphics.DrawString(PText(j, 1), MyFont, myBrush, iWidth, YO + 25)
             For m2 = 2 To MaxRow
@@ -365,7 +367,7 @@ Partial Module ModMain
                 ev.Graphics.DrawString(PText(j, m2), MyFont, myBrush, iWidth, RowTop + 5)
             Next
         Next
-        MyFont = New System.Drawing.Font("Times New Roman", 10, System.Drawing.FontStyle.Regular)
+        MyFont.Dispose() : MyFont = New System.Drawing.Font("Times New Roman", 10, System.Drawing.FontStyle.Regular)
         PrintText = "Notations: A) Toe FS reports embedment FS. For multiple supports taking moments of all pressures below" & vbNewLine
         PrintText += "lowest support levels. Then FS = MSdrive/MSresist" & vbNewLine
         PrintText += "Slope Stability Results: Critical Circle Center Xcenter, ELcenter"
@@ -374,6 +376,7 @@ Partial Module ModMain
         YO = RowTop + 30
         ev.Graphics.DrawString(PrintText, MyFont, myBrush, XO, YO)
         YO = YO + 50
+        MyFont.Dispose() : myPen.Dispose() : myBrush.Dispose()
         Print_ToeSlopeFS = CInt((MyHeight + (20 * MaxRow) + 70))
     End Function
 
