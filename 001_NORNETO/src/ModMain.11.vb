@@ -500,7 +500,11 @@ Partial Module ModMain
             RightSupportLine = DS.StagesR(0).SurfaceR(DS.StagesR(0).SurfaceR.GetUpperBound(0)).X
             For i = 0 To UBs
                 If L(i).KeepBehindWall And L(i).WallIndex >= 0 Then
-                    L(i).X = MyW(j).X - L(i).Xkeepback
+                    If L(i).WallIndex = 1 Then
+                        L(i).X = MyW(1).X + MyW(1).W + L(i).Xkeepback
+                    Else
+                        L(i).X = MyW(0).X - L(i).Xkeepback
+                    End If
                 ElseIf L(i).IsOnWall Then
                     If Not MyW(L(i).WallIndex).WallType = WallTypes.wtContinuousBeam Then
                         L(i).X = MyW(L(i).WallIndex).X
