@@ -129,7 +129,7 @@ Partial Module ModMain
                             X(NG) = Math.Round((MyW.WpresR(i, MyN)), 3)
                             Y(NG) = MyW.EL(i)
                         Next
-                        Call PrintDataSeries(True, MyXo, MyYo, MyWidth, MyHeight, DSS(k), GS, X, Y, 2 * MyW.Nd, ev)
+                        Call PrintDataSeries(True, MyXo, MyYo, MyWidth, MyHeight, DSS(k), GS, X, Y, MyW.Nd, ev)
                         If ShowPointsValues = True Then
                             Call DrawDataSeries_ChangeValsP(ev, MyXo, MyYo, DSS(k), GS, X, Y, 2 * MyW.Nd, 1, True, MyWidth, MyHeight)
                         End If
@@ -138,7 +138,7 @@ Partial Module ModMain
                             i = NG
                             ' Negated like the moment extents in SetGraphLIMS, so the curve falls
                             ' on the same side as the axis range built for it.
-                            X(NG) = -Math.Round((MyW.M(i, MyN)), 2)
+                            X(NG) = -Math.Round((MyW.M(i, MyN)) / MyW.S, 2)
                             Y(NG) = MyW.EL(i)
                         Next
                         Call PrintDataSeries(True, MyXo, MyYo, MyWidth, MyHeight, DSS(k), GS, X, Y, MyW.Nd, ev)
@@ -148,10 +148,10 @@ Partial Module ModMain
                     Case 5 'WALL SHEAR
                         For i = 0 To 2 * MyW.Nd Step 2
                             NG = i / 2
-                            Xd(i) = Math.Round((MyW.VI(NG, MyN)), 3)
+                            Xd(i) = Math.Round((MyW.VI(NG, MyN)) / MyW.S, 3)
                             Yd(i) = MyW.EL(NG)
 
-                            Xd(i + 1) = Math.Round((MyW.VJ(NG, MyN)), 3)
+                            Xd(i + 1) = Math.Round((MyW.VJ(NG, MyN)) / MyW.S, 3)
                             Yd(i + 1) = MyW.EL(NG)
                         Next
                         Yd(2 * MyW.Nd) = MyW.EL(MyW.Nd)
@@ -325,8 +325,8 @@ Partial Module ModMain
                         ' the sign of QpresI or QpresJ.
                         vmaxX = Math.Max(Math.Abs(-Vx), vmaxX)
                         vmaxX = Math.Max(Math.Abs(-Vy), vmaxX)
-                        vminX = Math.Max(Vx, vminX)
-                        vminX = Math.Max(Vy, vminX)
+                        vminX = Math.Max(-Vx, vminX)
+                        vminX = Math.Max(-Vy, vminX)
                     Next
                     vminX = vminX
                     Select Case MyInfo.UnitSystem
@@ -393,8 +393,8 @@ Partial Module ModMain
                             Next
                             ' Replaces the stage extents with the envelope values MmaxN and MmaxP.
                             If Show_Envelopes = True Then
-                                vmaxX = -MyW.MmaxN / MyW.S
-                                vminX = -MyW.MmaxP / MyW.S
+                                vmaxX = MyW.MmaxN / MyW.S
+                                vminX = MyW.MmaxP / MyW.S
                             End If
                             If vminX > 400 Or vmaxX < -400 Then
                                 GS.MajorGridX = 100
@@ -411,8 +411,8 @@ Partial Module ModMain
                                 vminX = Math.Max(Vx, vminX)
                             Next
                             If Show_Envelopes = True Then
-                                vmaxX = -MyW.MmaxN / MyW.S
-                                vminX = -MyW.MmaxP / MyW.S
+                                vmaxX = MyW.MmaxN / MyW.S
+                                vminX = MyW.MmaxP / MyW.S
                             End If
                             If vminX > 1000 Or vmaxX < -1000 Then
                                 ' About five major steps per side. Example: a largest magnitude of
