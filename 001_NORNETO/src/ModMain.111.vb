@@ -138,13 +138,12 @@ Partial Module ModMain
                         For j = 0 To MyW.Nd
                             MyPV = MyW.QpresI(j, MyN)
                             Dim MyPV2 As Double = MyW.QpresJ(j, MyN)
-                            ' Surcharge magnitudes set the left extent and positive values set the
-                            ' right extent. A surcharge chart is therefore roughly symmetric
-                            ' whenever the values are positive.
+                            ' Surcharge magnitudes set the left extent and the negated values, as
+                            ' plotted, set the right extent.
                             MyXmin = Math.Max(Math.Abs(-MyPV), MyXmin)
                             MyXmin = Math.Max(Math.Abs(-MyPV2), MyXmin)
-                            MyXmax = Math.Max(MyPV, MyXmax)
-                            MyXmax = Math.Max(MyPV2, MyXmax)
+                            MyXmax = Math.Max(-MyPV, MyXmax)
+                            MyXmax = Math.Max(-MyPV2, MyXmax)
                         Next j
                         MyXmax = MyXmax
                         Select Case MyInfo.UnitSystem
@@ -211,8 +210,8 @@ Partial Module ModMain
                                 ' The envelope replaces the range found so far, including that of
                                 ' earlier graphs. It does not merge with it.
                                 If Show_Envelopes = True Then
-                                    MyXmin = -(MyW.MmaxN / MyW.S)
-                                    MyXmax = (-(MyW.MmaxP / MyW.S))
+                                    MyXmin = MyW.MmaxN / MyW.S
+                                    MyXmax = MyW.MmaxP / MyW.S
                                 End If
 
                                 If MyXmax > 400 Or MyXmin < -400 Then
@@ -230,8 +229,8 @@ Partial Module ModMain
                                 Next j
 
                                 If Show_Envelopes = True Then
-                                    MyXmin = -(MyW.MmaxN / MyW.S)
-                                    MyXmax = (-(MyW.MmaxP / MyW.S))
+                                    MyXmin = MyW.MmaxN / MyW.S
+                                    MyXmax = MyW.MmaxP / MyW.S
                                 End If
 
                                 If MyXmax > 1000 Or MyXmin < -1000 Then
@@ -498,7 +497,7 @@ Partial Module ModMain
     Public Sub SetGraphScaleY(ByRef target As Object, ByRef GS As MODgraphs.GraphSetting, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyInfo As MODprojectInfo.ProjectInformation)
         Dim MyScaleX As Double
         With GS
-            .ScaleY = (target - Yo) / (MyInfo.Top - MyInfo.Bottom)
+            .ScaleY = (target.Height - Yo) / (MyInfo.Top - MyInfo.Bottom)
             ' The 50 pixels are kept free below the plot. Ymax must differ from Ymin, because
             ' equal limits make the Double division return Infinity.
             MyScaleX = ((target.Height - Yo) - 50) / Math.Abs(.Ymax - .Ymin)
