@@ -92,9 +92,9 @@ Partial Module ModMain
                     MyGS(0).ScaleY = MyG.ScaleY
                     If DS.MyWall(1).WallType <> WALLTYPES.RETAININGWALLSHORING Then
                         Draw_LateralStressesP(target, MyN, DS.MyWall(1), MyG, MyGS(0).ScaleX, MyXo, MyYo, MyHeight, MyWidth)
-                    ElseIf DS.MyWall(0).WallType = WALLTYPES.RETAININGWALLSHORING Then
+                    ElseIf DS.MyWall(1).WallType = WALLTYPES.RETAININGWALLSHORING Then
                         'draw right shoring wall
-                        Draw_LateralStresses_RT_Wall(g, MyN, DS.MyWall(1), DS.RT_Wal(0), MyG, MyGS(0).ScaleX, MyXo, MyYo)
+                        Draw_LateralStresses_RT_Wall(g, MyN, DS.MyWall(1), DS.RT_Wal(1), MyG, MyGS(0).ScaleX, MyXo, MyYo)
 
                     End If
 
@@ -205,7 +205,7 @@ Partial Module ModMain
                 If DS.UseRightWall And DS.MyWall.GetUpperBound(0) > 0 Then 'if true then
                     MyGS(j).UseAutoScale = False
 
-                    If Show_Envelopes Then Draw_MomentEnvelope(g, MyN, DS.MyWall(1), MyG, MyGS(j).ScaleX, MyXo, MyYo, True, MyGS(j), MyFont)
+                    If Show_Env Then Draw_MomentEnvelope(g, MyN, DS.MyWall(1), MyG, MyGS(j).ScaleX, MyXo, MyYo, Fill_Env, MyGS(j), MyFont)
                     Draw_MomentP(target, MyN, DS.MyWall(1), MyG, MyGS(j).ScaleX, MyXo, MyYo, MyHeight, MyWidth)
                 End If
             End If
@@ -433,6 +433,10 @@ Partial Module ModMain
 
             End Try
         End If
+        G2.Dispose()
+        MyFont.Dispose()
+        MyBrush.Dispose()
+        MB2.Dispose()
     End Sub
 
     ''' <summary>
@@ -528,6 +532,10 @@ Partial Module ModMain
 
             End Try
         End If
+        G2.Dispose()
+        MyFont.Dispose()
+        MyBrush.Dispose()
+        MB2.Dispose()
     End Sub
 
     ''' <summary>
@@ -625,6 +633,10 @@ Partial Module ModMain
 
             End Try
         End If
+        G2.Dispose()
+        MyFont.Dispose()
+        MyBrush.Dispose()
+        MB2.Dispose()
     End Sub
 
 #End Region '................................This region includes printing sub for graphs
