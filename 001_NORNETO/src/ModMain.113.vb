@@ -81,7 +81,7 @@ Partial Module ModMain
                         g.DrawLine(IMyDp, Xo2, Yo2, X, Y)
                         Xo2 = X
                         X = CInt(iXo - MyWW.QpresJ(I, MyN) * SCLDraw)
-                        g.DrawLine(IMyDp, Xo2, Yo2, X, Y)
+                        g.DrawLine(IMyDp, Xo2, Y, X, Y)
                         Xo2 = X
                         Yo2 = Y
                     Next
@@ -107,6 +107,7 @@ Partial Module ModMain
                 End If
             End If
         End With
+        IMyDp.Dispose() : font.Dispose() : myBrush.Dispose() : myBrush2.Dispose()
     End Sub
     ''' <summary>
     ''' Draws the seismic pressure curve for load case MyN. EQI and EQJ are the values at each node.
@@ -166,6 +167,7 @@ Partial Module ModMain
                 End Try
             End If
         End With
+        IMyDp.Dispose() : font.Dispose() : myBrush.Dispose() : myBrush2.Dispose()
     End Sub
     ''' <summary>
     ''' Draws lateral earth pressure on both faces for load case MyN. SpL is drawn to the left of
@@ -251,6 +253,7 @@ Partial Module ModMain
                 End Try
             End If
         End With
+        IMyDp.Dispose() : font.Dispose() : myBrush.Dispose() : myBrush2.Dispose()
     End Sub
     ''' <summary>
     ''' Draws shear for load case MyN, divided by MyWW.S. It then draws the left and right capacity
@@ -390,6 +393,7 @@ Partial Module ModMain
                 End If
             End If
         End With
+        IMyDp.Dispose() : font.Dispose() : IMyBrush.Dispose() : myBrush2.Dispose()
     End Sub
     ''' <summary>
     ''' Draws bending moment for load case MyN, divided by MyWW.S, as one continuous line through
@@ -521,5 +525,6 @@ Partial Module ModMain
                 End If
             End If
         End With
+        IMyDp.Dispose() : font.Dispose() : myBrush.Dispose() : myBrush2.Dispose()
     End Sub
 End Module
