@@ -211,9 +211,10 @@ Partial Module MOD_NewDrawingFunctions
                                 c1 = Soils(MyB.Layers(i)).Su
                                 Fr1 = 0
                             Case 2 'UNDRAINED/DRAINED
-                                tString1 = "Su"
-                                c1 = Soils(MyB.Layers(i)).Su
+                                tString1 = "c'= "
                                 If Soils(MyB.Layers(i)).IsUndrained Then
+                                    tString1 = "Su"
+                                    c1 = Soils(MyB.Layers(i)).Su
                                     Fr1 = 0
                                 End If
                         End Select
