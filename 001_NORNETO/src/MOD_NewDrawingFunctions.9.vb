@@ -464,7 +464,8 @@ DEFAULTwallGEOMETRY:
                 Dim r2 As String = "c= "
                 If MODsoils.Soils(MyB.Layers(I)).IsClay = True Then
                     ' Clay parameters by stage: 0 uses c' and the friction angle, 1 uses Su with
-                    ' friction 0, and 2 uses Su with friction 0 only for undrained soils.
+                    ' friction 0, and 2 uses Su with friction 0 only for undrained soils and c'
+                    ' with the friction angle for the others.
                     Select Case DS.Stages(MyN).UndrainedAnalysis
                         Case 0
                             r2 = "c'= "
@@ -475,9 +476,12 @@ DEFAULTwallGEOMETRY:
                             R = MODsoils.Soils(MyB.Layers(I)).Su
                             FR = 0.0
                         Case 2
-                            r2 = "Su"
-                            R = MODsoils.Soils(MyB.Layers(I)).Su
-                            If MODsoils.Soils(MyB.Layers(I)).IsUndrained = True Then FR = 0.0
+                            r2 = "c'= "
+                            If MODsoils.Soils(MyB.Layers(I)).IsUndrained = True Then
+                                r2 = "Su"
+                                R = MODsoils.Soils(MyB.Layers(I)).Su
+                                FR = 0.0
+                            End If
                     End Select
 
                 End If
