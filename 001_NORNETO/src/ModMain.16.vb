@@ -491,7 +491,7 @@ Partial Module ModMain
         Dim DistH As Double = DS.MyWall(0).L * 0.5
         Try
             ' Vehicles are bounded to wall Y ± half the wall length.
-            Call Vehicles_DrawSection(g, MyN, Vehicles, MyG, Zo, Zo, -1, -1, DS.MyInfo, DS.MyWall(0).Y - DistH, DS.MyWall(0).Y + DistH)
+            Call Vehicles_DrawSection(g, MyN, Vehicles, MyG, Xo, Zo, -1, -1, DS.MyInfo, DS.MyWall(0).Y - DistH, DS.MyWall(0).Y + DistH)
         Catch ex As Exception
         End Try
 
