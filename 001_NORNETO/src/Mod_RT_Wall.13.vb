@@ -585,8 +585,8 @@ fine:
                             If Show_Envelopes = True Then
                                 ' With envelopes on, the envelope bounds replace the range
                                 ' collected from the stage values rather than widening it.
-                                MyMinimumX = -MyW(Windex).MmaxP / MyW(Windex).S 'la MINIMA deve tener conto del segno
-                                MyMaximumX = -MyW(Windex).MmaxN / MyW(Windex).S
+                                MyMinimumX = MyW(Windex).MmaxN / MyW(Windex).S 'la MINIMA deve tener conto del segno
+                                MyMaximumX = MyW(Windex).MmaxP / MyW(Windex).S
                             End If
                             If LangNumber <> 1 Then
                                 MyLanguageY = "Moment " & MyLanguageY
