@@ -309,7 +309,7 @@ Finish:
             Dim isA As Boolean
             Dim TFwp As Double, TFws As Double, FA As Double
             Dim iEL_Temp As Integer, FDR As Double
-            Dim Ibot As Integer
+            Dim Ibot As Double
             Dim iB As Integer
             Dim Ltransfer As Double
 
@@ -333,9 +333,8 @@ Finish:
                 GoTo SkipWallLoad
             End If
 
-            ' CInt rounds the base elevation to the nearest whole number, with halves going to
-            ' even. This rounded value is also the base of the lever arm below.
-            Ibot = CInt(S.Slices(SS).Zs1)
+            ' The base elevation is also the base of the lever arm below.
+            Ibot = S.Slices(SS).Zs1
             iEL_Temp = Find_iAtEL(MyW, Ibot)
 
             ' If no wall element exists at that elevation, Restart1 is reached with FA and TFws
