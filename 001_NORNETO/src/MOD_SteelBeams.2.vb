@@ -54,7 +54,7 @@ Partial Module MOD_SteelBeams
             ' Sxx/12 converts kip-in to kip-ft. The (1 - fa/Ce)/CmX factor reduces capacity as
             ' axial stress nears Ce.
             fbALL = (1.0# - MyB.StressCheck) * MyB.Fbx * MyS.Sxx / 12.0# * (1.0# - faULT / Ce) / MyB.CmX
-            t3 = (1.0# - (faULT / (0.472 * MyS.Fy * MyS.A))) * MyB.Fbx * MyS.Sxx / 12
+            t3 = (1.0# - (faULT / (0.472 * MyS.Fy))) * MyB.Fbx * MyS.Sxx / 12
             Mall_AASHTO_ALL = Math.Min(t3, fbALL)
 
         Else
@@ -258,7 +258,7 @@ Partial Module MOD_SteelBeams
         If MyS.IsCustom Then SS = SS & "Section is custom" & vbCrLf
         SS = SS & MyS.Section & vbCrLf
         E1 = E1 & SS & vbCrLf
-        SS = "Dead Load Moments: " & "MxDL= " & CStr(Math.Round(MyL.MxDL, 2)) & " k-ft" & ", MyDL= " & CStr(Math.Round(MyL.MyDL)) & " k-ft"
+        SS = "Dead Load Moments: " & "MxDL= " & CStr(Math.Round(MyL.MxDL, 2)) & " k-ft" & ", MyDL= " & CStr(Math.Round(MyL.MyDL, 2)) & " k-ft"
         E1 = E1 & SS & vbCrLf
         Dim WebAndFlangeC As Integer
         ' Tension is passed in as zero so a negative fa cannot raise the web limit 640(1 - 3.74
@@ -312,7 +312,7 @@ Partial Module MOD_SteelBeams
             E1 = E1 & "All. Compression Fa= " & CStr(Math.Round(MyB.Fa, 2)) & " ksi" & ", Eq. " & MyeqC & vbCrLf
         Else
             MyB.Fa = Fa_Tens_ASD(MyS, MyB, MyC)
-            E1 = E1 & "All. Tension Fa= " & CStr(Math.Round(MyB.Fa, 2)) & " ksi"
+            E1 = E1 & "All. Tension Fa= " & CStr(Math.Round(MyB.Fa, 2)) & " ksi" & vbCrLf
         End If
         ' Pa is always positive, for tension too.
         MyB.Pa = Math.Abs(MyB.Fa * MyS.A)
@@ -387,6 +387,9 @@ Partial Module MOD_SteelBeams
             If aA <= bB Then
                 WebIsCompact = 0
                 FlangeIsCompact = 0
+            Else
+                WebIsCompact = 1
+                FlangeIsCompact = 1
             End If
         End If
         ' The overall class is the worse of the web and flange classes.
