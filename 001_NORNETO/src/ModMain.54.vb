@@ -202,7 +202,7 @@ Partial Module ModMain
 
                     'P
                     MyW.PmaxST(iST) = Math.Max(MyW.P(i2, iST), MyW.PmaxST(iST))
-                    MyW.PminST(iST) = Math.Max(MyW.P(i2, iST), MyW.PminST(iST))
+                    MyW.PminST(iST) = Math.Min(MyW.P(i2, iST), MyW.PminST(iST))
                     ' FIC and FIS are gathered only for active stages when service stresses exist.
                     If MyW.ServiceStressesExistB And MyW.IsActive(iST) Then
                         'FIC and FIS
@@ -216,7 +216,7 @@ Partial Module ModMain
             Next i2
 SkipST:
             MyW.Pmax = Math.Max(MyW.Pmax, MyW.PmaxST(iST))
-            MyW.Pmin = Math.Max(MyW.Pmin, MyW.PminST(iST))
+            MyW.Pmin = Math.Min(MyW.Pmin, MyW.PminST(iST))
             MyScratch.WriteMSG("        Stage " & iST & " : Pmax = " & MyW.Pmax)
             MyScratch.WriteMSG("        Stage " & iST & " : Pmin = " & MyW.Pmin)
 
