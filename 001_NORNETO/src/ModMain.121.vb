@@ -252,9 +252,7 @@ Partial Module ModMain
             STAT_nITER1 = 400
             STAT_AutoSTR1 = False
         End If
-        ' At exactly 7.07 neither branch runs: the ByRef arguments keep the caller's values and
-        ' nST is returned.
-        If MyVER > 7.07 Then
+        If MyVER >= 7.07 Then
             st = GetTextToChar(e, ns, le, DIVS, True) : STAT_USE1 = st : ns = ns + st.Length + 1
             st = GetTextToChar(e, ns, le, DIVS, True) : STAT_Conf1 = st : ns = ns + st.Length + 1
             st = GetTextToChar(e, ns, le, DIVS, True) : STAT_nITER1 = st : ns = ns + st.Length + 1
