@@ -1365,11 +1365,11 @@ Module Mod_Math
         Amin = A.Min()
     End Sub
 
-    ''' <summary>Sorts A in place, ascending when Ascending is True, else descending.</summary>
-    Public Sub Array_Sort(ByRef A() As Double, ByVal Ascending As Boolean)
+    ''' <summary>Sorts A in place, descending when Descending is True, else ascending.</summary>
+    Public Sub Array_Sort(ByRef A() As Double, ByVal Descending As Boolean)
         If A Is Nothing Then Exit Sub
         System.Array.Sort(A)
-        If Not Ascending Then System.Array.Reverse(A)
+        If Descending Then System.Array.Reverse(A)
     End Sub
 
     '=====================================================================================
