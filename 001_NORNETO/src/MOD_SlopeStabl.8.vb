@@ -575,7 +575,7 @@ ExitMe:
 						yA = Y_Surface(MyN, L.xA(j, 0, MyN), ST, MYW)
 						yT = (yLine - yAxle) / (xLine - xAxle) * (L.xA(j, 0, MyN) - xAxle) + yAxle
 						If (yA >= L.zA(j, 0, MyN)) And (L.zA(j, 0, MyN) >= yT) Then
-							S.Qy(a - 1) += 0.5 * L.AxleLoad(MyN) * LF / Math.Abs(Ymax - yMin)
+							S.Qy(a - 1) += 0.5 * L.AxleLoad(j) * LF / Math.Abs(Ymax - yMin)
 							Exit For
 						End If
 					End If
@@ -595,7 +595,7 @@ LR1:
 						yA = Y_Surface(MyN, L.xA(j, 1, MyN), ST, MYW)
 						yT = (yLine - yAxle) / (xLine - xAxle) * (L.xA(j, 1, MyN) - xAxle) + yAxle
 						If (yA >= L.zA(j, 1, MyN)) And (L.zA(j, 1, MyN) >= yT) Then
-							S.Qy(a - 1) += 0.5 * L.AxleLoad(MyN) * LF / Math.Abs(Ymax - yMin)
+							S.Qy(a - 1) += 0.5 * L.AxleLoad(j) * LF / Math.Abs(Ymax - yMin)
 							Exit For
 						End If
 					End If
