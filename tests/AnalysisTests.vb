@@ -78,4 +78,33 @@ Public Class AnalysisTests
         Assert.Equal(3.0, S.AsBot(0), 6)
         Assert.Equal(20.0, S.D, 6)
     End Sub
+
+    ' A full flow net under the cantilever section, with a uniform area surcharge on the retained
+    ' side (left of the wall): its stress goes to the grid columns left of the wall, not to those
+    ' right of it.
+    <Fact>
+    Public Sub FullFlowNet_SurchargeLeftOfWall_StressesOnlyTheLeftColumns()
+        Dim DS As DesignSection = CantileverSection(15)
+        DS.Water(0).Mode(0) = 3
+        DS.Water(0).Z(0) = DS.MyWall(0).Top - 5
+        DS.Water(0).Zexc(0) = DS.MyWall(0).Top - 20
+        Dim Kept() As MOD_Surcharges.UniformAreaSurcharge = MOD_Surcharges.UniformAreaSurcharges
+        Try
+            MOD_Surcharges.UniformAreaSurcharges = {New MOD_Surcharges.UniformAreaSurcharge(0, 0, DS.MyWall(0).X - 10, DS.MyWall(0).Y, {DS.MyWall(0).Top}, 1, 1.0, "Q")}
+            ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+            DS = ModMain.DesignSections(0)
+            Dim Pw(,) As MODwater.GroundWaterPoint = DS.Stages(0).Pwp
+            Dim qLeft As Double = 0, qRight As Double = 0
+            For i As Integer = 0 To Pw.GetUpperBound(0)
+                For j As Integer = 0 To Pw.GetUpperBound(1)
+                    If Pw(i, j).X < DS.MyWall(0).X Then qLeft += Pw(i, j).qZ
+                    If Pw(i, j).X > DS.MyWall(0).X + DS.MyWall(0).W Then qRight += Pw(i, j).qZ
+                Next
+            Next
+            Assert.True(qLeft > 0)
+            Assert.Equal(0.0, qRight)
+        Finally
+            MOD_Surcharges.UniformAreaSurcharges = Kept
+        End Try
+    End Sub
 End Class

@@ -141,4 +141,24 @@ Public Class EnginesTests
             Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).M, iST) > 0)
         Next
     End Sub
+
+    ' In-house steel check, LRFD 2nd (steel code 1), as SteelWall_Mcapacity asks it
+    ' (Mall_SteelBeam, no axial load): a W14X90 of Fy 50 has a noncompact flange (bf/2tf 10.2 >
+    ' 65/sqrt(50) = 9.19); braced only every 60 ft, past Lr, it must keep a moment capacity, below
+    ' the one it has braced every 20 ft (Mux_LRFD_2 set none past Lr: 0, the ratio NaN).
+    <Fact>
+    Public Sub InHouseSteelCheck_NoncompactBeamPastLr_KeepsMomentCapacity()
+        TestProject.MainWindow(1)
+        Dim BM As MOD_SteelBeams.SteelBeam
+        Assert.True(GetSteelBeamFromDataBaseNew("W14X90", BM, False, 1, True))
+        BM.Fy = 50
+        BM.E = 29000
+        Dim cK As MOD_SteelBeams.Beam_Check
+        cK.Kx = 1 : cK.Ky = 1 : cK.CmX = 1 : cK.CmY = 1 : cK.Cb = 1 : cK.AnA = 90
+        cK.Lx = 60 : cK.Ly = 60 : cK.Lb = 60
+        Dim M60 As Double = MOD_SteelBeams.Mall_SteelBeam(BM, ModMain.SteelCodes(1), cK, 0, 1, 0, 0)
+        cK.Lx = 20 : cK.Ly = 20 : cK.Lb = 20
+        Dim M20 As Double = MOD_SteelBeams.Mall_SteelBeam(BM, ModMain.SteelCodes(1), cK, 0, 1, 0, 0)
+        Assert.True(M60 > 0 And M60 < M20, M60 & " / " & M20)
+    End Sub
 End Class

@@ -67,4 +67,35 @@ Public Class GraphsTests
         MOD_Localization.SetCurrentLanguage(0)
     End Sub
 
+    ' With envelopes shown, the moment chart's X axis (screen and report: SetGraphLIMS, printed
+    ' page: SetGraphLIMSP) is taken from MmaxN and MmaxP. Moments are plotted as -M/S, so the
+    ' largest positive moment (MmaxN = -500) lies left at -500 and the largest negative one
+    ' (MmaxP = 100) right at +100: both must lie on the axis.
+    <Fact>
+    Public Sub MomentChart_EnvelopeLimitsCoverThePlottedMoments()
+        Dim W As New ModMain.Wall
+        W.Nd = 2 : W.S = 1 : W.Top = 10 : W.L = 20
+        ReDim W.M(2, 0) : ReDim W.EL(2)
+        W.M(0, 0) = 0 : W.M(1, 0) = 500 : W.M(2, 0) = -100
+        W.EL(0) = 10 : W.EL(1) = 0 : W.EL(2) = -10
+        W.MmaxN = -500 : W.MmaxP = 100
+        Dim GRI As MOD_Reports.Graph_I
+        GRI.IncludedGR = New Integer() {4}
+        Dim Info As MODprojectInfo.ProjectInformation
+        Info.UnitSystem = 2
+        Dim OldEnv As Boolean = ModMain.Show_Envelopes
+        ModMain.Show_Envelopes = True
+        Try
+            Dim GS As New MODgraphs.GraphSetting, GP As New MODgraphs.GraphSetting
+            ModMain.SetGraphLIMS(W, 0, GRI, GS, Info)
+            ModMain.SetGraphLIMSP(W, 0, GRI, GP, Info)
+            For i As Integer = 0 To W.Nd
+                Dim v As Double = -W.M(i, 0) / W.S
+                Assert.InRange(v, GS.Xmin, GS.Xmax)
+                Assert.InRange(v, GP.Xmin, GP.Xmax)
+            Next
+        Finally
+            ModMain.Show_Envelopes = OldEnv
+        End Try
+    End Sub
 End Class

@@ -172,4 +172,33 @@ Public Class ImportTests
         Assert.Equal(0.01, MODsoils.Soils(1).Kx, 9)
         Assert.Equal(0.01, MODsoils.Soils(1).Kz, 9)
     End Sub
+
+    ' A DXF ground line sloping from 0 at X = -20 to -4 at X = 20, one wall placed at X = 0: the
+    ' wall top is the ground level at the wall, -2, like the end of the left surface.
+    <Fact>
+    Public Sub ImportDxf_OneWallOnSlope_WallTopAtGroundLevel()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        Dim E As New List(Of String) From {"0", "SECTION", "2", "ENTITIES"}
+        For Each L As String() In {New String() {"SURFACE", "-20", "0", "20", "-4"}, New String() {"LAYER_1", "-20", "-8", "20", "-8"}}
+            E.AddRange({"0", "LWPOLYLINE", "8", L(0), "90", "2", "70", "0", "10", L(1), "20", L(2), "10", L(3), "20", L(4)})
+        Next
+        E.AddRange({"0", "ENDSEC", "0", "EOF"})
+        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ImportTestsSlope.dxf")
+        Try
+            IO.File.WriteAllLines(F, E)
+            TestUi.AnswerDialogs(F)
+            TestUi.PressWithDialog(Of FRM_ImportDXF)(W.BTN_ImportDXF,
+                Sub(D)
+                    D.RB_OneWall.Checked = True
+                    D.TXT_Xwall1.Text = "0"
+                    D.BTNOk.PerformClick()
+                End Sub)
+            Dim DS As DesignSection = ModMain.DesignSections(0)
+            Assert.Equal(0.0, DS.MyWall(0).X, 6)
+            Assert.Equal(-2.0, DS.Stages(0).SurfaceL(DS.Stages(0).SurfaceL.GetUpperBound(0)).Y, 6)
+            Assert.Equal(-2.0, DS.MyWall(0).Top, 6)
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
 End Class

@@ -118,4 +118,23 @@ Public Class MainWindowTests
         Assert.Contains(TestUi.Messages, Function(M) M.Contains("not licensed"))
     End Sub
 
+    ' A wale section with the default angle Beta = 90 is saved by SaveProject and opened again by
+    ' OpenAFile with the same angle (StringToWaleSection used to load 90 as 0).
+    <Fact>
+    Public Sub SaveProject_ThenOpenAFile_KeepsAWaleSectionAngleOf90()
+        Dim W As DeepMainElegant = TestProject.MainWindow(1)
+        Dim TempDir As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c)
+        Dim F1 As String = TempDir & "\MainWindowTests_Wale.TR3D"
+        Try
+            Assert.Equal(90.0, MOD_Wales.WaleSections(0).Beta)
+            ModMain.MyProjectFilename = F1
+            W.SaveProject()
+            TestProject.NewProject(1)
+            MOD_Wales.WaleSections(0).Beta = 45.0
+            W.OpenAFile(F1)
+            Assert.Equal(90.0, MOD_Wales.WaleSections(0).Beta)
+        Finally
+            Try : IO.File.Delete(F1) : Catch : End Try
+        End Try
+    End Sub
 End Class

@@ -138,4 +138,16 @@ Public Class SlopeTests
         Assert.Equal("after", e.Substring(n, 5))
     End Sub
 
+    ' Clouterre's criterion 4 for a sheared nail is the lesser of Tc0 = 3.12 Mo/Lo (1 - (Tn/Rn)^2)
+    ' and Tc4max = 1.62 Mo/Lo (1 - (Tn/Rn)^2) + 0.24 pu D Lo: with Mo = 10, Lo = 0.5, Tn = 0 and
+    ' pu = 100 on a bar of 0.1, Tc0 is 62.4 and Tc4max 32.4 + 1.2 ConvDX, so C4 is Tc4max.
+    <Fact>
+    Public Sub SoilNailShear_CriterionC4_IsTheLesserOfTc0AndTc4max()
+        TestProject.MainWindow(2)
+        Dim I As MODprojectInfo.ProjectInformation = ModMain.DesignSections(0).ProjectInfo
+        Dim NL As New MOD_SlopeStabl.SoilNail(1, 0, 0.0, 100.0, 8.0, 96.0, 0)
+        Dim Tc4max As Double = 1.62 * 10 / 0.5 + 0.24 * 100 * 0.1 * I.ConvDX * 0.5
+        Assert.True(Tc4max < 62.4)
+        Assert.Equal(Tc4max, NL.CriterionC4(100.0, 0.0, 10.0, 0.1, 0.5, 0.0, 100.0, I), 9)
+    End Sub
 End Class

@@ -26,4 +26,18 @@ Public Class SoilDataTests
         Assert.Equal(FR2 + 3, MODsoils.Soils(2).FR)
         Assert.Equal(FR3, MODsoils.Soils(3).FR)
     End Sub
+
+    ' File > New loads the default design codes. In the EC7-Greece set, the DA-3 combination
+    ' (M2, F_Su 1.4) takes its skin friction factors for anchors and nails from its own F_Su,
+    ' as every other combination does, not from combination 1 (F_Su 1).
+    <Fact>
+    Public Sub NewProject_GreekDA3_SkinFactorsFollowItsOwnSu()
+        TestProject.MainWindow(2)
+        Dim C As MOD_SoilCodes.SoilCodeCase = MOD_SoilCodes.SoilCodes(4).S(2)
+        Assert.Equal("DA-3: A1-A2+M2+R1", C.Name)
+        Assert.Equal(1.4, C.F_Su)
+        Assert.Equal(1.4, C.F_Qskin)
+        Assert.Equal(1.4, C.F_QskinNails)
+        Assert.Equal(1.4, C.F_QskinNailsTests)
+    End Sub
 End Class

@@ -65,4 +65,27 @@ Public Class WarningsTests
         Assert.DoesNotContain(Lines, Function(s) s.Contains("toe safety factor"))
     End Sub
 
+    ' A single-wall section whose basal heave FS is computed lists no basal heave warning for a
+    ' right wall it does not have.
+    <Fact>
+    Public Sub SingleWallBasalFS_NoRightWallWarning()
+        Window = TestProject.MainWindow(1)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        DS.DoNotPerformStructuralDesign = True
+        DS.Supports = Nothing
+        DS.Stages(0).UseConventional = True
+        DS.Stages(0).UseSprings = False
+        DS.Stages(0).Calculate_BasalFS = True
+        For i As Integer = 0 To DS.Stages(0).SurfaceR.GetUpperBound(0)
+            DS.Stages(0).SurfaceR(i).Y = DS.MyWall(0).Top - 5
+        Next
+        DS.Water(0).Z(0) = DS.MyWall(0).Top - 1000
+        DS.Water(0).Zexc(0) = DS.MyWall(0).Top - 1000
+        ModMain.DesignSections(0) = DS
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Assert.False(ModMain.DesignSections(0).UseRightWall)
+        Assert.True(ModMain.DesignSections(0).Stages(0).FS_BasalIsCalculated)
+        Dim Ws = ModMain.DesignSections(0).MyWarnings
+        If Ws IsNot Nothing Then Assert.DoesNotContain(Ws, Function(w) w.BaseID = 20 AndAlso w.WLindex = 1)
+    End Sub
 End Class
