@@ -74,9 +74,6 @@ Partial Module MOD_SlopeStabl
 
             m = Tan(PIAngle)
 
-            angFacing = 0.0
-
-            If MyFC.ReferenceRight = True Then angFacing = Math.PI
             iFound = Find_Line_SurfaceIntersection(NL.X, NL.Z, 0.0, NewX, NewZ, X, Z, True, FIndexA, FIndexB)
 
             If iFound = True Then
