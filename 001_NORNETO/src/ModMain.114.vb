@@ -114,6 +114,7 @@ Partial Module ModMain
                 End If
             End If
         End If
+        myPen.Dispose() : myfont.Dispose() : mysolid.Dispose() : mysolid2.Dispose()
     End Sub
     ''' <summary>
     ''' Builds one axis setting per selected result group, sizes each one to the stage-MyN results
@@ -210,6 +211,7 @@ Partial Module ModMain
                             ' Left-side pressures go into xmin as positive magnitudes and are
                             ' flipped to the negative side later. Example: a left peak of 3.2 ksf
                             ' with a step of 1 gives an axis starting at -4.
+                            xmin = System.Math.Abs(xmin)
                             For I2 = 0 To MyW(I1).Nd
                                 If DrawMyResults(0) = True Then
                                     xdiff = MyW(I1).SpLI(I2).R(MyN)
@@ -625,12 +627,12 @@ Partial Module ModMain
                             GS.MajorGridX = 1
                             GS.MinorGridX = 0.25
                         Case MODprojectInfo.UnitSystemType.SI
-                            UnitsH = "Lateral Wall Deflection (inch)"
+                            UnitsH = "Lateral Wall Deflection (cm)"
                             GS.MajorGridX = 2
                             GS.MinorGridX = 0.5
                     End Select
                     For i = 0 To MyW.Nd
-                        xdiffN = MyW.dx(i, MyN) / MyW.S
+                        xdiffN = MyW.dx(i, MyN)
                         xmin = System.Math.Min(xdiffN, xmin)
                         xmax = System.Math.Max(xdiffN, xmax)
                     Next i
