@@ -53,6 +53,7 @@ Partial Module ModMain
                     If MySP(I).IsActive(MyN) = True Or Show_Envelopes Then
                         ' A is the base direction for each support type. -2π and 0 point the same
                         ' way, and π points the opposite way.
+                        A = 0
                         Select Case MySP(I).Type
                             Case enumSupportType.Strut
                                 A = -Math.PI * 2
@@ -87,7 +88,7 @@ Partial Module ModMain
                         Try
                             ' At 0 and π the tangent is zero, so the angle is kept as it is. Atan
                             ' alone would fold π to 0 and flip the arrow.
-                            If Angle <> 0 And Angle <> Math.PI Then
+                            If Angle <> 0 And Angle <> Math.PI And Angle <> -Math.PI Then
 
 
                                 ' Turns the real angle into the on-screen angle when the X and Y
@@ -117,7 +118,7 @@ Partial Module ModMain
                             ' In envelope mode the leader length follows Rmax. The label still
                             ' starts with the stage value.
                             myvalue = MySP(I).Rmax / MySP(I).S
-                            MyLabel = MyLabel & ",(Rmax= " & CStr(System.Math.Round(myvalue, 2)) & " " & DS.ProjectInfo.UnitWL & ", Rmin= " & CStr(System.Math.Round(MySP(I).Rmin / MySP(I).S)) & " " & DS.ProjectInfo.UnitWL & ")"
+                            MyLabel = MyLabel & ",(Rmax= " & CStr(System.Math.Round(myvalue, 2)) & " " & DS.ProjectInfo.UnitWL & ", Rmin= " & CStr(System.Math.Round(MySP(I).Rmin / MySP(I).S, 2)) & " " & DS.ProjectInfo.UnitWL & ")"
                             DrawLeaderP(target, x0, y0, myvalue * SCLDraw, A + Math.PI - Angle, 10, 0, MyLabel, B, MyWidth, MyHeight)
 
                         End If
@@ -146,6 +147,10 @@ Partial Module ModMain
         Catch ex As Exception
 
         End Try
+        B.Dispose()
+        TheFont.Dispose()
+        BB.Dispose()
+        FF.Dispose()
     End Sub
 #End Region
 #Region "StringsVer8toVer9"
@@ -208,7 +213,7 @@ Partial Module ModMain
                     If W.Diaphragm(I).Name = "" Then W.Diaphragm(I).Name = " "
                     SlabToString(e, W.Diaphragm(I), DIVS, MyVER)
                 Catch ex As Exception
-                    ReDim Preserve W.Diaphragm(0)
+                    ReDim Preserve W.Diaphragm(J)
                     W.Diaphragm(I).Name = " "
                     W.Diaphragm(I).E = W.Econc
                     W.Diaphragm(I).Fy = W.FyRebar
