@@ -101,6 +101,7 @@ Partial Module ModMain
         ReDim Preserve S.PultSTR(N)
         ReDim Preserve S.ResultsExist(N)
         ReDim Preserve S.StressCheck(N)
+        ReDim Preserve S.TreatSlabAsPlug(N)
         ReDim Preserve S.wL(N)
 
         For I = 0 To N
