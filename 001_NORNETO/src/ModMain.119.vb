@@ -111,6 +111,7 @@ Partial Module ModMain
         Try
             MAX1 = S.DR_PRESS.Y.GetUpperBound(0)
             If MAX1 < 0 Then GoTo ErrorHand123
+            If S.DR_PRESS.P Is Nothing OrElse S.DR_PRESS.P.GetUpperBound(0) < MAX1 Then ReDim Preserve S.DR_PRESS.P(MAX1)
             e = e & MAX1 & vbCrLf
             For K = 0 To MAX1
                 e = e & S.DR_PRESS.Y(K) & DIVS & S.DR_PRESS.P(K) & vbCrLf
