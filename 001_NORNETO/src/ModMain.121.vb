@@ -34,7 +34,9 @@ Partial Module ModMain
             m = S.IsActive.GetUpperBound(0)
             mn = S.qZ.GetUpperBound(0)
         Catch ex As Exception
-            ReDim Preserve S.IsActive(nST), S.qX(1, nST), S.qZ(1, nST)
+            ReDim Preserve S.IsActive(nST), S.X(1), S.Z(1, nST), S.qX(1, nST), S.qZ(1, nST)
+            m = nST
+            mn = 1
         End Try
         ' Upper bounds are written, not counts: 3 stages and 2 points give "2" then "1".
         e = e & m & vbCrLf
@@ -129,7 +131,7 @@ Partial Module ModMain
             S.IsFieldSurcharge = False
         End If
 
-        If MyVER >= 8.176 Then
+        If MyVER >= 8.172 Then
             st = GetTextToChar(e, ns, le, vbCrLf, True) : S.CutOffAboveElevation = st : ns = ns + st.Length + 2
         Else
             S.CutOffAboveElevation = False
