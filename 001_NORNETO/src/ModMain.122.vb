@@ -245,9 +245,9 @@ LOOP_SUP:           For sp = i To DS.Supports.GetUpperBound(0)
                                     Case Else
                                         If Epit < 90 And Epit > -90 Then
                                             ' Epit equals the source support's angle, so this
-                                            ' gives 2*Epit+90, for example 30 becomes 150. Angles
+                                            ' gives Epit+90, for example 30 becomes 120. Angles
                                             ' of exactly 90, -90 or 270 fall through to Epit+180.
-                                            DS.Supports(I3).Angle = Epit + 90 + DS.Supports(sp).Angle
+                                            DS.Supports(I3).Angle = Epit + 90
                                         Else
                                             If Epit > 90 And Epit < 270 Then
                                                 DS.Supports(I3).Angle = Epit - 90
@@ -453,6 +453,7 @@ LOOP_SUP:           For sp = i To DS.Supports.GetUpperBound(0)
                             ' becomes nc_BaseSect.
                             If Not SoilCodes(m).S(n).UseOnlyInSlope Then 'cannot use specific slope code cases
                                 S5 = ""
+                                j = nDes
                                 If n > 0 Then
                                     j = nDes + n
                                     SectionToLinkTo = -1
@@ -567,9 +568,9 @@ LOOP_SUP:           For sp = i To DS.Supports.GetUpperBound(0)
                     If MySoilCode_IsFound And ni >= 0 Then
                         'Ask if the user wants to apply the slope stability approach to all
                         Dim MyMsg1 As String
-                        ' Only LangNumber 2 selects the Italian text. Every other value gets
+                        ' Only LangNumber 1 selects the Italian text. Every other value gets
                         ' English.
-                        If LangNumber = 2 Then
+                        If LangNumber = 1 Then
                             MyMsg1 = "Optione: Design sectioni codice di stabilita"
                             S5 = "Utente il codice di stabilita globale a la " & vbCrLf
                             S5 = S5 & "tutti nuove sectioni di scavo?" & vbCrLf
@@ -636,7 +637,7 @@ LOOP_SUP:           For sp = i To DS.Supports.GetUpperBound(0)
                     S5 = ""
                     S5 = "The current design standards appear to be inconsistent with the Design Approach combinations (Load combinations)." & vbCrLf
                     S5 = S5 & "Would you like to apply the suggested structural and other settings?" & vbCrLf
-                    If GeneralCodeModes(I3).ExamineDSconsistentWithCodeMode(DesignSections(ni), S5) Then
+                    If GeneralCodeModes(I3).ExamineDSconsistentWithCodeMode(DesignSections(SoilCodeDSnumber(ni)), S5) Then
                         S7 = "Warning: Possible inconsistent standards"
                         If MsgBox(S5, MsgBoxStyle.YesNo, S7) = MsgBoxResult.Yes Then
 
