@@ -499,12 +499,13 @@ Partial Module ModMain
                             If DS.Supports(J).IsActive(K) Then
                                 ' Update runs once per stage that has any active support. Exit For
                                 ' stops after the first one found. An error in one stage is
-                                ' swallowed so the rest still update.
+                                ' reported and the rest still update.
                                 Update_Calc_CommandNewDS(DS, K, ACTIVE_SUPPORTS_PER_SUPPORT_ROW, True, 0, False, False, 0, 0)
                                 Exit For
                             End If
                         Next
                     Catch ex As Exception
+                        MsgBox(ex.ToString, , "DEEP: WIZARD ERROR")
                     End Try
                 Next
             End If
