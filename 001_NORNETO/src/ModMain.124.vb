@@ -93,7 +93,7 @@ Partial Module ModMain
                     ElseIf n = 0 Then
                         If cantD < L Then
                             ' IND has not been assigned yet, so it is 0 here.
-                            sups(IND) = H1 - (dumA - D)
+                            sups(IND) = H1 - dumA
                         Else
                             sups(IND) = H1
                         End If
@@ -134,13 +134,13 @@ Partial Module ModMain
                     ReDim sups(0 To n)
 
                     For IND = 0 To n Step +1
-                        ' Column 0 holds depths below the top. A parse failure is swallowed and
-                        ' leaves the remaining elevations at 0.
+                        ' Column 0 holds depths below the top. A parse failure is passed on to
+                        ' the outer handler, which shows it.
                         sups(IND) = H1 - FRM.DGR.Item(0, IND).Value
                     Next
 
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
             End If
@@ -538,8 +538,8 @@ L2:
                     DS.Surcharges(0).Z(0, dum1) = MyW.Top
                     DS.Surcharges(0).Z(1, dum1) = MyW.Top - lverts
 
-                    ' Example of the longer case: lverts = 12, L = 10 and Q1 = 30 give q2 = 5 at
-                    ' the top, falling to 0 at the wall bottom.
+                    ' Example of the longer case: lverts = 12, L = 10 and Q1 = 30 give 30 at
+                    ' the top, falling to q2 = 5 at the wall bottom.
                     If lverts <= MyW.L Then
                         DS.Surcharges(0).qX(0, dum1) = Q1
                         DS.Surcharges(0).qX(1, dum1) = 0
@@ -552,8 +552,8 @@ L2:
 
                         q2 = Q1 * LL / lverts
                         DS.Surcharges(0).Z(1, dum1) = MyW.Top - MyW.L
-                        DS.Surcharges(0).qX(0, dum1) = q2
-                        DS.Surcharges(0).qX(1, dum1) = 0
+                        DS.Surcharges(0).qX(0, dum1) = Q1
+                        DS.Surcharges(0).qX(1, dum1) = q2
 
                         DS.Surcharges(0).qZ(0, dum1) = 0
                         DS.Surcharges(0).qZ(1, dum1) = 0
