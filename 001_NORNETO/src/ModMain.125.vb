@@ -241,13 +241,15 @@ Partial Module ModMain
             uq(j) = uq(j) + Sx * (u12 + u22) * Math.Max(Ttz1 - Ttz2, 0) / 2
             'aply str
             uq(j) = uq(j) * (z(0))
+            'incline
+            uq(j) = uq(j) * (1.0 / System.Math.Abs(Math.Cos(inclination(0))))
 
             If NofItems > 1 Then
 
                 For j = 1 To NofItems - 1
 
                     'TOTAL Vertical stress at the bottom of the excavation
-                    dX = (0.5 * (FP(j) - FP(j + 1)))
+                    dX = (0.5 * (FP(j - 1) - FP(j)))
                     kw = (0.5 * (FP(j) - FP(j + 1)))
                     'calculate effective stress at the bottom of the excavation
                     uq(j) = (kw + dX) * qA
