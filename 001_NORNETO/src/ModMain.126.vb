@@ -575,7 +575,8 @@ Partial Module ModMain
 
             'update timber lagging
             Try
-                ' j is not set here. It still holds the top-node index left by the groups above.
+                ' Lagging groups are children 5 and 6 of top node 5.
+                j = 5
                 If (UpdateALL Or (UpdateItem1 = 28)) Then
 
                     Try
@@ -732,7 +733,7 @@ Partial Module ModMain
             Try
                 j = 9 - n_pl
                 If (UpdateALL Or (UpdateItem1 = 10)) Then
-                    j = 9
+                    j = 9 - n_pl
                     Try
                         TR.Nodes(j).Nodes(1).Nodes.Clear()
                     Catch ex As Exception
