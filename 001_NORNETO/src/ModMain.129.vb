@@ -36,7 +36,7 @@ Partial Module ModMain
             Try
                 ' Any exception while writing the header is swallowed here, so a failed header
                 ' line cannot stop the analysis below.
-                tbStatus.Text = "New Analysis Date: " + DateTime.Today.ToString + " Time:" + System.DateTime.Today.TimeOfDay.ToString + vbCrLf
+                tbStatus.Text = "New Analysis Date: " + DateTime.Today.ToString + " Time:" + System.DateTime.Now.TimeOfDay.ToString + vbCrLf
                 tbStatus.Invalidate()
             Catch ex As Exception
 
