@@ -52,6 +52,7 @@ Partial Module ModMain
 
         If MyN >= 0 Then
             If Not (MyWW.IsActive(MyN)) Then
+                myPen.Dispose()
                 myPen = New Pen(Drawing.Color.DarkGray, 1)
                 myPen.DashStyle = Drawing2D.DashStyle.Dash
             End If
@@ -115,23 +116,30 @@ Partial Module ModMain
                         Dim SLworkingElevationBottom As Double = MyWW.Top
 
                         Dim IcurveI As Integer
-                        ' The range is seeded from element 0 whether or not it belongs to DSindex
-                        ' and stage MyN, so element 0 always takes part. SLworkingElevation ends
+                        ' The range is seeded from the first element that belongs to DSindex
+                        ' and stage MyN; with none, no levels are drawn. SLworkingElevation ends
                         ' as the highest slurry level and SLworkingElevationBottom as the lowest.
                         If Not SLcomb Is Nothing Then
                             IcurveI = 0
                             SLworkingElevation = MyWW.Top - SLcomb(IcurveI).Dslurry
                             SLworkingElevationBottom = MyWW.Top - SLcomb(IcurveI).Dslurry
+                            Dim SLfound As Boolean = False
 
 
                             For IcurveI = 0 To SLcomb.GetUpperBound(0)
                                 If SLcomb(IcurveI).BelongsToDSandStage(DSindex, MyN) Then
+                                    If Not SLfound Then
+                                        SLworkingElevation = MyWW.Top - SLcomb(IcurveI).Dslurry
+                                        SLworkingElevationBottom = MyWW.Top - SLcomb(IcurveI).Dslurry
+                                        SLfound = True
+                                    End If
                                     SLworkingElevation = Math.Max(SLworkingElevation, MyWW.Top - SLcomb(IcurveI).Dslurry)
                                     SLworkingElevationBottom = Math.Min(SLworkingElevationBottom, MyWW.Top - SLcomb(IcurveI).Dslurry)
                                 End If
                             Next IcurveI
 
 
+                            If SLfound Then
                             Dim YLevel As Integer = Yo + (MyG.Ymax - SLworkingElevation) * ScaleY
                             Dim YLevelh As Integer = ybot - YLevel
                             g.FillRectangle(SlurryBrush, xlft, YLevel, Bwidth, YLevelh)
@@ -155,6 +163,7 @@ Partial Module ModMain
                             ' The text is right-aligned so it ends 33 pixels left of the wall,
                             ' just past the 30 pixel tick.
                             g.DrawString(TextEl, MyFont, Brushes.Black, xlft - 33 - tSize, YLevel - 6)
+                            End If
                         End If
 
                     End If
@@ -247,10 +256,15 @@ Partial Module ModMain
                 If PannelNumber = 1 And IsPileWall Then
                     xlft = XPile
                     PileOffset = MyWW.PileOffset
+                    Bwidth = MyWW.W * ScaleX
+                    Bwidth = Math.Max(5, Bwidth)
                     If MyN >= 0 Then
                         If MyWW.IsActive(MyN) Then
-                            ' Uses SlurryBrush's current colour, which the first pass may have
-                            ' changed to the beam colours or the trench-only grey.
+                            ' Uses the same light grey slurry colour as the first row.
+                            SlurryBrush.Color = Color.LightGray
+                            If ShowTransparentB Then
+                                SlurryBrush.Color = Color.FromArgb(TrasparencyLevel, SlurryBrush.Color.R, SlurryBrush.Color.G, SlurryBrush.Color.B)
+                            End If
                             g.FillRectangle(SlurryBrush, XPile, ytop, Bwidth, Bheight)
                         End If
                     End If
@@ -416,13 +430,12 @@ Partial Module ModMain
 
                                         End If
                                     Else 'Is a spiral
-                                        ' In the multi-section spiral case Exit For leaves the
-                                        ' section loop itself, so a section with Sv <= 0 or a bar
-                                        ' under half a pixel stops drawing of every later section
-                                        ' of this row.
-                                        If MyWW.Diaphragm(LoopItop).Sv <= 0 Then Exit For
+                                        ' In the multi-section spiral case a section with Sv <= 0
+                                        ' or a bar under half a pixel draws no spiral, and drawing
+                                        ' goes on with the next section of this row.
+                                        If MyWW.Diaphragm(LoopItop).Sv <= 0 Then Continue For
                                         BarWidth = MyWW.Diaphragm(LoopItop).Rv.D * ScaleY / factor
-                                        If BarWidth < 0.5 Then Exit For
+                                        If BarWidth < 0.5 Then Continue For
                                         xcenter = MyWW.X + PileOffset + (MyWW.Diaphragm(LoopItop).Ctop(0) - MyWW.Diaphragm(LoopItop).RTop(0).D) / factor
                                         xRightD = MyWW.X + PileOffset + MyWW.W - (MyWW.Diaphragm(LoopItop).Cbot(0) - MyWW.Diaphragm(LoopItop).RBot(0).D) / factor
                                         xlft = Xo + (xcenter - MyG.Xmin) * ScaleX
@@ -538,6 +551,9 @@ Partial Module ModMain
                 End If
             Next PannelNumber
         End If
+        myPen.Dispose()
+        SlurryBrush.Dispose()
+        SysBrush.Dispose()
     End Sub
 
 End Module
