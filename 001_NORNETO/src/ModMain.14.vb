@@ -28,6 +28,7 @@ Partial Module ModMain
         On Error Resume Next
         If MyN >= 0 Then
             If MyWW.IsActive(MyN) = False Then ''''''''''''''''''''''''''''''''''' not active wall '''''''''''''''''''''''''''''''''''''
+                MyPen1.Dispose()
                 MyPen1 = New Pen(Color.DarkGray, 1.0F)
                 MyPen1.DashStyle = Drawing2D.DashStyle.Dash
             End If
@@ -115,6 +116,7 @@ Partial Module ModMain
                             Datasize = CInt(g.MeasureString(Lbl, MyFont).Width)
                             g.DrawLine(P3, sxp, syw, sxp - 30, syw)
                             g.DrawLine(P3, sxp + sxm, syw, sxp + sxm + 30, syw)
+                            P3.Dispose()
                             g.DrawString(Lbl, MyFont, Brushes.Black, CSng(sxp - Datasize), CSng(syw - 15))
                             syw = CInt(Yo + (MyG.Ymax - TopWater) * scaleY)
                             ' h is reused here as the pixel height from the slurry surface down to
@@ -177,10 +179,14 @@ Partial Module ModMain
             Dim Ylast As Integer = MyWW.Diaphragm.GetUpperBound(0)
             Dim Top1(Ylast) As Double
             Dim Bottom1(Ylast) As Double
+            Dim WallSxm As Integer = sxm
+            Dim WallBrushColor As Color = MyBrush.Color
+            Dim WallPenWidth As Single = MyPen1.Width
             ' Xp is 0 on the first pass and PileOffset on the second, so every X below shifts with
             ' the offset pile.
             For l = 0 To wD   '' draw both wall side
                 If l = 1 And DressB = True Then
+                    sxm = WallSxm : MyBrush.Color = WallBrushColor : MyPen1.Width = WallPenWidth
                     sxp = sx
                     Xp = MyWW.PileOffset
                     If MyN >= 0 Then
@@ -300,8 +306,8 @@ Partial Module ModMain
                             End If
                         End If
                     Else 'special case of nonsymmetric cover for C shape wall
-                        ' Unlike the symmetric branch, the last section is not stretched to the
-                        ' wall bottom. With lengths 3,3 and L 10 the lowest 4 units get no rebar.
+                        ' As in the symmetric branch, the last section is stretched to the
+                        ' wall bottom. With lengths 3,3 and L 10 the second section runs to -10.
                         If MyWW.UseMultipleSlabs = True And MyWW.Diaphragm.GetUpperBound(0) > 0 Then
                             Ylast = MyWW.Diaphragm.GetUpperBound(0)
                             Top1(0) = MyWW.Top
@@ -312,6 +318,7 @@ Partial Module ModMain
                                 Top1(m) = Bottom1(m - 1)
                                 Bottom1(m) = Top1(m) - MyWW.Lslabsection(m)
                                 Bottom1(m) = Math.Max(Bottom1(m), MyWW.Top - MyWW.L)
+                                If m = Ylast Then Bottom1(m) = MyWW.Top - MyWW.L
                             Next
                             For h = 0 To Ylast
                                 If Bottom1(h) = Top1(h) Then Continue For 'nothing to draw
@@ -351,11 +358,11 @@ Partial Module ModMain
                                         End If
                                     End If
                                 Else
-                                    ' Exit For leaves the whole section loop, so the remaining
-                                    ' sections get no spiral and no stirrups.
-                                    If MyWW.Diaphragm(h).Sv <= 0.0 Then Exit For
+                                    ' Continue For skips only this section's spiral; the
+                                    ' remaining sections are still drawn.
+                                    If MyWW.Diaphragm(h).Sv <= 0.0 Then Continue For
                                     Rd = MyWW.Diaphragm(h).Rv.D * scaleY / UnitConv
-                                    If Rd < 0.5 Then Exit For
+                                    If Rd < 0.5 Then Continue For
                                     'spiral rebar
                                     Xp1 = MyWW.X + Xp + (MyWW.Diaphragm(h).Ctop(0) - MyWW.Diaphragm(h).RTop(0).D) / UnitConv
                                     Xp2 = MyWW.X + Xp + MyWW.W - (MyWW.Diaphragm(h).Cbot(0) - MyWW.Diaphragm(h).RBot(0).D) / UnitConv
@@ -466,6 +473,9 @@ Partial Module ModMain
                 End If
             Next
         End If
+        MyPen1.Dispose()
+        MyBrush.Dispose()
+        MyBrush3.Dispose()
     End Sub
 
 End Module
