@@ -36,11 +36,13 @@ Partial Module ModMain
         ' ScaleY=10, Yw=Yo+50.
         Yw = Yo + (MyG.Ymax - ST.Zcut) * MyG.ScaleY
         g.DrawLine(MyP1, X1, Yw, X5, Yw)
+        MyP1.Dispose()
         '<- Draw the Zcut text here
         If ShowTextB = True Then
             Dim Mystyle As Brush = New SolidBrush(Color.Black)
             ' The text starts at the line's surface end, 5 pixels above it.
-            g.DrawString(" Zcut= " + CStr(Round(ST.Zcut, 2)) + MODprojectInfo.GeneralInfo.UnitL, MyFont, Brushes.Black, X5, Yw - 5)
+            g.DrawString(" Zcut= " + CStr(Round(ST.Zcut, 2)) + MODprojectInfo.GeneralInfo.UnitL, MyFont, Mystyle, X5, Yw - 5)
+            Mystyle.Dispose()
         End If
     End Sub
 
