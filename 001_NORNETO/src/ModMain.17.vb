@@ -87,7 +87,7 @@ Partial Module ModMain
             X0 = CInt(X1)
             Y0 = CInt(Y1)
 
-            Dim graphic_path As New Drawing2D.GraphicsPath
+            Using graphic_path As New Drawing2D.GraphicsPath
             ' Indices 0 to nData are read, so both arrays need at least nData+1 values.
             For i = 1 To nData
                 X2 = CInt(Xo + (Xval(i) - Xmin) * ReverseX_Factor * ScaleX)
@@ -102,11 +102,14 @@ Partial Module ModMain
             graphic_path.AddLine(X1, Y1, X0, Y0)
 
             g.FillPath(myBrush, graphic_path)
+            End Using
 
 
         Catch ex As Exception
             ' Any failure shows the exception text and nothing is filled.
             MsgBox(ex.ToString)
+        Finally
+            myBrush.Dispose()
         End Try
     End Sub
 
@@ -122,6 +125,7 @@ Partial Module ModMain
         ' 100-20+200-40 = 240.
         X0 = CInt(myXo - 20 + (MyWidth / 2) - (textSize.Width / 2))
         g.DrawString(TempS, MyFont, mybrush, X0, Y0)
+        mybrush.Dispose()
 
     End Sub
 
@@ -199,7 +203,7 @@ Partial Module ModMain
         Dim i As Integer
 
         Dim cur = DS.StageCur
-        Dim uBound = DS.Surfaces(cur).Px.GetUpperBound(0)
+        Dim uBound = DS.Surfaces(0).Px.GetUpperBound(0)
 
         Dim MyX(uBound) As Double, MyZ(uBound) As Double
         For i = 0 To uBound
