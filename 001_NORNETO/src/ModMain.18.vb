@@ -25,6 +25,7 @@ Partial Module ModMain
         Dim MyBrush As New SolidBrush(Color.Black)
         Dim MyRedPen As New Pen(Color.Red)
         MyRedPen.Width = 3
+        Try
 
         ' MyxMin is the model value placed at myXo. With a reversed axis that value is Xmax, and
         ' ix flips sign so larger x moves toward lower screen x. The y axis below works the same
@@ -817,6 +818,11 @@ Partial Module ModMain
             End If 'DoNotDrawRightSide
         End If
 
+        Finally
+            GPpile.Dispose()
+            MyBrush.Dispose()
+            MyRedPen.Dispose()
+        End Try
     End Sub
 
 
