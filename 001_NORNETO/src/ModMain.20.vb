@@ -123,7 +123,7 @@ Partial Module ModMain
         For I = 0 To C
             TempX = MyS.Px(I)
 
-            For J = 0 To (CD + CS + 1)
+            For J = 0 To N - 1
                 If TempX > PX(J) And TempX < PX(J + 1) Then
                     N = N + 1
                     ReDim Preserve PX(N)
@@ -304,6 +304,9 @@ Partial Module ModMain
                 End If
             End If
         Next I
+        GP.Dispose()
+        MyBrush.Dispose()
+        MyPen.Dispose()
     End Sub
 
     Public Sub DrawSupports(ByRef g As Graphics, ByVal MySP() As Support, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByVal MyXo As Integer, ByVal MyYo As Integer, ByVal SCLLOAD As Double, ByRef StageCur As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef Ds As DesignSection)
@@ -503,6 +506,8 @@ Fine:
             g.DrawString(J_STR, MyFont, MyBrushs, Tx, Ty)
 
         End If
+        MyPen.Dispose()
+        MyBrushs.Dispose()
     End Sub
 
 End Module
