@@ -244,6 +244,8 @@ Partial Module ModMain
             g.DrawString(MyStr2, MyFont, MyB, xt, yt)
         End If
 
+        MyPen.Dispose()
+        MyB.Dispose()
     End Sub
 
     Public Sub DrawFloorSlab(ByRef g As Graphics, ByRef MySP As Support, MySlab As Slab, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, SCLLOAD As Double,
@@ -473,6 +475,9 @@ Partial Module ModMain
             g.DrawString(MyStr, MyFont, MyB, xt, yt)
         End If
 
+        MyPath.Dispose()
+        MyPen.Dispose()
+        MyB.Dispose()
     End Sub
 
     Public Sub DrawFloorSlabMoments(ByRef g As Graphics, ByRef S As Slab, ByRef SP As Support, ByRef MyN As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, SCLLOAD As Double,
@@ -566,14 +571,14 @@ Partial Module ModMain
                     ' Zero-shear point measured from X, at the fraction VoL/(VoL+VoR) of the
                     ' span. A zero shear sum leaves qx1 non-finite, so no station is moved.
                     qx1 = VoL / (VoL + VoR) * SP.Lfree
-                    qx1 = SP.X + qx1 * Math.Cos(-SP.Angle * Math.PI / 180)
+                    qx1 = SP.X - qx1 * Math.Cos(SP.Angle * Math.PI / 180)
                     For i = 0 To MyN1 - 1
                         ' The first interval holding the zero-shear point has its upper
                         ' station moved onto it and given the midspan moment, so the peak is
                         ' plotted where it occurs.
-                        If qx1 > XV(i) And qx1 <= XV(i + 1) Then
+                        If (qx1 > XV(i) And qx1 <= XV(i + 1)) Or (qx1 < XV(i) And qx1 >= XV(i + 1)) Then
                             XV(i + 1) = qx1
-                            MV(i + 1) = SP.M(MyN)
+                            MV(i + 1) = SP.M(MyN) / SP.S
                             Exit For
                         End If
                     Next i
@@ -585,10 +590,29 @@ Partial Module ModMain
             End If
         Else
             ' Supports with a custom unbraced length get no diagrams.
+            BrushM.Dispose()
+            brushV.Dispose()
+            PenM.Dispose()
+            PenV.Dispose()
             Exit Sub
         End If
 
         Dim y As Double = SP.Z
+
+        If MyG.ReverseX = False Then
+            Mdir = 1
+            XPo = MyG.Xmin
+        Else
+            Mdir = -1
+            XPo = MyG.Xmax
+        End If
+        If MyG.ReverseY = False Then
+            Mys = 1
+            YPo = MyG.Ymin
+        Else
+            Mys = -1
+            YPo = MyG.Ymax
+        End If
 
         'point draw
         Dim xl As Integer : Dim xr As Integer
@@ -597,28 +621,28 @@ Partial Module ModMain
         'draw Vs
         If OptionShowShears Then
             Try
-                ' This mapping uses Xmin and Ymax directly, without ReverseX or ReverseY.
+                ' This mapping follows ReverseX and ReverseY, as the slab drawing does.
                 ' Shear ordinates plot upward, scaled by SCLshear; moments further down plot
                 ' downward, scaled by SCLLOAD.
-                yr = Yo + (MyG.Ymax - y) * ScaleY - VV(0) * SCLshear
+                yr = Yo + (y - YPo) * Mys * ScaleY - VV(0) * SCLshear
 
-                xl = Xo + (XV(0) - MyG.Xmin) * ScaleX
+                xl = Xo + (XV(0) - XPo) * Mdir * ScaleX
                 xr = xl
-                yl = Yo + (MyG.Ymax - y) * ScaleY
+                yl = Yo + (y - YPo) * Mys * ScaleY
 
                 ' Vertical lines at both ends tie the diagram back to the slab axis.
                 g.DrawLine(PenV, xl, yr, xr, yl)
 
 
                 For i = 1 To MyN1
-                    yl = Yo + (MyG.Ymax - y) * ScaleY - VV(i) * SCLshear
-                    xr = Xo + (XV(i) - MyG.Xmin) * ScaleX
+                    yl = Yo + (y - YPo) * Mys * ScaleY - VV(i) * SCLshear
+                    xr = Xo + (XV(i) - XPo) * Mdir * ScaleX
                     g.DrawLine(PenV, xl, yr, xr, yl)
                     xl = xr
                     yr = yl
                 Next i
                 xr = xl
-                yl = Yo + (MyG.Ymax - y) * ScaleY
+                yl = Yo + (y - YPo) * Mys * ScaleY
                 g.DrawLine(PenV, xl, yr, xr, yl)
             Catch ex As Exception
             End Try
@@ -629,13 +653,13 @@ Partial Module ModMain
                     ' above the start ordinate; VR sits 20 px below the end ordinate and is
                     ' right-aligned to it.
                     If SP.VL(MyN) <> 0 Then
-                        yr = Yo + (MyG.Ymax - y) * ScaleY - VV(0) * SCLshear - 20
-                        xl = Xo + (XV(0) - MyG.Xmin) * ScaleX
+                        yr = Yo + (y - YPo) * Mys * ScaleY - VV(0) * SCLshear - 20
+                        xl = Xo + (XV(0) - XPo) * Mdir * ScaleX
                         g.DrawString("VL= " & Math.Round(VV(0), MyI.RoundM) & mystrV, MyFont, brushV, xl, yr)
                     End If
                     If SP.VR(MyN) <> 0 Then
-                        yr = Yo + (MyG.Ymax - y) * ScaleY - VV(MyN1) * SCLshear + 20
-                        xl = Xo + (XV(MyN1) - MyG.Xmin) * ScaleX
+                        yr = Yo + (y - YPo) * Mys * ScaleY - VV(MyN1) * SCLshear + 20
+                        xl = Xo + (XV(MyN1) - XPo) * Mdir * ScaleX
                         Dim MyLabel As String = "VR= " & Math.Round(VV(MyN1), MyI.RoundM) & mystrV
                         xl = xl - g.MeasureString(MyLabel, MyFont, 100).ToSize.Width
                         g.DrawString(MyLabel, MyFont, brushV, xl, yr)
@@ -649,24 +673,24 @@ Partial Module ModMain
         'draw Ms
         If OptionShowMoments Then
             Try
-                yr = Yo + (MyG.Ymax - y) * ScaleY + MV(0) * SCLLOAD
+                yr = Yo + (y - YPo) * Mys * ScaleY + MV(0) * SCLLOAD
 
-                xl = Xo + (XV(0) - MyG.Xmin) * ScaleX
+                xl = Xo + (XV(0) - XPo) * Mdir * ScaleX
                 xr = xl
-                yl = Yo + (MyG.Ymax - y) * ScaleY
+                yl = Yo + (y - YPo) * Mys * ScaleY
 
                 g.DrawLine(PenM, xl, yr, xr, yl)
 
 
                 For i = 1 To MyN1
-                    yl = Yo + (MyG.Ymax - y) * ScaleY + MV(i) * SCLLOAD
-                    xr = Xo + (XV(i) - MyG.Xmin) * ScaleX
+                    yl = Yo + (y - YPo) * Mys * ScaleY + MV(i) * SCLLOAD
+                    xr = Xo + (XV(i) - XPo) * Mdir * ScaleX
                     g.DrawLine(PenM, xl, yr, xr, yl)
                     xl = xr
                     yr = yl
                 Next i
                 xr = xl
-                yl = Yo + (MyG.Ymax - y) * ScaleY
+                yl = Yo + (y - YPo) * Mys * ScaleY
                 g.DrawLine(PenM, xl, yr, xr, yl)
             Catch ex As Exception
             End Try
@@ -675,14 +699,14 @@ Partial Module ModMain
                 Try
                     Dim mystrM As String = " " & MyI.UnitM & "/" & MyI.UnitL
                     If MoL <> 0 Then
-                        yr = Yo + (MyG.Ymax - y) * ScaleY + MV(0) * SCLLOAD - 10
-                        xl = Xo + (XV(0) - MyG.Xmin) * ScaleX
+                        yr = Yo + (y - YPo) * Mys * ScaleY + MV(0) * SCLLOAD - 10
+                        xl = Xo + (XV(0) - XPo) * Mdir * ScaleX
                         g.DrawString("ML= " & Math.Round(MoL, MyI.RoundM) & mystrM, MyFont, brushV, xl, yr)
                     End If
 
                     If MoR <> 0 Then
-                        yr = Yo + (MyG.Ymax - y) * ScaleY + MV(MyN1) * SCLLOAD - 10
-                        xl = Xo + (XV(MyN1) - MyG.Xmin) * ScaleX
+                        yr = Yo + (y - YPo) * Mys * ScaleY + MV(MyN1) * SCLLOAD - 10
+                        xl = Xo + (XV(MyN1) - XPo) * Mdir * ScaleX
                         Dim MyLabel As String = "MR= " & Math.Round(MoR, MyI.RoundM) & mystrM
                         xl = xl - g.MeasureString(MyLabel, MyFont, 100).ToSize.Width
                         g.DrawString(MyLabel, MyFont, brushV, xl, yr)
@@ -691,8 +715,8 @@ Partial Module ModMain
                     ' centred horizontally and 10 px below the ordinate.
                     If SP.M(MyN) <> 0 Then
                         VoX = SP.M(MyN) / SP.S
-                        yr = Yo + (MyG.Ymax - y) * ScaleY + VoX * SCLLOAD + 10
-                        xl = Xo + (qx1 - MyG.Xmin) * ScaleX
+                        yr = Yo + (y - YPo) * Mys * ScaleY + VoX * SCLLOAD + 10
+                        xl = Xo + (qx1 - XPo) * Mdir * ScaleX
                         Dim MyLabel As String = "Mc= " & Math.Round(VoX, MyI.RoundM) & mystrM
                         xl = xl - g.MeasureString(MyLabel, MyFont, 100).ToSize.Width / 2
                         g.DrawString(MyLabel, MyFont, brushV, xl, yr)
@@ -706,6 +730,10 @@ Partial Module ModMain
         End If
 
 
+        BrushM.Dispose()
+        brushV.Dispose()
+        PenM.Dispose()
+        PenV.Dispose()
     End Sub
 
 
