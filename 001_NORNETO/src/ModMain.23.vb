@@ -158,6 +158,8 @@ Partial Module ModMain
                 End If
             End If
         End If
+        MyPenGirder.Dispose()
+        MyBrushCTR.Dispose()
     End Sub
 
     ''' <summary>
@@ -291,6 +293,8 @@ Partial Module ModMain
             Next
 
         End If
+        MyPenBarPlate.Dispose()
+        MyBrushCTR.Dispose()
     End Sub
 
     ''' <summary>
@@ -420,6 +424,8 @@ Partial Module ModMain
         DrawLeader(g, X1, Y1, DimToX * ScaleLoad, Angle, FontSize, 0, DimToX, MyPenRakerPile, MyFont)
         ' The marker is drawn after the leader so it sits on top of the leader's end.
         DrawMark(g, X1, Y1, dataseriesTMP)
+        MyPenRakerPile.Dispose()
+        MyBrushCTR.Dispose()
 
     End Sub
 
