@@ -211,7 +211,7 @@ Partial Module ModMain
                 Draw_NetWaterStresses(g, MyN, DS.MyWall(0), DS.GlobalXY, hGrapha(0).ScaleX, MyXo, MyYo, hGrapha(0), MyFont)
 
 
-                If DS.UseRightWall = True Then
+                If DS.UseRightWall = True And DS.MyWall.GetUpperBound(0) > 0 Then
 
                     Draw_NetWaterStresses(g, MyN, DS.MyWall(1), DS.GlobalXY, hGrapha(0).ScaleX, MyXo, MyYo, hGraphaW(0), MyFont)
 
@@ -480,7 +480,7 @@ Partial Module ModMain
 
 
                 If DS.UseRightWall = True And DS.MyWall.GetUpperBound(0) > 0 Then
-                    hGrapha(jj1).UseAutoScale = False
+                    hGraphaW(jj1).UseAutoScale = False
 
 
                     ' The right wall's geotechnical capacity is drawn only if its own stage set,
@@ -658,8 +658,8 @@ Partial Module ModMain
                 If DS.UseRightWall = True And DS.MyWall.GetUpperBound(0) > 0 Then
                     hGrapha(0).ScaleY = DS.GlobalXY.ScaleY
 
-                    If Show_GlobalEnvelopes = True Then Draw_DeflectionsGlobal(g, MyN, DS.MyWall(1), DS.GlobalXY, hGrapha(jj1).ScaleX, MyXo, MyYo, hGrapha(jj1), MyFont)
-                    If Show_Envelopes = True Then Draw_DeflectionsEnvelope(g, MyN, DS.MyWall(1), DS.GlobalXY, hGrapha(jj1).ScaleX, MyXo, MyYo, hGrapha(jj1), MyFont)
+                    If Show_GlobalEnvelopes = True Then Draw_DeflectionsGlobal(g, MyN, DS.MyWall(1), DS.GlobalXY, hGrapha(jj1).ScaleX, MyXo, MyYo, hGraphaW(jj1), MyFont)
+                    If Show_Envelopes = True Then Draw_DeflectionsEnvelope(g, MyN, DS.MyWall(1), DS.GlobalXY, hGrapha(jj1).ScaleX, MyXo, MyYo, hGraphaW(jj1), MyFont)
                     Draw_Deflections(g, MyN, DS.MyWall(1), DS.GlobalXY, hGrapha(jj1).ScaleX, MyXo, MyYo, hGraphaW(jj1), MyFont)
 
                 End If
