@@ -69,6 +69,7 @@ Partial Module ModMain
         X = X - W - 50
         g.DrawString(TxtAccel, MyFont, MyBrush, X, Y)
         If TxtMethod <> "" Then g.DrawString(TxtMethod, MyFont, MyBrush, X, Y - 20)
+        MyBrush.Dispose()
     End Sub
 
     Public Sub Draw_SoilCode(ByRef g As Graphics, MyN As Integer, ByRef ST As Stage, MyG As MODgraphs.GraphSetting, Xo As Double, Yloc As Double, ByRef Xloc As Integer, ByRef AllignFromRightB As Boolean, ByRef MyFont As Font)
@@ -97,6 +98,7 @@ Partial Module ModMain
             Txt = Txt & "Supports 'R': Temp= " & MOD_SoilCodes.SoilCodes(CodeIndex).S(CodeCase).F_ANCH_T & ", Perm= " & MOD_SoilCodes.SoilCodes(CodeIndex).S(CodeCase).F_ANCH_P & vbCrLf
             g.DrawString(Txt, MyFont, MyBrush, X, Y)
         End If
+        MyBrush.Dispose()
     End Sub
 
     ''' <summary>
@@ -132,8 +134,8 @@ Partial Module ModMain
             If ST.Drive_Ka Then Txt = "Ka"
             If ST.Drive_KaTrapezoid Then
                 Txt = "Ka-Trap"
-                Txt = Txt & "Km= " & Math.Round(ST.Drive_Ka_Mult, 3)
-                Txt = Txt & "Htr(%)= " & Math.Round(ST.Drive_Ka_Htri, 0) & "/" & Math.Round(ST.Drive_Ka_HtriBot, 0)
+                Txt = Txt & ", Km= " & Math.Round(ST.Drive_Ka_Mult, 3)
+                Txt = Txt & ", Htr(%)= " & Math.Round(ST.Drive_Ka_Htri, 0) & "/" & Math.Round(ST.Drive_Ka_HtriBot, 0)
             End If
             If ST.Drive_FHWA Then
                 Txt = "FHWA"
@@ -159,8 +161,8 @@ Partial Module ModMain
                 If DS.StagesR(MyN).Drive_Ka Then TxtDrive2 = "Ka"
                 If DS.StagesR(MyN).Drive_KaTrapezoid Then
                     TxtDrive2 = "Ka-Trap"
-                    TxtDrive2 = TxtDrive2 & "Km= " & Math.Round(DS.StagesR(MyN).Drive_Ka_Mult, 3)
-                    TxtDrive2 = TxtDrive2 & "Htr(%)= " & Math.Round(DS.StagesR(MyN).Drive_Ka_Htri, 0) & "/" & Math.Round(DS.StagesR(MyN).Drive_Ka_HtriBot, 0)
+                    TxtDrive2 = TxtDrive2 & ", Km= " & Math.Round(DS.StagesR(MyN).Drive_Ka_Mult, 3)
+                    TxtDrive2 = TxtDrive2 & ", Htr(%)= " & Math.Round(DS.StagesR(MyN).Drive_Ka_Htri, 0) & "/" & Math.Round(DS.StagesR(MyN).Drive_Ka_HtriBot, 0)
                 End If
                 If DS.StagesR(MyN).Drive_FHWA Then
                     TxtDrive2 = "FHWA"
@@ -291,5 +293,6 @@ Partial Module ModMain
         TxtHeader = "EL_L= " & Math.Round(GWT.Z(MyN), 3) & " EL_R= " & Math.Round(GWT.Zexc(MyN), 3)
         Txt &= TxtHeader
         g.DrawString(Txt, MyFont, MyBrush, X, Y)
+        MyBrush.Dispose()
     End Sub
 End Module
