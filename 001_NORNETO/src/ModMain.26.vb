@@ -137,7 +137,7 @@ Partial Module ModMain
 
         ' These two rows are the concrete code and steel code rows, which are always written.
         MyRows = MyRows + 2
-        If DS.Stages(0).UseConventional = True Then
+        If ST.UseConventional = True Then
             ' UndrainedAnalysis below 1 means no adhesion row. This test must stay in step with
             ' the matching test where the adhesion rows are written.
             If DS.Stages(MyN).UndrainedAnalysis < 1 Then
