@@ -164,7 +164,7 @@ Partial Module ModMain
 
         ' The two design code rows are always written.
         k = k + 2
-        If DS.Stages(0).UseConventional Then
+        If ST.UseConventional Then
             ' Not < 1 means drain state 1 or 2. An adhesion row appears only then, only if the
             ' wall has adhesion, and only if KaC or KpC is set. These conditions must match the
             ' fill further down.
@@ -686,6 +686,7 @@ Partial Module ModMain
         WATER = WATER & MSG & vbCrLf
         UNDR = "EL_L= " & CStr(Math.Round(GWT.Z(MyN), 3)) & " EL_R= " & CStr(Math.Round(GWT.Zexc(MyN), 3))
         WATER = WATER & UNDR
+        Sbrush.Dispose()
 
     End Sub
     ''' <summary>
