@@ -631,7 +631,7 @@ Partial Module ModMain
 
                     ' The band height has a 3 px minimum, so closely spaced nodes still show a
                     ' band.
-                    SS = Math.Max(Y0 - Y1, 3)
+                    SS = Math.Max(Y1 - Y0, 3)
 
 
                     ' Nodes flagged DoNotUseBaseWall get no band, but Y0 still advances below.
@@ -761,6 +761,8 @@ Partial Module ModMain
             Y0 = Yo + (MyG.Ymax - MyWW.EL(J)) * scy2
             X1 = X2o - MyWW.MultL(J, MyN) / MyWW.S * SCLDraw
             X2 = X2o + MyWW.MultR(J, MyN) / MyWW.S * SCLDraw
+            X1M = X1
+            X2c = X2
 
             Try
                 For N = J To MyWW.M.GetUpperBound(0)
