@@ -515,7 +515,7 @@ Partial Module ModMain
         U(i).Dx = 1
         U(i).E = 0.00980665
         U(i).F = 9.80665
-        U(i).fc = 0.0098065
+        U(i).fc = 0.00980665
         U(i).g = 9.80665
         U(i).I = 1
         U(i).L = 1
