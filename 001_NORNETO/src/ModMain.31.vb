@@ -145,7 +145,7 @@ Partial Module ModMain
                     Xmin = Math.Min(Xmin, mnmin)
                     ina = Math.Max(Xmin, 80)
 
-                    MyWR = Xo + (0.5 * (MyW(1).X - MyW(0).X) - DS.ProjectInfo.Left) * Sxscale
+                    MyWR = Xo + (MyW(0).X + 0.5 * (MyW(1).X - MyW(0).X) - DS.ProjectInfo.Left) * Sxscale
 
                     ' In this layout StRef is a pixel offset subtracted from MyWL in the scale
                     ' calculation, not a coordinate as in the stacked layouts. For wall 1 it is
@@ -646,8 +646,8 @@ Partial Module ModMain
                             Ymax = Math.Max(SPRI, Ymax)
                             If Show_Envelopes = True Then
 
-                                Ymax = MyW(c).Pmax / MyW(c).S
-                                Ymin = MyW(c).Pmin / MyW(c).S
+                                Ymax = Math.Max(Ymax, MyW(c).Pmax / MyW(c).S)
+                                Ymin = Math.Min(Ymin, MyW(c).Pmin / MyW(c).S)
                             End If
                             If c = 0 Then
                                 If DS.Stages(MyN).AxialGeoIsCalculated = True Then
@@ -687,7 +687,7 @@ Partial Module ModMain
                                 If LangNumber <> 1 Then UnitTextY = "Hyd. Grad.(" & MyInfo.UnitL & "/" & MyInfo.UnitL & ")" Else UnitTextY = "Grad. Idr.(" & MyInfo.UnitL & "/" & MyInfo.UnitL & ")"
                             End If
                             For b = 0 To MyW(c).iHydL.GetUpperBound(0)
-                                Ymin = Math.Max(MyW(c).iHydL(b, MyN), Ymin)
+                                Ymin = -Math.Max(MyW(c).iHydL(b, MyN), Math.Abs(Ymin))
                                 Ymax = Math.Max(MyW(c).iHydR(b, MyN), Ymax)
                             Next b
 
