@@ -282,10 +282,12 @@ Partial Module ModMain
                 ' Inactive supports are still drawn when envelopes are shown.
                 If MySP(i).IsActive(MyN) = True Or Show_Envelopes = True Then
                     MyPen.Color = Color.Green
+                    MyPen.Width = 2
                     Select Case MySP(i).Type
                     Case 0
                         ang = -Math.PI * 2
                     Case 1
+                        ang = Math.PI
                         Select Case MySP(i).Angle
                         Case -180
                             ang = Math.PI
@@ -301,6 +303,7 @@ Partial Module ModMain
                         MyPen.Color = Color.DarkGreen
                         MyPen.Width = 3
                     Case 3
+                        ang = Math.PI
                         Select Case MySP(i).Angle
                         Case -180
                             ang = Math.PI
@@ -402,7 +405,7 @@ Partial Module ModMain
                                 If MySP(i).Type = 1 Or MySP(i).Type = 3 Or MySP(i).Type = 4 Then
                                     If MySP(i).WallIndexEnd = 1 Then
                                         If Dx <= 0 Then
-                                            ang = ang + 0
+                                            ang = ang + Math.PI
                                             Dx = Math.Abs(Dx)
                                         Else
                                             Dx = Dx
@@ -461,6 +464,7 @@ Partial Module ModMain
         Catch ex As Exception
          
         End Try
+        MyPen.Dispose() : MyBrush.Dispose() : MyBrush2.Dispose()
     End Sub
 
     Public Sub Draw_Settlements(ByRef g As System.Drawing.Graphics, _
@@ -515,7 +519,10 @@ Partial Module ModMain
 
             Next i
             ' With no positive settlement, the profile is not drawn at all.
-            If MAXS = 0.0# Then Exit Sub
+            If MAXS = 0.0# Then
+                MyPen.Dispose() : MyFont.Dispose() : MyBrush.Dispose() : MyBrush2.Dispose()
+                Exit Sub
+            End If
             ' A negative scale means automatic: the largest settlement spans 10% of the chart
             ' height in pixels. Example: a height of 40, SCLy = 10 and MAXS = 2 give 0.1 * 40 * 10
             ' / 2 = 20.
@@ -562,6 +569,7 @@ Partial Module ModMain
             End If
 
         End If
+        MyPen.Dispose() : MyFont.Dispose() : MyBrush.Dispose() : MyBrush2.Dispose()
     End Sub
 
 #End Region 'Draw Diagrams
