@@ -143,6 +143,7 @@ skip2:
             Draw_NewSinglePointGraph(g, 0, MyData, MyWW.EL, 1, MyG, DrawResultsSettings(30), SCLDraw, MyWW.X, Xo, Yo, Show_MinMax, MyLab, DrawResultsSettings(28).CustomType, DrawResultsSettings(8).MyFillBrush, False, MyGS, Stps, MyFont)
 
         End If
+        MyPen.Dispose() : MyBrush.Dispose() : MyBrush1.Dispose() : MyBrushT.Dispose()
     End Sub
 
     Sub Draw_WallShearRatioDiagram(ByRef g As Graphics, MyN As Integer, ByRef MyWW As Wall, MyG As MODgraphs.GraphSetting, SCLDraw As Double, Xo As Double, Yo As Double, ByRef ShowStressC As Boolean, ByRef MyGS As MODgraphs.GraphSetting, ByRef MyFont As Font)
@@ -193,6 +194,7 @@ skip2:
             Draw_NewSinglePointGraph(g, 0, MyData, MyWW.EL, 1, MyG, DrawResultsSettings(32), SCLDraw, MyWW.X, Xo, Yo, Show_MinMax, MyLab, DrawResultsSettings(28).CustomType, DrawResultsSettings(8).MyFillBrush, False, MyGS, Stps, MyFont)
 
         End If
+        MyPen.Dispose() : MyBrush.Dispose() : MyBrush1.Dispose() : MyBrushT.Dispose()
     End Sub
 
     Sub Draw_WallMomentRatioDiagram(ByRef g As Graphics, MyN As Integer, ByRef MyWW As Wall, MyG As MODgraphs.GraphSetting, SCLDraw As Double, Xo As Double, Yo As Double, ByRef ShowStressC As Boolean, ByRef MyGS As MODgraphs.GraphSetting, ByRef MyFont As Font)
@@ -245,6 +247,7 @@ skip2:
             Draw_NewSinglePointGraph(g, 0, MyData, MyWW.EL, 1, MyG, DrawResultsSettings(31), SCLDraw, MyWW.X, Xo, Yo, Show_MinMax, MyLab, DrawResultsSettings(28).CustomType, DrawResultsSettings(8).MyFillBrush, False, MyGS, Stps, MyFont)
 
         End If
+        MyPen.Dispose() : MyBrush.Dispose() : MyBrush1.Dispose() : MyBrushT.Dispose()
     End Sub
 
     Sub DrawExcavate(ByRef g As Graphics, ByRef MyXP() As Double, ByRef MyYP() As Double, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, MyI As ProjectInformation, ByRef DS As DesignSection, ByRef MyPenColor As Color)
@@ -296,6 +299,7 @@ skip2:
         Catch ex As Exception
 
         End Try
+        MyPen.Dispose() : MyFont.Dispose() : MyBrush.Dispose() : MyBrush1.Dispose()
 
     End Sub
 
@@ -389,7 +393,7 @@ skip2:
             ' The excavation level closes the chain. Example: top 0, supports -2 and -5,
             ' excavation -8 give spacings 2, 3 and 3.
             Zd(N) = MyW.Top - MyOFFSET
-            iX1 = Xo + (MyW.X + OffY - MyI.Left) * MyG.ScaleX - MySz
+            iX1 = Xo + (OffY - MyI.Left) * MyG.ScaleX - MySz
             For k = 0 To N - 1
                 ' Equal consecutive levels, such as a support at the wall top, produce no
                 ' dimension.
