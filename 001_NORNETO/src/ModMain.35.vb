@@ -564,10 +564,10 @@ Loop_Fix_Left_1:
         For ii = 0 To NumSt
 Loop_Fix_Right_1:
             Nummy = MyST(ii).SurfaceR.GetUpperBound(0)
-            ' Interior right points at or left of X + W are erased. Point 0 and the last point are
-            ' kept.
+            ' Interior right points at or left of point 0 (X + W, plus the pile offset when it
+            ' applies) are erased. Point 0 and the last point are kept.
             For j = 1 To Nummy - 1
-                If MyST(ii).SurfaceR(j).X <= MyW(0).X + MyW(0).W Then
+                If MyST(ii).SurfaceR(j).X <= MyST(ii).SurfaceR(0).X Then
 
                     Erase_SurfacePoint(MyST(ii), j, False)
                     GoTo Loop_Fix_Right_1
