@@ -200,14 +200,16 @@ Partial Module ModMain
             Catch ex As Exception
 
             End Try
-            ' Prescribed loads are also moved in the supports group above, so with both flags set
-            ' both shifts are applied.
+            ' Prescribed loads are also moved in the supports group above, so here they are shifted
+            ' only when that group did not run.
             Try
                 NN = DS.PrescribedLoads.GetUpperBound(0)
-                For i = 0 To NN
-                    DS.PrescribedLoads(i).Z += DZ
-                    DS.PrescribedLoads(i).X += DX
-                Next
+                If Not MoveSupportsB Then
+                    For i = 0 To NN
+                        DS.PrescribedLoads(i).Z += DZ
+                        DS.PrescribedLoads(i).X += DX
+                    Next
+                End If
             Catch ex As Exception
 
             End Try
