@@ -12,14 +12,14 @@ Partial Module ModMain
         Dim Npos As Integer
         Try
             Npos = MyS.IndexOf(MyChar, Nstart)
-            If Npos > Nstart Then
+            If Npos >= Nstart Then
                 If ExcludeLastChar Then
                     GetTextToCharNew = MyS.Substring(Nstart, Npos - Nstart)
                 Else
                     GetTextToCharNew = MyS.Substring(Nstart, Npos + 1 - Nstart)
                 End If
             End If
-            If PassNnextToNstartB Then
+            If PassNnextToNstartB AndAlso Npos >= 0 Then
                 If MyChar = vbCrLf Then
                     ' CR LF is two characters long, so Nstart steps past both. For "ab,cd" with
                     ' Nstart 0, "," returns "ab" and Nstart becomes 3.
