@@ -77,7 +77,7 @@ Partial Module ModMain
             tempUserCode_STAB = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_gSTAB
             tempUserCode_RES = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_RES
             tempUserCode_gdSTAB = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_gDSTAB
-            tempUserCode_EQ = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_gDSTAB
+            tempUserCode_EQ = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_EQ
             tempUserCode_LPfavor = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_LPfavor
             tempUserCode_LVfavor = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_LVfavor
         ElseIf MyST.UseMultipleCodes = True Then
