@@ -479,8 +479,8 @@ Partial Module ModMain
 
         Try
 
-            ' Uses boring 1, whereas the elevation setup above uses DS.BoringIndex.
-            Call SetUp_SoilSpringStrengths(Borings(1), DS.MyWall(0), DS.Stages, DS.Water(0), MODsoils.Soils, tempUserCode, DS, True, 0, UseCustomLineMode)
+            ' Uses DS.BoringIndex, as the elevation setup above does.
+            Call SetUp_SoilSpringStrengths(Borings(DS.BoringIndex), DS.MyWall(0), DS.Stages, DS.Water(0), MODsoils.Soils, tempUserCode, DS, True, 0, UseCustomLineMode)
 
         Catch ex As Exception
             tempMSG = ex.ToString
