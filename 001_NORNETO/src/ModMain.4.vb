@@ -435,7 +435,7 @@ Partial Module ModMain
             ' AddStageWall, set 1 stage....
             [case] = -1
             ReDim W1.IsActive(nST)
-            For i = 0 To [case]
+            For i = 0 To nST
                 W1.IsActive(i) = True
             Next
         End Try
