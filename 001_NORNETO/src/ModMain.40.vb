@@ -650,7 +650,7 @@ Partial Module ModMain
         ReDim MyW.nPoissonI(0 To nw)
         ReDim MyW.nPoissonJ(0 To nw)
 
-        ReDim MyW.SlabIndex(0 To nw)
+        ReDim Preserve MyW.SlabIndex(0 To nw)
 
         ReDim MyW.BL(0 To nw)
         ReDim MyW.BR(0 To nw)
