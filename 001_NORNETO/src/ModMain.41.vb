@@ -442,7 +442,7 @@ Partial Module ModMain
             ' Keep the larger root.
             X1 = Max(X1, X2)
             If X1 >= 0 Then
-                Dim Izz1 = Ixx + Ast * (D / 2 - X1)
+                Dim Izz1 = Ixx + Ast * (D / 2 - X1) ^ 2
                 ' X1 is treated as the compression-zone depth, and Beff·X1^3/3 is that block's
                 ' inertia about its lower edge.
                 Dim Izz2 = Beff * X1 ^ 3 / 3
