@@ -126,6 +126,7 @@ Partial Module ModMain
         ElseIf LayerCount > 1 Then
             LayerIndex = 1
             For I = 1 To MyW.SvTL.GetUpperBound(0)
+                MyW.SvTL(I, MyN) = 0
                 If (LayerIndex + 1) <= MyB.Nlayers Then
                     ' The layer index advances at most one layer per node, so it relies on node
                     ' spacing being finer than layer thickness. Layer tops in MyB.EL are expected
@@ -139,7 +140,7 @@ Partial Module ModMain
         End If
         '_____________________________________________________________
         If BackfillWater > MyST.SurfaceL(sLeft).Y Then
-            For I = 1 To MyW.EL.GetUpperBound(0)
+            For I = 0 To MyW.EL.GetUpperBound(0)
                 If MyW.EL(I) <= BackfillWater Then
                     C1 = (BackfillWater - MyST.SurfaceL(sLeft).Y) * MyGWT.g / UWF
                     For J = I To MyW.Nd
@@ -341,7 +342,7 @@ Partial Module ModMain
             BqN = MyW.X - sx + dX / 2
             For i = 0 To n
                 sz = Math.Abs(MyW.EL(i) - Y_Surface(MyN, BqN, MyST, MyW))
-                bx = sz ^ 2 + sx ^ 2
+                bx = sz ^ 2 + BqN ^ 2
                 ' Strips with no load, and points where the denominator would be zero, add
                 ' nothing.
                 If bx > 0 And SL <> 0 Then
@@ -378,7 +379,7 @@ Partial Module ModMain
             BqN = sx - MyST.SurfaceR(0).X + dX / 2
             For i = 0 To n
                 sz = Math.Abs(MyW.EL(i) - Y_Surface(MyN, BqN, MyST, MyW))
-                bx = sz ^ 2 + sx ^ 2
+                bx = sz ^ 2 + BqN ^ 2
                 If bx > 0 And SL <> 0 Then
                     STemp = (SL * sz) / (2 * Math.PI * (1 - VI) * bx) * ((3 - 2 * VI) / 2 - (BqN ^ 2) / bx)
                 Else
@@ -467,10 +468,10 @@ Partial Module ModMain
         End If
 
         If sx <= ysurface Then
-            If ZsurfaceL > ZsurfaceX Then
+            If ZsurfaceX > ZsurfaceL Then
                 Dim tempY As Double = ysurface
                 For J = ZsurfaceL To ZsurfaceX - 1
-                    Sv = -(tempY - MyB.EL(J + 1)) * MySoils(MyB.Layers(J)).gt
+                    Sv += -(tempY - MyB.EL(J + 1)) * MySoils(MyB.Layers(J)).gt
                     tempY = MyB.EL(J + 1)
                 Next
                 Sv += -(tempY - sx) * MySoils(MyB.Layers(J)).gt
@@ -480,8 +481,8 @@ Partial Module ModMain
         Else
             If ZsurfaceL > ZsurfaceX Then
                 Dim tempY As Double = sx
-                For J = ZsurfaceL To ZsurfaceX - 1
-                    Sv = (tempY - MyB.EL(J + 1)) * MySoils(MyB.Layers(J)).gt
+                For J = ZsurfaceX To ZsurfaceL - 1
+                    Sv += (tempY - MyB.EL(J + 1)) * MySoils(MyB.Layers(J)).gt
                     tempY = MyB.EL(J + 1)
                 Next
                 Sv += (tempY - ysurface) * MySoils(MyB.Layers(J)).gt
