@@ -113,7 +113,7 @@ Partial Module ModMain
 			If MySoils(MyB.Layers(ISOIL)).IsClay Then
 				' The cohesion factor follows the strength put into c above: F_Su when c holds Su,
 				' F_C otherwise.
-				Select Case DS.Stages(0).UndrainedAnalysis
+				Select Case DS.Stages(MyN).UndrainedAnalysis
 					Case 0 'do nothing
 						Fs_Cv = F_C
 					Case 1 'always consider soil in undrained condition
@@ -121,6 +121,8 @@ Partial Module ModMain
 					Case 2
 						If MySoils(MyB.Layers(ISOIL)).IsUndrained Then
 							Fs_Cv = F_Su
+						Else
+							Fs_Cv = F_C
 						End If
 				End Select
 				' The factor divides tan(phi), not phi itself. For example, phi = 30 and F_FR =
@@ -164,7 +166,7 @@ Partial Module ModMain
 
 				'==Check if the soil is clay
 				If MySoils(MyB.Layers(ISOIL)).IsClay Then
-					Select Case DS.Stages(0).UndrainedAnalysis
+					Select Case DS.Stages(MyN).UndrainedAnalysis
 						Case 0 'do nothing
 							Fs_Cv = F_C
 						Case 1 'always consider soil in undrained condition
@@ -172,6 +174,8 @@ Partial Module ModMain
 						Case 2
 							If MySoils(MyB.Layers(ISOIL)).IsUndrained Then
 								Fs_Cv = F_Su
+							Else
+								Fs_Cv = F_C
 							End If
 					End Select
 					SoilAt_XYZ_BASE.FRcv = (Math.Atan(Math.Tan(SoilAt_XYZ_BASE.FRcv * Math.PI / 180) / F_FR)) * 180 / Math.PI
@@ -289,6 +293,8 @@ Partial Module ModMain
 					Case 2
 						If MySoils(MyB.Layers(ISOIL)).IsUndrained Then
 							Fs_Cv = F_Su
+						Else
+							Fs_Cv = F_C
 						End If
 				End Select
 				SoilAt_XYZ_BASE.FRcv = (Math.Atan(Math.Tan(SoilAt_XYZ_BASE.FRcv * Math.PI / 180) / F_FR)) * 180 / Math.PI
@@ -325,12 +331,16 @@ Partial Module ModMain
 						Case 2
 							If MySoils(MyB.Layers(ISOIL)).IsUndrained Then
 								Fs_Cv = F_Su
+							Else
+								Fs_Cv = F_C
 							End If
 					End Select
 					SoilAt_XYZ_BASE.FRcv = (Math.Atan(Math.Tan(SoilAt_XYZ_BASE.FRcv * Math.PI / 180) / F_FR)) * 180 / Math.PI
 					SoilAt_XYZ_BASE.FRpeak = (Math.Atan(Math.Tan(SoilAt_XYZ_BASE.FRpeak * Math.PI / 180) / F_FR)) * 180 / Math.PI
 				Else
 					Fs_Cv = F_C
+					SoilAt_XYZ_BASE.FRcv = (Math.Atan(Math.Tan(SoilAt_XYZ_BASE.FR * Math.PI / 180) / F_FR)) * 180 / Math.PI
+					SoilAt_XYZ_BASE.FRpeak = (Math.Atan(Math.Tan(SoilAt_XYZ_BASE.FR * Math.PI / 180) / F_FR)) * 180 / Math.PI
 				End If
 				'----AT RESIDUAL STRENGTH ---
 				SoilAt_XYZ_BASE.FR = (Math.Atan(Math.Tan(SoilAt_XYZ_BASE.FR * Math.PI / 180) / F_FR)) * 180 / Math.PI
@@ -429,7 +439,7 @@ Partial Module ModMain
 					End If
 				Next
 				For I = 0 To ST.SurfaceL.GetUpperBound(0) - 1
-					If ST.SurfaceL(I).X < X And ST.SurfaceL(I + 1).X >= X Then
+					If ST.SurfaceL(I).X <= X And ST.SurfaceL(I + 1).X > X Then
 						X1 = ST.SurfaceL(I + 1).X
 						y2 = ST.SurfaceL(I + 1).Y
 						GoTo Fine
@@ -538,13 +548,13 @@ Fine:
 				ReDim pathXout(k), pathYout(k)
 				iendline = pathX.GetUpperBound(0)
 				For i = iendline To inOut + 1 Step -1
-					pathXout(i) = pathX(i - 1)
-					pathYout(i) = pathY(i - 1)
+					pathXout(i - inOut) = pathX(i)
+					pathYout(i - inOut) = pathY(i)
 				Next i
 				' Point 0 of the right-side path is the surface point at Xbase.
 				pathXout(0) = Xbase
 				pathYout(0) = yout
-				AlphaRad = Math.Atan((pathYout(iendline) - pathYout(0)) / Math.Abs(pathXout(iendline) - pathXout(0)))
+				AlphaRad = Math.Atan((pathYout(k) - pathYout(0)) / Math.Abs(pathXout(k) - pathXout(0)))
 				SingleStageSurfaceAlpha = PointsBelongToLine(ST.SurfaceR(0).X, ST.SurfaceR(0).Y, ST.SurfaceR(CInt(iendline)).X, ST.SurfaceR(CInt(iendline)).Y, pathXout, pathYout, MyLOI)
 			End If
 		Catch ex As Exception
