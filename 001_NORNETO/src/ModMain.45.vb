@@ -276,7 +276,7 @@ Partial Module ModMain
             For a = 0 To myW.Nd
                 ' Ratio of slope resistance to level resistance. With either side zero, the
                 ' springs at this node are zeroed.
-                If (dss(a) > 0 And UU(a) > 0) Then
+                If ((dss(a) > 0 And UU(a) > 0) Or (a = k And a < myW.Nd)) Then
                     bp = UU(a) / dss(a)
                     ' At the ground node both totals are near zero, so the ratio from the node
                     ' below is used instead.
@@ -314,11 +314,11 @@ Partial Module ModMain
             myW.SpLJ(myW.Nd).Sp(MyN) = 0
 
             myW.SpLI(a).R(MyN) = myW.SpLI(a).Sp(MyN)
-            myW.SpLJ(a).R(MyN) = myW.SpLI(a).Sp(MyN)
+            myW.SpLJ(a).R(MyN) = myW.SpLJ(a).Sp(MyN)
         Else
             '////for passive side - Right
             For a = 0 To myW.Nd
-                If (dss(a) > 0 And UU(a) > 0) Then
+                If ((dss(a) > 0 And UU(a) > 0) Or (a = k And a < myW.Nd)) Then
                     bp = UU(a) / dss(a)
                     If (a = k And a < myW.Nd) Then 'make a jump 
                         If (dss(a + 1) > 0) Then
@@ -350,7 +350,7 @@ Partial Module ModMain
             myW.SpRJ(myW.Nd).Sp(MyN) = 0
 
             myW.SpRI(a).R(MyN) = myW.SpRI(a).Sp(MyN)
-            myW.SpRJ(a).R(MyN) = myW.SpRI(a).Sp(MyN)
+            myW.SpRJ(a).R(MyN) = myW.SpRJ(a).Sp(MyN)
         End If
     End Sub
 
