@@ -436,10 +436,10 @@ Partial Module ModMain
 
 
             ' Each spring is scaled by the ratio of the wedge resultant to the flat-ground
-            ' resultant, e.g. 80/100 gives 0.8. If either value is not positive, the springs at
-            ' that node become zero.
+            ' resultant, e.g. 80/100 gives 0.8. Apart from iFind, if either value is not
+            ' positive, the springs at that node become zero.
             For i = 0 To myW.Nd
-                If TempResSpLI(i) > 0 And SmallPP(i) > 0 Then
+                If (TempResSpLI(i) > 0 And SmallPP(i) > 0) Or (i = iFind And i < myW.Nd) Then
                     Eq1 = SmallPP(i) / TempResSpLI(i)
 
                     ' At iFind the cumulative flat resultant is taken at the surface node, so the
@@ -475,12 +475,12 @@ Partial Module ModMain
             ' The J spring at the bottom node is always zero.
             myW.SpLJ(myW.Nd).Sp(MyN) = 0
             myW.SpLI(i).R(MyN) = myW.SpLI(i).Sp(MyN)
-            myW.SpLJ(i).R(MyN) = myW.SpLI(i).Sp(MyN)
+            myW.SpLJ(i).R(MyN) = myW.SpLJ(i).Sp(MyN)
         Else
             'case with R_side = 1
 
             For i = 0 To myW.Nd
-                If TempResSpLI(i) > 0 And SmallPP(i) > 0 Then
+                If (TempResSpLI(i) > 0 And SmallPP(i) > 0) Or (i = iFind And i < myW.Nd) Then
                     Eq1 = SmallPP(i) / TempResSpLI(i)
 
                     If i = iFind And i < myW.Nd Then
@@ -510,7 +510,7 @@ Partial Module ModMain
             i = myW.Nd
             myW.SpRJ(myW.Nd).Sp(MyN) = 0
             myW.SpRI(i).R(MyN) = myW.SpRI(i).Sp(MyN)
-            myW.SpRJ(i).R(MyN) = myW.SpRI(i).Sp(MyN)
+            myW.SpRJ(i).R(MyN) = myW.SpRJ(i).Sp(MyN)
         End If
     End Sub
 
