@@ -204,7 +204,6 @@ Partial Module ModMain
             Try
                 Num_stages = ST.GetUpperBound(0)
 
-                Delete_StageForCrews(TEAM, MyN)
             Catch ex As Exception
 
             End Try
