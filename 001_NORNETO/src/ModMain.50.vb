@@ -47,7 +47,7 @@ Partial Module ModMain
                 ' Below H = 0.4 the stress no longer depends on horizontal distance. Example:
                 ' MyPZ=10, Hwall=10, DX=DZ=5 give H=Ha=0.5 and GammaH = 1.28*0.125/0.25 = 0.64.
                 If H <= 0.4 Then
-                    GammaH = 0.2 * MyPZ / Hwall * (Ha) / (0.16 + Ha ^ 2) ^ 3
+                    GammaH = 0.2 * MyPZ / Hwall * (Ha) / (0.16 + Ha ^ 2) ^ 2
                 Else
                     GammaH = 1.28 * MyPZ / Hwall * (Ha * (H) ^ 2) / (H ^ 2 + Ha ^ 2) ^ 2
                 End If
@@ -107,7 +107,7 @@ Partial Module ModMain
         End If
         If IsSurface Then
             R = (DX ^ 2 + DZ ^ 2) ^ 2
-            GammaV = GammaV + 2 * MyPX * DX ^ 3 / (Math.PI * R)
+            GammaV = GammaV + 2 * MyPX * DX * DZ ^ 2 / (Math.PI * R)
         Else
             Rho = DX ^ 2 + DZ ^ 2
             GammaV = GammaV + MyPX * Math.Max((DZ / ((2 * Math.PI) * (1 - v) * (Rho)) * ((3 - 2 * v) / 2 - DX ^ 2 / Rho)), 0)
@@ -130,7 +130,7 @@ Partial Module ModMain
             Select Case Type
                 Case 0
                     'Vertical Load
-                    F5 = (Pz) / Math.PI * (((K + 1) / 2) * K * ((Z - d) ^ 3 / DH ^ 4 + (Z + d) * _
+                    F5 = (Pz) / Math.PI * (((K + 1) / (2 * K)) * ((Z - d) ^ 3 / DH ^ 4 + (Z + d) * _
                     ((Z + d) ^ 2 + 2 * d * Z) / DH1 ^ 4 - (8 * d * Z * (d + Z) * X ^ 2 / _
                     DH1 ^ 6)) + (K - 1) / (4 * K) * ((Z - d) / DH ^ 2 + (3 * Z + d) / _
                     DH1 ^ 2 - 4 * Z * X ^ 2 / DH1 ^ 4))
@@ -165,7 +165,7 @@ Partial Module ModMain
         Dim ElasticFactor As Double = Math.Max(MyST.mElasticLoads, 0)
         Dim ElasticF As Double
         Dim Qv As Double = 0
-        Dim UseRigidity As Boolean = False
+        Dim UseRigidity As Boolean = UseRigidityEquationsB
         Dim ZMax As Double
         Dim FDrive As Double = 1
         Dim LFString As String, Tabs As String
@@ -210,6 +210,9 @@ Partial Module ModMain
                         ' starting at or beyond X + 0.75*W on the right. The surface point nearest
                         ' the wall gives YSurfTop. For any other X(0) neither case runs and
                         ' WallSide stays 0, so the vertical-stress branch below adds nothing.
+                        WallX = 0
+                        YSurfTop = 0
+                        SideFactor = 0
                         Select Case DS.Surcharges(I).X(0)
                             Case Is <= MyW.X
                                 WallX = MyW.X
@@ -389,7 +392,7 @@ Partial Module ModMain
                         k = 0
                     End Try
                     DY = 0 'for horizontal-surface strip loads the depth distance term d = 0
-                    For DX = MyS.X(0) + i To MyS.X(1) Step i
+                    For DX = MyS.X(0) + i To MyS.X(1) + i / 2 Step i
                         ' Segment ends follow the ground profile, while q1 carries over the
                         ' previous end intensity so the trapezoids join.
                         p1.X = DX - i
@@ -430,7 +433,7 @@ Partial Module ModMain
                         If CutOffAboveLoad = True And P.Y >= Math.Min(MyS.Z(0, MyN), MyS.Z(1, MyN)) Then
                             'point lies at or above the load: no contribution
                         Else
-                            For DX = MyS.X(0) + i To MyS.X(1) Step i
+                            For DX = MyS.X(0) + i To MyS.X(1) + i / 2 Step i
                                 p2.X = DX
                                 YGround = Y_Surface(MyN, DX, MyST, MyW)
                                 p2.Y = MyS.Z(0, MyN) + m * (DX - MyS.X(0))
@@ -478,7 +481,7 @@ Partial Module ModMain
                             k = 0
                         End Try
                         If Not MyS.IsSurface Then DY = Y_SurfaceGeneral(MyN, p1.X, DS)
-                        For DZ = MyS.Z(0, MyN) + i To MyS.Z(1, MyN) Step i
+                        For DZ = MyS.Z(0, MyN) + i To MyS.Z(1, MyN) + i / 2 Step i
                             p2.X = p1.X 'SAME X-VALUE AS P1
                             p2.Y = DZ
                             YGround = Y_Surface(MyN, p2.X, MyST, MyW)
@@ -538,12 +541,12 @@ Partial Module ModMain
             If XS = 0 Then
                 XCG = (P1.X + P2.X) / 2
             Else
-                XCG = P1.X + q1.X / XS * LX / 2 + (q2.X - q1.X) / XS * LX / 3
+                XCG = P1.X + q1.X * DPL / XS * LX / 2 + (q2.X - q1.X) * DPL / XS * LX / 3
             End If
             If ZS = 0 Then
                 ZCG = (P1.Y + P2.Y) / 2
             Else
-                ZCG = P1.Y + q1.Y / ZS * LZ / 2 + (q2.Y - q1.Y) / ZS * LZ / 3
+                ZCG = P1.Y + q1.Y * DPL / ZS * LZ / 2 + (q2.Y - q1.Y) * DPL / ZS * LZ / 3
             End If
             ' Distances are passed as magnitudes. Pj restores the sign: +1 when P is at or right
             ' of the load, -1 when left of it.
