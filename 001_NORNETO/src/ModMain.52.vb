@@ -259,8 +259,8 @@ Partial Module ModMain
                         ' beyond Nd.
                         For i = 1 To MyW.Nd
                             If MyW.EL(i) < Z1 And MyW.EL(i) >= Z2 Then
-                                MyW.P(i, MyN) += (MyW.EL(i + 1) - MyW.EL(i)) _
-                                    * (2.0 * P1 + Pz * (Z1 - MyW.EL(i))) / 2.0
+                                MyW.P(i, MyN) += (MyW.EL(i) - MyW.EL(i + 1)) _
+                                    * (2.0 * P1 + Pz * (MyW.EL(i) - Z1)) / 2.0
                             ElseIf MyW.EL(i) < Z2 Then
                                 MyW.P(i, MyN) += P2
                             End If
@@ -359,7 +359,7 @@ Partial Module ModMain
             j = ST.SurfaceL.GetUpperBound(0)
             Y2 = Y0 + m * (ST.SurfaceL(0).X - X0)
             If ST.SurfaceL(0).Y > Y2 Then 'point 0 is above line
-                If m > 0 Then Return False
+                If m >= 0 Then Return False
                 Found = True
                 Yint = ST.SurfaceL(0).Y
                 Xint = ((Yint - Y0) / m) + X0
@@ -384,7 +384,7 @@ Partial Module ModMain
             ' the horizontal extension at its elevation.
             Y2 = Y0 + m * (ST.SurfaceR(j).X - X0)
             If ST.SurfaceR(j).Y > Y2 Then 'point 0 is above line
-                If m < 0 Then Return False
+                If m <= 0 Then Return False
                 Found = True
                 Yint = ST.SurfaceR(j).Y
                 Xint = ((Yint - Y0) / m) + X0
