@@ -345,7 +345,7 @@ CalcWedgeSolution:
             ElseIf MyW.WallType = 7 Then    ' Driving side for RT walls, these cases wall friction applied
                 EchoString = ""
                 ' Must first assign all wall friction force to the RT wall
-                Set_RT_Wall_Angles(DS.RT_Wal(0), MyW)
+                Set_RT_Wall_Angles(DS.RT_Wal(Windex), MyW)
                 '-------------------------------------------
                 Drive_ReCALC_WallFriction_With_Bwall(MyN, BALANCED_DRIVING_SIDE, MyW, MyST, False, True, EchoString, DispString & Chr(9))
                 MyScratch.WriteMSG(EchoString)
@@ -560,8 +560,12 @@ CalcKo:
 CalcResistingWedgeSolution:
             If Windex = 0 Then
                 Calc_Message = "Left wall: Resisting pressures wedge solution under progress for stage " & CStr(MyN) & ControlChars.NewLine
-                TXT_Up.Text = Calc_Message & TXT_Up.Text & ControlChars.NewLine
-                TXT_Up.Refresh()
+                Try
+                    TXT_Up.Text = Calc_Message & TXT_Up.Text & ControlChars.NewLine
+                    TXT_Up.Refresh()
+                Catch ex As Exception
+
+                End Try
                 Check_Slope_Passive_Solution(MyN, MyW, MyGWTY, 5.0#, MyST, MyST, RES_Index_Conventional, MyW.iExc(MyN), MyI.UnitSystem, MySoils, tempUserCode, DS, UseCustomLineMode)
             ElseIf Windex = 1 And DS.UseRightWall Then
                 Calc_Message = "Right wall: Resisting pressures wedge solution under progress for stage " & CStr(MyN) & ControlChars.NewLine
@@ -693,15 +697,17 @@ CalcResistingWedgeSolution:
                 F_DriveEarth = tempUserCode.S(0).FS_DriveActive
                 MessageDis = vbNewLine & DispString & "Base actions for soil are now multiplied by appropriate factors (in this case Code uses ACTIVE factor"
                 MessageDis = MessageDis & DispString & Chr(9) & "m drive.earth.Active = " & CStr(F_DriveEarth) & ControlChars.NewLine
-                MessageDis = MessageDis & DispString & Chr(9) & "m_Resisting earth= 1/Design approach F_RES = 1/" & CStr(tempUserCode.S(0).F_RES) & " = " & CStr(Round(Fs_EarthRES)) & ControlChars.NewLine
+                MessageDis = MessageDis & DispString & Chr(9) & "m_Resisting earth= 1/Design approach F_RES = 1/" & CStr(tempUserCode.S(0).F_RES) & " = " & CStr(Round(Fs_EarthRES, 3)) & ControlChars.NewLine
                 MessageDis = MessageDis & DispString & Chr(9) & "Note: water pressures are multiplied on the net water load within the beam analysis"
+                MyScratch.WriteMSG(MessageDis)
                 GoTo ApplyLoads
             ElseIf MyST.Drive_Ko = True Then
                 F_DriveEarth = tempUserCode.S(0).FS_DriveAtRest
                 MessageDis = vbNewLine & DispString & "Base actions for soil are now multiplied by appropriate factors (in this case Code uses At-rest factor"
                 MessageDis = MessageDis & DispString & Chr(9) & "m drive.earth.Atrest = " & CStr(F_DriveEarth) & ControlChars.NewLine
-                MessageDis = MessageDis & DispString & Chr(9) & "m_Resisting earth= 1/Design approach F_RES = 1/" & CStr(tempUserCode.S(0).F_RES) & " = " & CStr(Round(Fs_EarthRES)) & ControlChars.NewLine
+                MessageDis = MessageDis & DispString & Chr(9) & "m_Resisting earth= 1/Design approach F_RES = 1/" & CStr(tempUserCode.S(0).F_RES) & " = " & CStr(Round(Fs_EarthRES, 3)) & ControlChars.NewLine
                 MessageDis = MessageDis & DispString & Chr(9) & "Note: water pressures are multiplied on the net water load within the beam analysis"
+                MyScratch.WriteMSG(MessageDis)
                 GoTo ApplyLoads
             End If
         End If
@@ -709,7 +715,7 @@ CalcResistingWedgeSolution:
         If F_DriveEarth <> 1.0# Or Fs_EarthRES <> 1 Then
             MessageDis = vbNewLine & DispString & "Base actions for soil are now multiplied by appropriate factors"
             MessageDis = MessageDis & DispString & Chr(9) & "m drive.earth = " & CStr(F_DriveEarth) & ControlChars.NewLine
-            MessageDis = MessageDis & DispString & Chr(9) & "m_Resisting earth= 1/Design approach F_RES = 1/" & CStr(tempUserCode.S(0).F_RES) & " = " & CStr(Round(Fs_EarthRES)) & ControlChars.NewLine
+            MessageDis = MessageDis & DispString & Chr(9) & "m_Resisting earth= 1/Design approach F_RES = 1/" & CStr(tempUserCode.S(0).F_RES) & " = " & CStr(Round(Fs_EarthRES, 3)) & ControlChars.NewLine
             MessageDis = MessageDis & DispString & Chr(9) & "Note: water pressures are multiplied on the net water load within the beam analysis"
             MyScratch.WriteMSG(MessageDis)
         End If
