@@ -453,7 +453,7 @@ Skip:
             Dim X1, X2, Y1, Y2, M2, Xanchor, Yanchor As Double
             Dim xIntersect As Boolean = False
             Dim xIntersectX2, xIntersectY2 As Double
-            Xanchor = (myW.X + myW.X) ' use for vertical active wedge test, does not account for sloping
+            Xanchor = (myW.X + myW.W) ' use for vertical active wedge test, does not account for sloping
             Yanchor = myW.EL(myW.Nd)
             If Y5 <= myW.Top - myW.L Then
                 ActiveProspect = False
@@ -478,7 +478,7 @@ Skip:
                     If xIntersect Then
                         ActiveProspect = True
                     Else
-                        If (X1 <= Xanchor + myW.L + X2) <= (Xanchor + myW.L) Then ActiveProspect = True
+                        If X1 <= Xanchor + myW.L Or X2 <= Xanchor + myW.L Then ActiveProspect = True
                     End If
                 End If
             Next
@@ -575,7 +575,7 @@ Skip:
             ' Check Right Side
             Y5 = MyST.SurfaceR(0).Y
             SSS = MyST.SurfaceR.GetUpperBound(0)
-            Xanchor = MyW.X + MyW.X
+            Xanchor = MyW.X + MyW.W
             Yanchor = MyW.EL(MyW.Nd)
             M2 = 1 / Amult
 
@@ -591,7 +591,7 @@ Skip:
                     If xIntersect Then
                         SlopeFound = True
                     Else
-                        If (X1 <= Xanchor + MyW.L + X2) <= (Xanchor + MyW.L) Then SlopeFound = True
+                        If X1 <= Xanchor + MyW.L Or X2 <= Xanchor + MyW.L Then SlopeFound = True
                     End If
                 End If
             Next i
@@ -712,6 +712,7 @@ SearchAhead:
                             Next NN
                         ElseIf Windex = 1 And MyN < DS.Stages.GetUpperBound(0) Then
                             'need to check R surface Then would also check L but Windex changed in ModUserWalls
+                            For NN = MyN + 1 To DS.StagesR.GetUpperBound(0)
                             i = DS.StagesR(NN).SurfaceL.GetUpperBound(0)
                             If DS.StagesR(NN).SurfaceL(i).Y > DS.StagesR(NN).SurfaceR(0).Y Then
                                 DS_Side = -1
@@ -724,14 +725,17 @@ SearchAhead:
                                 AVER = AverageStageSurfaceEL(DS.StagesR(NN).SurfaceR)
                                 If AVEL > AVER Then
                                     DS_Side = -1
+                                    GoTo skip1
                                 ElseIf AVEL < AVER Then
                                     DS_Side = 1
+                                    GoTo skip1
                                 End If
                             End If
+                            Next NN
                         Else
-                            DS_Side = -1
-                            AVEL = AverageStageSurfaceEL(DS.Stages(NN).SurfaceL)
-                            AVER = AverageStageSurfaceEL(DS.Stages(NN).SurfaceR)
+                            DS_Side = 0
+                            AVEL = AverageStageSurfaceEL(myST.SurfaceL)
+                            AVER = AverageStageSurfaceEL(myST.SurfaceR)
                             If AVEL > AVER Then
                                 DS_Side = -1
                                 GoTo skip1
