@@ -129,6 +129,7 @@ SkipKaCalculations:
             ' Fx is twice the summed thrust, and the trapezoid has area Pbot x (H - Htr/2 -
             ' HtrB/2), so equating the two gives this formula. With H = 10, Htr = HtrB = 2 and Fx
             ' = 320 (thrust 160): Pbot = 320 / 16 = 20, and 20 x 8 = 160.
+            If 2 * H - Htr - HtrB = 0 Then Throw New DivideByZeroException()
             Pbot = Fx / (2 * H - Htr - HtrB)
             tempECHO += MySpaceS + vbTab + "* Maximum apparent pressure: Pbot = Fx / (2 x Hexcavation - Htr - HtrB) =" & Math.Round(Pbot, 3) & GeneralInfo.UnitS & vbCrLf
             If Htr > 0 Then Ka = Pbot / Htr
@@ -264,8 +265,8 @@ SkipKaCalculations:
                     MyW.SpRI(i).R(MyN) = Max(Pbot, MyW.SpRI(i).R(MyN))
                     MyW.SpRJ(i).R(MyN) = Max(Pbot, MyW.SpRJ(i).R(MyN))
                 Next i
-                MyW.SpRJ(MyW.Nd).R(MyN) = 0 'Set the last spring = 0 so no back shear will be computed
             End If
+            MyW.SpRJ(MyW.Nd).R(MyN) = 0 'Set the last spring = 0 so no back shear will be computed
 
         End If
     End Sub
@@ -308,7 +309,7 @@ SkipKaCalculations:
                     LastSoilIndex = MyW.SpLI(i).SoilIndex
                 End If
                 VBT = ""
-                MyW.SpLJ(i).R(MyN) = Ppeck(MyW.SpLI(i), MyN, gH, Hcur, H, DK, mClay, Use50PercentLimit, VBT, MySpaceS + vbTab)
+                MyW.SpLJ(i).R(MyN) = Ppeck(MyW.SpLJ(i), MyN, gH, Hcur, H, DK, mClay, Use50PercentLimit, VBT, MySpaceS + vbTab)
                 If LastSoilIndex <> MyW.SpLJ(i).SoilIndex Then
                     tempECHO += MySpaceS + "* Sample calculation at EL: " & Math.Round(MyW.EL(i), 3) & vbCrLf & VBT
                     LastSoilIndex = MyW.SpLJ(i).SoilIndex
@@ -347,7 +348,7 @@ SkipKaCalculations:
                     LastSoilIndex = MyW.SpRI(i).SoilIndex
                 End If
                 VBT = ""
-                MyW.SpRJ(i).R(MyN) = Ppeck(MyW.SpRI(i), MyN, gH, Hcur, H, DK, mClay, Use50PercentLimit, VBT, MySpaceS + vbTab)
+                MyW.SpRJ(i).R(MyN) = Ppeck(MyW.SpRJ(i), MyN, gH, Hcur, H, DK, mClay, Use50PercentLimit, VBT, MySpaceS + vbTab)
                 If LastSoilIndex <> MyW.SpRJ(i).SoilIndex Then
                     tempECHO += MySpaceS + "* Sample calculation at EL: " & Math.Round(MyW.EL(i), 3) & vbCrLf & VBT
                     LastSoilIndex = MyW.SpRJ(i).SoilIndex
