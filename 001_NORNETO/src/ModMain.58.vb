@@ -140,6 +140,7 @@ Partial Module ModMain
                             ElseIf MyW.DFrictionType = 2 Then
                                 DFR = MyW.DFR * PI / 180
                             End If
+                            HORF = Sin(Bwall - DFR)
                         Else
                             DFR = 0
                         End If
