@@ -117,7 +117,7 @@ Partial Module ModMain
                     Select Case EQ_No
                         Case 0 ' Coulomb og Rankine
                             KahWall = Coulomb_Ka(MyW.SpLJ(j).Fr(MyN), BETArad, ALPHArad, DFRrad, True, GetToHorizontal)
-                            If LastIndexC <> MyW.SpLI(j).SoilIndex Then
+                            If LastIndexC <> MyW.SpLJ(j).SoilIndex Then
                                 tempECHO = tempECHO & MySpaceS & "* COULOMB KaHorizontal(FR= " & Math.Round(MyW.SpLJ(j).Fr(MyN) * 180 / Math.PI, 2) & "deg, Surface= " & Math.Round(ALPHArad * 180 / Math.PI, 2) & "deg, dWall= " & Math.Round(DFRrad * 180 / Math.PI, 2) & ", Bwall= " & Math.Round(BETArad * 180 / Math.PI, 2) & "deg)" & vbCrLf
                                 tempECHO = tempECHO & MySpaceS & "*         KaHorizontal = " & Math.Round(KahWall, 3) & vbCrLf
                             End If
@@ -158,7 +158,7 @@ Partial Module ModMain
 
             For j = 0 To MyW.Nd
 
-                BETArad = MyW.BR(Math.Min(j, oNi))
+                BETArad = MyW.BR(Math.Min(j, MyW.BR.GetUpperBound(0)))
                 BdistFact = 1
                 If SetBtoVertical = True Then BETArad = Math.PI / 2
                 If GetToHorizontal = True Then BdistFact = Math.Sin(BETArad)
