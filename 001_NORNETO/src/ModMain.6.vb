@@ -58,13 +58,15 @@ Partial Module ModMain
                         SP(i).VRfactored(j) = SP(i).VRfactored(nxt)
                         SP(i).VultL(j) = SP(i).VultL(nxt)
                         SP(i).VultR(j) = SP(i).VultR(nxt)
+                        SP(i).uBottom(j) = SP(i).uBottom(nxt)
+                        SP(i).CapGEOcalc(j) = SP(i).CapGEOcalc(nxt)
+                        SP(i).CapSTRcalc(j) = SP(i).CapSTRcalc(nxt)
                     Catch ex As Exception
 
                     End Try
                 Next j
 
-                ' uBottom, CapGEOcalc and CapSTRcalc are resized here but never shifted. Their
-                ' entries keep their old stage positions, and only the last one is dropped.
+                ' Every per-stage array is cut here to the new size, so the last entry is dropped.
                 uc = nST - 1
                 ReDim Preserve SP(i).AutoLength(uc)
                 ReDim Preserve SP(i).Fx(uc)
