@@ -6,7 +6,7 @@ Imports DEEPEX
 Partial Module ModMain
 
     ''' <summary>
-    ''' Zeroes right-side resisting pressures at clay nodes in a band SP_ClaysM*Sact deep below the
+    ''' Zeroes resisting-side pressures at clay nodes in a band SP_ClaysM*Sact deep below the
     ''' top surface, only for WallType 0 with SP_ClaysIgnore set.
     ''' </summary>
     Public Sub Resist_ShMIN_Clays(MyN As Integer, ByRef MyW As Wall, DR_Side As Integer, ByRef ST As Stage, MyB As ModBorings.Boring, CheckAboveSubgrade As Boolean, ByRef MySoils() As Soil,
@@ -80,12 +80,12 @@ Partial Module ModMain
                         If mySOILtemp.IsClay = True Then
                             If ST.UndrainedAnalysis = 1 Then
                                 'we assume all the material is undrained
-                                MyW.SpRI(i).R(MyN) = 0
-                                MyW.SpRJ(i).R(MyN) = 0
+                                MyW.SpLI(i).R(MyN) = 0
+                                MyW.SpLJ(i).R(MyN) = 0
                             ElseIf mySOILtemp.IsUndrained = True And ST.UndrainedAnalysis = 2 Then
                                 'we use undrained where necessary
-                                MyW.SpRI(i).R(MyN) = 0
-                                MyW.SpRJ(i).R(MyN) = 0
+                                MyW.SpLI(i).R(MyN) = 0
+                                MyW.SpLJ(i).R(MyN) = 0
                             End If
                         End If
                     End If
@@ -294,7 +294,7 @@ Partial Module ModMain
                             ElseIf W2.EL(i) = ElTop - Depth Then
                                 dP = Slope * (ElTop - W2.EL(i))
                                 W2.SpLI(i).R(MyN) += dP
-                            ElseIf i < iBotW2 And MyW.EL(i) >= ElTop - Depth And W2.EL(i + 1) < ElTop - Depth Then
+                            ElseIf i < iBotW2 And W2.EL(i) >= ElTop - Depth And W2.EL(i + 1) < ElTop - Depth Then
                                 dP = Slope * (ElTop - W2.EL(i))
                                 W2.SpLI(i).R(MyN) += dP
                                 Exit For
@@ -320,7 +320,7 @@ Partial Module ModMain
                             ElseIf W2.EL(i) = ElTop - Depth Then
                                 dP = Slope * (ElTop - W2.EL(i))
                                 W2.SpRI(i).R(MyN) += dP
-                            ElseIf i < iBotW2 And MyW.EL(i) >= ElTop - Depth And W2.EL(i + 1) < ElTop - Depth Then
+                            ElseIf i < iBotW2 And W2.EL(i) >= ElTop - Depth And W2.EL(i + 1) < ElTop - Depth Then
                                 dP = Slope * (ElTop - W2.EL(i))
                                 W2.SpRI(i).R(MyN) += dP
                                 Exit For
@@ -365,7 +365,7 @@ Partial Module ModMain
                 Next
                 Try
                     qBaseNet = MyW.SvL(MyW.iExc(MyN), MyN)
-                    xBase = MyW.W
+                    xBase = MyW.X
                 Catch ex As Exception
                     qBaseNet = 0
                 End Try
