@@ -141,6 +141,8 @@ Partial Module ModMain
         ' DepstInThisZone ends as the number of supports strictly between the two surface levels,
         ' minus one: -1 means none, 0 means one, and above 0 means several. ex9firstSP keeps the
         ' highest support elevation and ex9lastSP the lowest.
+        ex9firstSP = DepthExcav_ELmin
+        ex9lastSP = DepthExcav_ELmin
         Try
             '           find the top and bottom support elevations
             For j = 0 To SP.GetUpperBound(0)
@@ -354,7 +356,7 @@ Partial Module ModMain
                     MyScratch.WriteMSG(TextForStage)
                     Try
                         Netload = 0.5 * sutempL1 * sveBOTIntens * DepthExcav_H
-                        TextForStage = TextForStage & compute & "    Total horizontal load= kA1 x sveBOT x  H / 2= " & Math.Round(Netload, 3) & vbCrLf
+                        TextForStage = compute & "    Total horizontal load= kA1 x sveBOT x  H / 2= " & Math.Round(Netload, 3) & vbCrLf
                         MyScratch.WriteMSG(TextForStage)
                         SynLoad = FHWA_TotalMaxPressure(Netload, UseAVEfr, DepthExcav_H, HP1, HPn, TextForStage)
                         TextForStage = compute & TextForStage
