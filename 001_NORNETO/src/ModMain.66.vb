@@ -502,10 +502,10 @@ Partial Module ModMain
                 Next j
             Case 1
                 For j = 0 To MyW.Nd
-                    tempSpLI(j) = MyW.SpLI(j).R(MyN)  'left spring fx
-                    tempSpLJ(j) = MyW.SpLJ(j).R(MyN)
-                    tempSpRI(j) = MyW.SpRI(j).R(MyN)
-                    tempSpRJ(j) = MyW.SpRJ(j).R(MyN)
+                    SpLI(j) = MyW.SpLI(j).R(MyN)  'left spring fx
+                    SpLJ(j) = MyW.SpLJ(j).R(MyN)
+                    SpRI(j) = MyW.SpRI(j).R(MyN)
+                    SpRJ(j) = MyW.SpRJ(j).R(MyN)
                 Next j
 
         End Select
@@ -618,10 +618,10 @@ Partial Module ModMain
                 Next j
             Case 1
                 For j = 0 To BASE_iExc
-                    MyW.SpLI(j).R(MyN) = tempSpLI(j)
-                    MyW.SpLJ(j).R(MyN) = tempSpLJ(j)
-                    MyW.SpRI(j).R(MyN) = tempSpRI(j)
-                    MyW.SpRJ(j).R(MyN) = tempSpRJ(j)
+                    MyW.SpLI(j).R(MyN) = SpLI(j)
+                    MyW.SpLJ(j).R(MyN) = SpLJ(j)
+                    MyW.SpRI(j).R(MyN) = SpRI(j)
+                    MyW.SpRJ(j).R(MyN) = SpRJ(j)
                 Next j
         End Select
 
@@ -631,15 +631,15 @@ Partial Module ModMain
         For k = BASE_iExc To MyW.Nd - 2
             Select Case Dr_Side
                 Case -1
-                    MyW.SpLI(k).R(MyN) = SpLI(j)
-                    MyW.SpLJ(k).R(MyN) = SpLJ(j)
-                    MyW.SpRI(k).R(MyN) = SpRI(j)
-                    MyW.SpRJ(k).R(MyN) = SpRJ(j)
+                    MyW.SpLI(k).R(MyN) = SpLI(k)
+                    MyW.SpLJ(k).R(MyN) = SpLJ(k)
+                    MyW.SpRI(k).R(MyN) = SpRI(k)
+                    MyW.SpRJ(k).R(MyN) = SpRJ(k)
                 Case 1
-                    MyW.SpLI(k).R(MyN) = tempSpLI(j)
-                    MyW.SpLJ(k).R(MyN) = tempSpLJ(j)
-                    MyW.SpRI(k).R(MyN) = tempSpRI(j)
-                    MyW.SpRJ(k).R(MyN) = tempSpRJ(j)
+                    MyW.SpLI(k).R(MyN) = tempSpLI(k)
+                    MyW.SpLJ(k).R(MyN) = tempSpLJ(k)
+                    MyW.SpRI(k).R(MyN) = tempSpRI(k)
+                    MyW.SpRJ(k).R(MyN) = tempSpRJ(k)
             End Select
             Check1 = False
             Prev_Shear = 0.0#
@@ -676,8 +676,8 @@ Partial Module ModMain
                             Prev_Shear = T2_Shear_F_Lt
                         End If
                     Case 1
-                        If T2_Moment >= 0.9 * TempY2R And T2_Moment <= 1.05 * TempY2R Then
-                            If T2_Shear_F_Lt >= -0.5 * Z_0_to_At_QC_0 And T2_Shear_F_Lt < 0.5 * Z_0_to_At_QC_0 Then
+                        If T2_Moment >= -0.9 * TempY2R And T2_Moment <= -1.05 * TempY2R Then
+                            If T2_Shear_F_Lt >= 0.5 * Z_0_to_At_QC_0 And T2_Shear_F_Lt < -0.5 * Z_0_to_At_QC_0 Then
                                 [iN] = i
                                 iL = k
                                 GoTo ToeFound
