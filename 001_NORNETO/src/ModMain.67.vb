@@ -53,9 +53,9 @@ Partial Module ModMain
                             ' counted once. Example: EL = 10, 8, 6 and Z = 8 lands on node 1.
                             If Z <= MyW.EL(i - 1) And Z >= MyW.EL(i) Then
                                 L = MyW.EL(i - 1) - MyW.EL(i)
-                                If (Z > (MyW.EL(i) + L)) Then
+                                If (Z > (MyW.EL(i) + L / 2.0#)) Then
                                     If MyW.EL(i - 1) >= ElPass Then sact = MyW.S Else sact = MyW.Sact
-                                    QL(i - 1) = QL(i - 1) + (DS.LineLoads(LLWindex).Px(MyN) * FSact)
+                                    QL(i - 1) = QL(i - 1) + (DS.LineLoads(LLWindex).Px(MyN) * sact * FSact)
                                     Exit For
                                 Else
                                     ' Nodes at or above ElPass take S and those below take Sact,
@@ -150,8 +150,8 @@ Partial Module ModMain
                         NetWat = NetWat * WaterFRES
                     End If
                 End If
-                wi(i) = wi(i) + (SpLinc * NetWat)
-                wj(i) = wj(i) + (SpRinc * NetWat)
+                wi(i) = wi(i) + (WTinc * NetWat)
+                wj(i) = wj(i) + (WTdec * NetWat)
             End If
         Next
     End Sub
@@ -306,7 +306,7 @@ Partial Module ModMain
             th0 = M1(i + 1) * ConvL2
             thBar = (V0 - V1) / Li
             EIbar = MyW.EI(i, MyN) * ConvEIBuild
-            test = (1 / EIbar) * ((V0 * Li ^ 3 / 6) + (thBar * Li ^ 4 / 24) + (M0 * Li ^ 2 / 2) + (th0 * Li))
+            test = (1 / EIbar) * ((V1 * Li ^ 3 / 6) + (thBar * Li ^ 4 / 24) + (M0 * Li ^ 2 / 2) + (th0 * Li))
             TH(i) = TH(i + 1) + test 'FIXED IN 5/3/98
         Next i
     End Function
