@@ -225,7 +225,7 @@ Partial Module ModMain
         If tempCant_FS_PAS > 0 Then
             For i = MyW.iExc(MyN) To MyW.Nd
                 If sumMres(i) >= sumMdr(i) Then
-                    ReqToe = MyW.EL(MyW.iExc(MyN)) - MyW.EL(i1) 'place reqToe
+                    ReqToe = MyW.EL(MyW.iExc(MyN)) - MyW.EL(i) 'place reqToe
                     Exit For
                 End If
             Next i
