@@ -150,8 +150,8 @@ Partial Module ModMain
         Dim i As Integer
         Dim j As Integer
 
-        ' An exception ends both loops silently; supports and stages not yet reached keep their
-        ' earlier values.
+        ' An exception ends both loops and is passed on to the caller; supports and stages not yet
+        ' reached keep their earlier values.
         Try
 
             ' Stages run from 0 to nST inclusive, so every per-stage array needs index nST.
@@ -236,7 +236,7 @@ Partial Module ModMain
                 Next i
             Next j
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Function
