@@ -113,6 +113,7 @@ Partial Module ModMain
         ReDim Preserve W.Mode(I)
         ReDim Preserve W.UseLining(I)
         ReDim Preserve W.UpdatePressures(I)
+        ReDim Preserve W.ConstantHead(I)
         ReDim Preserve W.CustomSurface(I)
         ReDim Preserve W.UsePorePressureLines(I)
     End Sub
