@@ -534,8 +534,8 @@ ReDo:
         Else
             Place_CantSlope(MyN, MyW, SlopeFixed, M, SHEAR, SHEAR0, TotalWaterDR, TotalWaterRes, ExcWide_LineLoadQ1, DS.ProjectInfo)
             Place_CantDeflections(MyN, MyW, CantDX_Fixed, CantDX, SlopeFixed, M, SHEAR, SHEAR0, TotalWaterDR, TotalWaterRes, ExcWide_LineLoadQ1, DS.ProjectInfo)
-            Reallign_DX(MyN, MyW, AtSupEL(iELMaxCalc), AtSupEL(AtELCount - 1), CantDX_Fixed, 0.0#, 0.0#, False, True, True)
-            If AtELCount - 1 > 1 Then
+            If AtELCount > 0 Then Reallign_DX(MyN, MyW, AtSupEL(iELMaxCalc), AtSupEL(AtELCount - 1), CantDX_Fixed, 0.0#, 0.0#, False, True, True)
+            If AtELCount - 1 >= 1 Then
                 For j = AtELCount - 1 To 1 Step -1
                     Try
                         Reallign_DX(MyN, MyW, AtSupEL(j), AtSupEL(j - 1), CantDX_Fixed, 0.0#, 0.0#, False, True, False)
@@ -622,11 +622,15 @@ ReDo:
         ' ELevel2 stays -1 and the inner loop does nothing.
         If AtELCount > SupUB Then
             For k = 0 To SupUB
-                Temp_EL = MyW.EL(AtSupEL(k))
-                For j = 0 To ELevel2(k)
-                    Temp_INTZx = TempSUMH(k) / (ELevel2(k) + 1)
-                    Place_SupportReaction(MyN, MySP(CInt(AtELRcount(k, j))), MyW.S, Temp_INTZx, DR_Side, Windex)
-                Next j
+                For i = 0 To AtSupEL.GetUpperBound(0)
+                    If AtSupEL(i) = SupELIndex1(k) Then
+                        Temp_EL = MyW.EL(AtSupEL(i))
+                        For j = 0 To ELevel2(k)
+                            Temp_INTZx = TempSUMH(i) / (ELevel2(k) + 1)
+                            Place_SupportReaction(MyN, MySP(CInt(AtELRcount(k, j))), MyW.S, Temp_INTZx, DR_Side, Windex)
+                        Next j
+                    End If
+                Next i
             Next k
         End If
 
