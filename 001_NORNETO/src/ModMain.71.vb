@@ -352,7 +352,7 @@ Check:
 			M2Val = FX_M2(MyN, pStaticDR, pStaticRES, QL, SN(k - 1), SN(k), MyW)
 			Ma(k) = M2Val
 		Next k
-		Ma(1) = 0
+		If Ibot >= 1 Then Ma(1) = 0
 		
 		For k = 0 To Ibot
 			Tmp = Ma(k) + Mb(k)
@@ -552,6 +552,8 @@ Check:
 				' A zero bottom reaction skips the passive check, and ToeFSpas stays at 1000.
 				If MyST.Use_FS_PAS And Not (RTot(Ibot) = 0) Then
 					MyST.ToeFSpas = FS_Toe_MULTI_PAS(MyN, MyW, MyST, DR_Side, SN(iCount), QL, MyW.EL(MyW.iExc(MyN)), RTot(Ibot), SN(Ibot), Tmp, TempUserCode.S(SoilCase1).F_WaterDR, TempUserCode.S(SoilCase1).F_WaterRES, MyST.UseNetWaterForceMethod, MyST.ToeFSpas_Fdr, MyST.ToeFSpas_Fres, EchoString, MySpaceS)
+				Else
+					Tmp = 0
 				End If
 			Else
 				If MyST.Use_FS_PAS Then
@@ -613,10 +615,14 @@ Check:
 		If iCount > IB Then
 			For k = 0 To IB
 				zS = MyW.EL(SN(k))
-				For j = 0 To DupCount(k)
-					Tmp = RTot(k) / (DupCount(k) + 1)
-					Place_SupportReaction(MyN, MySP(CInt(XS(k, j))), MyW.S, Tmp, DR_Side, Windex)
-				Next j
+				For m = 0 To IB
+					If SN2(m) = SN(k) Then
+						For j = 0 To DupCount(m)
+							Tmp = RTot(k) / (DupCount(m) + 1)
+							Place_SupportReaction(MyN, MySP(CInt(XS(m, j))), MyW.S, Tmp, DR_Side, Windex)
+						Next j
+					End If
+				Next m
 			Next k
 		End If
 		
