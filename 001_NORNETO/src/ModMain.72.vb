@@ -310,7 +310,7 @@ Partial Module ModMain
 
         'reset moments from iFN=Bottom of Segment upwards
 
-        For ii = iFN To Math.Max(iST - 1, 0) Step -1
+        For ii = iFN To iST Step -1
             ' The added term is 0 at iST and C3 at iFN, so the top value set above is kept.
             ' EL(iST) must differ from EL(iFN).
             M1(ii) = M1(ii) + C3 * (MyW.EL(iST) - MyW.EL(ii)) / (MyW.EL(iST) - MyW.EL(iFN))
@@ -503,7 +503,7 @@ Partial Module ModMain
         i = 0
 
         ' DWL swaps with DR_Side: it is WaterFDR when DR_Side <= 0 and WaterFRES otherwise. Method
-        ' A applies it on both branches.
+        ' A applies it on the left branch and RWL on the right branch.
         If DR_Side <= 0 Then
             DWL = WaterFDR
             RWL = WaterFRES
@@ -623,8 +623,8 @@ Partial Module ModMain
                 wj(i) = swsWRES * (Math.Abs(Math.Min(MyW.QpresJ(i, MyN), 0.0#)) + Math.Max(-MyW.EQJ(i, MyN), 0.0#)) + Math.Abs(MyW.SpRJ(i).R(MyN)) * sws
 
                 If UseNetWaterPressureMethodB = False Then 'METHOD A: full active pressure and active and passive water pressure individually on each side
-                    wi(i) += swpRES * (DWL * MyW.WpresR(i, MyN))
-                    wj(i) += swsRES * (DWL * MyW.WpresR(i, MyN))
+                    wi(i) += swpRES * (RWL * MyW.WpresR(i, MyN))
+                    wj(i) += swsRES * (RWL * MyW.WpresR(i, MyN))
 
                 Else 'METHOD B: Active and Passive Dead Loads using submerged unit weights behind the wall 
                     Dim thisWP As Double = (MyW.WpresR(i, MyN) - MyW.WpresL(i, MyN))
@@ -780,8 +780,8 @@ Partial Module ModMain
                 wj(i) = swsWRES * Math.Abs(Math.Min(MyW.QpresJ(i, MyN), 0.0#)) + Math.Abs((MyW.SpRJ(i).R(MyN)) * sws)
 
                 If UseNetWaterPressureMethodB = False Then 'METHOD A: full active pressure and active and passive water pressure individually on each side - USFOS style
-                    ' Method A here scales the right-side water by RWL, whereas Place_SidePres
-                    ' uses DWL.
+                    ' Method A here scales the right-side water by RWL, as Place_SidePres
+                    ' does.
                     wi(i) += swpRES * (RWL * MyW.WpresR(i, MyN))
                     wj(i) += swsRES * (RWL * MyW.WpresR(i, MyN))
 
