@@ -165,6 +165,7 @@ Partial Module ModMain
                         End If
                     Next j4
                     ReqToe = -1
+                    Return FS
 
                 Else
                     ' Covers FXdrive > 0 with DR_Side other than -1 or 1.
@@ -185,7 +186,7 @@ Partial Module ModMain
                     ' Example: gross resistance 300, top force 100 and added driving 50 give 300 /
                     ' 150 = 2.
                     FS = CumFACTIVE(jj) / (FXdrive + CumFXDRIVE(jj))
-                    FXDRIVE1 = FXdrive
+                    FXDRIVE1 = CumFXDRIVE(jj)
                     FXRdrive = FXdrive + CumFXDRIVE(jj)
                     FXRresist = CumFACTIVE(jj)
 
@@ -197,7 +198,7 @@ Partial Module ModMain
 
                 ElseIf FXdrive > 0.0# And DR_Side = 1 Then
                     FS = CumFACTIVE(jj) / (FXdrive + CumFXDRIVE(jj))
-                    FXDRIVE1 = FXdrive
+                    FXDRIVE1 = CumFXDRIVE(jj)
                     FXRdrive = FXdrive + CumFXDRIVE(jj)
                     FXRresist = CumFACTIVE(jj)
 
@@ -223,7 +224,7 @@ Partial Module ModMain
                     FS = (CumFACTIVE(jj) + Math.Abs(FXdrive)) / CumFXDRIVE(jj)
 
                     ' Makes FXdrive + FXDRIVE1 equal 0 in the toe search. In the positive branches
-                    ' that sum is twice FXdrive.
+                    ' that sum is FXdrive + CumFXDRIVE(jj).
                     FXDRIVE1 = -FXdrive
                     FXRdrive = CumFXDRIVE(jj)
                     FXRresist = CumFACTIVE(jj) + Math.Abs(FXdrive)
@@ -378,7 +379,7 @@ Partial Module ModMain
         ' get reqd toe elevation
         If FS > 0.0# Then
             ' Compares the resistance accumulated down to each node against the driving total at
-            ' the wall bottom. ReqToe is measured from EL(iExc(MyN)), and 0 means the threshold
+            ' the wall bottom. ReqToe is measured from EL(iExc(MyN)), and -1 means the threshold
             ' was never reached.
             For j4 = MyW.iExc(MyN) To jj
                 If CumFXRES(j4) >= CumFACTIVE(jj) Then
@@ -386,7 +387,7 @@ Partial Module ModMain
                     Return FS
                 End If
             Next j4
-            ReqToe = 0.0#
+            ReqToe = -1
         End If
 
         Return FS
@@ -501,7 +502,7 @@ Partial Module ModMain
 
         ' get reqd toe elevation
         If FS > 0.0# Then
-            ' ReqToe is set to 0 rather than -1 when resistance never reaches the bottom driving
+            ' ReqToe is set to -1 when resistance never reaches the bottom driving
             ' total.
             For j4 = MyW.iExc(MyN) To jj
                 If CumFXRES(j4) >= CumFACTIVE(jj) Then
@@ -509,7 +510,7 @@ Partial Module ModMain
                     Return FS
                 End If
             Next j4
-            ReqToe = 0.0#
+            ReqToe = -1
         End If
 
         Return FS
