@@ -211,7 +211,7 @@ test_elevation:
                 For j = 0 To Nmax_Sup
                     If MyL(j).IsActive(MyN) = True And MyL(j).IsOnWall Then
                         If MyL(j).WallIndex = Windex Then
-                            If MyL(j).Z(MyN) < MyW.EL(index_geometry(i)) And MyW.L > MyW.EL(index_geometry(i + 1)) Then
+                            If MyL(j).Z(MyN) < MyW.EL(index_geometry(i)) And MyL(j).Z(MyN) > MyW.EL(index_geometry(i + 1)) Then
                                 Dim tempFQ1 As Double = LoadFactor_LineLoad(MyN, MyL(j), j, DS, MyST, TempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, MySpaceS)
                                 ' Line loads are factored and take the same -DR_Side sign as the
                                 ' surcharge terms.
@@ -246,14 +246,15 @@ test_elevation:
                                     ' A load lying exactly on a boundary is split in half, so the
                                     ' total stays the same.
                                     temp_Qtotal(i) += (0 - DR_Side) * MyL(j).Px(MyN) / 2 * tempFQ1
-                                    temp_Qtotal(i + 1) += (0 - DR_Side) * MyL(j).Px(MyN) / 2 * tempFQ1
+                                    temp_Qtotal(i - 1) += (0 - DR_Side) * MyL(j).Px(MyN) / 2 * tempFQ1
                                 End If
                             End If
                             'check last support
                             If index_geometry(i) > 0 And i = t_N_sa Then
                                 If MyL(j).Z(MyN) = MyW.EL(index_geometry(i)) Then
                                     Dim tempFQ1 As Double = LoadFactor_LineLoad(MyN, MyL(j), j, DS, MyST, TempUserCode, SoilCase1, EchoString, DR_Side, UseStandardFactorB, StandardFactor, MySpaceS)
-                                    temp_Qtotal(i) += (0 - DR_Side) * MyL(j).Px(MyN) * tempFQ1
+                                    temp_Qtotal(i) += (0 - DR_Side) * MyL(j).Px(MyN) / 2 * tempFQ1
+                                    temp_Qtotal(i - 1) += (0 - DR_Side) * MyL(j).Px(MyN) / 2 * tempFQ1
                                 End If
                             End If
                         End If
@@ -313,7 +314,9 @@ test_elevation:
         t_N_sa = -1
         For j = 0 To MySP.GetUpperBound(0)
             If MySP(j).IsActive(MyN) = True Then
-                t_N_sa = t_N_sa + 1
+                If (MySP(j).WallIndex = Windex Or MySP(j).WallIndexEnd = Windex) And MySP(j).Z > MyW.EL(MyW.iExc(MyN)) Then
+                    t_N_sa = t_N_sa + 1
+                End If
             End If
         Next j
         'check if activate support to each row of the wall
@@ -329,6 +332,7 @@ test_elevation:
                     Place_SupportReaction(MyN, MySP(Index_T_m_temp(i, j)), MyW.S, Temp_Q1, DR_Side, Windex)
                 Next j
             Next i
+            t_N_sa = msize
         End If
 
 
