@@ -50,7 +50,7 @@ Partial Module ModMain
 		Dim F1() As Double
 		Dim FAC() As Double
 		Dim HL() As Double
-		Dim EL() As Integer
+		Dim EL() As Double
 		Dim RTOP() As Double
 		Dim BL() As Double
 		Dim BOT() As Double
@@ -154,7 +154,7 @@ Partial Module ModMain
 		If DR_Side = 1 Then
 			For i = MyW.iExc(MyN) To iMaxStem
                 If QM(i) >= 0 And i < iMaxStem Then
-                    If System.Math.Abs(QM(i)) >= System.Math.Abs(Q(i - 1)) Then
+                    If System.Math.Abs(QM(i)) <= System.Math.Abs(Q(i - 1)) Then
                         iBOT = i
                     Else
                         iBOT = i - 1
@@ -187,11 +187,12 @@ ExitPoint:
 
 		'add ibo to the list of spaces
 		If A(iSP_Count) = iBOT Then
-			'skip
+			'the last support is the bottom entry, so the span count drops by one
             iTopSupport = iSP_Count
+            iSP_Count = iSP_Count - 1
 		ElseIf A(iSP_Count) < iBOT And Not RunPAS Then
 			' The bottom becomes an extra reaction point, with B = -1 as it has no support record.
-			' The reaction loop stops at iSP_Count, so it is left out. When the bottom falls on
+			' The reaction loop skips it by its B of -1. When the bottom falls on
 			' the last support, that support takes the bottom reaction.
 			iTopSupport = iSP_Count + 1
 			ReDim Preserve A(iSP_Count + 1)
@@ -224,9 +225,8 @@ ExitPoint:
 		ReDim RTOP(iTopSupport)
         '------------------------------------------------------------------
 		For i = 0 To iTopSupport
-			' CInt rounds elevations to whole numbers. Two points that round to the same value
-			' give a zero span HL.
-			EL(i) = CInt(MyW.EL(A(i)))
+			' Elevations are kept unrounded. Two points at the same elevation give a zero span HL.
+			EL(i) = MyW.EL(A(i))
 		Next i
 
 		For i = 1 To iTopSupport
@@ -440,9 +440,10 @@ ExitPoint:
             ' Reactions enter the nodal array with the opposite sign to RTOP.
             R(A(i)) = -RTOP(i)
         Next i
+        If B(iTopSupport) >= 0 Then iSP_Count = iTopSupport
 
-        For i = 0 To iSP_Count
-            Place_SupportReaction(MyN, MySP(B(i)), MyW.S, RTOP(i), DR_Side, Windex)
+        For i = 0 To iTopSupport
+            If B(i) >= 0 Then Place_SupportReaction(MyN, MySP(B(i)), MyW.S, RTOP(i), DR_Side, Windex)
 
 
         Next i
