@@ -268,7 +268,7 @@ Partial Module ModMain
                                         ' the call.
                                         MySP(i).PultGEO(MyN) = HelicalAnchors(0).Helical_GEOCAP(MyN, DS.Stages(MyN), DS.Stages(MyN), HelicalAnchors(MySP(i).Index), MyW, HelicalAnchors(MySP(i).Index).MyTB, MySP(i), MyB, DS.Water(0), MyU, MySoils, tempUserCode, DS, FS_STR, FS_GEO, MySP(i).PallGEO(MyN), UseCustomLineMode, UseSlopeCodeB)
                                     ElseIf MySP(i).WallIndex = 1 And DS.UseRightWall Then
-                                        MySP(i).PultGEO(MyN) = HelicalAnchors(0).Helical_GEOCAP(MyN, DS.StagesR(MyN), DS.Stages(MyN), HelicalAnchors(MySP(i).Index), DS.MyWall(1), HelicalAnchors(MySP(i).Index).MyTB, MySP(i), MyB, DS.Water(1), MyU, MySoils, tempUserCode, DS, FS_GEO, FS_GEN_tie, MySP(i).PallGEO(MyN), UseCustomLineMode, UseSlopeCodeB)
+                                        MySP(i).PultGEO(MyN) = HelicalAnchors(0).Helical_GEOCAP(MyN, DS.StagesR(MyN), DS.Stages(MyN), HelicalAnchors(MySP(i).Index), DS.MyWall(1), HelicalAnchors(MySP(i).Index).MyTB, MySP(i), MyB, DS.Water(1), MyU, MySoils, tempUserCode, DS, FS_STR, FS_GEO, MySP(i).PallGEO(MyN), UseCustomLineMode, UseSlopeCodeB)
                                     End If
                                     ' A zero allowable capacity would make the Pult/Pall ratio
                                     ' meaningless, so in that case FS_GEO falls back to FS_STR.
