@@ -217,7 +217,7 @@ Partial Module ModMain
                                                                                                  MyW, HelicalAnchors(MySP(i).Index).MyTB, MySP(i), MyB, DS.Water(0), MyU, MySoils, tempUserCode, DS, FQ_GEOTEC_soil, Q_ult_KORFF_soil, MySP(i).PallGEO(MyN), UseCustomLineMode, UseSlopeCodeB)
                                     ElseIf MySP(i).WallIndex = 1 And DS.UseRightWall Then
                                         MySP(i).PultGEO(MyN) = HelicalAnchors(0).Helical_GEOCAP(MyN, DS.StagesR(MyN), DS.Stages(MyN), HelicalAnchors(MySP(i).Index), _
-                                                                                       DS.MyWall(1), HelicalAnchors(MySP(i).Index).MyTB, MySP(i), MyB, DS.Water(1), MyU, MySoils, tempUserCode, DS, Q_ult_KORFF_soil, Y1, MySP(i).PallGEO(MyN), UseCustomLineMode, UseSlopeCodeB)
+                                                                                       DS.MyWall(1), HelicalAnchors(MySP(i).Index).MyTB, MySP(i), MyB, DS.Water(1), MyU, MySoils, tempUserCode, DS, FQ_GEOTEC_soil, Q_ult_KORFF_soil, MySP(i).PallGEO(MyN), UseCustomLineMode, UseSlopeCodeB)
                                     End If
                                     ' A zero or negative PallGEO would make the ratio meaningless,
                                     ' so FS_GEO falls back to FQ_GEOTEC_soil.
@@ -259,7 +259,7 @@ Partial Module ModMain
                         ' Tiebacks carry axial load only, so no moment is recorded.
                         MySP(i).M(MyN) = 0.0
                     Catch ex As Exception
-
+                        MySP(i).ResultsExist(MyN) = False
                     End Try
 
                 Case SupportType.Strut
