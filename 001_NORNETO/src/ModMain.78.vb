@@ -282,7 +282,7 @@ Partial Module ModMain
                 Case 1 'struts
                     ' The old section is captured before the redesign so the message can show the
                     ' old and new sections.
-                    tempSection = Struts(i).Section
+                    tempSection = Struts(DS(DSindex).Supports(i).Index).Section
                     Select Case MyI.UnitSystem
                         Case 1 'SI units system
                             OK1 = Redesign_StrutSupports(i, MySP, Struts, ss, SteelCodes(DS(DSindex).MySupportSteelCodeALL), RED_P.STR_KeepSame, RED_P.STR_KeepSame,
@@ -306,7 +306,7 @@ Partial Module ModMain
 
 
                 Case 2 'raker
-                    tempSection = Struts(i).Section
+                    tempSection = Struts(DS(DSindex).Supports(i).Index).Section
                     Select Case MyI.UnitSystem
                         Case 1 'SI units system
                             OK1 = Redesign_StrutSupports(i, MySP, Struts, ss, SteelCodes(DS(DSindex).MySupportSteelCodeALL), RED_P.STR_KeepSame, RED_P.STR_KeepSame,
@@ -347,6 +347,7 @@ Partial Module ModMain
                         ' A redesign exception is reported here, and then the OK1 result is still
                         ' reported below.
                         MsgBox(ex.ToString(), vbOKOnly, "DEEP: CONCRETE REDESIGN ERROR")
+                        OK1 = False
                     End Try
                     If OK1 = False Then 'create log file
                         ss = "Solver failed to optimize concrete slab support " & i & vbNewLine
