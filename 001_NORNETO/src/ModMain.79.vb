@@ -53,7 +53,7 @@ Partial Module ModMain
                     For I = 1 To nD
                         If ZB <= MyW.EL(I - 1) And ZB >= MyW.EL(I) Then
                             Dim Dz = MyW.EL(I - 1) - MyW.EL(I)
-                            If ZB > (MyW.EL(I) + Dz) Then
+                            If ZB > (MyW.EL(I) + Dz / 2) Then
                                 M1(I - 1) = M1(I - 1) + DS.LineLoads(J).Px(MyN)
                             Else
                                 M1(I) = M1(I) + DS.LineLoads(J).Px(MyN)
@@ -217,7 +217,7 @@ Partial Module ModMain
         For I = 1 To MyW.Nd
             ' Vi is the shear just above node I. Vj adds the point load at that node. Dz is
             ' positive because elevations drop with index.
-            Vi(I) = Vj(I - 1) + (wi(I) + wj(I)) * (MyW.EL(I - 1) - MyW.EL(I))
+            Vi(I) = Vj(I - 1) + 0.5 * (wj(I - 1) + wi(I)) * (MyW.EL(I - 1) - MyW.EL(I))
             Vj(I) = Vi(I) + QL(I)
         Next I
         ' Base shear is the quantity the iteration tracks between passes.
@@ -497,7 +497,7 @@ Partial Module ModMain
         If y > 0 Then
             Sgn = 1
             If (y) >= 0 And (y) < (Ys1) Then
-                R = 0.5 * ((y) / Yp1) ^ 0.5
+                R = 0.5 * Ap * ((y) / Yp1) ^ (1 / 3)
             ElseIf (y) >= Ys1 Then
                 R = Ap
             End If
@@ -506,7 +506,7 @@ Partial Module ModMain
             y = Abs(y)
             Sgn = -1
             If (y) >= 0 And (y) < (Ys2) Then
-                R = 0.5 * ((y) / Yp2) ^ 0.5
+                R = 0.5 * Ai1 * ((y) / Yp2) ^ (1 / 3)
             ElseIf (y) >= Ys2 Then
                 R = Ai1
             End If
