@@ -212,15 +212,17 @@ Partial Module ModMain
                         If MyW.EL(J) < MyB.EL(I) And MyW.EL(J) > MyB.EL(I + 1) Then
                             I = I
                         End If
-                        If MyW.EL(J) <= MyB.EL(I + 1) Then
+                        Do While (I + 1) <= M AndAlso MyW.EL(J) <= MyB.EL(I + 1)
                             I = I + 1
-                        End If
+                        Loop
                     End If
                     I = Math.Min(I, M)
                     If MySoils(MyB.Layers(I)).IsClay = True Then
                         MyW.SpLJ(J).InitialUndrained = MySoils(MyB.Layers(I)).IsUndrained
                         MyW.SpRJ(J).InitialUndrained = MySoils(MyB.Layers(I)).IsUndrained
                     Else
+                        MyW.SpLJ(J).InitialUndrained = False
+                        MyW.SpRJ(J).InitialUndrained = False
                     End If
                     MyW.SpLJ(J).SoilIndex = MyB.Layers(I)
                     MyW.SpRJ(J).SoilIndex = MyB.Layers(I)
@@ -309,7 +311,9 @@ Partial Module ModMain
                         If MyW.EL(J) < MyB.EL(I) And MyW.EL(J) >= MyB.EL(I + 1) Then
                             I = I
                         End If
-                        If MyW.EL(J) < MyB.EL(I + 1) Then I = I + 1 'set the current layer for the wall point J
+                        Do While (I + 1) <= M AndAlso MyW.EL(J) < MyB.EL(I + 1) 'set the current layer for the wall point J
+                            I = I + 1
+                        Loop
                     End If
                     I = Math.Min(I, M)
 
