@@ -244,6 +244,7 @@ Partial Module ModMain
                             End Select
                         Else
                             SLope = SLope / FS
+                            MyW.SpLJ(k).IsClay = False
                         End If
 
                         MyW.SpLJ(k).Fr(si) = FR
