@@ -438,8 +438,8 @@ Partial Module ModMain
 
 
         Try
-            n1 = DS.Soil_Changes.GetUpperBound(0)
-            If n1 < 0 Then
+            Dim nChanges As Integer = DS.Soil_Changes.GetUpperBound(0)
+            If nChanges < 0 Then
                 'there are no changes
             Else 'there are soil changes
             End If
