@@ -77,10 +77,10 @@ Partial Module ModMain
             Next
         ElseIf NL > 1 Then
             n = 1
-            ' Layers are numbered from 1. n only ever grows, by at most one layer per wall point,
-            ' so wall points must run from top to bottom (EL falling).
+            ' Layers are numbered from 1. n only ever grows, by as many layers as a wall point
+            ' has passed, so wall points must run from top to bottom (EL falling).
             For i = 0 To MyW.Nd
-                If n + 1 <= NL Then
+                Do While n + 1 <= NL
                     If MyW.EL(i) < MyB.EL(n) And MyW.EL(i) > MyB.EL(n + 1) Then
                         n = n
                     End If
@@ -88,8 +88,10 @@ Partial Module ModMain
                     ' lower layer for its J ratio.
                     If MyW.EL(i) <= MyB.EL(n + 1) Then
                         n = n + 1
+                    Else
+                        Exit Do
                     End If
-                End If
+                Loop
                 ' This caps n so the last layer extends down to the wall tip.
                 n = Min(n, NL)
 
@@ -132,9 +134,9 @@ Partial Module ModMain
                     If MyW.EL(i) < MyB.EL(n) And MyW.EL(i) >= MyB.EL(n + 1) Then
                         n = n
                     End If
-                    If MyW.EL(i) < MyB.EL(n + 1) Then
+                    Do While n + 1 <= NL AndAlso MyW.EL(i) < MyB.EL(n + 1)
                         n = n + 1
-                    End If
+                    Loop
                 End If
 
                 n = Min(n, NL)
