@@ -55,7 +55,7 @@ Partial Module ModMain
             MyS = SoilAt_XYZ(MyN, X(0), Y(0), MyST, MyB, MYW, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
             LayerId = LayerAt_XYZ(MyN, X(0), Y(0), MyST, MyB, MYW, DS, False)
             If LayerId >= 0 Then
-                S(0) = tf_R(MyN, X(0), Y(0), a, Eh(0), MyST, GWT, MYW, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB)
+                S(0) = tf_R(MyN, X(0), Y(0), MyTB.Angle, Eh(0), MyST, GWT, MYW, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB)
                 ' Shear modulus from E and Poisson ratio; e.g. E=1000, v=0.25 gives 400.
                 GMOD(0) = MySoils(MyB.Layers(LayerId)).E / (2 * (1 + MySoils(MyB.Layers(LayerId)).v))
                 M(0) = MySoils(MyB.Layers(LayerId)).m
@@ -85,7 +85,7 @@ Partial Module ModMain
                 '------------------------------------------
                 LayerId = LayerAt_XYZ(MyN, X(b), Y(b), MyST, MyB, MYW, DS, False)
                 If LayerId >= 0 Then
-                    S(b) = tf_R(MyN, X(b), Y(b), a, Tiebacks(MyTB.Index).Dfix, MyST, GWT, MYW, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB)
+                    S(b) = tf_R(MyN, X(b), Y(b), MyTB.Angle, Tiebacks(MyTB.Index).Dfix, MyST, GWT, MYW, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB)
                     GMOD(b) = MySoils(MyB.Layers(LayerId)).E / (2 * (1 + MySoils(MyB.Layers(LayerId)).v))
                     M(b) = MySoils(MyB.Layers(LayerId)).m
                     K0(b) = 1 / 2 ^ M(b)
@@ -125,6 +125,7 @@ Partial Module ModMain
                 ' m=0.5 gives 0.707*10*0.894 = 6.32.
                 G(0) = K0(0) * S(0) * (R(0) / (0.5 * S(0) / GMOD(0))) ^ M(0)
                 G(0) = Min(S(0), G(0))
+                If Double.IsNaN(G(0)) Then G(0) = 0
             Catch ex As Exception
                 G(0) = 0
             End Try
@@ -138,13 +139,14 @@ Partial Module ModMain
                 For b = 1 To nF
                     ' Elastic shortening of this segment under the load it carries; the movement
                     ' reaching the next node is reduced by it.
-                    Ss = SminBar(b - 1) * Lfix * 12.0# / Asoil
+                    Ss = SminBar(b - 1) * Lfix * ConvL / Asoil
                     Pult(b) = Pult(b - 1) - Ss
                     If Pult(b) > 0.0# Then
                         Try
                             R(b) = (Pult(b) / (Eh(b) * Cte))
                             G(b) = K0(b) * S(b) * (R(b) / (0.5 * S(b) / GMOD(b))) ^ M(b)
                             G(b) = Min(S(b), G(b))
+                            If Double.IsNaN(G(b)) Then G(b) = 0
                             SminBar(b) = SminBar(b - 1) - PI * (G(b) * Eh(b) + G(b - 1) * Eh(b - 1)) * Lfix
                             SminBar(b) = Max(SminBar(b), 0)
                         Catch ex As Exception
@@ -217,6 +219,7 @@ Partial Module ModMain
                 Try
                     G(0) = K0(0) * S(0) * (R(0) / (0.5 * S(0) / GMOD(0))) ^ M(0)
                     G(0) = Min(S(0), G(0))
+                    If Double.IsNaN(G(0)) Then G(0) = 0
                 Catch ex As Exception
                     G(0) = 0
                 End Try
