@@ -137,7 +137,7 @@ Partial Module ModMain
                         MyS = SoilAt_XYZ(MyN, MyX(i), MyZ(i), MyST, MyB, myW, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
                         zi = LayerAt_XYZ(MyN, MyX(i), MyZ(i), MyST, MyB, myW, DS, False)
                         If zi >= 0 Then
-                            Ko(i) = F_Sneg(0) * MyB.Ko(zi)
+                            Ko(i) = F_Sneg(i) * MyB.Ko(zi)
                         Else
                             Ko(i) = 0
                         End If
