@@ -230,7 +230,7 @@ Partial Module ModMain
                     MyW.Secant_QuCapT(N) = Cap1
                 End If
                 MyW.Secant_QuCap(N) = Cap2
-                MyW.LagFSm(N) = Math.Max(sigR2 / MyW.Secant_QuCap(N), sigR1 / MyW.Secant_QuCapT(N))
+                MyW.LagFSm(N) = Math.Max(sigR2 / MyW.Secant_QuCap(N), Math.Abs(sigR1) / MyW.Secant_QuCapT(N))
 
                 MSG = MSG & "       Critical stress ratio = Max(SigmaRi/CapC, SigmaRo/Cap.Ro) = " & Math.Round(MyW.LagFSm(N), 3) & vbCrLf
                 MOD_ScratchWriter.MyScratch.WriteMSG(MSG)
@@ -339,7 +339,7 @@ Partial Module ModMain
                 Mp = Math.Min(MyST.SurfaceL(J).Y, MyST.SurfaceR(0).Y)
                 For I = 0 To MyW.Nd
                     If MyW.EL(I) >= Mp Then
-                        LxA(I) = Math.Max(MyW.Nd - Mp, 1)
+                        LxA(I) = Math.Max(MyW.EL(0) - Mp, 1)
                         LyA(I) = MyW.Lb
                     Else
                         LxA(I) = 1
@@ -405,8 +405,8 @@ Partial Module ModMain
                         m = MyW.EL(B(K - 1)) - MyW.EL(B(K))
                     End If
                 Else
-                    LxA(NW) = 1
-                    LyA(NW) = 1
+                    LxA(I) = 1
+                    LyA(I) = 1
                 End If
             Next
         Catch ex As Exception
