@@ -109,7 +109,7 @@ Partial Module ModMain
                 ' keeps entries already present.
                 N = MOD_SoilCodes.UserSoilCodes.GetUpperBound(0)
                 ReDim Preserve ST2.Mult_Codes(N)
-                ReDim Preserve ST1.Mult_CodesIsIncluded(N)
+                ReDim Preserve ST2.Mult_CodesIsIncluded(N)
             End Try
         Else
             Try
@@ -118,7 +118,7 @@ Partial Module ModMain
                 ' settings still copy.
                 N = MOD_SoilCodes.UserSoilCodes.GetUpperBound(0)
                 ReDim Preserve ST2.Mult_Codes(N)
-                ReDim Preserve ST1.Mult_Codes(N)
+                ReDim Preserve ST2.Mult_CodesIsIncluded(N)
             Catch ex As Exception
 
             End Try
