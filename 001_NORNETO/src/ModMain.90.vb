@@ -47,7 +47,7 @@ Partial Module ModMain
                 Else
                     'Reinforced concrete
                     If MyW.UsePlainConcrete = False Then
-                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), DS.Stages(MyN).UseWallAxial)
+                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), If(Windex = 0, DS.Stages(MyN).UseWallAxial, DS.StagesR(MyN).UseWallAxial))
                         ' Reinforced piles always get the shear spacing check, whatever the
                         ' seismic result above.
                         Go_Seismic_ShearSpacingCheck = True
@@ -98,7 +98,7 @@ Partial Module ModMain
                 Else
                     If MyW.UsePlainConcrete = False Then
                         'Reinforced concrete
-                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), DS.Stages(MyN).UseWallAxial)
+                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), If(Windex = 0, DS.Stages(MyN).UseWallAxial, DS.StagesR(MyN).UseWallAxial))
                         Go_Seismic_ShearSpacingCheck = True
                     Else
                         Vcapacity_PlainPileWall(MyN, MyW, MyU, DS.ProjectInfo)
@@ -124,7 +124,7 @@ Partial Module ModMain
                 Else
                     If MyW.UsePlainConcrete = False Then
                         'Reinforced concrete
-                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), DS.Stages(MyN).UseWallAxial)
+                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), If(Windex = 0, DS.Stages(MyN).UseWallAxial, DS.StagesR(MyN).UseWallAxial))
                         Go_Seismic_ShearSpacingCheck = True
                     Else
                         Vcapacity_PlainPileWall(MyN, MyW, MyU, DS.ProjectInfo)
@@ -132,7 +132,7 @@ Partial Module ModMain
                     If UseWallFS Then Vcap_DIVIDE(MyN, MyW, FSwall)
                 End If
             Case 4  'Diaphragm Wall
-                Vcapacity_SlurryWall(MyW, MyP, MyN, FSwall, MyU, DS.Stages(MyN).UseWallAxial, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex))
+                Vcapacity_SlurryWall(MyW, MyP, MyN, FSwall, MyU, If(Windex = 0, DS.Stages(MyN).UseWallAxial, DS.StagesR(MyN).UseWallAxial), MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex))
                 If UseWallFS Then Vcap_DIVIDE(MyN, MyW, FSwall)
                 Go_Seismic_ShearSpacingCheck = True
             Case 5  'Secant Pile Slab
@@ -240,7 +240,7 @@ Partial Module ModMain
         'Otherwise, For Uniformly Distributed Rebar
         'Beam Rebar = Rv.Ast is equal to total rebar provided
 
-        CopySlab(MyW.Diaphragm(0), TempSlab)
+        CopySlab(MyW.Diaphragm(MyW.SlabIndex(0)), TempSlab)
         Dim UnitF As UnitConversion
         ' UnitF is assigned only here and is reused only under the same MyU >= 2 condition.
         If MyU >= 2 Then
