@@ -175,7 +175,7 @@ Partial Module ModMain
     ''' This returns the unsupported length at elevation ELcheck for stage MyN, using this wall's
     ''' active supports.
     ''' </summary>
-    Function Lu_Wall_At_I_wSupports(ByRef MyN As Integer, ByRef MyW As Wall, ByRef SP() As Support, ByRef ST() As Stage, ByRef ELcheck As Integer, ByRef LUbelow As Double, ByRef Windex As Integer, ByRef AddLuBelowLowestSupport As Boolean)
+    Function Lu_Wall_At_I_wSupports(ByRef MyN As Integer, ByRef MyW As Wall, ByRef SP() As Support, ByRef ST() As Stage, ByRef ELcheck As Double, ByRef LUbelow As Double, ByRef Windex As Integer, ByRef AddLuBelowLowestSupport As Boolean)
         Dim i As Integer
         Dim K As Integer
         Dim j As Integer
@@ -409,6 +409,7 @@ Partial Module ModMain
         'optimize beam combination
         Redesign_Wall_SheetPile = Optimize_Sheet_Pile(MyW:=MyW, MySH:=MyW.Sheet, MyL:=TempBL, MyB:=TempBchk, MyResult:=bmessage2, MyC:=SteelCodes(MyS_Code), KeepSameMan:=MyR.WL_SH_KeepSameMan, MyU:=MyU)
         If Redesign_Wall_SheetPile Then 'update wall Beam section
+            Call Transfer_Sheet_To_Beam(MyW.Sheet, BMt, MyW.Esteel, MyW.FySteel, MyU, MyW.S)
             MyW.Beam = BMt
         End If
 
