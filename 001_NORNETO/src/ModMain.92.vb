@@ -218,14 +218,14 @@ Partial Module ModMain
 
         If MyW.Diaphragm(0).IsRect Then
             If BL_FIXED.P <> 0 Then
-                BMCK_FIXED.MaX = Mu_RectConc(MySlab, BL_FIXED.P * FSL, False, MyI.UnitSystem)
+                BMCK_FIXED.MaX = Mu_RectConc(MySlab, BL_FIXED.P * FSR, False, MyI.UnitSystem)
                 BMCK_FIXED.Pa = Pu_RectSlab(MySlab, BMCK_FIXED.MaX, BL_FIXED.P * FSR, BMCK_FIXED.MaX, MyI.UnitSystem)
             Else
                 BMCK_FIXED.MaX = Mn_Conc_Rect(0.0#, MySlab, True, Codes(0), MyI.UnitSystem)
                 BMCK_FIXED.Pa = 1.0#
             End If
             If BMCK_FIXED.Pa <> 0 And BMCK_FIXED.MaX <> 0 Then
-                BMCK_FIXED.StressCheck = Math.Sqrt((BL_FIXED.P * FSR / BMCK_FIXED.Pa) ^ 2.0# + (FSL * BL_FIXED.Mx / BMCK_FIXED.MaX) ^ 2.0#)
+                BMCK_FIXED.StressCheck = Math.Sqrt((BL_FIXED.P * FSR / BMCK_FIXED.Pa) ^ 2.0# + (FSR * BL_FIXED.Mx / BMCK_FIXED.MaX) ^ 2.0#)
                 CritRightOK = True
             Else
                 CritRightOK = False
@@ -361,14 +361,14 @@ Partial Module ModMain
 
         If MyW.Diaphragm(0).IsRect Then
             If BL_FIXED.P <> 0 Then
-                BMCK_FIXED.MaX = Mu_RectConc(MySlab, BL_FIXED.P * FSL, False, MyI.UnitSystem)
+                BMCK_FIXED.MaX = Mu_RectConc(MySlab, BL_FIXED.P * FSR, False, MyI.UnitSystem)
                 BMCK_FIXED.Pa = Pu_RectSlab(MySlab, BMCK_FIXED.MaX, BL_FIXED.P * FSR, BMCK_FIXED.MaX, MyI.UnitSystem)
             Else
                 BMCK_FIXED.MaX = Mn_Conc_Rect(0.0#, MySlab, True, Codes(0), MyI.UnitSystem)
                 BMCK_FIXED.Pa = 1.0#
             End If
             If BMCK_FIXED.Pa <> 0 And BMCK_FIXED.MaX <> 0 Then
-                BMCK_FIXED.StressCheck = Math.Sqrt((BL_FIXED.P * FSR / BMCK_FIXED.Pa) ^ 2.0# + (FSL * BL_FIXED.Mx / BMCK_FIXED.MaX) ^ 2.0#)
+                BMCK_FIXED.StressCheck = Math.Sqrt((BL_FIXED.P * FSR / BMCK_FIXED.Pa) ^ 2.0# + (FSR * BL_FIXED.Mx / BMCK_FIXED.MaX) ^ 2.0#)
                 CritRightOK = True
             Else
                 CritRightOK = False
