@@ -34,8 +34,8 @@ Partial Module ModMain
                 ' The moment is negated before comparison, so Mmax holds the largest value of -M.
                 ' If MyW.S is zero, Double division gives Infinity or NaN rather than an
                 ' exception.
-                MaxVal = Math.Max(-MyW.M(j, K), MaxVal) / MyW.S
-                MinVal = Math.Min(-MyW.M(j, K), MinVal) / MyW.S
+                MaxVal = Math.Max(-MyW.M(j, K) / MyW.S, MaxVal)
+                MinVal = Math.Min(-MyW.M(j, K) / MyW.S, MinVal)
             Next j
             ST(K).STAT(nI).Mmax = MaxVal
             ST(K).STAT(nI).Mmin = MinVal
@@ -61,8 +61,8 @@ Partial Module ModMain
             For j = 0 To MyW.M.GetUpperBound(0)
                 ' Shear is taken as an absolute value at both element ends, J and I. Vmax is the
                 ' larger of the two end maxima and starts at 0.
-                MaxVal = Math.Max(Math.Abs(MyW.VJ(j, K)), MaxVal) / MyW.S
-                MinVal = Math.Max(Math.Abs(MyW.VI(j, K)), MinVal) / MyW.S
+                MaxVal = Math.Max(Math.Abs(MyW.VJ(j, K)) / MyW.S, MaxVal)
+                MinVal = Math.Max(Math.Abs(MyW.VI(j, K)) / MyW.S, MinVal)
             Next j
             ST(K).STAT(nI).Vmax = Math.Max(MaxVal, MinVal)
 
@@ -127,11 +127,11 @@ Partial Module ModMain
             If jMAX >= 0 Then
                 For j = 0 To jMAX
                     If SP(j).IsActive(K) = True Then
-                        ' Each reaction extreme is combined with the value already in the slot, so
-                        ' the slot's prior contents take part. Only supports active at stage K are
+                        ' Each reaction extreme is taken against zero, so the slot's prior
+                        ' contents do not take part. Only supports active at stage K are
                         ' updated; inactive ones keep their previous values.
-                        ST(K).STAT(nI).Rmax(j) = Math.Max(ST(K).STAT(nI).Rmax(j), SP(j).Fx(K)) / SP(j).S
-                        ST(K).STAT(nI).Rmin(j) = Math.Min(ST(K).STAT(nI).Rmin(j), SP(j).Fx(K)) / SP(j).S
+                        ST(K).STAT(nI).Rmax(j) = Math.Max(0.0#, SP(j).Fx(K)) / SP(j).S
+                        ST(K).STAT(nI).Rmin(j) = Math.Min(0.0#, SP(j).Fx(K)) / SP(j).S
 
                     End If
                 Next j
@@ -397,10 +397,12 @@ Partial Module ModMain
                     SkippedIndex += 1
                 End If
             Next
-            tmp_min = 0.0#
-            tmp_max = 0.0#
-            is_ok = Calculate_ConfidenceLevels(SL, SkippedIndex, MyConf, tmp_max, tmp_min)
-            ST.STAT_ConfidenceParameters.Dvmax = tmp_max
+            If ST.SETTL_Calc = True And ST.SETTL_Calculated = True Then
+                tmp_min = 0.0#
+                tmp_max = 0.0#
+                is_ok = Calculate_ConfidenceLevels(SL, SkippedIndex, MyConf, tmp_max, tmp_min)
+                ST.STAT_ConfidenceParameters.Dvmax = tmp_max
+            End If
 
             ' Factors of safety are reduced only when requested for this stage, matching the -1
             ' marker written in CALC_StageStatistics.
@@ -453,6 +455,40 @@ Partial Module ModMain
                 tmp_max = 0.0#
                 is_ok = Calculate_ConfidenceLevels(SL, SkippedIndex, MyConf, tmp_max, tmp_min)
                 ST.STAT_ConfidenceParameters.FSpass = tmp_min
+            End If
+
+            If ST.Calculate_BasalFS = True And ST.FS_BasalIsCalculated = True Then
+                ivalF = -1 : SkippedIndex = 0
+                For K = 0 To mI
+                    If ST.STAT(K).SpringHasFailed = False Then
+                        ivalF += 1
+                        ReDim Preserve SL(ivalF)
+                        SL(ivalF) = ST.STAT(K).FSbasal
+                    Else
+                        SkippedIndex += 1
+                    End If
+                Next
+                tmp_min = 0.0#
+                tmp_max = 0.0#
+                is_ok = Calculate_ConfidenceLevels(SL, SkippedIndex, MyConf, tmp_max, tmp_min)
+                ST.STAT_ConfidenceParameters.FSbasal = tmp_min
+            End If
+
+            If ST.AnalyzeSlopeStability = True And ST.SlopeStabIsCalculated = True Then
+                ivalF = -1 : SkippedIndex = 0
+                For K = 0 To mI
+                    If ST.STAT(K).SpringHasFailed = False Then
+                        ivalF += 1
+                        ReDim Preserve SL(ivalF)
+                        SL(ivalF) = ST.STAT(K).FSslope
+                    Else
+                        SkippedIndex += 1
+                    End If
+                Next
+                tmp_min = 0.0#
+                tmp_max = 0.0#
+                is_ok = Calculate_ConfidenceLevels(SL, SkippedIndex, MyConf, tmp_max, tmp_min)
+                ST.STAT_ConfidenceParameters.FSslope = tmp_min
             End If
 
             Try
