@@ -202,7 +202,9 @@ Partial Module ModMain
                 Next
                 If DoRound Then
                     For k As Integer = 0 To MyW(j).Nd
-                        MyW(j).EI(k, s) = System.Math.Round(MyW(j).EI(k, s), 5)
+                        For s = 0 To DS.Stages.GetUpperBound(0)
+                            MyW(j).EI(k, s) = System.Math.Round(MyW(j).EI(k, s), 5)
+                        Next
                     Next
                 End If
             Catch ex As Exception
@@ -331,7 +333,9 @@ Partial Module ModMain
             Next
             If DoRound Then
                 For k As Integer = 0 To MyW.Nd
-                    MyW.EI(k, s) = System.Math.Round(MyW.EI(k, s), 5)
+                    For s = 0 To DS.Stages.GetUpperBound(0)
+                        MyW.EI(k, s) = System.Math.Round(MyW.EI(k, s), 5)
+                    Next
                 Next
             End If
         Catch ex As Exception
@@ -413,7 +417,7 @@ Partial Module ModMain
         ' The loop bound comes from NRbot, so Cbot, AsBot and RBot must each have at least that
         ' many entries.
         For i As Integer = 0 To S.NRbot.GetUpperBound(0)
-            S.Cbot(i) *= U.Dx
+            S.Cbot(i) *= U.D
             S.AsBot(i) *= U.A
             S.RBot(i).Ast *= U.A
             S.RBot(i).D *= U.D
