@@ -116,9 +116,11 @@ Partial Module ModMain
         MyWidth = MyFontSize
 
         '******** REPORT WALL DATA ************
+        FF.Dispose()
         FF = New Font("Times New Roman", 12, FontStyle.Underline)
         Mystring = "Wall Properties "
         ev.Graphics.DrawString(Mystring, FF, SB, xP, yP)
+        FF.Dispose()
         FF = New Font("Times New Roman", 12, FontStyle.Regular)
         yP += MyWidth
         Mystring = "Wall name: " & MyWL.Name
@@ -273,6 +275,7 @@ Partial Module ModMain
 
 
         '******** REPORT SOLDIER PILE PROP ************
+        FF.Dispose()
         FF = New Font("Times New Roman", 12, FontStyle.Underline)
         yP += 20
         Select Case MyWL.WallType
@@ -343,6 +346,9 @@ Partial Module ModMain
         End Select
 
         '******** END REPORT SOLDIER PILE PROP ************
+        FF.Dispose()
+        PenC.Dispose()
+        SB.Dispose()
         PrintWallData = yP + 20
     End Function
 
@@ -390,6 +396,10 @@ Partial Module ModMain
             g.Graphics.FillRectangle(SB, R1, R3, W, H)
             g.Graphics.DrawRectangle(PenC, R1, R3, W, H)
         End If
+        PenC.Dispose()
+        FF.Dispose()
+        SB.Dispose()
+        SBr.Dispose()
     End Sub
 
 
