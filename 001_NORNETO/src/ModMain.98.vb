@@ -48,13 +48,13 @@ Partial Module ModMain
         ' 20 + 2 = 22, and nodes 0, 10 … 200 fill rows 2 to 22. nSTEP must be positive: zero makes
         ' the quotient infinite and CInt throws.
         nrows = CInt(Int(MyWW.Nd / MyREP.nSTEP) + 2) 'calculates the number of rows
-        ' The bound is 12, so column 0 is unused, columns 1 and 2 hold node and elevation, and the
-        ' selected Detail codes must add up to at most 10 data columns (3 to 12).
-        Dim mstring(ncols, nrows) As String ' this is the table
+        ' The bound is at least 12 and allows two columns per Detail code, so column 0 is unused,
+        ' columns 1 and 2 hold node and elevation, and the data columns start at 3.
+        Dim mstring(Max(ncols, 2 + 2 * (MyREP.Detail.GetUpperBound(0) + 1)), nrows) As String ' this is the table
 
-        ' Although sized by nrows, this array holds column widths and is indexed up to ncols, so
-        ' nrows must be at least ncols.
-        ReDim myXcell(nrows)
+        ' This array holds column widths and is indexed up to ncols, so it takes the column bound
+        ' of the table.
+        ReDim myXcell(mstring.GetUpperBound(0))
         'declare the title of the table
         mstring(1, 0) = "Wall"
         mstring(2, 0) = "EL"
@@ -389,6 +389,7 @@ Partial Module ModMain
         For i = 2 To ncols
             myXcell(i) = 55
         Next
+        prntFont.Dispose()
         prntFont = New Font("Times New Roman", 12, FontStyle.Underline)
         txt = "Table: Wall Results for Stage: " + CStr(MyN)
         ev.Graphics.DrawString(txt, prntFont, mysolidbrush, myXo, myYo)
@@ -428,6 +429,7 @@ Partial Module ModMain
 
             ev.Graphics.DrawRectangle(mypen, mxPos, myPos, W, th) 'this is the draw shape with the previous verified values
             'this is to print the contents of Stage No text
+            prntFont.Dispose()
             prntFont = New Font("Times New Roman", 8, FontStyle.Italic)
             ' This is an approximate centring at 2.5 units per character. For "Node" in a 50-wide
             ' cell, T = x + 25 - 10 = x + 15.
@@ -435,11 +437,13 @@ Partial Module ModMain
             ev.Graphics.DrawString(mstring(nc, 0), prntFont, mysolidbrush, T, CSng(myYo + 10))
 
             'print second RECTANGLE FOR EL in (ft)
+            prntFont.Dispose()
             prntFont = New Font("Times New Roman", 8, FontStyle.Regular)
             T = CInt(mxPos + W / 2 - mstring(nc, 1).Length * 2.5)
             ev.Graphics.DrawString(mstring(nc, 1), prntFont, mysolidbrush, T, CSng(myYo + 25))
 
             'adjust the Font size for the values to be printed on the cells
+            prntFont.Dispose()
             prntFont = New Font("Times New Roman", 6, FontStyle.Regular)
             For mrow = 2 To nrows
                 ' Data rows begin below the 40-high header cell at 15 units each. Row 2 is at
@@ -454,6 +458,9 @@ Partial Module ModMain
         Next nc    'changes the column, printing the w
         ' The height returned counts 20 per row on top of the 40 header. For 22 rows this is 40 +
         ' 440 = 480.
+        prntFont.Dispose()
+        mypen.Dispose()
+        mysolidbrush.Dispose()
         Return CInt(th + 20 * nrows)
     End Function
 
