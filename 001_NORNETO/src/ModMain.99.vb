@@ -34,8 +34,8 @@ Partial Module ModMain
         ' 100 and nSTEP = 2 give NrowMax = 52.
         NrowMax = Int(MyWW.Nd / MyREP.nSTEP) + 2
         ' Indexed as (column, row). Column 0 is never filled; Node is column 1 and EL is column 2.
-        Dim Ttable(NcolMax, NrowMax) As String
-        Dim TxPos(NcolMax) As Integer
+        Dim Ttable(NcolMax + 2, NrowMax) As String
+        Dim TxPos(NcolMax + 2) As Integer
         Ttable(1, 0) = "Wall" : Ttable(2, 0) = "EL"
         Ttable(1, 1) = "Node"
         Select Case MyInfo.UnitSystem
@@ -225,6 +225,7 @@ Partial Module ModMain
         NrowMax = 1 + iRow
         NrowMax = Math.Min(NrowMax, 52)
         'draw table
+        T_font.Dispose()
         T_font = New Font("Times New Roman", 12, FontStyle.Underline)
         TitleText = "Wall Results for wall: " & MyWW.Name & " Stage: " & MyN
         ev.Graphics.DrawString(TitleText, T_font, MySBrush, xPos, yPos)
@@ -250,15 +251,18 @@ Partial Module ModMain
             xTempR = iX : yTempR = yPos
             ev.Graphics.DrawRectangle(Tpen, xTempR, yTempR, MyHincrR, MyVIncrR)
 
+            T_font.Dispose()
             T_font = New Font("Times New Roman", 8, FontStyle.Italic)
             ' Centering is approximated at 2.5 units per character for the 8 pt header text. For
             ' example, width 50 and "Sht L" (5 characters) put the text at x + 25 - 12.5 = x +
             ' 12.5.
             MyXpos = xTempR + MyHincrR / 2 - Ttable(MyX, 0).Length * 2.5
             ev.Graphics.DrawString(Ttable(MyX, 0), T_font, MySBrush, MyXpos, yPos + 10)
+            T_font.Dispose()
             T_font = New Font("Times New Roman", 8, FontStyle.Regular)
             MyXpos = xTempR + MyHincrR / 2 - Ttable(MyX, 1).Length * 2.5
             ev.Graphics.DrawString(Ttable(MyX, 1), T_font, MySBrush, MyXpos, yPos + 25)
+            T_font.Dispose()
             T_font = New Font("Times New Roman", 6, FontStyle.Regular)
             For Myrowini = 2 To NrowMax
                 ' The header block is 40 high and each data row is 15 high, so row 2 starts at
@@ -272,6 +276,9 @@ Partial Module ModMain
 
         Next MyX
 
+        T_font.Dispose()
+        Tpen.Dispose()
+        MySBrush.Dispose()
         ' For example, NrowMax = 52 returns 40 + 20 × 52 = 1080. If no column is drawn, MyVIncrR
         ' is still 0.
         PrintWallResults = MyVIncrR + 20 * NrowMax
