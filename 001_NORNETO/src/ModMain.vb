@@ -297,6 +297,7 @@ Partial Module ModMain
         PushBackfill = Val
         PushAutodesign = Val
         PushAddBuilding = Val
+        PushAddPrescribed = Val
         ' Runs after every flag has been cleared or set.
         DeepCommandManager.ResetAllCommand()
     End Sub
