@@ -88,7 +88,7 @@ Partial Module ModMain
                 End If
 
                 'RIGHT:
-                supR = SingleStageSurfaceAlpha(Rj, DS.StagesR(MyN), True)
+                supR = SingleStageSurfaceAlpha(Rj, DS.StagesR(MyN), False)
                 nrep = 0
                 yyp = Yo + (MyG.Ymax - DS.StagesR(MyN).SurfaceR(nrep).Y) * MyG.ScaleY - 15
                 TXT = "El. " & Math.Round(DS.StagesR(MyN).SurfaceR(nrep).Y, 3) & " " & MyI.UnitL
@@ -106,6 +106,8 @@ Partial Module ModMain
 
         Catch ex As Exception
         End Try
+        f.Dispose()
+        b1.Dispose()
     End Sub
 
     ''' <summary>
@@ -236,7 +238,7 @@ Partial Module ModMain
                             v1(j) = Math.Round(MyW.WpresR(lastj, MyN), 3)
                             v2(j) = MyW.EL(lastj)
                         Next j
-                        DrawDataSeries(g, MyXo, MyYo, mygs(i), mf, v1, v2, 2 * MyW.Nd, MyFont)
+                        DrawDataSeries(g, MyXo, MyYo, mygs(i), mf, v1, v2, MyW.Nd, MyFont)
                         If Show_MinMax = True Then DrawDataSeries_ChangeVals(g, MyXo, MyYo, mygs(i), mf, v1, v2, MyW.Nd, 3, MyFont)
                     Case 4 'moment diagram
                         For j = 0 To MyW.Nd
@@ -424,7 +426,7 @@ Partial Module ModMain
                             v1(j) = Math.Round(MyW.WpresR(lastj, MyN), 3)
                             v2(j) = MyW.EL(lastj)
                         Next j
-                        PrintDataSeries(True, MyXo, MyYo, MyWidth, MyHeight, mygs(i), mf, v1, v2, 2 * MyW.Nd, target)
+                        PrintDataSeries(True, MyXo, MyYo, MyWidth, MyHeight, mygs(i), mf, v1, v2, MyW.Nd, target)
                         If Show_MinMax = True Then DrawDataSeries_ChangeValsP(target, MyXo, MyYo, mygs(i), mf, v1, v2, MyW.Nd, 3, True, MyWidth, MyHeight)
                     Case 4 'moment diagram
                         For j = 0 To MyW.Nd
