@@ -291,7 +291,7 @@ Module ModResultDiagram_new
         If DrawDXP = True Then
             graph.YAxisTitle = "Dx/H (%)"
         Else
-            If MyInfo.UnitSystem <> 0 Then ' inches
+            If MyInfo.UnitSystem = 1 Then ' inches
                 graph.YAxisTitle = "dx (in)"
             Else
                 graph.YAxisTitle = "dx (" & MyI.UnitD & ")"
@@ -360,13 +360,13 @@ Module ModResultDiagram_new
                             GR1.MajorGridY = 1
                             GR1.MinorGridY = 0.25
                             If mDY > 10 Then
-                                GR1.MajorGridX = 5
-                                GR1.MinorGridX = 1
+                                GR1.MajorGridY = 5
+                                GR1.MinorGridY = 1
                             End If
                         Case Is >= 2
                             GR1.Ytitle = "dx (" & MyI.UnitD & ")"
-                            GR1.MajorGridX = 2
-                            GR1.MinorGridX = 0.5
+                            GR1.MajorGridY = 2
+                            GR1.MinorGridY = 0.5
                             If mDY > 20 Then
                                 GR1.MajorGridY = 10
                                 GR1.MinorGridY = 2
