@@ -16,7 +16,7 @@ Partial Module MOD_Caver
             ' here.
             If IsRectB = False Then
                 H0 = Math.Max(SL.D - SL.Ctop(0), 0.001)
-            Else
+            ElseIf SL.NRtop.GetUpperBound(0) >= 0 AndAlso SL.NRbot.GetUpperBound(0) >= 0 Then
                 H0 = Math.Min(SL.D - SL.Ctop(0), SL.D - SL.Cbot(0))
             End If
             Temp = "*------------------------------" & vbCrLf
