@@ -450,6 +450,7 @@ Partial Module MOD_Draw2DPlan
 
 
         Catch
+            sOut = ""
         End Try
 
         If sOut <> "" Then GEN3D_Topographical = sOut
@@ -587,6 +588,10 @@ Partial Module MOD_Draw2DPlan
                 NV2 = -1
             End Try
             If NV2 >= 0 Or Nf >= 0 Then
+                If sOut = "" Then
+                    sOut &= "VerticalCut" & vbCrLf
+                    sOut &= "ID: " & MyID & vbCrLf
+                End If
 
                 Try
                     For i = 0 To S.NFIX.GetUpperBound(0)
@@ -626,10 +631,10 @@ Partial Module MOD_Draw2DPlan
 
 
         Catch
-
+            sOut = ""
         End Try
 
-        ' End is appended to whatever was built, even after an exception.
+        ' End is appended to whatever was built.
         If sOut <> "" Then sOut &= "End" & vbCrLf
         If sOut <> "" Then GEN3D_VerticalCut = sOut
     End Function
