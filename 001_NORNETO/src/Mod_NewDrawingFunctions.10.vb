@@ -193,6 +193,7 @@ JMPP:
             PTS(5).Y = Y1 + LTY1
             PTS(6).Y = Y1 + LLY1
             PTS(7).Y = Y2 + LLY1
+            DrawingPen.Dispose()
 
             GRP.Reset()
             GRP.AddLines(PTS)
@@ -315,6 +316,7 @@ JMPP:
             LL = LL + 2 'extra few pixels
             PTS(0).X = X1 : PTS(1).X = X2 : PTS(2).X = X2 : PTS(3).X = X1
             PTS(0).Y = Y1 - LL : PTS(1).Y = Y1 - LL : PTS(2).Y = Y1 + LL : PTS(3).Y = Y1 + LL
+            DrawingPen.Dispose() : mysolidBrush.Dispose()
 
             GRP.Reset()
             GRP.AddLines(PTS)
@@ -380,6 +382,7 @@ JMPP:
             PTS(0).X = X1 : PTS(1).X = X2 : PTS(2).X = X2 : PTS(3).X = X1
             ' One pixel is added above and two below the slab band.
             PTS(0).Y = Y1 - 1 : PTS(1).Y = Y1 - 1 : PTS(2).Y = Y1 + LT + 2 : PTS(3).Y = Y1 + LT + 2
+            DrawingPen.Dispose() : mysolidBrush.Dispose()
 
             GRP.Reset()
             GRP.AddLines(PTS)
@@ -452,13 +455,13 @@ JMPP:
             ' Steep rakers (60 to 120 degrees) offset their corners across the member. Shallower
             ' ones are offset only vertically, by LL plus 1 px.
             If MySP.Angle >= 60 And MySP.Angle <= 120 Then
-                X23 = X12 + LL * Math.Sin(mX)
+                X23 = X13 + LL * Math.Sin(mX)
                 X1 = X12 - LL * Math.Sin(mX)
-                X22 = X13 + LL * Math.Sin(mX)
+                X22 = X12 + LL * Math.Sin(mX)
                 X2 = X13 - LL * Math.Sin(mX)
-                Y23 = Y12 + LL * Math.Cos(mX)
+                Y23 = Y13 + LL * Math.Cos(mX)
                 Y1 = Y12 - LL * Math.Cos(mX)
-                Y22 = Y13 + LL * Math.Cos(mX)
+                Y22 = Y12 + LL * Math.Cos(mX)
                 Y2 = Y13 - LL * Math.Cos(mX)
                 ' At Angle 90, sin=1 and cos=0, so dXb=2 and dYb=0. Outside the steep range dXb
                 ' stays 0.
@@ -474,6 +477,7 @@ JMPP:
 
             PTS(0).X = X1 + dXb : PTS(1).X = X2 - dXb : PTS(2).X = X23 - dXb : PTS(3).X = X22 + dXb
             PTS(0).Y = Y1 - dYb : PTS(1).Y = Y2 - dYb : PTS(2).Y = Y23 + dYb : PTS(3).Y = Y22 + dYb
+            DrawingPen.Dispose() : mySlopeBrush.Dispose()
 
             GRP.Reset()
             GRP.AddLines(PTS)
@@ -566,6 +570,7 @@ JMPP:
             PTS(7).Y = PTS(2).Y + HatchW + 4
             PTS(8).Y = PTS(5).Y
             PTS(9).Y = PTS(5).Y
+            DrawingPen.Dispose() : mysolidBrush.Dispose()
 
             GRP.Reset()
             GRP.AddLines(PTS)
@@ -667,6 +672,7 @@ JMPP:
             PTS(2).Y = ZR(5)
             PTS(3).X = CInt(XC - DY * Math.Sin(ANG) - HatchW / 2 * Math.Cos(ANG))
             PTS(3).Y = CInt(yc + DY * Math.Cos(ANG) - HatchW / 2 * Math.Sin(ANG))
+            DrawingPen.Dispose() : mysolidBrush.Dispose()
 
 
             GRP.Reset()
@@ -728,6 +734,7 @@ JMPP:
             PTS(5).Y = Y2 + LTY1
             PTS(6).Y = Y2 + LLY1
             PTS(7).Y = Y1 + LLY1
+            DrawingPen.Dispose()
 
             GRP.Reset()
             GRP.AddLines(PTS)
