@@ -83,8 +83,8 @@ Partial Module MOD_NewDrawingFunctions
             MySUA.IsActive(MyStage) = True
             MySUA.X(0) = MySP.X
             ' The second end lies the horizontal projection of Lfree away from X. For example,
-            ' Lfree 4 at 0 degrees puts it 4 units below X.
-            MySUA.X(1) = MySP.X - (Math.Cos((MySP.Angle * Math.PI) / 180) * MySP.Lfree)
+            ' Lfree 4 at 0 degrees puts it 4 units above X.
+            MySUA.X(1) = MySP.X + Math.Abs(Math.Cos((MySP.Angle * Math.PI) / 180) * MySP.Lfree)
             Try
                 MySUA.Z(1, MyStage) = MySP.Z + (5 / ScaleY)
             Catch ex As Exception
@@ -168,7 +168,7 @@ Partial Module MOD_NewDrawingFunctions
             ' Centres the label assuming about 5 px per character. Dividing Prestress by S gives
             ' force per unit length, rounded to one place.
             Dim TextX As Single = CSng(((sx + lx) / 2) - (MyS.Length * 5))
-            Dim TextY As Single = CSng(((sy + n) / 2) - 12)
+            Dim TextY As Single = CSng(((sy + (sy + Slaby)) / 2) - 12)
             MySB.Color = Color.Black
             g.DrawString(MyS, MyFont, MySB, TextX, TextY)
         End If
@@ -176,6 +176,10 @@ Partial Module MOD_NewDrawingFunctions
         Myp.Width = 2
         Myp.Color = Color.DimGray
 
+
+        Myp.Dispose()
+        MySB.Dispose()
+        MyPath.Dispose()
 
         ' Runs last, after DP.X and DP.Y hold the sprite's local outline.
         Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
@@ -341,6 +345,7 @@ Partial Module MOD_NewDrawingFunctions
             DX = CSng(((lx + ex) / 2) - (MyS.Length * 5))
             DY = CSng(((ly + EY) / 2) - 6)
             g.DrawString(MyS, MyF, MySB, DX, DY)
+            MyF.Dispose()
         End If
         Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
     End Sub
@@ -529,6 +534,7 @@ Partial Module MOD_NewDrawingFunctions
             Dim MyS As String = "p " & Math.Round(MySP.Prestress(MyStage) / MySP.S, 2) & MyI.UnitF & "/" & MyI.UnitL
             MySB.Color = Color.Black
             g.DrawString(MyS, MyF, MySB, X2, Y2)
+            MyF.Dispose()
         End If
 
         Generate_DetectionPathDrawCoordinates(DP, MyG, StartPixelX, StartPixelY)
