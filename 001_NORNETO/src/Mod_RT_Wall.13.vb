@@ -164,6 +164,10 @@ Partial Module MOD_RT_WALL
 
             End Try
         End If
+        myArrow.Dispose()
+        MyBrush.Dispose()
+        MyBrushArrow.Dispose()
+        MyFont.Dispose()
     End Sub
     ''' <summary>
     ''' Returns the drawing scale for RT wall results, in pixels per result unit. It is the smaller
@@ -226,7 +230,7 @@ Partial Module MOD_RT_WALL
             Next jIndex
 
             'RECUPERO SPAZIO ESTERNO SUPPORTI
-            FreeSpace = RTw_x0 - Min(ST.SurfaceL(0).X, MyI.Left)
+            FreeSpace = RTw_x0 - Max(ST.SurfaceL(0).X, MyI.Left)
             FreeSpace = Min(FreeSpace, Min(ST.SurfaceR(ST.SurfaceR.GetUpperBound(0)).X, MyI.Right) - RTw_B)
             ' For example, gaps of 2 m and 3 m give 2 m. At ScaleX 50 px/m with MyMargin 0.5 this
             ' is 50 px, and a maximum of 100 then gives 0.5 px per unit at 219.
@@ -588,10 +592,12 @@ fine:
                                 MyMinimumX = MyW(Windex).MmaxN / MyW(Windex).S 'la MINIMA deve tener conto del segno
                                 MyMaximumX = MyW(Windex).MmaxP / MyW(Windex).S
                             End If
-                            If LangNumber <> 1 Then
-                                MyLanguageY = "Moment " & MyLanguageY
-                            Else
-                                MyLanguageY = "Momento " & MyLanguageY
+                            If GraphDrawn(i) = False Then
+                                If LangNumber <> 1 Then
+                                    MyLanguageY = "Moment " & MyLanguageY
+                                Else
+                                    MyLanguageY = "Momento " & MyLanguageY
+                                End If
                             End If
 
                         Case 2 'Draw shears *************************************************************
@@ -635,10 +641,12 @@ fine:
                                     End If
                                 Next jj
                             End If
-                            If LangNumber <> 1 Then
-                                MyLanguageY = "Shear " & MyLanguageY
-                            Else
-                                MyLanguageY = "Taglio " & MyLanguageY
+                            If GraphDrawn(i) = False Then
+                                If LangNumber <> 1 Then
+                                    MyLanguageY = "Shear " & MyLanguageY
+                                Else
+                                    MyLanguageY = "Taglio " & MyLanguageY
+                                End If
                             End If
 
                         Case 3 'Draw Displacements**************************************************************
@@ -728,18 +736,20 @@ fine:
                             MyG(i).MinorGridY = 0.5
                             MyG(i).Ytitle = "Z(m)"
                     End Select
-                    MyG(i).XaxisPen = New System.Drawing.Pen(System.Drawing.Color.Black)
-                    MyG(i).XaxisPen.Width = 1
-                    MyG(i).UseAutoScale = False
-                    MyG(i).MajorGridPenX = New System.Drawing.Pen(System.Drawing.Color.DarkGray)
-                    MyG(i).MajorGridPenX.Width = 1
-                    MyG(i).MajorGridPenY = New System.Drawing.Pen(System.Drawing.Color.LightGray)
-                    MyG(i).MajorGridPenY.Width = 1
+                    If GraphDrawn(i) = False Then
+                        MyG(i).XaxisPen = New System.Drawing.Pen(System.Drawing.Color.Black)
+                        MyG(i).XaxisPen.Width = 1
+                        MyG(i).UseAutoScale = False
+                        MyG(i).MajorGridPenX = New System.Drawing.Pen(System.Drawing.Color.DarkGray)
+                        MyG(i).MajorGridPenX.Width = 1
+                        MyG(i).MajorGridPenY = New System.Drawing.Pen(System.Drawing.Color.LightGray)
+                        MyG(i).MajorGridPenY.Width = 1
 
-                    MyG(i).MinorGridPenX = New System.Drawing.Pen(System.Drawing.Color.LightGray)
-                    MyG(i).MinorGridPenX.Width = 1
-                    MyG(i).MinorGridPenY = New System.Drawing.Pen(System.Drawing.Color.DarkGray)
-                    MyG(i).MinorGridPenY.Width = 1
+                        MyG(i).MinorGridPenX = New System.Drawing.Pen(System.Drawing.Color.LightGray)
+                        MyG(i).MinorGridPenX.Width = 1
+                        MyG(i).MinorGridPenY = New System.Drawing.Pen(System.Drawing.Color.DarkGray)
+                        MyG(i).MinorGridPenY.Width = 1
+                    End If
                     MyG(i).LegendLocate = 3
                     MyG(i).ShowLegend = True
 
@@ -772,7 +782,7 @@ fine:
                         myY = 10
                     End Try
                     MyG(i).ScaleX = Min(MyX, myY) * 0.75
-                    If AxType(i) = 0 Then
+                    If AxType(i) = 0 AndAlso myLr > 0 Then
                         ' Only the pressure axis is capped by myLr. myLr is assigned only in the
                         ' WallType 7 branch above.
                         MyG(i).ScaleX = Min(MyG(i).ScaleX, myLr)
@@ -795,6 +805,7 @@ fine:
             Call DrawXAxis(g, Point2_X, Point1_Y, MyG(i), MyFontTitle, MyFont)
             Point1_Y = Point1_Y - 50
         Next i
+        myBrush.Dispose()
     End Sub
 
 End Module
