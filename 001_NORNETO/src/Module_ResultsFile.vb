@@ -20,10 +20,12 @@ Partial Public Class ResultsFile
             ' This local shadows the class field nST, so the field is not set here; the table
             ' writer's failure path uses the field.
             Dim nST As Integer = MyW.IsActive.GetUpperBound(0)
+            If nEL < 0 Or nST < 0 Then Throw New Exception
             e = e & nEL & D & nST
         Catch ex As Exception
             ' -1 for both counts is the sentinel the reader treats as "no results for this wall".
             e = e & "-1" & D & "-1"
+            PrintLine(nFile, e) : e = ""
             Exit Sub
         End Try
         PrintLine(nFile, e)
@@ -109,7 +111,7 @@ Partial Public Class ResultsFile
                 S = S & UnitMoment & D : S = S & UnitMoment & D
                 S = S & UnitForce & D : S = S & UnitForce & D : S = S & UnitForce & D
                 S = S & UnitMoment & D : S = S & UnitMoment & D
-                S = S & UnitMoment & D : S = S & UnitMoment & D
+                S = S & UnitForce & D : S = S & UnitForce & D
                 S = S & "-" & D : S = S & "-" & D
                 S = S & "-" & D
                 S = S & "-" & D
