@@ -193,10 +193,10 @@ Partial Module Reports
                             Else
                                 t(10, cc + 2) = "N/A"
                             End If
-                            ' This reads the first stage of the left wall (.Stages) even on the
-                            ' right-wall pass. It decides whether the three toe columns are filled
+                            ' This reads the first stage of the current wall. It decides whether
+                            ' the three toe columns are filled
                             ' or set to N/A.
-                            If ModMain.DesignSections(dsIndex).Stages(0).UseConventional Then
+                            If myStage(0).UseConventional Then
                                 t(11, cc + 2) = Math.Round(myStage(cc).ToeFS, 3).ToString
                                 If myStage(cc).Use_FS_ROT Then
                                     t(12, cc + 2) = Math.Round(myStage(cc).ToeFSrot, 3).ToString
