@@ -221,6 +221,7 @@ Partial Module Reports
                 Return builder.getReport
 
             Catch ex As Exception
+                System.Diagnostics.Trace.TraceError(ex.ToString())
                 Return Nothing
             End Try
         End Function
@@ -253,7 +254,7 @@ Partial Module Reports
                     w(1) = 80
                     w(2) = 60
                     w(3) = 60
-                    Dim d(4, m) As String
+                    Dim d(3, m) As String
                     d(0, 0) = "Top elev."
                     d(1, 0) = "Soil type"
                     d(2, 0) = "OCR"
@@ -275,6 +276,7 @@ Partial Module Reports
 
                 Return builder.getReport
             Catch ex As Exception
+                System.Diagnostics.Trace.TraceError(ex.ToString())
                 Return Nothing
             End Try
         End Function
@@ -494,6 +496,7 @@ Partial Module Reports
 
                 Return builder.getReport
             Catch ex As Exception
+                System.Diagnostics.Trace.TraceError(ex.ToString())
                 Return Nothing
             End Try
         End Function
