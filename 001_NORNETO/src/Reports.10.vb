@@ -58,6 +58,7 @@ Partial Module Reports
                         End If
                     Catch ex As Exception
                     End Try
+                    grafx1.Dispose()
                     Show_Envelopes = show_envelopes_old
                     Show_KpKaValues = show_kp_old
                     For i As Integer = 0 To DrawMyResults.GetUpperBound(0)
@@ -108,7 +109,7 @@ Partial Module Reports
                                 DrawBasalFSsummary_new(stabarr, 0, 0, desSec.Stages, desSec.ProjectInfo, " Wall: " + desSec.MyWall(0).Name)
                             End If
                         Next
-                        If stabarr IsNot Nothing AndAlso stabarr.GetUpperBound(0) > 0 And stabarr.GetUpperBound(1) > 0 Then
+                        If stabarr IsNot Nothing AndAlso stabarr.GetUpperBound(0) > 0 AndAlso stabarr.GetUpperBound(1) > 0 Then
                             Dim colWidth(stabarr.GetUpperBound(0)) As Integer
                             For j As Integer = 0 To colWidth.GetUpperBound(0)
                                 colWidth(j) = 95
@@ -131,7 +132,7 @@ Partial Module Reports
                                 End If
                             Next
                         End If
-                        If stabarrR IsNot Nothing AndAlso stabarrR.GetUpperBound(0) > 0 And stabarrR.GetUpperBound(1) > 0 Then
+                        If stabarrR IsNot Nothing AndAlso stabarrR.GetUpperBound(0) > 0 AndAlso stabarrR.GetUpperBound(1) > 0 Then
                             Dim colWidth(stabarrR.GetUpperBound(0)) As Integer
                             For j As Integer = 0 To colWidth.GetUpperBound(0)
                                 colWidth(j) = 95
@@ -228,7 +229,7 @@ Partial Module Reports
                         Dim NC As Integer = strutArr.GetUpperBound(1) + 1
                         Dim nColumn As Integer = 6
                         ' 13 columns are too wide for one table. Columns 0 to 6 go in the first
-                        ' table and columns 7 to 12 in the second.
+                        ' table and columns 7 to 12, after the support numbers, in the second.
                         Dim colWidth() As Integer
                         ReDim Preserve colWidth(nColumn)
                         For j As Integer = 0 To nColumn
@@ -240,7 +241,7 @@ Partial Module Reports
                         addarr = Utils.getSubArray(strutArr, 0, 0, 7, NC)
                         rep.addTable(0, colWidth, addarr, DevExpress.XtraPrinting.BorderSide.All, TABLE_FONT, 2, True)
 
-                        nColumn = 5
+                        nColumn = 6
                         ReDim Preserve colWidth(nColumn)
                         For j As Integer = 0 To nColumn
                             colWidth(j) = 80
@@ -248,7 +249,7 @@ Partial Module Reports
 
                         ' The first column of this second part is overwritten below with column 0
                         ' of strutArr, the support numbers.
-                        addarr = Utils.getSubArray(strutArr, 7, 0, 6, NC)
+                        addarr = Utils.getSubArray(strutArr, 6, 0, 7, NC)
                         For j As Integer = 0 To NC - 1
                             addarr(0, j) = strutArr(0, j)
                         Next
