@@ -171,6 +171,8 @@ Partial Module Reports
                     Else
                         ' A strut that is neither beam, custom nor pipe gets blank cells in
                         ' columns 2 to 17.
+                        DESCRIPTION(0, i + 2) = ModMain.Struts(u).Name
+                        DESCRIPTION(1, i + 2) = ModMain.Struts(u).Section
                         For j = 2 To 17
                             DESCRIPTION(j, i + 2) = ""
                         Next
