@@ -275,7 +275,6 @@ Partial Module Reports
                                 Else
                                     rb.addLines(0, "Shaft-soil resistance calculated from user defined-bond value q= " & Math.Round(HelicalAnchors(hn).MyTB.Pressure, 3) & GeneralInfo.UnitQ, SECTION_TEXT_FONT)
                                 End If
-                                Exit For
                             ElseIf HelicalAnchors(hn).UseLimitingEffectiveStress Then
                                 rb.addLines(0, "Limiting vertical stress (for bearing and friction) used for geotechnical capacity.", SECTION_TEXT_FONT)
                                 rb.addLines(0, "Limiting vertical stress sigma.v'max = " & Math.Round(HelicalAnchors(hn).LimitSVE, 3) & GeneralInfo.UnitS, SECTION_TEXT_FONT)
@@ -391,6 +390,7 @@ Partial Module Reports
                         ShowGrid = False
 
                         UpdateExcavationStages(ds, gc, 560, 775, ds.Stages(MyTempStage), ds.MyInfo, ds.GlobalXY, MyTempStage, XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults, dsIndex)
+                        gc.Dispose()
                         ' The restore list must mirror the save list above one for one. A flag
                         ' that is saved but not restored keeps the report value on screen after
                         ' printing.
