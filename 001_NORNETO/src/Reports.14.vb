@@ -91,11 +91,11 @@ Partial Module Reports
 
         Public Shared Function shadingGraphs(ByVal shading As Integer, ByVal dsIndex As Integer) As XtraReport
 
+            Dim tmp As Boolean() = Nothing
             Try
                 Dim builder As New Reports.XtraReportBuilder
                 Dim dSection As DesignSection = DesignSections(dsIndex)
                 Dim filename As String = MyProjectFilename
-                Dim tmp As Boolean()
                 ' Long names keep the first 5 and the last 60 characters with ".." between. A
                 ' 100-character name becomes 5 + 2 + 60 = 67 characters.
                 If filename.Length > 60 Then filename = MyProjectFilename.Substring(0, 5) & ".." & MyProjectFilename.Substring(filename.Length - 60)
@@ -162,14 +162,17 @@ Partial Module Reports
                         builder.addSpace(10)
                     End If
                 Next
-
-                For i = 0 To DrawMyResults.GetUpperBound(0)
-                    DrawMyResults(i) = tmp(i)   'Resetting original DrawMyResults()
-                Next
+                g.Dispose()
 
                 Return builder.getReport
             Catch ex As Exception
                 Return Nothing
+            Finally
+                If tmp IsNot Nothing Then
+                    For i = 0 To DrawMyResults.GetUpperBound(0)
+                        DrawMyResults(i) = tmp(i)   'Resetting original DrawMyResults()
+                    Next
+                End If
             End Try
         End Function
 
