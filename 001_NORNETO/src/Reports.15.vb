@@ -128,7 +128,14 @@ Partial Module Reports
                     End If
 
                 Catch exc As Exception
+                    wall.X = xSh
+                    wall.Y = ySh
                 End Try
+                gr.Dispose()
+                myPen.Dispose()
+                fn10.Dispose()
+                fn15.Dispose()
+                fn20.Dispose()
 
 
                 ' The wall is looked up through DesignSections(dsIndex).MyWallIndex(wlIndex). Both
@@ -934,9 +941,9 @@ Partial Module Reports
                                     End If
                                 Else
                                     strTable(0, rowct) = " "
-                                    strTable(5, rowct) = " "
-                                    strTable(6, rowct) = " "
-                                    strTable(7, rowct) = " "
+                                    strTable(9, rowct) = " "
+                                    strTable(10, rowct) = " "
+                                    strTable(11, rowct) = " "
                                 End If
                                 ' Top layers fill the left group (columns 1 to 4) and bottom
                                 ' layers fill the right group (5 to 8). The side with fewer layers
