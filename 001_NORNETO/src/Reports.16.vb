@@ -93,9 +93,9 @@ Partial Module Reports
 
 
                 Dim myDS As DesignSection = DesignSections(dsIndex)
-                ' One bitmap, 620 x 725, is drawn into for every stage, every template entry and
+                ' One bitmap, 620 x 825, is drawn into for every stage, every template entry and
                 ' both walls. Each capture overwrites the pixels of the previous one.
-                Dim myPic As New Bitmap(620, 725)
+                Dim myPic As New Bitmap(620, 825)
 
                 'Titel
                 Dim diagrammTitelLine As XRLabel = reportBuilder.addLine(SECTION_TITLE_LEFT, 600, ReportContent.getBlock("StageGraphs", "title"), SECTION_TITLE_FONT)
@@ -107,7 +107,7 @@ Partial Module Reports
 
                 For stage_i As Integer = 0 To myDS.Stages.GetUpperBound(0)
 
-                    ' Reset for each stage, not for each template entry.
+                    ' Reset for each stage. iGraphCount is also reset for each template entry.
                     Dim iGraphCount As Integer = 0
                     Dim iWGraphCount As Integer = 0
                     Dim iPileGraphCount As Integer = 0
@@ -132,7 +132,8 @@ Partial Module Reports
                                 ' Counts the selected pressure plots (flags 7, 1, 2, 0, 3). When
                                 ' more than one is drawn, each pressure block below replaces the
                                 ' graph title with the combined pressure title and unit. The count
-                                ' is reset per stage only.
+                                ' is reset per template entry.
+                                iGraphCount = 0
                                 If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(7) Then iGraphCount += 1
                                 If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(1) Then iGraphCount += 1
                                 If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(2) Then iGraphCount += 1
@@ -250,6 +251,7 @@ Partial Module Reports
                                 gr.FillRectangle(Brushes.White, 0, 0, 3, (diagram.graph.GraphControl.Height))   ' links  (waching bg to white)
                                 gr.FillRectangle(Brushes.White, 0, (diagram.graph.GraphControl.Height - 2), (diagram.graph.GraphControl.Width), (diagram.graph.GraphControl.Height))
                                 gr.FillRectangle(Brushes.White, (diagram.graph.GraphControl.Width - 2), 0, (diagram.graph.GraphControl.Width), (diagram.graph.GraphControl.Height))
+                                gr.Dispose()
 
                                 ' The info box carries the design section index, stage name,
                                 ' engineer, company, the shortened project path, today's short
@@ -279,6 +281,7 @@ Partial Module Reports
                                     ' A new diagram for the right wall, so no left-wall series
                                     ' carry over. Every addGraphs call below passes 1 as the wall
                                     ' index.
+                                    diagram.Dispose()
                                     diagram = New FRM_Diagrams(dsIndex)
                                     diagram.updateMainPanel(dsIndex)
                                     diagram.initialized = True
@@ -350,6 +353,7 @@ Partial Module Reports
                                     gr.FillRectangle(Brushes.White, 0, 0, 3, (diagram.graph.GraphControl.Height))   ' links  (waching bg to white)
                                     gr.FillRectangle(Brushes.White, 0, (diagram.graph.GraphControl.Height - 2), (diagram.graph.GraphControl.Width), (diagram.graph.GraphControl.Height))
                                     gr.FillRectangle(Brushes.White, (diagram.graph.GraphControl.Width - 2), 0, (diagram.graph.GraphControl.Width), (diagram.graph.GraphControl.Height))
+                                    gr.Dispose()
 
                                     If useInfoRectInGraphs Then
                                         reportBuilder.addImage(0, Utils.insertInfoRectangle(myPic, "DS: " & dsIndex & " (right wall)" & vbNewLine & DesignSections(dsIndex).Stages(stage_i).Name, GeneralInfo.Engineer, GeneralInfo.Company, Utils.infoRectOwner(), Utils.infoRectVersion(), sFullFilePath, DateTime.Now.ToShortDateString, ReportContent.getImage("StageGraphs", "logo")))
@@ -360,6 +364,7 @@ Partial Module Reports
                                     reportBuilder.addSpace(SECTION_TITLE_LEFT)
 
                                 End If
+                                diagram.Dispose()
 
                             End If
                         Next
