@@ -26,8 +26,8 @@ Partial Module Reports
                 Dim DS As MOD_DesignSections.DesignSection = DesignSections(dsIndex)
 
                 ' One bitmap is shared by every chart in this method, and each capture draws over
-                ' it. It is 725 pixels high, while the graph control is sized to 825.
-                Dim bmp As New Bitmap(620, 725)
+                ' it. It is 825 pixels high, the same as the graph control.
+                Dim bmp As New Bitmap(620, 825)
 
                 Dim tbtext As DevExpress.XtraReports.UI.XRLabel
 
@@ -97,6 +97,7 @@ Partial Module Reports
                     g.FillRectangle(Drawing.Brushes.White, 0, 0, 3, FRM.graph.GraphControl.Height)
                     g.FillRectangle(Drawing.Brushes.White, 0, FRM.graph.GraphControl.Height - 2, FRM.graph.GraphControl.Width, FRM.graph.GraphControl.Height)
                     g.FillRectangle(Drawing.Brushes.White, FRM.graph.GraphControl.Width - 2, 0, FRM.graph.GraphControl.Width, FRM.graph.GraphControl.Height)
+                    g.Dispose()
 
                     If useInfoRectInGraphs = True Then
                         ' Both branches add the same image, labelled left wall. The right-wall
@@ -134,6 +135,7 @@ Partial Module Reports
                     ' MyWall has at least two entries. It uses a fresh form and passes wall index
                     ' 1, and it adds no wall-element curves.
                     If DS.UseRightWall = True And DS.MyWall.GetUpperBound(0) > 0 Then
+                        FRM.Dispose()
                         FRM = New FRM_Diagrams(dsIndex)
                         FRM.updateMainPanel(dsIndex)
                         FRM.initialized = True
@@ -163,6 +165,7 @@ Partial Module Reports
                         g2.FillRectangle(Drawing.Brushes.White, 0, 0, 3, FRM.graph.GraphControl.Height)
                         g2.FillRectangle(Drawing.Brushes.White, 0, FRM.graph.GraphControl.Height - 2, FRM.graph.GraphControl.Width, FRM.graph.GraphControl.Height)
                         g2.FillRectangle(Drawing.Brushes.White, FRM.graph.GraphControl.Width - 2, 0, FRM.graph.GraphControl.Width, FRM.graph.GraphControl.Height)
+                        g2.Dispose()
 
                         If useInfoRectInGraphs = True Then
                             xr.addImage(0, Utils.insertInfoRectangle(bmp,
@@ -180,6 +183,7 @@ Partial Module Reports
 
 
                     End If
+                    FRM.Dispose()
                 Next
 
                 ' Callers must handle Nothing, because the Catch below discards the exception and
@@ -207,7 +211,7 @@ Partial Module Reports
 
                 Dim DS As MOD_DesignSections.DesignSection = DesignSections(dsIndex)
 
-                Dim bmp As New Bitmap(620, 725)
+                Dim bmp As New Bitmap(620, 825)
 
                 Dim tbtext As DevExpress.XtraReports.UI.XRLabel
 
@@ -247,6 +251,7 @@ Partial Module Reports
                         g.FillRectangle(Drawing.Brushes.White, 0, 0, 3, FRM.graph.GraphControl.Height)
                         g.FillRectangle(Drawing.Brushes.White, 0, FRM.graph.GraphControl.Height - 2, FRM.graph.GraphControl.Width, FRM.graph.GraphControl.Height)
                         g.FillRectangle(Drawing.Brushes.White, FRM.graph.GraphControl.Width - 2, 0, FRM.graph.GraphControl.Width, FRM.graph.GraphControl.Height)
+                        g.Dispose()
 
                         If useInfoRectInGraphs = True Then
                             If DS.UseRightWall = True And DS.MyWall.GetUpperBound(0) > 0 Then
@@ -275,6 +280,7 @@ Partial Module Reports
                         End If
                         ' The gap after each chart reuses SECTION_TITLE_LEFT, which is 24.
                         xr.addSpace(SECTION_TITLE_LEFT)
+                        FRM.Dispose()
                     End If
                 Next
 
@@ -299,7 +305,7 @@ Partial Module Reports
 
                 Dim DS As MOD_DesignSections.DesignSection = DesignSections(dsIndex)
 
-                Dim bmp As New Bitmap(620, 725)
+                Dim bmp As New Bitmap(620, 825)
 
                 Dim tbtext As DevExpress.XtraReports.UI.XRLabel
 
@@ -341,6 +347,7 @@ Partial Module Reports
                     g.FillRectangle(Drawing.Brushes.White, 0, 0, 3, FRM.graph.GraphControl.Height)
                     g.FillRectangle(Drawing.Brushes.White, 0, FRM.graph.GraphControl.Height - 2, FRM.graph.GraphControl.Width, FRM.graph.GraphControl.Height)
                     g.FillRectangle(Drawing.Brushes.White, FRM.graph.GraphControl.Width - 2, 0, FRM.graph.GraphControl.Width, FRM.graph.GraphControl.Height)
+                    g.Dispose()
 
                     If useInfoRectInGraphs = True Then
                         ' With two walls, only iW 0 and 1 add an image, labelled left and right
@@ -388,6 +395,7 @@ Partial Module Reports
                     ' added for that wall.
                     xr.addSpace(SECTION_TITLE_LEFT)
                 Next
+                FRM.Dispose()
                 Return xr.getReport
             Catch ex As Exception
                 Return Nothing
