@@ -17,6 +17,7 @@ Partial Module Reports
     ''' </summary>
     Public Function exportToWordSelDS(ByRef templ As ReportTemplate, ByRef fileName As String _
                             , ByRef OptionIncludeWallElementsB As Boolean) As Boolean
+        Dim objWord As Object = Nothing
         Try
 
             ' The logo is looked for under the parent of the startup folder, then under the
@@ -376,7 +377,6 @@ Partial Module Reports
             ' In this function the interop types only supply enum constants. If Word cannot be
             ' started, the outer handler shows the error and returns False.
             Dim objTypeWord As Object
-            Dim objWord As Object
             Dim objDoc As Object
             Dim objNewDoc As Object
             Dim objTable As Object
@@ -505,6 +505,12 @@ Partial Module Reports
             Return True
         Catch ex As Exception
             MessageBox.Show(ex.ToString)
+            If objWord IsNot Nothing Then
+                Try
+                    objWord.GetType().InvokeMember("Quit", Reflection.BindingFlags.InvokeMethod, Nothing, objWord, New Object() {Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges})
+                Catch
+                End Try
+            End If
             Return False
         End Try
     End Function

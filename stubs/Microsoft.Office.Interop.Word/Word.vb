@@ -24,6 +24,10 @@ Namespace Microsoft.Office.Interop.Word
         wdRowHeightAuto = 0
     End Enum
 
+    Public Enum WdSaveOptions
+        wdDoNotSaveChanges = 0
+    End Enum
+
     ''' <summary>
     ''' The application. No Word runs here: documents are built in memory and saved as one RTF
     ''' file holding the inserted RTF files in order, with the paragraphs, page breaks and header
@@ -65,6 +69,10 @@ Namespace Microsoft.Office.Interop.Word
         Public Sub Quit()
             myDocuments.Clear()
             myWindow = Nothing
+        End Sub
+
+        Public Sub Quit(ByVal SaveChanges As Object)
+            Quit()
         End Sub
 
     End Class
