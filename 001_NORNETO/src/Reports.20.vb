@@ -259,13 +259,13 @@ Partial Module Reports
 
 				b.addSpace(10)
 				' This condition must stay the same as the If below, so the title matches whether
-				' a right-wall table follows. And does not short-circuit, so MyWall must exist
-				' even when UseRightWall is False.
-				b.addLine(16, lstr(IIf(DesignSections(dsIndex).UseRightWall And DesignSections(dsIndex).MyWall.GetUpperBound(0) > 0, 576, 481)), TABLE_TITLE_FONT)
+				' a right-wall table follows. AndAlso short-circuits, so MyWall is only read
+				' when UseRightWall is True.
+				b.addLine(16, lstr(IIf(DesignSections(dsIndex).UseRightWall AndAlso DesignSections(dsIndex).MyWall.GetUpperBound(0) > 0, 576, 481)), TABLE_TITLE_FONT)
 				b.addTable(0, col, table, BorderSide.Left Or BorderSide.Top Or BorderSide.Right Or BorderSide.Bottom, TABLE_FONT, 1, True)
 
 				' An upper bound above 0 means at least two walls.
-				If DesignSections(dsIndex).UseRightWall And DesignSections(dsIndex).MyWall.GetUpperBound(0) > 0 Then
+				If DesignSections(dsIndex).UseRightWall AndAlso DesignSections(dsIndex).MyWall.GetUpperBound(0) > 0 Then
 					' table is filled again for the right-wall stages, so col is rebuilt from its
 					' new size.
 					Call MOD_GlobalResults.GlobalResultSummary.GenerateToeFStable(DesignSections(dsIndex).StagesR, table)
