@@ -323,7 +323,9 @@ Partial Module Reports
                         ModMain.ShowGrid = False
 
                         ' Slope draw
+                        Try
                         Call ModMain.UpdateExcavationStages(ds, g, 15 * 38, 775, ds.Stages(index), ds.MyInfo, ds.GlobalXY, index, ModMain.XoGen, ModMain.ZoGen - 50, ModMain.ShowInfoOnSideInReports, ModMain.ShowAssumptionsOnBottomReports, True, drawThesegraphs, dsIndex)
+                        Finally
                         ' The saved flags are restored right after drawing, so the next stage and
                         ' the on-screen view start from the user's settings.
                         ModMain.Show_Soil_CF = a1
@@ -353,6 +355,8 @@ Partial Module Reports
                         ModMain.Show_WallRatiosAsDiagrams = a26
                         ModMain.ShowAxes = a27
                         ModMain.ShowGrid = a28
+                        g.Dispose()
+                        End Try
 
                         ' The info rectangle carries the design section index, stage name,
                         ' engineer, company, the shortened file name and today's date.
