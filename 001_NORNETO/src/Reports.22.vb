@@ -122,7 +122,7 @@ Partial Module Reports
                 ds = DesignSections(dsIndex)
                 ' One bitmap is reused for every graph, so each capture draws over the previous
                 ' one.
-                figure = New Bitmap(620, 325)
+                figure = New Bitmap(620, 385)
 
                 lineLabel = reportBuilder.addLine(SECTION_TITLE_LEFT, 600, "Soil nail result graphs.", SECTION_TITLE_FONT)
                 lineLabel.Borders = BorderSide.Bottom
@@ -167,6 +167,8 @@ Partial Module Reports
                             g.FillRectangle(Brushes.White, 0, 0, 3, graf.GraphControl.Height) 'left
                             g.FillRectangle(Brushes.White, 0, graf.GraphControl.Height - 2, graf.GraphControl.Width, graf.GraphControl.Height) 'bottom
                             g.FillRectangle(Brushes.White, graf.Width - 2, 0, graf.GraphControl.Width, graf.GraphControl.Height) 'right
+                            g.Dispose()
+                            graf.Dispose()
                             ' The info rectangle labels the image with section, stage and nail
                             ' index, engineer, company, the shortened file name, today's date and
                             ' the logo.
@@ -200,9 +202,9 @@ Partial Module Reports
                 Dim reportBuilder As New XtraReportBuilder()
                 If floor.Type = 0 Then
                     typeString = lstr("Str335")
-                ElseIf floor.Type = 0 Then
+                ElseIf floor.Type = 1 Then
                     typeString = lstr("Str336")
-                ElseIf floor.Type = 0 Then
+                ElseIf floor.Type = 2 Then
                     typeString = lstr("Str337")
                 End If
                 reportBuilder.addLine(0, title, TABLE_TITLE_FONT)
@@ -262,11 +264,11 @@ Partial Module Reports
                 Dim reportBuilder As New XtraReportBuilder()
                 If wall.Type = 0 Then
                     typeString = lstr("Str322")
-                ElseIf wall.Type = 0 Then
+                ElseIf wall.Type = 1 Then
                     typeString = lstr("Str323")
-                ElseIf wall.Type = 0 Then
+                ElseIf wall.Type = 2 Then
                     typeString = lstr("Str324")
-                ElseIf wall.Type = 0 Then
+                ElseIf wall.Type = 3 Then
                     typeString = lstr("Str325")
                 End If
 
