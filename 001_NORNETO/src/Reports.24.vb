@@ -313,7 +313,7 @@ Partial Module Reports
                 For j As Integer = 0 To load.IsActive.GetUpperBound(0)
                     table2(0, j + 2) = j.ToString
                     table2(1, j + 2) = IIf(load.IsActive(j), strActive, strInactive)
-                    table2(2, j + 2) = load.M(0)
+                    table2(2, j + 2) = load.M(j)
                     table2(3, j + 2) = IIf(load.IsFavorable(j), strActive, strInactive)
                 Next
 
