@@ -62,6 +62,7 @@ Partial Module Reports
         Public Shared Function WaleSectionReport(ByRef MyW As MOD_Wales.WaleSection) As DevExpress.XtraReports.UI.XtraReport
 
             Dim rep As New XtraReportBuilder
+            Dim g As Graphics = Nothing
             Try
 
 
@@ -74,7 +75,7 @@ Partial Module Reports
                 ' A fixed 200×200 canvas. The scales below are computed from its size, so changing
                 ' it resizes the drawing to match.
                 Dim ImgDraw As New Bitmap(200, 200, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
-                Dim g As Graphics = Graphics.FromImage(ImgDraw)
+                g = Graphics.FromImage(ImgDraw)
 
                 Select Case MyW.Type
 
@@ -327,10 +328,13 @@ Partial Module Reports
                 Catch ex11 As Exception
 
                 End Try
+                PENna.Dispose()
 
                 Return rep.getReport()
             Catch er As Exception
                 Return Nothing
+            Finally
+                If g IsNot Nothing Then g.Dispose()
             End Try
         End Function
 
