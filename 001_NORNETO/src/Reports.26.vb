@@ -14,13 +14,14 @@ Partial Module Reports
         ''' </summary>
         Public Shared Function WaleBeamReport(ByRef W As MOD_WaleBeams.WaleBeam, ByRef MyW As MOD_Wales.WaleSection, ByRef DS As MOD_DesignSections.DesignSection) As XtraReport
             Dim X As New XtraReportBuilder
+            Dim g As Graphics = Nothing
             Try
                 X.addLine(SECTION_TITLE_LEFT, lstr(3207) & W.Name, SECTION_TITLE_FONT)
                 X.addSpace(1)
                 ' The section sketch is drawn into this fixed 200 by 200 pixel image, and the
                 ' scales below are fitted to it.
                 Dim bmp As New Bitmap(200, 200, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
-                Dim g As Graphics = Graphics.FromImage(bmp)
+                g = Graphics.FromImage(bmp)
                 Dim mystring As String = ""
 
                 ' A Wallindex other than 0 or 1 leaves the prefix empty, so the line starts with
@@ -176,6 +177,8 @@ Partial Module Reports
                 WaleBeamReport = X.getReport
             Catch ex As Exception
                 WaleBeamReport = Nothing
+            Finally
+                If g IsNot Nothing Then g.Dispose()
             End Try
         End Function
 
@@ -251,10 +254,12 @@ Partial Module Reports
                 Dim Table(,) As String
                 S.GenerateInputTable(Table, "Case " & MyIndex)
                 DrawTableGR(g, True, 0, 2, 2, SECTION_TITLE_HEIGHT, 650, Table, True, "Stability combination data", 12, 700, MyFontLarge, MyFontLarge, True, Color.LightYellow)
-                X.addImage(0, Reports.Utils.insertInfoRectangle(B, "Panel stability vs. Elevation", GeneralInfo.Engineer, GeneralInfo.Company, Reports.Utils.infoRectOwner, Reports.Utils.infoRectVersion, MyProjectFilename, DateTime.Now.ToShortDateString))
+                X.addImage(0, Reports.Utils.insertInfoRectangle(B, "Panel stability vs. Elevation", GeneralInfo.Engineer, GeneralInfo.Company, Reports.Utils.infoRectOwner, Reports.Utils.infoRectVersion, MyProjectFilename, DrawDate.ToShortDateString))
                 InsertTrenchFS_ElevationGraphWithSection = X.getReport
             Catch ex As Exception
                 InsertTrenchFS_ElevationGraphWithSection = Nothing
+            Finally
+                g.Dispose()
             End Try
         End Function
 
