@@ -577,6 +577,7 @@ Partial Module Reports
         Catch ex As Exception
             ' Any failure discards the partly built report and returns Nothing, so callers must
             ' check for Nothing.
+            System.Diagnostics.Trace.TraceError(ex.ToString())
             Return Nothing
         End Try
     End Function
