@@ -381,12 +381,13 @@ Partial Module ModMain
                             TopArrayTemp(0) = MyWW.Top
                             BotArrayTemp(0) = TopArrayTemp(0) - MyWW.Lslabsection(0)
                             BotArrayTemp(0) = Math.Max(BotArrayTemp(0), MyWW.Top - MyWW.L)
-                            ' Unlike the rectangular case, the last section is not forced to the
-                            ' wall bottom. It ends at its own length or at the clamp.
+                            ' As in the rectangular case, the last section is forced to the wall
+                            ' bottom.
                             For Item = 1 To NTempDiaphragm
                                 TopArrayTemp(Item) = BotArrayTemp(Item - 1)
                                 BotArrayTemp(Item) = TopArrayTemp(Item) - MyWW.Lslabsection(Item)
                                 BotArrayTemp(Item) = Math.Max(BotArrayTemp(Item), MyWW.Top - MyWW.L)
+                                If Item = NTempDiaphragm Then BotArrayTemp(Item) = MyWW.Top - MyWW.L
                             Next
 
                             For LoopItop = 0 To NTempDiaphragm
