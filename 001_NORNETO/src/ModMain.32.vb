@@ -426,7 +426,7 @@ Partial Module ModMain
                             s = s & ",(Rmax= " & System.Math.Round(Dx, 2).ToString & " " & DS.ProjectInfo.UnitWL
                             ' Rmin is listed only when non-zero.
                             If MySP(i).Rmin <> 0 Then
-                                s = s & ", Rmin= " & Math.Round(MySP(i).Rmin / MySP(i).S).ToString & " " & DS.ProjectInfo.UnitWL + ")"
+                                s = s & ", Rmin= " & Math.Round(MySP(i).Rmin / MySP(i).S, 2).ToString & " " & DS.ProjectInfo.UnitWL + ")"
 
                             Else
                                 s += ")"
