@@ -348,20 +348,21 @@ SkipST:
                     myVIRR = Math.Max(0, myVIRR)
 
                     ' Math.Min and Math.Max pass NaN through, so a NaN shear is treated as zero
-                    ' here and 0 is written back into VI, keeping later reads of that node finite.
+                    ' here and 0 is written back into the NaN end, keeping later reads of that node finite.
                     If Double.IsNaN(myVILR) Then
                         myVILR = 0.0
-                        MyW.VI(i2, iST) = 0.0
+                        If Double.IsNaN(MyW.VI(i2, iST)) Then MyW.VI(i2, iST) = 0.0
                     End If
                     If Double.IsNaN(myVIRR) Then
                         myVIRR = 0.0
-                        MyW.VI(i2, iST) = 0.0
+                        If Double.IsNaN(MyW.VJ(i2, iST)) Then MyW.VJ(i2, iST) = 0.0
 
                     End If
 
                     VultL = MyW.VultL(i2, iST)
                     VultR = MyW.VultR(i2, iST)
 
+                    ShearRatioVL = 0.0
                     If myVILR <> 0 Then
                         If VultL <> 0 Then
                             ShearRatioVL = (Math.Abs(myVILR / VultL))
@@ -376,6 +377,7 @@ SkipST:
                         VultVactMaxL_indexST = iST
                     End If
 
+                    ShearRatioVR = 0.0
                     If myVIRR <> 0 Then
                         If VultR <> 0 Then
                             ShearRatioVR = (Math.Abs(myVIRR / VultR))
