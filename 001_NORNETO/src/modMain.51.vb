@@ -185,7 +185,7 @@ Partial Module ModMain
                     ' Each pass covers [dx-dz, dx] on the ground surface, with qb at its start and
                     ' qe at its end. Carrying qe into qb makes neighbouring segments share end
                     ' loads. Segment heights come from Y_Surface, not from MyS.Z.
-                    For dx = MyS.X(0) + dz To MyS.X(1) Step dz
+                    For dx = MyS.X(0) + dz To MyS.X(1) + dz / 2 Step dz
                         Pb.X = dx - dz
                         Pb.Y = Y_Surface(MyN, dx - dz, MyST, MyW)
                         Pe.X = dx
@@ -240,7 +240,7 @@ Partial Module ModMain
                         End If
 
 
-                        For dx = MyS.X(0) + dz To MyS.X(1) Step dz
+                        For dx = MyS.X(0) + dz To MyS.X(1) + dz / 2 Step dz
                             Pe.X = dx
                             Y_Wall = Y_Surface(MyN, dx, MyST, MyW)
                             Pe.Y = MyS.Z(0, MyN) + zb * (dx - MyS.X(0))
@@ -288,7 +288,7 @@ Partial Module ModMain
                             qb_y = 0
                         End Try
 
-                        For dy = MyS.Z(0, MyN) + dz To MyS.Z(1, MyN) Step dz
+                        For dy = MyS.Z(0, MyN) + dz To MyS.Z(1, MyN) + dz / 2 Step dz
                             Pe.X = Pb.X
                             Pe.Y = dy
                             Y_Wall = Y_Surface(MyN, Pe.X, MyST, MyW)
@@ -356,13 +356,13 @@ cleanup:
             If qcAve_x = 0 Then
                 Pc_x = (P1.X + P2.X) / 2
             Else
-                Pc_x = P1.X + q1.X / qcAve_x * dx12 / 2 + (q2.X - q1.X) / qcAve_x * dx12 / 3
+                Pc_x = P1.X + q1.X * dr / qcAve_x * dx12 / 2 + (q2.X - q1.X) * dr / qcAve_x * dx12 / 3
             End If
 
             If qcAve_y = 0 Then
                 Pc_y = (P1.Y + P2.Y) / 2
             Else
-                Pc_y = P1.Y + q1.Y / qcAve_y * dy12 / 2 + (q2.Y - q1.Y) / qcAve_y * dy12 / 3
+                Pc_y = P1.Y + q1.Y * dr / qcAve_y * dy12 / 2 + (q2.Y - q1.Y) * dr / qcAve_y * dy12 / 3
             End If
             'point of application
             'Constant loadAve applied at Pc giving qcAve
