@@ -254,14 +254,14 @@ Partial Module MOD_PARATIE
             'driving Ka solution selects which wall correct active driving pressures
             Call Drive_Ka(MyN, MyWtemp, DR_driving)
             ' For ordinary walls, wall friction is recalculated only when the stage asks for it.
-            ' Type 7 walls always take their angles from the first RT_Wal entry and use the Bwall
+            ' Type 7 walls always take their angles from their own RT_Wal entry and use the Bwall
             ' friction routine.
             If MyWtemp.WallType <> 7 Then
                 If ST.UseWallFRA Then
                     Call Drive_ReCALC_WallFriction(MyN, DR_driving, MyWtemp, ST, ECHO_message, tempSpace1)
                 End If
             ElseIf MyWtemp.WallType = 7 Then
-                Call Set_RT_Wall_Angles(DS.RT_Wal(0), MyWtemp)
+                Call Set_RT_Wall_Angles(DS.RT_Wal(Windex), MyWtemp)
                 Call Drive_ReCALC_WallFriction_With_Bwall(MyN, DR_driving, MyWtemp, ST, False, True, ECHO_message, tempSpace1)
             End If
 
