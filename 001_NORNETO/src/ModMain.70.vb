@@ -557,6 +557,8 @@ ReDo:
                     If MyST.ToeFSpas < 0 Then
                         Temp_INTZx = Temp_INTZx
                     End If
+                Else
+                    Temp_INTZx = 0.0#
                 End If
             Else
                 If MyST.Use_FS_PAS = True Then
