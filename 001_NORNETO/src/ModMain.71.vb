@@ -613,7 +613,7 @@ Check:
 		' When several supports share a node, its reaction is split equally among them. For
 		' example, RTot = 12 with DupCount = 2 gives 4 to each of three supports.
 		If iCount > IB Then
-			For k = 0 To IB
+			For k = 0 To Ibot
 				zS = MyW.EL(SN(k))
 				For m = 0 To IB
 					If SN2(m) = SN(k) Then
