@@ -327,10 +327,14 @@ test_elevation:
                 ' N_SP_tc(i) stays -1 when no duplicate elevations were found, so this loop is
                 ' skipped. Otherwise each support sharing the elevation gets an equal share: two
                 ' supports each get half of temp_Qtotal(i).
-                For j = 0 To N_SP_tc(i)
-                    Temp_Q1 = temp_Qtotal(i) / (N_SP_tc(i) + 1)
-                    Place_SupportReaction(MyN, MySP(Index_T_m_temp(i, j)), MyW.S, Temp_Q1, DR_Side, Windex)
-                Next j
+                For k = 0 To msize
+                    If temp_EL_top_index(k) = EL_top_index(i) Then
+                        For j = 0 To N_SP_tc(k)
+                            Temp_Q1 = temp_Qtotal(i) / (N_SP_tc(k) + 1)
+                            Place_SupportReaction(MyN, MySP(Index_T_m_temp(k, j)), MyW.S, Temp_Q1, DR_Side, Windex)
+                        Next j
+                    End If
+                Next k
             Next i
             t_N_sa = msize
         End If
