@@ -307,7 +307,7 @@ Partial Module ModMain
                         ' Inside the Try, so M keeps its old value if anything above throws.
                         MySP(i).M(MyN) = 0.0
                     Catch ex As Exception
-
+                        MySP(i).ResultsExist(MyN) = False
                     End Try
                 Case 1 'strut
 
