@@ -183,16 +183,15 @@ Partial Module ModMain
                 ix = 1
                 For k = 0 To MyW.Nd
                     If ix + 1 <= c2 Then
-                        ' ix moves down at most one boring layer per node, so nodes must run from
-                        ' top to bottom (EL falling as k rises), and layer assignment holds only
-                        ' while consecutive nodes cross no more than one boundary. A node lying
+                        ' ix moves down past every boundary a node has crossed, so nodes must run
+                        ' from top to bottom (EL falling as k rises). A node lying
                         ' exactly on a boundary goes to the lower layer in this J-end pass.
                         If MyW.EL(k) < MyB.EL(ix) And MyW.EL(k) > MyB.EL(ix + 1) Then
                             ix = ix
                         End If
-                        If MyW.EL(k) <= MyB.EL(ix + 1) Then
+                        Do While ix + 1 <= c2 AndAlso MyW.EL(k) <= MyB.EL(ix + 1)
                             ix = ix + 1
-                        End If
+                        Loop
                     End If
                     ' The clamp keeps ix within 1..c2, so MyB.Layers(ix), MyB.OCR(ix) and
                     ' MyB.Ko(ix) stay in range.
@@ -277,9 +276,9 @@ Partial Module ModMain
                         If MyW.EL(k) < MyB.EL(ix) And MyW.EL(k) >= MyB.EL(ix + 1) Then
                             ix = ix
                         End If
-                        If MyW.EL(k) < MyB.EL(ix + 1) Then
+                        Do While ix + 1 <= c2 AndAlso MyW.EL(k) < MyB.EL(ix + 1)
                             ix = ix + 1
-                        End If
+                        Loop
                     End If
                     ix = System.Math.Min(ix, c2)
                     MyW.SpLI(k).SoilIndex = MyB.Layers(ix)
@@ -475,9 +474,9 @@ Partial Module ModMain
                         If MyW.EL(k) < MyB.EL(ix) And MyW.EL(k) > MyB.EL(ix + 1) Then
                             ix = ix
                         End If
-                        If MyW.EL(k) <= MyB.EL(ix + 1) Then
+                        Do While ix + 1 <= c2 AndAlso MyW.EL(k) <= MyB.EL(ix + 1)
                             ix = ix + 1
-                        End If
+                        Loop
                     End If
                     ix = System.Math.Min(ix, c2)
                     If MySoils(MyB.Layers(ix)).IsClay = True Then
@@ -553,9 +552,9 @@ Partial Module ModMain
                         If MyW.EL(k) < MyB.EL(ix) And MyW.EL(k) >= MyB.EL(ix + 1) Then
                             ix = ix
                         End If
-                        If MyW.EL(k) < MyB.EL(ix + 1) Then
+                        Do While ix + 1 <= c2 AndAlso MyW.EL(k) < MyB.EL(ix + 1)
                             ix = ix + 1
-                        End If
+                        Loop
                     End If
                     ix = System.Math.Min(ix, c2)
                     MyW.SpRI(k).SoilIndex = MyB.Layers(ix)
