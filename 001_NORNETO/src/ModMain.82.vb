@@ -233,9 +233,9 @@ Partial Module ModMain
 
                         ' The test is less-than-or-equal, so a node exactly on a boundary gives
                         ' its J springs the lower layer.
-                        If MyW.EL(i) <= (MyB.EL(n + 1)) Then
+                        Do While n + 1 <= n2 AndAlso MyW.EL(i) <= (MyB.EL(n + 1))
                             n = n + 1
-                        End If
+                        Loop
                     End If
                     ' This keeps n at or below NLayers, so nodes under the last boundary use the
                     ' bottom layer.
@@ -338,10 +338,10 @@ Partial Module ModMain
                             n = n
                         End If
 
-                        If MyW.EL(i) < MyB.EL(n + 1) Then
+                        Do While n + 1 <= n2 AndAlso MyW.EL(i) < MyB.EL(n + 1)
                             n = n + 1
 
-                        End If
+                        Loop
                     End If
                     n = Math.Min(n, n2)
                     F_C = 1.0
