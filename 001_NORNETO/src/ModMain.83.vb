@@ -144,11 +144,11 @@ Partial Module ModMain
                 For bIndex = 0 To MyW.Nd
                     If (i + 1 <= lIBottom) Then
                         ' The <= puts a node lying exactly on a layer boundary into the lower
-                        ' layer for J springs. The index moves down at most one layer per node, so
+                        ' layer for J springs. The index moves down past every boundary crossed, so
                         ' nodes must run from top to bottom.
-                        If MyW.EL(bIndex) <= MyB.EL(i + 1) Then
+                        Do While i + 1 <= lIBottom AndAlso MyW.EL(bIndex) <= MyB.EL(i + 1)
                             i = i + 1
-                        End If
+                        Loop
                     End If
                     'i increases when elevation of the wall elements becomes lower than a soil layer's bottom, so essentially one layer.
                     'always iterate elevation of wall elements (to determine current soil layer)
@@ -221,9 +221,9 @@ Partial Module ModMain
                 i = 1
                 For bIndex = 0 To MyW.Nd
                     If (i + 1 <= lIBottom) Then
-                        If MyW.EL(bIndex) < MyB.EL(i + 1) Then
+                        Do While i + 1 <= lIBottom AndAlso MyW.EL(bIndex) < MyB.EL(i + 1)
                             i = i + 1
-                        End If
+                        Loop
                     End If
                     i = Math.Min(i, lIBottom)
                     'Calculate new parameters for this pair of springs
@@ -397,9 +397,9 @@ Partial Module ModMain
                 ' against the right-side boring.
                 For bIndex = 0 To MyW.Nd
                     If (i + 1 <= lIBottom) Then
-                        If MyW.EL(bIndex) <= MyB.EL(i + 1) Then
+                        Do While i + 1 <= lIBottom AndAlso MyW.EL(bIndex) <= MyB.EL(i + 1)
                             i = i + 1
-                        End If
+                        Loop
                     End If
                     'i increases when elevation of the wall elements becomes lower than a soil layer's bottom, so essentially one layer.
                     'Verify if the Right Spring is inside the same layer at this elevation
@@ -470,9 +470,9 @@ Partial Module ModMain
                 i = 1
                 For bIndex = 0 To MyW.Nd
                     If (i + 1 <= lIBottom) Then
-                        If MyW.EL(bIndex) < MyB.EL(i + 1) Then
+                        Do While i + 1 <= lIBottom AndAlso MyW.EL(bIndex) < MyB.EL(i + 1)
                             i = i + 1
-                        End If
+                        Loop
                     End If
                     'Verify if the Right Spring is inside the same layer at this elevation
                     i = Math.Min(i, lIBottom)
@@ -548,10 +548,8 @@ Partial Module ModMain
         '  Next do the springs above grade
         ' For Wall Top
         Try
-            ' N is replaced by the last index of Soil_Changes, so the activity and submergence
-            ' flags below go to that slot, not necessarily to MyN. If the lookup throws, N keeps
-            ' MyN.
-            N = DS.Soil_Changes.GetUpperBound(0)
+            ' The activity and submergence flags below go to the stage slot N = MyN.
+            Dim nChanges As Integer = DS.Soil_Changes.GetUpperBound(0)
         Catch ex As Exception
         End Try
         ' The left grade is taken from the last SurfaceL point and the right grade from SurfaceR
