@@ -200,6 +200,7 @@ Partial Module MOD_ResultsFile
                 ' Reached when M is Nothing. The -1 pair is left in e for the caller, no further
                 ' sections are written for this wall and the progress bar is not moved.
                 e &= "-1" & D & "-1"
+                PrintLine(nFile, e) : e = ""
                 Exit Sub
             End Try
 
