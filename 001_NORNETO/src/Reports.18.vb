@@ -31,7 +31,7 @@ Partial Module Reports
 
                 Dim ds As DesignSection = DesignSections(dsIndex)
 
-                Dim bm As New Bitmap(620, 725)
+                Dim bm As New Bitmap(620, 825)
 
                 Dim nXR As XRLabel
 
@@ -97,6 +97,7 @@ Partial Module Reports
                     ' Covers the last 2 pixel columns (from x = 618 on a 620-wide control) on the
                     ' right edge.
                     g1.FillRectangle(Brushes.White, x.graph.GraphControl.Width - 2, 0, x.graph.GraphControl.Width, x.graph.GraphControl.Height)
+                    g1.Dispose()
 
                     If useInfoRectInGraphs = True Then
 
@@ -152,6 +153,8 @@ Partial Module Reports
                     ReportBuilder.addSpace(24)
 
                 Next
+
+                x.Dispose()
 
                 Return ReportBuilder.getReport()
 
