@@ -389,8 +389,10 @@ Partial Module Reports
                         ShowAxes = False
                         ShowGrid = False
 
+                        Try
                         UpdateExcavationStages(ds, gc, 560, 775, ds.Stages(MyTempStage), ds.MyInfo, ds.GlobalXY, MyTempStage, XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults, dsIndex)
                         gc.Dispose()
+                        Finally
                         ' The restore list must mirror the save list above one for one. A flag
                         ' that is saved but not restored keeps the report value on screen after
                         ' printing.
@@ -422,6 +424,7 @@ Partial Module Reports
                         Show_WallRatiosAsDiagrams = currentShowWallRatiosAsDiagrams
                         ShowAxes = currentShowAxes
                         ShowGrid = currentShowGrid
+                        End Try
 
                         ' The info rectangle stamps the sketch with design section, stage name,
                         ' engineer, company, file name and the current date.
