@@ -252,6 +252,7 @@ Partial Module Reports
                 ' The sketch is drawn 570 wide on a 622-pixel bitmap, with the origin raised 50
                 ' from ZoGen.
                 UpdateExcavationStages(DesignSections(dsIndex), g, 570, 780, DesignSections(dsIndex).Stages(stIndex), DesignSections(dsIndex).MyInfo, DesignSections(dsIndex).GlobalXY, stIndex, XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults, dsIndex)
+                g.Dispose()
 
                 ' The title block carries the stage name and today's short date, so the output
                 ' differs from day to day.
