@@ -255,6 +255,7 @@ Partial Module Reports
         Catch ex As Exception
             ' Any exception gives Nothing instead of a partial report, so callers must check for
             ' Nothing.
+            System.Diagnostics.Trace.TraceError(ex.ToString())
             Return Nothing
         End Try
     End Function
@@ -321,6 +322,7 @@ Partial Module Reports
         Catch ex As Exception
             ' Any exception, including a Nothing result being used above, gives Nothing for the
             ' whole report.
+            System.Diagnostics.Trace.TraceError(ex.ToString())
             Return Nothing
         End Try
     End Function
