@@ -455,6 +455,7 @@ Partial Module MOD_WallElements
                                                    SpacingG, MyFont)
 
             End If
+            PenElement.Dispose() : BrushText.Dispose() : BrushArea.Dispose() : MyBrush.Dispose()
 
 
         End Sub
@@ -508,6 +509,7 @@ Partial Module MOD_WallElements
                                                    SpacingG, MyFont)
 
             End If
+            PenElement.Dispose() : BrushText.Dispose() : BrushArea.Dispose() : MyBrush.Dispose()
 
 
         End Sub
@@ -561,6 +563,7 @@ Partial Module MOD_WallElements
                                                    SpacingG, MyFont)
 
             End If
+            PenElement.Dispose() : BrushText.Dispose() : BrushArea.Dispose() : MyBrush.Dispose()
 
 
         End Sub
