@@ -43,6 +43,9 @@ Partial Module ModMain
 
         ' Screen fonts replace the local Calibri sizes 6, 8 and 10.
         If (UseScreenFontsB = True) Then
+            MyLayerFont.Dispose()
+            MyFont.Dispose()
+            MyTitleFont.Dispose()
             MyLayerFont = MyFontSmall
             MyFont = MyFontMedium
             MyTitleFont = MyFontLarge
@@ -805,6 +808,12 @@ JMP0:
         Catch ex As Exception
 
         End Try
+
+        If (UseScreenFontsB = False) Then
+            MyLayerFont.Dispose()
+            MyFont.Dispose()
+            MyTitleFont.Dispose()
+        End If
 
     End Sub
 End Module
