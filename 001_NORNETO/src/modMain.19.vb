@@ -36,6 +36,7 @@ Partial Module ModMain
         Dim SM As SolidBrush = New SolidBrush(System.Drawing.Color.Black)
         Dim myPen As Pen = New Pen(System.Drawing.Color.Red)
         myPen.Width = 3
+        Try
         ' set directions
         If MyG.ReverseX = True Then
             ' World to screen uses screen = origin + (value - start) * dir * scale. With ReverseX,
@@ -859,6 +860,11 @@ Partial Module ModMain
 
         End If
 
+        Finally
+            path.Dispose()
+            SM.Dispose()
+            myPen.Dispose()
+        End Try
     End Sub
 
 End Module
