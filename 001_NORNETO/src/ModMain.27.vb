@@ -719,8 +719,8 @@ Partial Module ModMain
         ' Nothing and prints empty after "Drive: ".
         If ST.Drive_KaTrapezoid Then
             drive = "Ka-Trap"
-            drive = drive & "Km= " & CStr(Math.Round(ST.Drive_Ka_Mult, 3))
-            drive = drive & "Htr(%)= " & CStr(Math.Round(ST.Drive_Ka_Htri, 0)) & "/" & CStr(Math.Round(ST.Drive_Ka_HtriBot, 0))
+            drive = drive & ", Km= " & CStr(Math.Round(ST.Drive_Ka_Mult, 3))
+            drive = drive & ", Htr(%)= " & CStr(Math.Round(ST.Drive_Ka_Htri, 0)) & "/" & CStr(Math.Round(ST.Drive_Ka_HtriBot, 0))
         End If
         If ST.Drive_FHWA Then
             drive = "FHWA"
