@@ -107,4 +107,21 @@ Public Class AnalysisTests
             MOD_Surcharges.UniformAreaSurcharges = Kept
         End Try
     End Sub
+
+    ' After the analysis of a 15 ft cantilever, the unsupported length at a wall node above the cut
+    ' is the wall top minus the node's elevation, fraction included (2.4, not 2), and the node's
+    ' own elevation, passed by reference, is left as it was.
+    <Fact>
+    Public Sub UnsupportedLength_AtAFractionalNode_KeepsTheFraction()
+        CantileverSection(15)
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim W As ModMain.Wall = DS.MyWall(0)
+        Dim k As Integer = 1
+        W.EL(k) = W.Top - 2.4
+        Dim Lu As Double = ModMain.Lu_Wall_At_I_wSupports(0, W, New ModMain.Support() {}, DS.Stages, W.EL(k), 0.0, 0, True)
+        Assert.Equal(W.Top - 2.4, W.EL(k), 9)
+        Assert.Equal(2.4, Lu, 6)
+    End Sub
+
 End Class

@@ -165,4 +165,23 @@ Public Class DesignSectionsTests
         End Try
     End Sub
 
+    ' Move model (ribbon) moves the supports group and the surcharges group; a prescribed load,
+    ' moved in the first, must move by the shift once, not twice.
+    <Fact>
+    Public Sub RibbonMoveModel_MovesPrescribedLoadOnce()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        ReDim ModMain.DesignSections(0).PrescribedLoads(0)
+        ModMain.DesignSections(0).PrescribedLoads(0).X = 0.25
+        ModMain.DesignSections(0).PrescribedLoads(0).Z = -5
+        Dim Top As Double = ModMain.DesignSections(0).MyWall(0).Top
+        Answering(Sub() TestUi.Press(W.BTN_MoveModel), "OK",
+                  Sub(F)
+                      Dim L As FRM_LEVEL = CType(F, FRM_LEVEL)
+                      L.TXT_EL.Text = CStr(Top + 10)
+                      L.BTNOk.PerformClick()
+                  End Sub)
+        Assert.Equal(5.0, ModMain.DesignSections(0).PrescribedLoads(0).Z, 6)
+        Assert.Equal(0.25, ModMain.DesignSections(0).PrescribedLoads(0).X, 6)
+    End Sub
+
 End Class

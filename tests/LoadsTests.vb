@@ -92,4 +92,22 @@ Public Class LoadsTests
         Assert.Equal(V.yA(1, 1, 1), V2.yA(1, 1, 1), 9)
     End Sub
 
+    ' A strip surcharge saved at version 8.173 (cutoff flag written from 8.172) reads back its
+    ' cutoff flag and the reader ends exactly at the end of the record.
+    <Fact>
+    Public Sub StripSurcharge_AtVersion8173_ReadsBackCutOffAndEndsAtRecordEnd()
+        Dim caS As String = "~"
+        Dim Ver As Double = 8.173
+        Dim nST As Integer = 1
+        Dim S As New ModMain.Surcharge
+        S.Name = "Strip 1" : S.IsSurface = True : S.CutOffAboveElevation = True
+        ReDim S.IsActive(nST), S.X(1), S.Z(1, nST), S.qZ(1, nST), S.qX(1, nST)
+        Dim AA As String = ""
+        ModMain.SurchargeToString(AA, S, caS, Ver, nST)
+        Dim S2 As New ModMain.Surcharge
+        Dim n As Integer = ModMain.StringToSurcharge(AA, 0, S2, caS, Ver)
+        Assert.Equal(AA.Length, n)
+        Assert.True(S2.CutOffAboveElevation)
+    End Sub
+
 End Class

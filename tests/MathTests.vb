@@ -103,4 +103,12 @@ Public Class MathTests
         Assert.False(Mod_Math.Calculate_ConfidenceLevels(Unused, 5, 95, vmax, vmin))
     End Sub
 
+    ' Cracked inertia of a secant pile wall: steel Ixx plus the parallel-axis term Ast*d^2 plus
+    ' the compression block Beff*x^3/3. With Beff 3, D 4, bf = Tw 1 and n 1 the neutral axis is
+    ' x = 4/3, so d = 2/3 and I = 10 + 9*4/9 + 64/27.
+    <Fact>
+    Public Sub SecantWallCrackedInertia_UsesDistanceSquared()
+        Assert.Equal(14.0 + 64.0 / 27.0, CDbl(ModMain.ICrack_SecantWall(3, 4, 0.5, 1, 10, 9, 1, 1, 1)), 9)
+    End Sub
+
 End Class

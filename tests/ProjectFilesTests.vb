@@ -261,4 +261,52 @@ Public Class ProjectFilesTests
             Try : IO.File.Delete(F) : Catch : End Try
         End Try
     End Sub
+
+    ' A support with three stages but a TreatSlabAsPlug list of one entry (stages added later) is
+    ' written at version 8.2 and read back with every stage row.
+    <Fact>
+    Public Sub SupportText_MoreStagesThanPlugFlags_WritesAndReadsEveryStage()
+        Dim S As New ModMain.Support
+        S.S = 1
+        ReDim S.IsActive(2) : S.IsActive(2) = True
+        ReDim S.TreatSlabAsPlug(0) : S.TreatSlabAsPlug(0) = True
+        Dim e As String = ""
+        ModMain.SupportToString(e, S, "~", 8.2)
+        Dim S2 As New ModMain.Support
+        Dim n As Integer = ModMain.StringToSupport(e, 0, S2, "~", 8.2)
+        Assert.Equal(e.Length, n)
+        Assert.Equal(New Boolean() {True, False, False}, S2.TreatSlabAsPlug)
+        Assert.Equal(S.IsActive, S2.IsActive)
+    End Sub
+
+    ' Saved results of a section whose wall element has no results yet (a panel added after the
+    ' calculation): the panel's "no results" line is written, so the results after it come back.
+    <Fact>
+    Public Sub SaveAndOpenResults_WallElementWithoutResultsKeepsTheLaterResults()
+        TestProject.MainWindow(1)
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Dim nST As Integer = ModMain.DesignSections(0).Stages.GetUpperBound(0)
+        ModMain.DesignSections(0).WallElements = New MOD_WallElements.WallElement() {New MOD_WallElements.WallElement()}
+        ReDim ModMain.DesignSections(0).SoilNails(0)
+        Dim N As New MOD_SlopeStabl.SoilNail(nST, 0, 0.0, 100.0, 8.0, 96.0, 0)
+        N.ResetStageResults(nST)
+        N.ResetSkinElementResults(nST, 2)
+        ReDim N.Xi(2)
+        ReDim N.Zi(2)
+        N.Fx(nST) = 10.25
+        ModMain.DesignSections(0).SoilNails(0) = N
+        Dim F As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c) & "\ProjectFilesPanel.DEEPR"
+        Dim R As New MOD_ResultsFile.ResultsFile, PG As New ProgressBar, Ok As Boolean
+        Try
+            TestUi.Messages.Clear()
+            R.SaveToFile(F, ModMain.DesignSections, vbTab, ModMain.MyVersion, "T0", PG)
+            ModMain.DesignSections(0).SoilNails(0).Fx(nST) = 0
+            R.OpenFile(F, ModMain.DesignSections, vbTab, ModMain.MyVersion, "T0", PG, Ok)
+            Assert.Equal("", String.Join("|", TestUi.Messages))
+            Assert.Equal(10.25, ModMain.DesignSections(0).SoilNails(0).Fx(nST))
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
 End Class

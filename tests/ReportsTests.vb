@@ -280,4 +280,24 @@ Public Class ReportsTests
         Tm.Dispose()
     End Sub
 
+    ' A moment load whose moment differs by stage: the moment-loads chapter lists each stage's
+    ' own M in its stage row, not stage 0's value on every row.
+    <Fact>
+    Public Sub MomentLoadsReport_ShowsEachStagesMoment()
+        TestProject.MainWindow(1)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim ML As New MOD_PARATIE.MomentLoad("ML", 0, 2, 0, DS.MyWall(0).Top - 2, DS.MyWall(0))
+        ML.M(0) = 4711 : ML.M(1) = 5813 : ML.M(2) = 6917
+        ModMain.DesignSections(0).MomentLoads = New MOD_PARATIE.MomentLoad() {ML}
+        Dim Rep As DevExpress.XtraReports.UI.XtraReport = Reports.SubReport.MomentLoadsRep(0)
+        Assert.NotNull(Rep)
+        Dim FileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "ReportsTests_momentloads.rtf")
+        Rep.CreateDocument()
+        Rep.ExportToRtf(FileName)
+        Dim Text As String = IO.File.ReadAllText(FileName)
+        Assert.Contains("4711", Text)
+        Assert.Contains("5813", Text)
+        Assert.Contains("6917", Text)
+    End Sub
+
 End Class

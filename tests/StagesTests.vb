@@ -90,4 +90,18 @@ Public Class StagesTests
         Assert.Equal(-3.0, ModMain.DesignSections(0).Stages(2).SurfaceL(0).Y)
     End Sub
 
+    ' Deleting stage 1 of three removes one stage from the construction crews too, so the crews
+    ' keep one entry per stage.
+    <Fact>
+    Public Sub DeleteStage_CrewsLoseOneStage()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        TestUi.Press(W.BTN_Stage_Add)
+        TestUi.Press(W.BTN_Stage_Add)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Assert.Equal(2, MOD_ProjectManagement.TEAM.Crews(0).IsActive.GetUpperBound(0))
+        ModMain.DeleteStage(DS.Stages, 1, DS)
+        Assert.Equal(1, DS.Stages.GetUpperBound(0))
+        Assert.Equal(1, MOD_ProjectManagement.TEAM.Crews(0).IsActive.GetUpperBound(0))
+    End Sub
+
 End Class
