@@ -690,19 +690,14 @@ a222:
                         c = Buildings(SEL_N).Foot(SEL_i, Sel_j).x
                         d = Buildings(SEL_N).Foot(SEL_i, Sel_j).y
 
-                        ' Answering No leaves the footing where it was, clears the drag state and
-                        ' returns.
+                        ' Answering No leaves the footing where it was; the drag state is cleared after
+                        ' the Select.
                         If IsCalculated Then
                             defPatern = "This action will reset all calculation results." & vbNewLine
                             defPatern += "Do you want to proceed?"
                             Beep()
                             i = MsgBox(defPatern, MsgBoxStyle.YesNo, "DEEP: WARNING")
-                            If i <> vbYes Then
-                                Object_Dragging = False
-                                PictureBox1.Visible = False
-                                SEL_T = -1
-                                Exit Sub
-                            End If
+                            If i <> vbYes Then Exit Select
                             IsCalculated = False
                             ResetCalculated(DesignSections(nSectionCur).Stages, 0, True)
                             Buildings(SEL_N).Foot(SEL_i, Sel_j).x = mouseX
@@ -759,12 +754,7 @@ a222:
                             defPatern += "Do you want to proceed?"
                             Beep()
                             i = MsgBox(defPatern, MsgBoxStyle.YesNo, "DEEP: WARNING")
-                            If i <> vbYes Then
-                                Object_Dragging = False
-                                PictureBox1.Visible = False
-                                SEL_T = -1
-                                Exit Sub
-                            End If
+                            If i <> vbYes Then Exit Select
                             IsCalculated = False
                             ResetCalculated(DesignSections(nSectionCur).Stages, 0, True)
                         End If
