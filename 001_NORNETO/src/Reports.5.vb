@@ -80,7 +80,7 @@ Partial Module Reports
                     Try
                         If WH_Critcap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Mheel(J) / DS.RT_Wal(I).McapHeel(J))
 
-                        If pmax > pmaxH Then
+                        If WH_Critcap(I) >= 0 AndAlso pmax > pmaxH Then
                             WH_Critcap(I) = J
                             pmaxH = pmax
                         End If
@@ -89,7 +89,7 @@ Partial Module Reports
                     End Try
                     Try
                         If WH_maxCap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Vheel(J) / DS.RT_Wal(I).VcapHeel(J))
-                        If pmax > pmaxT Then
+                        If WH_maxCap(I) >= 0 AndAlso pmax > pmaxT Then
                             WH_maxCap(I) = J
                             pmaxT = pmax
                         End If
@@ -104,7 +104,7 @@ Partial Module Reports
                     VabsTMax(I) = Math.Max(VabsTMax(I), Math.Abs(DS.RT_Wal(I).Vtoe(J)))
                     Try 'M-Toe / M-Cap
                         If WT_Critcap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Mtoe(J) / DS.RT_Wal(I).MCapToe(J))
-                        If pmax > pmaxP Then
+                        If WT_Critcap(I) >= 0 AndAlso pmax > pmaxP Then
                             WT_Critcap(I) = J
                             pmaxP = pmax
                         End If
@@ -114,7 +114,7 @@ Partial Module Reports
 
                     Try 'V-Toe / V-Cap
                         If WT_maxCap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Vtoe(J) / DS.RT_Wal(I).VcapToe(J))
-                        If pmax > PmaxN Then
+                        If WT_maxCap(I) >= 0 AndAlso pmax > PmaxN Then
                             WT_maxCap(I) = J
                             PmaxN = pmax
                         End If
@@ -205,7 +205,7 @@ Partial Module Reports
                         Try
                             If WH_Critcap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Mheel(J) / DS.RT_Wal(I).McapHeel(J))
 
-                            If pmax > pmaxH Then
+                            If WH_Critcap(I) >= 0 AndAlso pmax > pmaxH Then
                                 WH_Critcap(I) = J
                                 pmaxH = pmax
                             End If
@@ -214,7 +214,7 @@ Partial Module Reports
                         End Try
                         Try
                             If WH_maxCap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Vheel(J) / DS.RT_Wal(I).VcapHeel(J))
-                            If pmax > pmaxT Then
+                            If WH_maxCap(I) >= 0 AndAlso pmax > pmaxT Then
                                 WH_maxCap(I) = J
                                 pmaxT = pmax
                             End If
@@ -229,7 +229,7 @@ Partial Module Reports
 
                         Try 'M-Toe / M-Cap
                             If WT_Critcap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Mtoe(J) / DS.RT_Wal(I).MCapToe(J))
-                            If pmax > pmaxP Then
+                            If WT_Critcap(I) >= 0 AndAlso pmax > pmaxP Then
                                 WT_Critcap(I) = J
                                 pmaxP = pmax
                             End If
@@ -239,7 +239,7 @@ Partial Module Reports
 
                         Try 'V-Toe / V-Cap
                             If WT_maxCap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Vtoe(J) / DS.RT_Wal(I).VcapToe(J))
-                            If pmax > PmaxN Then
+                            If WT_maxCap(I) >= 0 AndAlso pmax > PmaxN Then
                                 WT_maxCap(I) = J
                                 PmaxN = pmax
                             End If
@@ -339,6 +339,7 @@ Partial Module Reports
         If DS.MyWall(0).WallType = enumWT.TieBack Then TableS(8, 0) = "FS"
 
         TableS(9, 0) = "FS 1 Toe EL."
+        If MyW(0).WallType = enumWT.TieBack Then I = 0
         Select Case MyW(I).WallType
             Case enumWT.DrilledShaft
                 If Not MyW(I).UseReinforcement Then TableS(10, 0) = "Min.Req.Sxx"
@@ -453,7 +454,7 @@ Partial Module Reports
                     Tempstr = Math.Round(MyWreq(I).Beam.Sxx, 2)
                 Case enumWT.TieBack
                     Tempstr = "NC"
-                    If DS.RT_Wal(I).UseHeel Then
+                    If DS.RT_Wal(I).UseHeel AndAlso WH_maxCap(I) >= 0 Then
                         Tempstr = Math.Round(Math.Abs(DS.RT_Wal(I).Vheel(WH_maxCap(I))), 1)
                         Tempstr &= "/"
                         Tempstr &= Math.Round(Math.Abs(DS.RT_Wal(I).VcapHeel(WH_maxCap(I))), 1)
@@ -553,8 +554,8 @@ Partial Module Reports
                         End If
 
                     End If
-                    TableS(10, 1 + ADDE * 2) = Tempstr
-                    TableS(10, 1 + ADDE * 2) = "N/A"
+                    If ADDE > 0 Then TableS(10, 1 + ADDE * 2) = Tempstr
+                    If ADDE > 0 Then TableS(10, 1 + ADDE * 2) = "N/A"
                     Select Case MyW(I).WallType
                         Case 0
                             Tempstr = Math.Round(MyWreq(I).Beam.Sxx, 2)
@@ -655,13 +656,14 @@ Partial Module Reports
                 TableS(8, 2 + J + ADDE) = "N/A"
             End If
             ' In springs mode the passive row is replaced by the lowest mobilized toe factor.
-            ' minfsss is not reset between walls, and the stage set is chosen by I, not J.
+            ' minfsss is reset for each wall, and wall 1 uses the right stages when the right wall is enabled.
             If DS.Stages(0).UseSprings Then
-                If I = 0 Then
+                minfsss = 100
+                If J = 0 Or Not DS.UseRightWall Then
                     For K As Integer = 0 To DS.Stages.GetUpperBound(0)
                         minfsss = Math.Min(minfsss, DS.Stages(K).ToeFS_Mob)
                     Next
-                ElseIf I = 1 Then
+                ElseIf J = 1 Then
                     For K As Integer = 0 To DS.StagesR.GetUpperBound(0)
                         minfsss = Math.Min(minfsss, DS.StagesR(K).ToeFS_Mob)
                     Next
@@ -685,10 +687,10 @@ Partial Module Reports
                 ' A -1 index throws here and falls to "No Calc.".
                 Try
                     Tempstr = "NC"
-                    If DS.RT_Wal(I).UseHeel Then
-                        Tempstr = Math.Round(Math.Abs(DS.RT_Wal(I).Mheel(WH_Critcap(I))), 1)
+                    If DS.RT_Wal(J).UseHeel Then
+                        Tempstr = Math.Round(Math.Abs(DS.RT_Wal(J).Mheel(WH_Critcap(J))), 1)
                         Tempstr &= "/"
-                        Tempstr &= Math.Round(Math.Abs(DS.RT_Wal(I).McapHeel(WH_Critcap(I))), 1)
+                        Tempstr &= Math.Round(Math.Abs(DS.RT_Wal(J).McapHeel(WH_Critcap(J))), 1)
                     End If
                     TableS(9, 2 + J + ADDE) = Tempstr
                 Catch ex As Exception
@@ -699,10 +701,10 @@ Partial Module Reports
                 Try
                     Tempstr = "NC"
                     Tempstr = "NC"
-                    If DS.RT_Wal(I).UseHeel Then
-                        Tempstr = Math.Round(Math.Abs(DS.RT_Wal(I).Vheel(WH_maxCap(I))), 1)
+                    If DS.RT_Wal(J).UseHeel Then
+                        Tempstr = Math.Round(Math.Abs(DS.RT_Wal(J).Vheel(WH_maxCap(J))), 1)
                         Tempstr &= "/"
-                        Tempstr &= Math.Round(Math.Abs(DS.RT_Wal(I).VcapHeel(WH_maxCap(I))), 1)
+                        Tempstr &= Math.Round(Math.Abs(DS.RT_Wal(J).VcapHeel(WH_maxCap(J))), 1)
                     End If
                     TableS(10, 2 + J + ADDE) = Tempstr
                 Catch ex As Exception
@@ -713,10 +715,10 @@ Partial Module Reports
                 Try
                     Tempstr = "NC"
 
-                    If DS.RT_Wal(I).UseToe Then
-                        Tempstr = Math.Round(Math.Abs(DS.RT_Wal(I).Mtoe(WT_Critcap(I))), 1)
+                    If DS.RT_Wal(J).UseToe Then
+                        Tempstr = Math.Round(Math.Abs(DS.RT_Wal(J).Mtoe(WT_Critcap(J))), 1)
                         Tempstr &= "/"
-                        Tempstr &= Math.Round(Math.Abs(DS.RT_Wal(I).MCapToe(WT_Critcap(I))), 1)
+                        Tempstr &= Math.Round(Math.Abs(DS.RT_Wal(J).MCapToe(WT_Critcap(J))), 1)
                     End If
                     TableS(11, 2 + J + ADDE) = Tempstr
                 Catch ex As Exception
@@ -726,10 +728,10 @@ Partial Module Reports
                 Try
                     Tempstr = "NC"
 
-                    If DS.RT_Wal(I).UseToe Then
-                        Tempstr = Math.Round(Math.Abs(DS.RT_Wal(I).Vtoe(WT_maxCap(I))), 1)
+                    If DS.RT_Wal(J).UseToe Then
+                        Tempstr = Math.Round(Math.Abs(DS.RT_Wal(J).Vtoe(WT_maxCap(J))), 1)
                         Tempstr &= "/"
-                        Tempstr &= Math.Round(Math.Abs(DS.RT_Wal(I).VcapToe(WT_maxCap(I))), 1)
+                        Tempstr &= Math.Round(Math.Abs(DS.RT_Wal(J).VcapToe(WT_maxCap(J))), 1)
                     End If
                     TableS(12, 2 + J + ADDE) = Tempstr
                 Catch ex As Exception
