@@ -500,6 +500,8 @@ Partial Module Reports
 
                     End Try
 
+                    bmg.Dispose()
+
                     'restore display settings and axis scale
                     Show_Envelopes = tempshow_envelopes
                     ' The restore runs after the inner Try, which swallows every exception, so
