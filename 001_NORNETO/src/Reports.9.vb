@@ -117,11 +117,11 @@ Partial Module Reports
                                     useWater(x1) = True
                                     mnFsPas(x1) = Math.Min(DesignSections(x1).StagesR(x2).ToeFSpas, mnFsPas(x1))
                                 End If
-                                If DesignSections(x1).Stages(x2).Use_FS_ROT Then
+                                If DesignSections(x1).StagesR(x2).Use_FS_ROT Then
                                     useRot(x1) = True
                                     mnP(x1) = Math.Min(DesignSections(x1).StagesR(x2).ToeFSrot, mnP(x1))
                                 End If
-                                If DesignSections(x1).Stages(x2).Use_FS_Embed Then
+                                If DesignSections(x1).StagesR(x2).Use_FS_Embed Then
                                     useEmbed(x1) = True
                                     mnR(x1) = Math.Min(DesignSections(x1).StagesR(x2).ToeFSembed, mnR(x1))
                                 End If
@@ -169,19 +169,19 @@ Partial Module Reports
                 dataG(1, 0) = "Design Section"
                 dataG(1, 1) = "Name"
                 dataG(2, 0) = "Max. Pos. M"
-                dataG(2, 1) = "Passive"
+                dataG(2, 1) = MODprojectInfo.GeneralInfo.UnitM & "/" & MODprojectInfo.GeneralInfo.UnitL
                 dataG(3, 0) = "Max. Neg. M"
-                dataG(3, 1) = "Rotation"
+                dataG(3, 1) = MODprojectInfo.GeneralInfo.UnitM & "/" & MODprojectInfo.GeneralInfo.UnitL
                 dataG(4, 0) = "FS Toe"
-                dataG(4, 1) = "Embedment"
+                dataG(4, 1) = "Passive"
                 dataG(5, 0) = "FS Toe"
-                dataG(5, 1) = "Bearing"
+                dataG(5, 1) = "Rotation"
                 dataG(6, 0) = "FS Toe"
-                dataG(6, 1) = MODprojectInfo.GeneralInfo.UnitF & "/" & MODprojectInfo.GeneralInfo.UnitL
+                dataG(6, 1) = "Embedment"
                 dataG(7, 0) = "FS Toe"
-                dataG(7, 1) = MODprojectInfo.GeneralInfo.UnitM & "/" & MODprojectInfo.GeneralInfo.UnitL
+                dataG(7, 1) = "Bearing"
                 dataG(8, 0) = "Max Support R"
-                dataG(8, 1) = MODprojectInfo.GeneralInfo.UnitM & "/" & MODprojectInfo.GeneralInfo.UnitL
+                dataG(8, 1) = MODprojectInfo.GeneralInfo.UnitF & "/" & MODprojectInfo.GeneralInfo.UnitL
 
                 For i = 0 To DesignSections.GetUpperBound(0)
                     dataG(0, i + 2) = i.ToString
@@ -237,7 +237,6 @@ Partial Module Reports
             Dim rb As XtraReportBuilder = New XtraReportBuilder
             Try
                 Dim bmp As Bitmap = New Bitmap(Width:=622, Height:=780)
-                Dim g As Graphics = Graphics.FromImage(bmp)
                 Dim filename As String = MyProjectFilename
 
                 ' Long paths keep their first 5 and last 60 characters around "..". For example, a
@@ -246,13 +245,14 @@ Partial Module Reports
                     filename = MyProjectFilename.Substring(0, 5) & ".." & MyProjectFilename.Substring(filename.Length - 60)
                 End If
 
-                ' A new bitmap starts fully transparent, so it is filled with white before the
-                ' sketch is drawn on it.
-                g.Clear(Color.White)
-                ' The sketch is drawn 570 wide on a 622-pixel bitmap, with the origin raised 50
-                ' from ZoGen.
-                UpdateExcavationStages(DesignSections(dsIndex), g, 570, 780, DesignSections(dsIndex).Stages(stIndex), DesignSections(dsIndex).MyInfo, DesignSections(dsIndex).GlobalXY, stIndex, XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults, dsIndex)
-                g.Dispose()
+                Using g As Graphics = Graphics.FromImage(bmp)
+                    ' A new bitmap starts fully transparent, so it is filled with white before the
+                    ' sketch is drawn on it.
+                    g.Clear(Color.White)
+                    ' The sketch is drawn 570 wide on a 622-pixel bitmap, with the origin raised 50
+                    ' from ZoGen.
+                    UpdateExcavationStages(DesignSections(dsIndex), g, 570, 780, DesignSections(dsIndex).Stages(stIndex), DesignSections(dsIndex).MyInfo, DesignSections(dsIndex).GlobalXY, stIndex, XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults, dsIndex)
+                End Using
 
                 ' The title block carries the stage name and today's short date, so the output
                 ' differs from day to day.
