@@ -74,6 +74,7 @@ Partial Module Reports
             exportToWord = False
             Exit Function
         End If
+        Dim wrdApp As Microsoft.Office.Interop.Word.ApplicationClass = Nothing
         Try
             report.ExportOptions.Rtf.ExportMode = RtfExportMode.SingleFilePageByPage
 
@@ -81,7 +82,7 @@ Partial Module Reports
             report.CreateDocument()
 
 
-            Dim wrdApp As New Microsoft.Office.Interop.Word.ApplicationClass
+            wrdApp = New Microsoft.Office.Interop.Word.ApplicationClass
             Dim wrdDocs As Microsoft.Office.Interop.Word.Documents = _
                            wrdApp.Documents
 
@@ -96,10 +97,10 @@ Partial Module Reports
                 xr.CreateDocument()
                 xr.Pages.Add(report.Pages(i))
                 xr.PrintingSystem.ContinuousPageNumbering = True
-                xr.ShowPreviewDialog()
                 ' For fileName "out.doc" and page 2 this gives "out.doc2_tmp.rtf".
                 Dim tmpName As String = fileName & i.ToString() & "_tmp.rtf"
                 xr.ExportToRtf(tmpName)
+                wrdDoc.Range().Paragraphs.Last.Range.InsertFile(tmpName)
 
                 System.IO.File.Delete(tmpName)
             Next
@@ -108,6 +109,12 @@ Partial Module Reports
             wrdApp.Quit()
             exportToWord = True
         Catch e As Exception
+            If wrdApp IsNot Nothing Then
+                Try
+                    wrdApp.Quit(False)
+                Catch ex As Exception
+                End Try
+            End If
             exportToWord = False
         End Try
     End Function
