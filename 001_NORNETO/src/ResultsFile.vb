@@ -9,14 +9,16 @@ Partial Module MOD_ResultsFile
             ' The first line holds the input file name; it is read only to move past it.
             ReadFileLineAndResetN(e, nFILE, nC)
             Dim EST As String = GetTextToCharNew(e, nC, Chr(13)) 'INPUT FILE FULL NAME WITHOUT PATH
+            Dim nSP As Integer
             Dim nST As Integer
+            Dim P0 As Integer = PVAL
             Try
                 ReadFileLineAndResetN(e, nFILE, nC)
                 ' Both counts are used as inclusive loop bounds, so nSP = 2 means three stages (0
                 ' to 2).
-                Dim nSP As Integer = GetTextToCharNew(e, nC, D)
-                ' nST is declared outside the Try so the Catch can use it; if reading fails before
-                ' this point it stays 0.
+                nSP = GetTextToCharNew(e, nC, D)
+                ' nSP and nST are declared outside the Try so the Catch can use them; if reading
+                ' fails before this point they stay 0.
                 nST = GetTextToCharNew(e, nC, Chr(13)) ' TIME PARAMETER IS NOT ACTIVE
 
                 'this check is necessary for non-none transority results files
@@ -130,11 +132,11 @@ Partial Module MOD_ResultsFile
 
             Catch ex As Exception
                 ' Any exception raised while reading or storing lands here. One more line is
-                ' consumed and progress jumps by 1 + nST, so the bar still advances when the
-                ' results cannot be read.
+                ' consumed and progress is set to one step per stage from where this wall began,
+                ' so the bar still advances when the results cannot be read.
                 ReadFileLineAndResetN(e, nFILE, nC)
                 EST = GetTextToCharNew(e, nC, Chr(13))
-                PVAL += 1 + nST
+                PVAL = P0 + Math.Max(nSP, 0) + 1
                 UpdateProgressBar(PG, PVAL)
                 PG.Refresh()
             End Try
