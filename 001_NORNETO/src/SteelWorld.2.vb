@@ -103,6 +103,7 @@ Partial Module MOD_SteelWorld
                 ReDim Preserve MyList(nKeep)
                 ReDim Preserve MyArea(nKeep)
                 ReDim Preserve BEAM_DES(nKeep)
+            End If
 
                 'form tempString string
                 ReDim tempString(nKeep)
@@ -113,8 +114,6 @@ Partial Module MOD_SteelWorld
                     tempString(i) = tempString(i).Substring(0, 22)
                     tempString(i) = tempString(i) & ": " & BEAM_DES(i)
                 Next i
-
-            End If
 
         End Sub
 
