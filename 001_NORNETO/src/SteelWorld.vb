@@ -589,11 +589,14 @@ ReadRatio2:
                 FileClose(217)
             Catch ex As Exception
             End Try
-            ' A missing or unreadable .ERT is swallowed here, and MyBM keeps its previous values.
+            ' A missing or unreadable .ERT sets the stress ratio of every check in MyBM to 1000.
             Try
                 FileOpen(217, fname & ".ERT", OpenMode.Input)
                 ReadExtraRatioResults_MultipleBeams(217, MyI.UnitSystem, MyBM)
             Catch ex As Exception
+                For n As Integer = 0 To MyBM.GetUpperBound(0)
+                    MyBM(n).StressCheck = 1000.0
+                Next n
             End Try
             Try
                 FileClose(217)
