@@ -122,9 +122,9 @@ Public Class WaterData
             ' Writes the rounded integer back, so "2.5" shows as "2".
             sender.Text = N
             Nmax = CInt(TXT_Pr2.Text)
-            ' From is bounded by the larger of the To box and the stage count. Order against To is
-            ' checked only when the To box is validated.
-            Nmax = Math.Max(Nmax, DesignSections(nSectionCur).Nstages)
+            ' From is bounded by the smaller of the To box and the stage count. Order against To is
+            ' also checked when the To box is validated.
+            Nmax = Math.Min(Nmax, DesignSections(nSectionCur).Nstages)
             Nmin = 0
             If N < Nmin Or N > Nmax Then
                 msg = "Enter a stage between " & Nmin & " and " & Nmax
