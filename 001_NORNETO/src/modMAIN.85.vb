@@ -1080,7 +1080,7 @@ n4:
             Next j
 
         Catch Ex As Exception
-
+            Throw
         End Try
 
 
