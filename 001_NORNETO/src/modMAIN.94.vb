@@ -404,6 +404,8 @@ Partial Module ModMain
         ' The note is placed below the table assuming 20 px per row. With 13 rows that is MyYo +
         ' 13*20 + 30 = MyYo + 290.
         g.DrawString(NotCalculatedTXT, f, b, MyXo, (MyYo + (STATtable.GetUpperBound(1) + 1) * 20 + 30))
+        f.Dispose()
+        b.Dispose()
 
     End Sub    'DRAW_StatisticalSummaryTable
 
@@ -752,6 +754,8 @@ Partial Module ModMain
 
         ' Uses the same placement as the all-stage table, MyYo + 290.
         g.DrawString(NotCalculatedTXT, f, b, MyXo, (MyYo + (STATtable.GetUpperBound(1) + 1) * 20 + 30))
+        f.Dispose()
+        b.Dispose()
 
     End Sub    'DRAW_StatisticalSummaryTableStage
 
