@@ -93,9 +93,9 @@ Partial Module ModMain
         Dim angle As Double
 
         Try
-            ' Double division does not throw. 0/0 gives NaN, which the block below replaces
+            ' Atan2 keeps the signs of both components. The block below still replaces the angle
             ' whenever pz is zero.
-            angle = Math.Atan(MyL.pX(MyStage) / MyL.pz(MyStage))
+            angle = Math.Atan2(MyL.pX(MyStage), MyL.pz(MyStage))
         Catch
 
         End Try
@@ -147,6 +147,8 @@ Partial Module ModMain
         call DrawLeaderP(target, tx1, tz1, myvalue * corea1, Math.PI / 2 - angle, Lentick, 0, myvalue, mypen, mywidth, myheight)
 
         Call PrintMark(True, tx1, tz1, MyWidth, MyHeight, MySet, target)
+        MyPen.Dispose()
+        fillred.Dispose()
 
     End Sub
 
@@ -297,10 +299,12 @@ Partial Module ModMain
             Dim myfillbrush As New LinearGradientBrush(Ptop1, Ptop2, MyPen.Color, MyPen.Color)
 
             Target.Graphics.DrawString(MyText, MAF, myfillbrush, New RectangleF(textleft, mytop, bx, by))
+            myfillbrush.Dispose()
 
         Catch ex As Exception
 
         End Try
+        MAF.Dispose()
 
     End Sub
 
@@ -510,6 +514,8 @@ Partial Module ModMain
                 If myst(i).FixedEarth = True Then
                     tmpstring = "Fixed Earth"
                 End If
+            Else
+                tmpstring = "N/A"
             End If
             DATAS(8, S) = tmpstring
 
@@ -606,6 +612,7 @@ Partial Module ModMain
             ' assume 3 px.
             myleft = CType(myx + mywidth / 2 - DATAS(C, 0).Length * 2.5, Integer)
             ev.Graphics.DrawString(DATAS(C, 0), myfont, Mybrush, myleft, CType(MY_Y + 10, Single))
+            myfont.Dispose()
             myfont = New Font("Times New Roman", 8, FontStyle.Regular)
             myleft = CType(myx + mywidth / 2 - DATAS(C, 1).Length * 2.5, Integer)
             ev.Graphics.DrawString(DATAS(C, 1), myfont, Mybrush, myleft, CType(MY_Y + 25, Single))
@@ -623,6 +630,7 @@ Partial Module ModMain
                 ev.Graphics.DrawString(DATAS(C, S), myfont, Mybrush, myleft, CType(TopF + 5, Single))
 
             Next
+            myfont.Dispose()
 
 
 
@@ -664,7 +672,7 @@ Partial Module ModMain
                 tmpstring = tmpstring & ", Design Moments Determined from Confidence Levels."
             End If
             ev.Graphics.DrawString(tmpstring, myfont, Mybrush, CType(MY_x, Single), CType(MY_Y, Single))
-            MY_Y = TopF + 45
+            MY_Y = MY_Y + ev.Graphics.MeasureString(tmpstring, myfont).Height
         End If
 
         call Draw_SeismicP(ev, 10, 700, 800, myst, Myxo, MY_Y, DS.ProjectInfo)
