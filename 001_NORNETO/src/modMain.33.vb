@@ -211,6 +211,7 @@ Partial Module ModMain
             Call DrawTableGR(g, True, 0, 1, 0, Xt, Yt, myTxt, False, "Toe FS Table", FontSize, 300, MyFont, MyFont, True, System.Drawing.Color.White)
             ' The table layout ends here; the line-by-line drawing below runs only when
             ' PrintInOldFormatB is True.
+            mybrushX.Dispose()
             Exit Sub
         End If
 
@@ -320,6 +321,7 @@ Partial Module ModMain
         Catch ex As Exception
 
         End Try
+        mybrushX.Dispose()
 
     End Sub
     ''' <summary>
@@ -540,7 +542,12 @@ Partial Module ModMain
                 ' the elevation of the maximum. The Double is converted to text implicitly.
                 g.DrawString(Math.Round(MaxR, 3), MyFont, mybrushX, x + 5, yT)
             End If
+            mypath.Dispose()
         End If
+        MyRatioString.Dispose()
+        mybrushX.Dispose()
+        mybrushXF.Dispose()
+        myPen.Dispose()
 
     End Sub
     ''' <summary>
@@ -646,7 +653,12 @@ Partial Module ModMain
                 yT = Yo + (MyG.Ymax - MaxDepth) * ScaleY - 5
                 g.DrawString(Math.Round(MaxR, 3), MyFont, mybrushX, x + 5, yT)
             End If
+            mypath.Dispose()
         End If
+        MyRatioString.Dispose()
+        mybrushX.Dispose()
+        mybrushXF.Dispose()
+        myPen.Dispose()
 
     End Sub
     ''' <summary>
@@ -753,7 +765,12 @@ Partial Module ModMain
                 yT = Yo + (MyG.Ymax - MaxDepth) * ScaleY - 5
                 g.DrawString(Math.Round(MaxR, 3), MyFont, mybrushX, x + 5, yT)
             End If
+            mypath.Dispose()
         End If
+        MyRatioString.Dispose()
+        mybrushX.Dispose()
+        mybrushXF.Dispose()
+        myPen.Dispose()
 
     End Sub
     ''' <summary>
@@ -857,7 +874,7 @@ Partial Module ModMain
             myResults(i, 0) = (MyWW.P(i, MyN) / 1)
         Next
         ' The scale argument is N, which is fixed at 1.
-        Draw_NewSinglePointGraph(g, 0, myResults, MyWW.EL, MyWW.S, MyG, DrawResultsSettings(28), SCLDraw, MyWW.X, Xo, Yo, Show_MinMax, Mstring, DrawResultsSettings(28).CustomType, DrawResultsSettings(8).MyFillBrush, False, MyGS, N, MyFont)
+        Draw_NewSinglePointGraph(g, 0, myResults, MyWW.EL, MyWW.S, MyG, DrawResultsSettings(28), SCLDraw, MyWW.X, Xo, Yo, Show_MinMax, Mstring, DrawResultsSettings(28).CustomType, DrawResultsSettings(28).MyFillBrush, False, MyGS, N, MyFont)
         Exit Sub
 
     End Sub
