@@ -37,7 +37,7 @@ Partial Module ModMain
                     ' never match it. The higher elevation is taken here, which avoids a zero
                     ' division.
                     If MyST.SurfaceL(i).X = MyST.SurfaceL(i + 1).X And MyST.SurfaceL(i).X = X Then
-                        If MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).X Then
+                        If MyST.SurfaceL(i).Y <> MyST.SurfaceL(i + 1).Y Then
                             Y_Surface = Max(MyST.SurfaceL(i).Y, MyST.SurfaceL(i + 1).Y)
                             Exit Function
                         End If
@@ -51,13 +51,13 @@ Partial Module ModMain
                 For i = 0 To mn - 1
                     ' The right side uses a closed interval, so X exactly at SurfaceR(0).X is
                     ' matched.
-                    If X >= MyST.SurfaceR(i).X And X <= MyST.SurfaceR(i + 1).X Then
+                    If X >= MyST.SurfaceR(i).X And X <= MyST.SurfaceR(i + 1).X And MyST.SurfaceR(i + 1).X > MyST.SurfaceR(i).X Then
                         slope = (MyST.SurfaceR(i + 1).Y - MyST.SurfaceR(i).Y) / (MyST.SurfaceR(i + 1).X - MyST.SurfaceR(i).X)
                         Y_Surface = MyST.SurfaceR(i).Y + slope * (X - MyST.SurfaceR(i).X)
                         Exit Function
                     End If
                     If MyST.SurfaceR(i).X = MyST.SurfaceR(i + 1).X And MyST.SurfaceR(i).X = X Then
-                        If MyST.SurfaceR(i).Y <> MyST.SurfaceR(i + 1).X Then
+                        If MyST.SurfaceR(i).Y <> MyST.SurfaceR(i + 1).Y Then
                             Y_Surface = Max(MyST.SurfaceR(i).Y, MyST.SurfaceR(i + 1).Y)
                             Exit Function
                         End If
