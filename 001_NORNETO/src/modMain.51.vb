@@ -232,11 +232,11 @@ Partial Module ModMain
                             qb_y = 0
                         End Try
                         'check to see if the point chosen falls exactly on the line load
-                        If P.X >= Pb.X And P.X <= MyS.qX(1, MyN) Then
-                            If P.Y = Pb.Y + dys * dxs * (P.X - Pb.X) Then
-                                SZ_StripLoad = qb_y * (P.X - Pb.X) + MyS.qX(0, MyN)
+                        If P.X >= Pb.X And P.X <= MyS.X(1) Then
+                            If P.Y = Pb.Y + dys / dxs * (P.X - Pb.X) Then
+                                SZ_StripLoad = qb_y * (P.X - Pb.X) + MyS.qZ(0, MyN)
+                                GoTo cleanup
                             End If
-                            GoTo cleanup
                         End If
 
 
@@ -270,6 +270,10 @@ Partial Module ModMain
                         'NOTE FOLLOWING SECTION IS AT A CONSTANT X AND DIFFERENT Z
 
                         'case line load with a constant x
+                        If dys = 0 Then
+                            SZ_StripLoad = 0
+                            Exit Try
+                        End If
                         dz = dys / n14
 
                         Pb.X = MyS.X(0)
@@ -748,14 +752,16 @@ cleanup:
 
                 'set the rightwallvalues
                 If DS.UseRightWall Then
-                    ReDim DS.StagesR(0).Mult_CodesIsIncluded(Usercodemaxi)
+                    ReDim DS.StagesR(0).Mult_CodesIsIncluded(Usercodemaxj)
                     'pick ou the value from DS
-                    For j = 0 To Usercodemaxi
-                        ReDim DS.Stages(i).Mult_CodesIsIncluded(Usercodemaxj)
-                        If i >= 1 Then ReDim DS.Stages(i).Mult_Codes(Usercodemaxi)
-                        DS.StagesR(i).Mult_Codes(j) = DS.Stages(0).Mult_Codes(j)
+                    For i = 0 To DS.StagesR.GetUpperBound(0)
+                        ReDim DS.StagesR(i).Mult_CodesIsIncluded(Usercodemaxj)
+                        ReDim DS.StagesR(i).Mult_Codes(Usercodemaxi)
+                        For j = 0 To Usercodemaxi
+                            DS.StagesR(i).Mult_Codes(j) = DS.Stages(0).Mult_Codes(j)
 
-                    Next j
+                        Next j
+                    Next i
 
                 End If
             End If
