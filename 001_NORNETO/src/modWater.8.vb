@@ -208,7 +208,11 @@ Partial Module MODwater
 
         Next i
 
-        zWLsurf = DS.Stages(MyN).SurfaceL(DS.Stages(MyN).SurfaceL.GetUpperBound(0)).Y
+        If Windex = 1 Then
+            zWLsurf = DS.StagesR(MyN).SurfaceL(DS.StagesR(MyN).SurfaceL.GetUpperBound(0)).Y
+        Else
+            zWLsurf = DS.Stages(MyN).SurfaceL(DS.Stages(MyN).SurfaceL.GetUpperBound(0)).Y
+        End If
 
         ' Water standing above the retained ground replaces the flow-net values at nodes above
         ' zWLsurf with hydrostatic pressure from zTFsurf_IN, never below zero. Here zWRsurf only
@@ -258,10 +262,12 @@ Partial Module MODwater
 
         ' Same override for the excavated side, with the first right surface point taken as the
         ' ground level.
-        If zTPRsurf_IN > DS.Stages(MyN).SurfaceR(0).Y Then
+        Dim zExcSurf As Double = DS.Stages(MyN).SurfaceR(0).Y
+        If Windex = 1 Then zExcSurf = DS.StagesR(MyN).SurfaceR(0).Y
+        If zTPRsurf_IN > zExcSurf Then
             zWRsurf = zTPRsurf_IN
             For j = 0 To MyW.Nd
-                If MyW.EL(j) < DS.Stages(MyN).SurfaceR(0).Y Then
+                If MyW.EL(j) < zExcSurf Then
                     Exit For
                 End If
                 MyW.WpresR(j, MyN) = Math.Max((GWT.g) * (zWRsurf - MyW.EL(j)) / UnitConstant, 0)
@@ -338,7 +344,7 @@ STARTI:
                 End If
 
 
-                For J = 0 To NPW - 2
+                For J = 0 To NPW - 1
                     If Math.Round(PW(J, 0).X, 3) = TheGWsurf Then
                         GoTo NEXTI
                     End If
