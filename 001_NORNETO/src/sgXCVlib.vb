@@ -13,7 +13,7 @@ Module sgXCVlib
         Friend Function countPolylinesInLayer(ByVal lname As String) As Integer
             Dim n As Integer = 0
             For i As Integer = 1 To maxPolyLine
-                If polylineArray(i).layer.ToUpper = lname.ToUpper Then
+                If polylineArray(i) IsNot Nothing AndAlso polylineArray(i).layer.ToUpper = lname.ToUpper Then
                     n += 1
                 End If
             Next i
@@ -173,7 +173,7 @@ skip2:      ReDim Preserve lay(0 To n)
                         Case "LINE"
                             Dim ln As New sgXCVlib.dxfImport.lineType   'new line
                             t = getTag(inStream)
-                            While (t.code <> "0")
+                            While (t.code <> "0" AndAlso t.code <> "-666")
                                 Select Case t.code
                                     ' DXF codes 10/20/30 give the start point, 11/21/31 the end
                                     ' point, 8 the layer. Val yields 0 for non-numeric text.
@@ -205,7 +205,7 @@ skip2:      ReDim Preserve lay(0 To n)
                             Dim c As Integer
 
                             t = getTag(inStream)
-                            While (t.code <> "0")
+                            While (t.code <> "0" AndAlso t.code <> "-666")
                                 Select Case t.code
                                     Case "10"
                                         'vertex
@@ -226,8 +226,10 @@ skip2:      ReDim Preserve lay(0 To n)
                                         pl.layer = t.value.Trim
                                     Case "70"
                                         c = Val(t.value)
-                                        If c = 0 Then
+                                        If (c And 1) = 0 Then
                                             pl.closed = False
+                                        Else
+                                            pl.closed = True
                                         End If
                                 End Select
                                 t = getTag(inStream)    'next tag
@@ -244,6 +246,7 @@ skip2:      ReDim Preserve lay(0 To n)
             End While
 
 nastavi:
+            If inStream IsNot Nothing Then inStream.Close()
             'redim polines
             ReDim Preserve lineArray(0 To nplines)
             Me.lineArray = lineArray
@@ -255,6 +258,7 @@ nastavi:
             Return "OK"
 
 nastavi2:    'error while reading the tags of a polyline
+            If inStream IsNot Nothing Then inStream.Close()
             Return "Not OK"
 
         End Function
