@@ -753,6 +753,9 @@ Partial Module ModMain
                                     path.AddLine(X4, Y4, X4, Ytop)
                                     path.AddLine(X4, Ytop, Xv1, Ytop)
                                     SM.Color = MODsoils.Soils(0).Color
+                                    If ShowTransparentB = True Then
+                                        SM.Color = Color.FromArgb(TranLevel, CInt(SM.Color.R), CInt(SM.Color.G), CInt(SM.Color.B))
+                                    End If
                                     g.FillPath(SM, path)
                                     path.Reset()
 
