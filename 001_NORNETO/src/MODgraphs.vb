@@ -1220,6 +1220,9 @@ Module MODgraphs
             Next
             yy += rowH
         Next
+        FontHead.Dispose()
+        txtBrush.Dispose()
+        P.Dispose()
         Return CInt(Math.Ceiling(totH))
     End Function
 
