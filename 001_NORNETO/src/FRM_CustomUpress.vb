@@ -388,10 +388,9 @@ Public Class FRM_CustomUpress
             'format the number nicely in the textbox
             sender.Text = Result
 
-            ' The upper limit is the larger of TXT_Pr2 and Nstages. Example: TXT_Pr2 5 and Nstages
-            ' 4 allow up to 5.
+            ' The upper limit is the smaller of TXT_Pr2 and Nstages, so From cannot exceed To.
             Dim Result1 As Integer = TXT_Pr2.Text
-            Result1 = System.Math.Max(Result1, DesignSections(nSectionCur).Nstages)
+            Result1 = System.Math.Min(Result1, DesignSections(nSectionCur).Nstages)
             Dim Result0 As Integer = 0
             Dim sMSG As String
             ' Any value outside 0 to Result1 cancels focus change and shows the message on the
