@@ -98,4 +98,40 @@ Public Class GraphsTests
             ModMain.Show_Envelopes = OldEnv
         End Try
     End Sub
+
+    ' The axial force diagram (series 28, violet) must be filled with its own fill brush, not with
+    ' the wall bending fill of series 8. Wall of 3 nodes, P = 10 everywhere, drawn 5 px per unit
+    ' right of the wall line at x = 50: the fill covers x 50..100, rows 20..120.
+    <Fact>
+    Public Sub WallAxialForce_IsFilledWithTheAxialSeriesBrush()
+        Dim Saved() As MODgraphs.DataSeriesSettings = ModMain.DrawResultsSettings
+        Dim SavedMinMax As Boolean = ModMain.Show_MinMax
+        Dim Sets(36) As MODgraphs.DataSeriesSettings
+        MODgraphs.DefaultSingleDataSeriesSettings(Sets(8), Color.Black)
+        Sets(8).MyFillBrush = New SolidBrush(Color.LightGreen)
+        MODgraphs.DefaultSingleDataSeriesSettings(Sets(28), Color.DarkViolet)
+        Sets(28).MyFillBrush = New SolidBrush(Color.Violet)
+        Sets(28).FillSeries = True
+        Dim W As New ModMain.Wall
+        W.S = 1 : W.X = 0
+        ReDim W.P(2, 0) : ReDim W.EL(2)
+        W.P(0, 0) = 10 : W.P(1, 0) = 10 : W.P(2, 0) = 10
+        W.EL(0) = 10 : W.EL(1) = 5 : W.EL(2) = 0
+        Dim GR As New MODgraphs.GraphSetting
+        GR.ReverseY = True : GR.Xmin = 0 : GR.Ymax = 10 : GR.ScaleX = 10 : GR.ScaleY = 10
+        Dim bmp As New Bitmap(200, 150)
+        Dim g As Graphics = Graphics.FromImage(bmp)
+        Try
+            ModMain.DrawResultsSettings = Sets
+            ModMain.Show_MinMax = False
+            g.Clear(Color.White)
+            ModMain.Draw_WallAxialForce(g, 0, W, GR, 5, 50, 20, False, GR, New Font("Arial", 8))
+            Assert.Equal(Color.Violet.ToArgb, bmp.GetPixel(75, 70).ToArgb)
+        Finally
+            ModMain.DrawResultsSettings = Saved
+            ModMain.Show_MinMax = SavedMinMax
+            g.Dispose()
+            bmp.Dispose()
+        End Try
+    End Sub
 End Class

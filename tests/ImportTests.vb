@@ -201,4 +201,27 @@ Public Class ImportTests
             Try : IO.File.Delete(F) : Catch : End Try
         End Try
     End Sub
+
+    ' A DXF whose ENTITIES section ends inside its last polyline (no ENDSEC and no EOF after it):
+    ' the import ends and keeps both polylines, the last one with both of its vertices.
+    <Fact>
+    Public Sub ImportDxf_FileEndsInsideAPolyline_ImportEnds()
+        Dim E As New List(Of String) From {"0", "SECTION", "2", "ENTITIES"}
+        For Each L As String() In {New String() {"SURFACE", "-20", "0", "20", "-4"}, New String() {"LAYER_1", "-20", "-8", "20", "-8"}}
+            E.AddRange({"0", "LWPOLYLINE", "8", L(0), "90", "2", "70", "0", "10", L(1), "20", L(2), "10", L(3), "20", L(4)})
+        Next
+        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ImportTestsCut.dxf")
+        Try
+            IO.File.WriteAllLines(F, E)
+            Dim D As New sgXCVlib.dxfImport
+            Dim Job As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Run(Function() D.importDxfFile(F))
+            Assert.True(Job.Wait(20000))
+            Assert.Equal("OK", Job.Result)
+            Assert.Equal(2, D.maxPolyLine)
+            Assert.Equal("LAYER_1", D.polylineArray(2).layer)
+            Assert.Equal(-8.0, D.polylineArray(2).vertex(1).y, 6)
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
 End Class

@@ -110,4 +110,34 @@ Public Class LoadsTests
         Assert.True(S2.CutOffAboveElevation)
     End Sub
 
+    ' A buried inclined strip surcharge (not a surface load) from x -10 to -4, its line falling
+    ' from elevation 9 to 8, 10 per unit length: a point on the line gets the load's own vertical
+    ' intensity, as on a surface strip, and a point below the line within the strip's x range gets
+    ' the stress integrated over the strip, not 0 (SZ_StripLoad, modMain.51.vb).
+    <Fact>
+    Public Sub BuriedInclinedStrip_VerticalStressOnAndBelowTheLine()
+        Dim W As New ModMain.Wall
+        W.WallType = 0 : W.X = 0 : W.W = 1 : W.Top = 10
+        Dim ST As New ModMain.Stage
+        ReDim ST.SurfaceL(1), ST.SurfaceR(1)
+        ST.SurfaceL(0).X = -30 : ST.SurfaceL(0).Y = 10 : ST.SurfaceL(1).X = 0 : ST.SurfaceL(1).Y = 10
+        ST.SurfaceR(0).X = 1 : ST.SurfaceR(0).Y = 5 : ST.SurfaceR(1).X = 30 : ST.SurfaceR(1).Y = 5
+        Dim S As New ModMain.Surcharge
+        S.IsSurface = False : S.IsPerm = True
+        ReDim S.IsActive(0), S.X(1), S.Z(1, 0), S.qZ(1, 0), S.qX(1, 0)
+        S.IsActive(0) = True
+        S.X(0) = -10 : S.X(1) = -4
+        S.Z(0, 0) = 9 : S.Z(1, 0) = 8
+        S.qZ(0, 0) = 10 : S.qZ(1, 0) = 10
+        Dim DS As New MOD_DesignSections.DesignSection
+        Dim MyN As Integer = 0, v As Double = 0.3, LF As Double = 1, qPerm As Double = 0, y As Double = 0
+        Dim Fields As Boolean = True
+        Dim x As Double = -7, zOnLine As Double = 8.5, zBelow As Double = 5
+
+        Dim qOn As Double = ModMain.Calculate_SZ_StripLoads_AtPoint(MyN, {S}, x, y, zOnLine, v, ST, W, DS, LF, LF, qPerm, Fields)
+        Dim qBelow As Double = ModMain.Calculate_SZ_StripLoads_AtPoint(MyN, {S}, x, y, zBelow, v, ST, W, DS, LF, LF, qPerm, Fields)
+
+        Assert.Equal(10.0, qOn, 9)
+        Assert.True(qBelow > 0)
+    End Sub
 End Class

@@ -300,4 +300,53 @@ Public Class ReportsTests
         Assert.Contains("6917", Text)
     End Sub
 
+    ' Two walls (the ribbon's Add 2nd Wall), springs mode: the general summary table's
+    ' "Pas. mob." row gives each wall the lowest mobilized toe factor of its own stages, the
+    ' left wall from Stages and the right wall from StagesR.
+    <Fact>
+    Public Sub GeneralSummary_TwoWallsSprings_PassiveMobPerWall()
+        Dim Window As DeepMainElegant = TestProject.MainWindow(1)
+        TestUi.Press(Window.BTN_Stage_Add)
+        Window.MNU_UseRightWall.Pressed = False
+        TestUi.Press(Window.MNU_UseRightWall)
+        ' (the toggle released again, so the next test's new project starts from it unpressed)
+        Window.MNU_UseRightWall.Pressed = False
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Assert.True(DS.UseRightWall And DS.MyWall.GetUpperBound(0) = 1)
+        Dim MobL() As Double = {2.5, 1.5}
+        Dim MobR() As Double = {0.8, 3.0}
+        For k As Integer = 0 To 1
+            DS.Stages(k).UseConventional = False
+            DS.Stages(k).UseSprings = True
+            DS.Stages(k).ToeFS_Mob = MobL(k)
+            DS.StagesR(k).ToeFS_Mob = MobR(k)
+        Next
+        DS.ReqWall_IsDetermined = New Boolean() {False, False}
+        Dim T(,) As String = Nothing
+        Reports.Print_GenSummaryTableGR_new(T, DS.Stages, DS.MyWall, DS.ReqWall, 0, 0, DS)
+        Assert.Equal("Pas. mob.", T(6, 1))
+        Assert.Equal(Math.Round(1.5, 3).ToString(), T(6, 2))
+        Assert.Equal(Math.Round(0.8, 3).ToString(), T(6, 3))
+    End Sub
+
+    ' In the summary of all design sections a right wall's toe factors
+    ' are taken by the right wall's own stage flags: rotation checked only on the right wall
+    ' shows its smallest factor, not "-".
+    <Fact>
+    Public Sub QuickSummaryReport_RightWallRotationFactor()
+        Dim Window As DeepMainElegant = TestProject.MainWindow(1)
+        Window.MNU_UseRightWall.Pressed = False
+        TestUi.Press(Window.MNU_UseRightWall)
+        Assert.True(ModMain.DesignSections(0).UseRightWall)
+        For k As Integer = 0 To ModMain.DesignSections(0).Stages.GetUpperBound(0)
+            ModMain.DesignSections(0).Stages(k).Use_FS_ROT = False
+            ModMain.DesignSections(0).StagesR(k).Use_FS_ROT = True
+            ModMain.DesignSections(0).StagesR(k).ToeFSrot = 1.234
+        Next
+        Dim Rep As DevExpress.XtraReports.UI.XtraReport = Reports.createReportQuickSummaryAllDS()
+        Assert.NotNull(Rep)
+        Dim FileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "ReportsTests_rightwall.rtf")
+        Rep.ExportToRtf(FileName)
+        Assert.Contains(Math.Round(1.234, 3).ToString(), IO.File.ReadAllText(FileName))
+    End Sub
 End Class
