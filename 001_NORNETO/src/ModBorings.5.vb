@@ -240,19 +240,7 @@ Partial Module ModBorings
             NumberZones = MaxLayerLinesNew / 2
 
             For I = 0 To MaxLayerLinesNew - 1 Step 2
-                Dim ELc() As Double = CType(EL.Clone(), Double())
-                Dim Pos(EL.GetUpperBound(0)) As Integer
-                Dim K As Integer
-                For K = 0 To Pos.GetUpperBound(0)
-                    Pos(K) = K
-                Next K
-                InsertZone(ELc, Pos, Zint(I), Zint(I + 1), -1)
-                InsertZone(EL, LI, Zint(I), Zint(I + 1), IndexNew1)
-                Dim OCRn(EL.GetUpperBound(0)) As Double
-                For K = 0 To EL.GetUpperBound(0)
-                    If Pos(K) < 0 Then OCRn(K) = OCRVal Else OCRn(K) = OCR1(Pos(K))
-                Next K
-                OCR1 = OCRn
+                InsertZone(EL, LI, Zint(I), Zint(I + 1), IndexNew1, OCRVal, OCR1)
             Next I
             If IsEven(MaxLayerLinesNew) Then
                 SetZoneBelowEL(EL, LI, Zint(MaxLayerLinesNew), IndexNew1, OCRVal, OCR1)
@@ -261,23 +249,27 @@ Partial Module ModBorings
 
         ''' <summary>
         ''' Inserts a zone of layer IndexN1 between ZTOP and ZBOT. EL holds boundary elevations from
-        ''' the top down, and LI(i) is the layer below EL(i).
+        ''' the top down, and LI(i) is the layer below EL(i). OCR1 is kept aligned with EL: new zone
+        ''' entries take OCRval and the layer continuing below the zone keeps its own OCR.
         ''' </summary>
-        Public Sub InsertZone(ByRef EL() As Double, ByRef LI() As Integer, ByRef ZTOP As Double, ByRef ZBOT As Double, ByRef IndexN1 As Integer)
+        Public Sub InsertZone(ByRef EL() As Double, ByRef LI() As Integer, ByRef ZTOP As Double, ByRef ZBOT As Double, ByRef IndexN1 As Integer, ByVal OCRval As Double, ByRef OCR1() As Double)
             Dim iTop, I, NP, iBottom, MyOldIndexInZone As Integer
             'where did we start
             MyOldIndexInZone = LI(0)
+            Dim MyOldOCRInZone As Double = OCR1(0)
             NP = EL.GetUpperBound(0)
             iTop = -1
             If ZTOP >= EL(0) Then
                 iTop = 0
                 Array_InsertPoint(EL, ZTOP, 0)
                 Array_InsertPoint(LI, IndexN1, 0)
+                Array_InsertPoint(OCR1, OCRval, 0)
             ElseIf ZTOP <= EL(NP) Then
                 NP = NP + 1
-                ReDim Preserve EL(NP), LI(NP)
+                ReDim Preserve EL(NP), LI(NP), OCR1(NP)
                 EL(NP) = ZTOP
                 LI(NP) = IndexN1
+                OCR1(NP) = OCRval
                 iTop = NP
             Else
 
@@ -285,6 +277,7 @@ Partial Module ModBorings
                     If EL(I) >= ZTOP And EL(I + 1) < ZTOP Then
                         Array_InsertPoint(EL, ZTOP, I + 1)
                         Array_InsertPoint(LI, IndexN1, I + 1)
+                        Array_InsertPoint(OCR1, OCRval, I + 1)
                         iTop = I + 1
                         Exit For
                     End If
@@ -297,12 +290,14 @@ Partial Module ModBorings
                 ' -1 marks the bottom of the new zone until the fix-up below gives it the layer
                 ' that continues underneath.
                 Array_InsertPoint(LI, -1, 0)
+                Array_InsertPoint(OCR1, OCRval, 0)
                 iBottom = 0
             ElseIf ZBOT <= EL(NP) Then
                 NP = NP + 1
-                ReDim Preserve EL(NP), LI(NP)
+                ReDim Preserve EL(NP), LI(NP), OCR1(NP)
                 EL(NP) = ZBOT
                 LI(NP) = -1
+                OCR1(NP) = OCRval
                 iBottom = NP
             Else
 
@@ -310,6 +305,7 @@ Partial Module ModBorings
                     If EL(I) >= ZBOT And EL(I + 1) < ZBOT Then
                         Array_InsertPoint(EL, ZBOT, I + 1)
                         Array_InsertPoint(LI, -1, I + 1)
+                        Array_InsertPoint(OCR1, OCRval, I + 1)
                         iBottom = I + 1
                         Exit For
                     End If
@@ -318,19 +314,23 @@ Partial Module ModBorings
             'special case: If we have inserted a zone inside an existing zone
             If iBottom - 1 = iTop Then
                 LI(iBottom) = MyOldIndexInZone
+                OCR1(iBottom) = MyOldOCRInZone
 
                 If iTop > 0 Then
                     LI(iBottom) = LI(iTop - 1)
+                    OCR1(iBottom) = OCR1(iTop - 1)
                 End If
 
             Else
                 'reset layer indexes
                 I = iBottom - 1
                 LI(iBottom) = LI(I)
+                OCR1(iBottom) = OCR1(I)
             End If
             'now set inner layers to IndexN1
             For I = iTop + 1 To iBottom - 1
                 LI(I) = IndexN1
+                OCR1(I) = OCRval
             Next I
         End Sub
 
