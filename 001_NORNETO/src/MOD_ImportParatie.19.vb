@@ -272,14 +272,6 @@ Partial Module MOD_ImportParatie
                 Case "IdxLC"
                 Case "Description"
                 Case "YoungModulus"
-                    ' If no further space follows the value, the value ends at the line end, as for
-                    ' the other keys.
-                    CH_FINE = tempIN.IndexOf(" ", CH_INIZIO)
-                    If CH_FINE = -1 Then
-                        CH_FINE = tempIN.IndexOf(vbCrLf, CH_INIZIO)
-                    End If
-                    VVV = tempIN.Substring(CH_INIZIO, CH_FINE - CH_INIZIO)
-
             End Select
             INP = TP
         Catch ex As Exception

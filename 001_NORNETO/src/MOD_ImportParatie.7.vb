@@ -445,7 +445,7 @@ Partial Module MOD_ImportParatie
                 MyW.Beam.Syy = MyW.Beam.Sxx
 
                 MyW.Beam.D = MyW.W * mmForce
-                ' T and tP use the same expression. When 64·Ixx/π exceeds D^4, Math.Pow of a
+                ' tP equals T. When 64·Ixx/π exceeds D^4, Math.Pow of a
                 ' negative base to 0.25 returns NaN, and that NaN flows into A, tw, tf and rY.
                 MyW.Beam.T = (MyW.Beam.D - (MyW.Beam.D ^
                                               4 - 64 * MyW.Beam.Ixx / Math.PI) ^
@@ -454,9 +454,7 @@ Partial Module MOD_ImportParatie
                                         (MyW.Beam.D ^ 2 -
                                          (MyW.Beam.D - 2 *
                                           MyW.Beam.T) ^ 2) / 4, 4)
-                MyW.Beam.tP = (MyW.Beam.D - (MyW.Beam.D ^
-                                             4 - 64 * MyW.Beam.Ixx / Math.PI) ^
-                               0.25) / 2
+                MyW.Beam.tP = MyW.Beam.T
                 MyW.Beam.Zyy = Math.Round(MyW.Beam.Sxx, 3)
                 MyW.Beam.Zxx = Math.Round(MyW.Beam.Sxx, 3)
                 MyW.Beam.tw = Math.Round(MyW.Beam.T, 3)

@@ -93,7 +93,6 @@ Partial Module MOD_ImportParatie
                         MREB(j).Ft(0) = MREB(0).Ft(0)
                         MREB(j).Fut(0) = MREB(0).Fut(0)
                         MREB(j).Fta(0) = MREB(0).Ft(0)
-                        MREB(j).Fut(0) = MREB(0).Fut(0)
 
                         ReDim Preserve MAT_PARR(j)
                         MAT_PARR(j) = i

@@ -93,13 +93,6 @@ Partial Module MOD_ImportParatie
         ' Applies each unit factor raised to its exponent. Example: val = 5, SF = 2, vF = 1, SL =
         ' 0.5, vL = -2 gives 5 * 2 * 4 = 40.
         val = val * SF ^ vF * SL ^ vL
-
-        If MyU = 1 Then     ' an english system
-            If ConvFtoLBF = True Then
-                ConvFtoLBF = True ' to delete... the format is always lbf ft 
-                val *= Math.Abs(CDbl(ConvFtoLBF)) ^ vF
-            End If
-        End If
         Return val
     End Function
     ''' <summary>
@@ -212,13 +205,6 @@ Partial Module MOD_ImportParatie
         SF = WINPARA_CONV("F", idF, MyU)
         SL = WINPARA_CONV("L", idL, MyU)
         val = val * SF ^ vF * SL ^ vL
-
-        If MyU = 1 Then     ' an english system
-            If ConvFtoLBF = True Then
-                ConvFtoLBF = True ' to delete... the format is always lbf ft 
-                val *= Math.Abs(CDbl(ConvFtoLBF)) ^ vF
-            End If
-        End If
         Return val
     End Function
     ''' <summary>

@@ -312,9 +312,7 @@ Module MOD_PrescribedConditions
 
         ' Tolerance is in model units: 1, or 0.5 when UnitSystem is 2.
         Dim er As Double = 1
-        Dim z As Integer
         Dim y1 As Integer
-        Dim x1 As Integer
         If MyInfo.UnitSystem = 2 Then
             er = 0.5
         End If
@@ -327,9 +325,6 @@ Module MOD_PrescribedConditions
 
         ' The compare uses the exact load position. A load at X=2.6 is
         ' therefore matched around 2.6.
-        z = CInt(MyL.Z)
-        x1 = CInt(MyL.X)
-
         If X <= MyL.X + er And X >= MyL.X - er Then
             If Y >= MyL.Z - er And Y <= MyL.Z + er Then
                 Bol = True

@@ -315,7 +315,7 @@ DONE:
                     UB = T.Crews(2).SubCrews.GetUpperBound(0)
                     iii = 0
                     Do While iii <= 2
-                        If T.Crews(2).SubCrews(iii).IsActive(MyN) Then TotalCrews = TotalCrews + CInt(SubCrewCount(T.Crews(2).SubCrews(iii)))
+                        If T.Crews(2).SubCrews(iii).IsActive(MyN) Then TotalCrews = TotalCrews + SubCrewCount(T.Crews(2).SubCrews(iii))
                         iii = iii + 1
                     Loop
                 End If
@@ -325,7 +325,7 @@ DONE:
                     UB = T.Crews(1).SubCrews.GetUpperBound(0)
                     iii = 0
                     Do While iii <= 1
-                        If T.Crews(1).SubCrews(iii).IsActive(MyN) Then TotalCrews = TotalCrews + CInt(SubCrewCount(T.Crews(1).SubCrews(iii)))
+                        If T.Crews(1).SubCrews(iii).IsActive(MyN) Then TotalCrews = TotalCrews + SubCrewCount(T.Crews(1).SubCrews(iii))
                         iii = iii + 1
                     Loop
 
@@ -350,8 +350,8 @@ DONE:
         Return EFF
     End Function
 
-    Private Function SubCrewCount(ByRef SB As SubCrew) As Double
-        Dim n As Double = 0
+    Private Function SubCrewCount(ByRef SB As SubCrew) As Integer
+        Dim n As Integer = 0
         Dim k As Integer
         For k = 0 To SB.Ncrews.GetUpperBound(0)
             n = n + SB.Ncrews(k)

@@ -16,6 +16,8 @@ Partial Module MOD_RT_WALL
     Public Sub Draw_RT_WallPoints(ByRef g As Graphics, ByRef R As RT_Wall, ByRef MyG As GraphSetting, ByVal Xo As Double, ByVal Yo As Double, ByVal ShowType As Integer)
         Dim i, j, k, ip, jp, npni As Integer
 
+        If Not MyG.ReverseY Then Exit Sub
+
         Dim p2 As Pen = New Pen(Color.Black)
         p2.Width = 1
         Dim xx, yy, xp, yp, XA, XB, YA, YB As Integer
@@ -31,8 +33,6 @@ Partial Module MOD_RT_WALL
         Dim ScaleY = MyG.ScaleY
 
         Dim XScal, YScal As Integer
-
-        If Not MyG.ReverseY Then p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose() : Exit Sub
 
         ip = R.RL.GetUpperBound(0)
         For i = 0 To ip
@@ -81,6 +81,8 @@ Partial Module MOD_RT_WALL
     ''' </summary>
     Public Sub Draw_LateralStresses_RT_Wall(ByRef g As Graphics, ByVal MyN As Integer, ByRef MyWW As Wall, ByRef R As RT_Wall, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double)
 
+        If Not MyG.ReverseY Then Exit Sub
+
         Dim p2 As Pen = New Pen(Color.Black)
         p2.Width = 1
         Dim xx, yy, xp, yp, XA, XB, YA, YB As Integer
@@ -98,8 +100,6 @@ Partial Module MOD_RT_WALL
         Dim XL, XC, YL, YC As Integer
         Dim xt, yt As Integer
         nPTS = 10
-
-        If Not MyG.ReverseY Then p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose() : Exit Sub
 
         YScal = Yo + (MyG.Ymax - MyWW.Top) * ScaleY
         XScal = Xo + (MyWW.X - MyG.Xmin) * ScaleX
@@ -237,6 +237,8 @@ Partial Module MOD_RT_WALL
     ''' </summary>
     Public Sub Draw_VerticalStresses_RT_Wall(ByRef g As Graphics, ByVal MyN As Integer, ByRef MyWW As Wall, ByRef R As RT_Wall, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double)
 
+        If Not MyG.ReverseY Then Exit Sub
+
         Dim p2 As Pen = New Pen(Color.Black)
         p2.Width = 1
         Dim xx, yy, xp, yp, XA, XB, YA, YB As Integer
@@ -255,8 +257,6 @@ Partial Module MOD_RT_WALL
         Dim xt, yt As Integer
         nPTS = 10
 
-
-        If Not MyG.ReverseY Then p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose() : Exit Sub
 
         YScal = Yo + (MyG.Ymax - MyWW.Top) * ScaleY
         XScal = Xo + (MyWW.X - MyG.Xmin) * ScaleX
@@ -334,12 +334,7 @@ Partial Module MOD_RT_WALL
     ''' </summary>
     Public Sub Draw_WaterStresses_RT_Wall(ByRef g As Graphics, ByVal MyN As Integer, ByRef MyWW As Wall, ByRef R As RT_Wall, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double)
         Dim i, j As Integer
-        Dim p2 As Pen = New Pen(Color.Black)
-        p2.Width = 1
         Dim xx, yy, xp, yp, XA, XB, YA, YB As Integer
-        Dim StringFont As Font = New Font("Arial", 8, FontStyle.Regular)
-        Dim StringBrush As SolidBrush = New SolidBrush(Color.Blue)
-        Dim StringBrushE As SolidBrush = New SolidBrush(Color.Black)
         Dim A As String
 
         Dim angXi, evalb As Double
@@ -359,7 +354,13 @@ Partial Module MOD_RT_WALL
         Dim evalbB(nTot) As Double : For i = 0 To nTot : evalbB(i) = B_RT_Wall(R, i) : Next i
         Dim xt, yt As Integer
 
-        If Not MyG.ReverseY Then p2.Dispose() : StringFont.Dispose() : StringBrush.Dispose() : StringBrushE.Dispose() : Exit Sub
+        If Not MyG.ReverseY Then Exit Sub
+
+        Dim p2 As Pen = New Pen(Color.Black)
+        p2.Width = 1
+        Dim StringFont As Font = New Font("Arial", 8, FontStyle.Regular)
+        Dim StringBrush As SolidBrush = New SolidBrush(Color.Blue)
+        Dim StringBrushE As SolidBrush = New SolidBrush(Color.Black)
 
         YScal = Yo + (MyG.Ymax - MyWW.Top) * ScaleY
         XScal = Xo + (MyWW.X - MyG.Xmin) * ScaleX

@@ -502,8 +502,6 @@ Partial Module MOD_RT_WALL
                 If MyB.Nlayers <= 1 Then
                 ElseIf k >= MyB.Nlayers Then
 
-                ElseIf i + 1 > im Then
-
                 Else
                     If R.RL(j).yp(i) > R.RL(j).yp(i + 1) Then
                         If MyB.EL(k + 1) <= R.RL(j).yp(i) And MyB.EL(k + 1) > R.RL(j).yp(i + 1) Then

@@ -287,34 +287,24 @@ Partial Module MOD_ResultsFile
             LineString = LineString & SL.Index & D
             LineString = LineString & SL.ParametersUsed & D
             LineString = LineString & SL.GeneralType & D
-            If MAXis >= 0 Then
-                For i = 0 To MAXis
-                    LineString = LineString & SL.IndexST(i) & D
-                Next i
-            End If
-            If MAXpt >= 0 Then
-                For i = 0 To MAXpt
-                    ' Each point is written as an X, Y pair, so PT contributes twice as many
-                    ' fields as it has points.
-                    LineString = LineString & SL.PT(i).X & D
-                    LineString = LineString & SL.PT(i).Y & D
-                Next i
-            End If
-            If MAXp1 >= 0 Then
-                For i = 0 To MAXp1
-                    LineString = LineString & SL.Property1(i) & D
-                Next i
-            End If
-            If MAXp2 >= 0 Then
-                For i = 0 To MAXp2
-                    LineString = LineString & SL.Property2(i) & D
-                Next i
-            End If
-            If MAXp3 >= 0 Then
-                For i = 0 To MAXp3
-                    LineString = LineString & SL.Property3(i) & D
-                Next i
-            End If
+            For i = 0 To MAXis
+                LineString = LineString & SL.IndexST(i) & D
+            Next i
+            For i = 0 To MAXpt
+                ' Each point is written as an X, Y pair, so PT contributes twice as many
+                ' fields as it has points.
+                LineString = LineString & SL.PT(i).X & D
+                LineString = LineString & SL.PT(i).Y & D
+            Next i
+            For i = 0 To MAXp1
+                LineString = LineString & SL.Property1(i) & D
+            Next i
+            For i = 0 To MAXp2
+                LineString = LineString & SL.Property2(i) & D
+            Next i
+            For i = 0 To MAXp3
+                LineString = LineString & SL.Property3(i) & D
+            Next i
             ' PropertyNames must exist with at least three entries. Unlike the other arrays, it is
             ' not checked for Nothing.
             LineString = LineString & SL.PropertyNames(0) & D

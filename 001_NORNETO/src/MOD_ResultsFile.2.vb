@@ -197,8 +197,8 @@ Partial Module MOD_ResultsFile
                 ' stages with D = "," give "49,3", since both are upper bounds.
                 e &= nEL & D & nST
             Catch ex As Exception
-                ' Reached when M is Nothing. The -1 pair is left in e for the caller, no further
-                ' sections are written for this wall and the progress bar is not moved.
+                ' Reached when M is Nothing. The -1 pair is written as this wall's count line, no
+                ' further sections are written for this wall and the progress bar is not moved.
                 e &= "-1" & D & "-1"
                 PrintLine(nFile, e) : e = ""
                 Exit Sub

@@ -1993,10 +1993,8 @@ mySkipOut:
         If ST.EQ_Hexc = True Then
             MyW.EQJ(iBottom, MyN) = 0.0#
             For tempInit = iBottom + 1 To MyW.Nd
-                If tempInit <= MyW.Nd Then
-                    MyW.EQI(tempInit, MyN) = 0.0#
-                    MyW.EQJ(tempInit, MyN) = 0.0#
-                End If
+                MyW.EQI(tempInit, MyN) = 0.0#
+                MyW.EQJ(tempInit, MyN) = 0.0#
             Next
         End If
     End Sub
@@ -2277,11 +2275,7 @@ mySkipOut:
         MyST.EQ_B = 1.0#
 
         Dim KeepAyB As Boolean = (MyST.EQ_ax = 0.0#)
-        If (MyST.EQ_ax = 0.0#) Then
-            YS = 1.0#
-        Else
-            YS = MyST.EQ_ay / MyST.EQ_ax
-        End If
+        If KeepAyB = False Then YS = MyST.EQ_ay / MyST.EQ_ax
         ' YS is taken from ay and ax as they were on entry, before EQ_ax is replaced here. A zero
         ' ax on entry leaves ay unchanged. Example: aHbase 0.25, S 1.2, St 1, beta 0.5, alpha 0.8,
         ' Gamma 1 gives max(0.4, 0.2) = 0.4 and ax = 0.12.

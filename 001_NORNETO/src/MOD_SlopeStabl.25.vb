@@ -445,19 +445,7 @@ L0:
             Dim mBase As Integer = ReturnMbase(ForceIsOnLeftB, ForceIsActiveB)
             'slide arm is mbase *width/2
 
-            If ForceIsOnLeftB = False Then
-                If ForceIsActiveB Then
-                    tanD = Math.Abs(tanD)
-                Else
-                    tanD = Math.Abs(tanD)
-                End If
-            Else
-                If ForceIsActiveB Then
-                    tanD = Math.Abs(tanD)
-                Else
-                    tanD = Math.Abs(tanD)
-                End If
-            End If
+            tanD = Math.Abs(tanD)
             ' Slice angles must be set before the force balance runs.
             ActiveSlices_SetAngles()
             SetIntersliceFunctions(0, ForceIsActiveB, ForceIsOnLeftB, tanD)

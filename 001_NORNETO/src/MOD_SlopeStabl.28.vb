@@ -569,21 +569,16 @@ AddAndExit:
                         If utL <= 0 Then
                             ' Triangle with zero width at the water level and ubL*SCL at the base.
                             NormalOffSetSigma1 = 0
-                            NormalOffSetSigma2 = ubL * SCL
-
-                            BROKEN_ARROWxSTART = XsN - NormalOffSetSigma1
                             BROKEN_ARROWySTART = YsN - ((YWL_EL - Me.Zs1) * MyG.ScaleY)
-                            BROKEN_ARROWxEND = XsN - NormalOffSetSigma2
-                            BROKEN_ARROWyEND = YsN
                         Else
                             NormalOffSetSigma1 = utL * SCL
-                            NormalOffSetSigma2 = ubL * SCL
-
-                            BROKEN_ARROWxSTART = XsN - NormalOffSetSigma1
                             BROKEN_ARROWySTART = YsN - ((Me.ZT1 - Me.Zs1) * MyG.ScaleY)
-                            BROKEN_ARROWxEND = XsN - NormalOffSetSigma2
-                            BROKEN_ARROWyEND = YsN
                         End If
+                        NormalOffSetSigma2 = ubL * SCL
+
+                        BROKEN_ARROWxSTART = XsN - NormalOffSetSigma1
+                        BROKEN_ARROWxEND = XsN - NormalOffSetSigma2
+                        BROKEN_ARROWyEND = YsN
 
                         ' Vertical pixel count; the loop below includes the last step, so an arrow
                         ' is drawn at base level.
@@ -624,21 +619,16 @@ AddAndExit:
 
                         If utR <= 0 Then
                             NormalOffSetSigma1 = 0
-                            NormalOffSetSigma2 = ubR * SCL
-
-                            BROKEN_ARROWxSTART = XeN + NormalOffSetSigma1
                             BROKEN_ARROWySTART = YeN - ((YWR_EL - Me.Zs2) * MyG.ScaleY)
-                            BROKEN_ARROWxEND = XeN + NormalOffSetSigma2
-                            BROKEN_ARROWyEND = YeN
                         Else
                             NormalOffSetSigma1 = utR * SCL
-                            NormalOffSetSigma2 = ubR * SCL
-
-                            BROKEN_ARROWxSTART = XeN + NormalOffSetSigma1
                             BROKEN_ARROWySTART = YeN - ((Me.ZT2 - Me.Zs2) * MyG.ScaleY)
-                            BROKEN_ARROWxEND = XeN + NormalOffSetSigma2
-                            BROKEN_ARROWyEND = YeN
                         End If
+                        NormalOffSetSigma2 = ubR * SCL
+
+                        BROKEN_ARROWxSTART = XeN + NormalOffSetSigma1
+                        BROKEN_ARROWxEND = XeN + NormalOffSetSigma2
+                        BROKEN_ARROWyEND = YeN
 
                         tPIXELS_Side = Int((BROKEN_ARROWyEND - BROKEN_ARROWySTART) / DXPIXELS)
 

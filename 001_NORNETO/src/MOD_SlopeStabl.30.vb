@@ -176,7 +176,6 @@ Partial Module MOD_SlopeStabl
             ' The search line then starts at the head point SP.X, SP.Z instead of X1, Z1.
             If B1 = False Then
                 'SLOPING DOWN OUTSIDE THE SLOPE.....FULLY EMBEDDED
-                CAP_SoilNail_GEO = 1
                 RgeoALL = SP.PallGEO(MyN)
                 RgeoULT = SP.PultGEO(MyN)
                 AllEmbedB = True
@@ -197,10 +196,9 @@ Partial Module MOD_SlopeStabl
                 'SLOPING DOWN & TIP OUTSIDE THE LAYER ...FULLY EMBEDED
                 If B1 = True And B2 = False Then
                     ' When the head is on the z <= base side and the tip is past the surface, the
-                    ' whole bond length counts. Here the capacity is returned through RgeoALL and
-                    ' RgeoULT, and the function value 1 only flags full embedment.
+                    ' whole bond length counts. RgeoALL and RgeoULT take the full capacity, and
+                    ' AllEmbedB makes ReturnNailCapTN integrate the whole bonded length.
                     If zi1 <= yyA Then
-                        CAP_SoilNail_GEO = 1
                         RgeoALL = SP.PallGEO(MyN)
                         RgeoULT = SP.PultGEO(MyN)
                         AllEmbedB = True
@@ -212,7 +210,6 @@ Partial Module MOD_SlopeStabl
                 If B1 = True And B2 = True Then
                     If zi1 <= yyA And zi2 <= yyb Then
                         'FULLY EMBEDED
-                        CAP_SoilNail_GEO = 1
                         RgeoALL = SP.PallGEO(MyN)
                         RgeoULT = SP.PultGEO(MyN)
                         AllEmbedB = True
@@ -341,19 +338,7 @@ DONE1:
                 Else
                     'use internal analysis ,  increase of strength due to facing strength
                     If ConnectToFacing = True Then Length2embx = PlateBearingStrengthSTR(MyN)
-                    If X >= X2 Then
-                        'outside the main body
-                        If DR_Side <= 0 Then
-                            'positive dip;  sliding surface below the wall, neagtive sliding surface above the wall
-                            ReturnNailCapTN = Min(NodeSharpX, Length2embx + SFu(0, MyN) - NodeSharpX)
-                        Else
-                            'negtive dip; sliding surface below and above the wall
-                            ReturnNailCapTN = Min(NodeSharpX, Length2embx + SFu(0, MyN) - NodeSharpX)
-                        End If
-                    Else
-                        'inside the body
-                        ReturnNailCapTN = Min(NodeSharpX, Length2embx + SFu(0, MyN) - NodeSharpX)
-                    End If
+                    ReturnNailCapTN = Min(NodeSharpX, Length2embx + SFu(0, MyN) - NodeSharpX)
                 End If
             End If
 ExitPlease:

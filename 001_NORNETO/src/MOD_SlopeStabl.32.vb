@@ -653,7 +653,6 @@ Partial Module MOD_SlopeStabl
         Public Function PlateBearingGEO(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef MySoils() As Soil, ByRef tempUsercode As General_SoilCode, ByRef MyB As Boring, ByRef UseSlopeCodeB As Boolean) As Double
 
             Dim MySP As Soil
-            Dim Aplate As Double
             Dim bangle, cF As Double
             Dim W, W1, W2 As Double
             Dim Xt As Double
@@ -664,9 +663,6 @@ Partial Module MOD_SlopeStabl
             Zt = Z1
 
             MySP = SoilAt_XYZ(MyN, Xt, Zt, DS, MyB, MySoils, tempUsercode, True, DS.UseCustomLineMode, UseSlopeCodeB, False)
-
-            ' The plate is treated as square, with area B².
-            Aplate = (BearingPlates(PlateIndex).B * (DS.ProjectInfo.ConvDX)) ^ 2
 
             bangle = AnglePlate * Math.PI / 180
 

@@ -285,14 +285,7 @@ Partial Module MOD_SlopeStabl
             MyPen.Color = Color.DarkGreen
             If IsActive(MyStage) = False Then MyPen.Color = Color.LightGray
             If (IsActive(MyStage) = True) And (ShowStressCheckB = True) Then
-                Try
-                    MyPen.Color = SupportStressColor(MyStage, 1, ResultOptionB)
-                Catch
-                End Try
-            End If
-            If (IsActive(MyStage) = True) And (ShowStressCheckB = True) Then
-                ' This replaces the colour set just above. The global envelope wins over the
-                ' envelope because it is tested last.
+                ' The global envelope wins over the envelope because it is tested last.
                 MyPen.Color = interpolatedColor(Math.Max(PlateRATM(MyStage), PlateRATP(MyStage)))
                 If Show_Envelopes Then MyPen.Color = interpolatedColor(Math.Max(PlateRATMmax, PlateRATPmax))
                 If Show_GlobalEnvelopes Then MyPen.Color = interpolatedColor(Math.Max(PlateRATMmaxGlobal, PlateRATPmaxGlobal))

@@ -279,6 +279,10 @@ Partial Module MOD_SteelBeams
             Lr = Lr / 12
             MPx = MyS.Zxx * MyS.Fy / 12
             Mrx = MyS.Sxx * (MyS.Fy - CSkip) / 12
+            ' Elastic lateral-torsional buckling moment. Lb is converted to inches here, so Mcrx comes
+            ' out in k-in before dividing by 12.
+            Mcrx = (Math.PI / (MyB.Lb * 12)) * ((MyS.E * MyS.Iyy * LmReq * MyS.J + MyS.Iyy * MyS.Cw * (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5)
+            Mcrx = Mcrx / 12 'IN k-ft 
 
             ' Only a fully compact section takes this path. Noncompact cases are handled in the
             ' block below, which sets Mx again.
@@ -297,10 +301,6 @@ Partial Module MOD_SteelBeams
                 If MyB.Lb >= Lr Then
                     MyEQ = "LRFD 2nd: Cb=1 Lb >= Lr= " & Math.Round(Lr, 2) & " ft"
                     Mrx = MyS.Sxx * (MyS.Fy - CSkip) / 12            'Lateral Torsional Buckling Mnx, F2-2,F2-3
-                    ' Lb is converted to inches here, so Mcrx comes out in k-in before dividing by
-                    ' 12.
-                    Mcrx = (Math.PI / (MyB.Lb * 12)) * ((MyS.E * MyS.Iyy * LmReq * MyS.J + MyS.Iyy * MyS.Cw * (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5)
-                    Mcrx = Mcrx / 12 'IN k-ft 
                     Mx = Math.Min(Mcrx, Mrx)
                 End If
             End If
@@ -336,7 +336,6 @@ Partial Module MOD_SteelBeams
                             MyEQ = "LRFD 2nd: Local web buckling, Non-compact Lb<=Lp', Cb=1.0"
                         End If
                     ElseIf MyB.Lb > Lp2 And MyB.Lb <= Lr Then
-                        MnF = Math.Min(MPx, MnF)
                         MnW = MPx - (MPx - Mrx) * (lamdaw - lamdap) / (lamdar - lamdap)
                         Mx = MPx - (MPx - Mrx) * (MyB.Lb - Lp) / (Lr - Lp)
                         Mx = Math.Min(Mx, MnW)
@@ -344,8 +343,6 @@ Partial Module MOD_SteelBeams
                         Mx = Math.Min(Mx, MPx)
                         MyEQ = "LRFD 2nd: Lr< Lb <=Lp', Cb=1.0"
                     Else
-                        Mcrx = (Math.PI / (MyB.Lb * 12)) * ((MyS.E * MyS.Iyy * LmReq * MyS.J + MyS.Iyy * MyS.Cw * (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5)
-                        Mcrx = Mcrx / 12 'IN k-ft 
                         Mx = Math.Min(Math.Min(Mcrx, Mrx), Math.Min(MnF, MnW))
                         MyEQ = "LRFD 2nd: Non-compact Lb > Lr= " & Math.Round(Lr, 2) & " ft, Cb=1.0"
                     End If
@@ -384,9 +381,7 @@ Partial Module MOD_SteelBeams
                     End If
 
                     If (MyS.FlangeIsCompactB = 1 Or MyS.WebIsCompact = 1) Then
-                        Mercx = (Math.PI / (MyB.Lb * 12)) * ((MyS.E * MyS.Iyy * LmReq * MyS.J + MyS.Iyy * MyS.Cw * (Math.PI * MyS.E / (MyB.Lb * 12)) ^ 2) ^ 0.5)
-                        Mercx = Mercx / 12 'IN k-ft 
-                        Mercx = Math.Min(Mercx, Mrx)
+                        Mercx = Math.Min(Mcrx, Mrx)
                         LmP = Lp2 + (MyB.Cb * Mercx - Mercx) * (Lr - Lp) / (MyB.Cb * (MPx - Mrx))
                         If MyB.Lb <= LmP Then
                             Mx = Math.Min(Mx, MPx)
@@ -500,7 +495,6 @@ slnd:
                         MyEQ = "LRFD 2nd: Local web buckling, Non-compact Lb<=Lp', Cb=1.0"
                     End If
                 ElseIf MyB.Lb > Lm And MyB.Lb <= Lr Then
-                    MnF = Math.Min(MnF, Mp)
                     MnW = Mp - (Mp - Mr) * (lamP - lamr) / (LamFr - lamr)
                     Ly = Mp - (Mp - Mr) * (MyB.Lb - Lp) / (Lr - Lp)
                     Ly = Math.Min(MnF, MnW)

@@ -94,9 +94,6 @@ Partial Module MOD_WallElements
                 Dim x, x0 As Integer
 
 
-                Dim PLine As New Drawing2D.GraphicsPath
-
-
                 If ShowStressC Then
 
                     yC = CInt(Yo + (MyG.Ymax - Me.EL(0)) * ScaleY)
@@ -170,7 +167,6 @@ Partial Module MOD_WallElements
 
                 ' When capacity is hidden, the jump to 1998 also skips the min/max labels, because
                 ' they label capacity values.
-                PLine.Dispose()
                 If Show_CapacityM = False Then GoTo 1998
                 'search maxima and minima for legend
                 If Show_MinMax Then

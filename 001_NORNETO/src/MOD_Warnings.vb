@@ -1683,7 +1683,6 @@ EndLoop1:
 				End If
 			End If
 		End If
-EndOfLoop:
 		' Raised whenever this option is on; FollowAction 62 turns it off.
 		If ST.Drive_Zero_BelowSubgrade Then
 			i = 62 'WarningPassiveKoCustom
@@ -2637,8 +2636,6 @@ EndLoop1:
 					If DS.StagesR(j).Calculate_BasalFS And DS.StagesR(j).FS_BasalIsCalculated Then
 						B2 = True
 						d2 = DS.StagesR(j).FS_BasalStability
-					Else
-						d2 = -2
 					End If
 				End If
 				If B2 Then

@@ -243,14 +243,6 @@ buscar_fuga:
 
                 Next
             Next
-            If ubGeo1 >= 11 And ubY >= 12 Then
-                Lx = Pw(11, 11).X
-                Ly = Pw(11, 11).Y
-                Rx = Pw(11, 12).X
-                Ry = Pw(11, 12).Y
-
-                hp = Pw(11, 10).Y
-            End If
             i = i
 
             For i = 0 To ubGeo1

@@ -503,9 +503,8 @@ Partial Module ModMain
                            ByRef DS As DesignSection)
         'This just redraws the surface a printing event has occured
         'Must use surface(0) must use MyG.Scalex and scaleY because its printing
-        Dim ibc As Integer, Ubc As Integer, MyStageX() As Double, MyStageY() As Double, MyNst As Integer
+        Dim ibc As Integer, Ubc As Integer, MyStageX() As Double, MyStageY() As Double
 
-        MyNst = DS.StageCur
         Ubc = DS.Surfaces(0).Px.GetUpperBound(0)
         ReDim MyStageX(Ubc), MyStageY(Ubc)
         For ibc = 0 To Ubc

@@ -456,7 +456,6 @@ Partial Module ModMain
        ByRef MyW() As Wall, _
         ByRef DS As DesignSection)
 
-        Dim j As Integer
         Dim UBW As Integer
         Dim RightSupportLine As Double
         Dim LeftSupportLine As Double

@@ -497,7 +497,6 @@ Partial Module ModMain
     Public Sub SetGraphScaleY(ByRef target As Object, ByRef GS As MODgraphs.GraphSetting, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyInfo As MODprojectInfo.ProjectInformation)
         Dim MyScaleX As Double
         With GS
-            .ScaleY = (target.Height - Yo) / (MyInfo.Top - MyInfo.Bottom)
             ' The 50 pixels are kept free below the plot. Ymax must differ from Ymin, because
             ' equal limits make the Double division return Infinity.
             MyScaleX = ((target.Height - Yo) - 50) / Math.Abs(.Ymax - .Ymin)

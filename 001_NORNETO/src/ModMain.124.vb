@@ -127,21 +127,16 @@ Partial Module ModMain
                 End If
             ElseIf FRM.RB_SUP_EL2.Checked = True Then
 
-                Try
-                    ' Assumes the last grid row is the empty entry row. With only that row, n is
-                    ' -1 and the supports are cleared at L2.
-                    n = FRM.DGR.Rows.Count - 2
-                    ReDim sups(0 To n)
+                ' Assumes the last grid row is the empty entry row. With only that row, n is
+                ' -1 and the supports are cleared at L2.
+                n = FRM.DGR.Rows.Count - 2
+                ReDim sups(0 To n)
 
-                    For IND = 0 To n Step +1
-                        ' Column 0 holds depths below the top. A parse failure is passed on to
-                        ' the outer handler, which shows it.
-                        sups(IND) = H1 - FRM.DGR.Item(0, IND).Value
-                    Next
-
-                Catch ex As Exception
-                    Throw
-                End Try
+                For IND = 0 To n Step +1
+                    ' Column 0 holds depths below the top. A parse failure is passed on to
+                    ' the outer handler, which shows it.
+                    sups(IND) = H1 - FRM.DGR.Item(0, IND).Value
+                Next
 
             End If
 

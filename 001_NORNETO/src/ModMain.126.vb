@@ -733,7 +733,6 @@ Partial Module ModMain
             Try
                 j = 9 - n_pl
                 If (UpdateALL Or (UpdateItem1 = 10)) Then
-                    j = 9 - n_pl
                     Try
                         TR.Nodes(j).Nodes(1).Nodes.Clear()
                     Catch ex As Exception

@@ -120,9 +120,6 @@ Partial Module ModMain
                         ' and stage MyN; with none, no levels are drawn. SLworkingElevation ends
                         ' as the highest slurry level and SLworkingElevationBottom as the lowest.
                         If Not SLcomb Is Nothing Then
-                            IcurveI = 0
-                            SLworkingElevation = MyWW.Top - SLcomb(IcurveI).Dslurry
-                            SLworkingElevationBottom = MyWW.Top - SLcomb(IcurveI).Dslurry
                             Dim SLfound As Boolean = False
 
 

@@ -33,9 +33,9 @@ Partial Module ModMain
         Dim MyWidth2 As Integer = MyWidth
         Dim MyHeight2 As Integer = MyHeight
         Dim TableWidth As Integer = 220
-        Dim MyLayerFont As New System.Drawing.Font("Calibri", 6)
-        Dim MyFont As New System.Drawing.Font("Calibri", 8)
-        Dim MyTitleFont As New System.Drawing.Font("Calibri", 10)
+        Dim MyLayerFont As System.Drawing.Font
+        Dim MyFont As System.Drawing.Font
+        Dim MyTitleFont As System.Drawing.Font
         Dim ColorCol As System.Drawing.Color
 
         Pt3 = New System.Drawing.Point
@@ -43,12 +43,13 @@ Partial Module ModMain
 
         ' Screen fonts replace the local Calibri sizes 6, 8 and 10.
         If (UseScreenFontsB = True) Then
-            MyLayerFont.Dispose()
-            MyFont.Dispose()
-            MyTitleFont.Dispose()
             MyLayerFont = MyFontSmall
             MyFont = MyFontMedium
             MyTitleFont = MyFontLarge
+        Else
+            MyLayerFont = New System.Drawing.Font("Calibri", 6)
+            MyFont = New System.Drawing.Font("Calibri", 8)
+            MyTitleFont = New System.Drawing.Font("Calibri", 10)
         End If
 
         'Result tables width (Assigned outside or inside the design section plot)

@@ -202,7 +202,6 @@ Partial Module ModMain
 
         Dim i As Integer
 
-        Dim cur = DS.StageCur
         Dim uBound = DS.Surfaces(0).Px.GetUpperBound(0)
 
         Dim MyX(uBound) As Double, MyZ(uBound) As Double

@@ -288,15 +288,6 @@ Partial Module ModMain
                         ang = -Math.PI * 2
                     Case 1
                         ang = Math.PI
-                        Select Case MySP(i).Angle
-                        Case -180
-                            ang = Math.PI
-                        Case 0.0#
-                            ang = Math.PI
-                        Case 180
-                            ang = Math.PI
-
-                        End Select
                     Case 2
                         ang = Math.PI
                         If MySP(i).Angle = 90 Then ang = Math.PI
@@ -304,14 +295,6 @@ Partial Module ModMain
                         MyPen.Width = 3
                     Case 3
                         ang = Math.PI
-                        Select Case MySP(i).Angle
-                        Case -180
-                            ang = Math.PI
-                        Case 0.0#
-                            ang = Math.PI
-                        Case 180
-                            ang = Math.PI
-                        End Select
                         ' Slabs is indexed by the support's Index. A failure while drawing slab
                         ' moments or shears is ignored, so the support arrow is still drawn.
                         If OptionDrawSlabMomentsB = True Or OptionDrawSlabShears = True Then

@@ -433,7 +433,6 @@ Partial Module ModMain
         Catch ex As Exception
             ' a volte  mai entrato in "Stato di Interruzione"
             ' AddStageWall, set 1 stage....
-            [case] = -1
             ReDim W1.IsActive(nST)
             For i = 0 To nST
                 W1.IsActive(i) = True

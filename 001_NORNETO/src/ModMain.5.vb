@@ -204,13 +204,6 @@ Partial Module ModMain
             Try
                 Num_stages = ST.GetUpperBound(0)
 
-            Catch ex As Exception
-
-            End Try
-
-            Try
-                Num_stages = ST.GetUpperBound(0)
-
                 ' Buildings follow the same maxStage rule as footings.
                 Dim numStagesWithFTresults = Buildings(0).IsActive.GetUpperBound(0)
 

@@ -493,17 +493,10 @@ Partial Module ModMain
         ' Captures the spring values before the pressures are placed again, so the part above the
         ' peak moment can be restored later.
         Select Case Dr_Side
-            Case -1
+            Case -1, 1
                 For j = 0 To MyW.Nd
                     SpLI(j) = MyW.SpLI(j).R(MyN) 'left spring fx
                     SpLJ(j) = MyW.SpLJ(j).R(MyN)   'left spring
-                    SpRI(j) = MyW.SpRI(j).R(MyN)
-                    SpRJ(j) = MyW.SpRJ(j).R(MyN)
-                Next j
-            Case 1
-                For j = 0 To MyW.Nd
-                    SpLI(j) = MyW.SpLI(j).R(MyN)  'left spring fx
-                    SpLJ(j) = MyW.SpLJ(j).R(MyN)
                     SpRI(j) = MyW.SpRI(j).R(MyN)
                     SpRJ(j) = MyW.SpRJ(j).R(MyN)
                 Next j
@@ -609,14 +602,7 @@ Partial Module ModMain
 
         'restore the springs down to the location of the maximum moment
         Select Case Dr_Side
-            Case -1
-                For j = 0 To BASE_iExc
-                    MyW.SpLI(j).R(MyN) = SpLI(j)
-                    MyW.SpLJ(j).R(MyN) = SpLJ(j)
-                    MyW.SpRI(j).R(MyN) = SpRI(j)
-                    MyW.SpRJ(j).R(MyN) = SpRJ(j)
-                Next j
-            Case 1
+            Case -1, 1
                 For j = 0 To BASE_iExc
                     MyW.SpLI(j).R(MyN) = SpLI(j)
                     MyW.SpLJ(j).R(MyN) = SpLJ(j)

@@ -86,7 +86,8 @@ test_elevation:
 
         ' Runs only when several supports share one wall node. Index_T_m_temp then lists every
         ' support at each node, and the first one stands for the node in the tributary split.
-        If msize < t_N_sa Then
+        Dim SharedNodes As Boolean = msize < t_N_sa
+        If SharedNodes Then
             For i = 0 To msize
                 For j = 0 To t_N_sa
                     If temp_EL_top_index(i) = EL_top_index(j) Then
@@ -309,18 +310,8 @@ test_elevation:
 
         'Distribute vector: from Q_total() to Q_total_sp()
 
-        'Calculate array dimensions
-        msize = temp_EL_top_index.GetUpperBound(0)
-        t_N_sa = -1
-        For j = 0 To MySP.GetUpperBound(0)
-            If MySP(j).IsActive(MyN) = True Then
-                If (MySP(j).WallIndex = Windex Or MySP(j).WallIndexEnd = Windex) And MySP(j).Z > MyW.EL(MyW.iExc(MyN)) Then
-                    t_N_sa = t_N_sa + 1
-                End If
-            End If
-        Next j
         'check if activate support to each row of the wall
-        If t_N_sa > msize Then
+        If SharedNodes Then
             For i = 0 To msize
                 A_TOP = MyW.EL(EL_top_index(i))
 
@@ -336,7 +327,6 @@ test_elevation:
                     End If
                 Next k
             Next i
-            t_N_sa = msize
         End If
 
 

@@ -437,15 +437,6 @@ Partial Module ModMain
         '***************CHECK FOR SURFACE OF WATER/CLAY/LOWERSURFACE
 
 
-        Try
-            Dim nChanges As Integer = DS.Soil_Changes.GetUpperBound(0)
-            If nChanges < 0 Then
-                'there are no changes
-            Else 'there are soil changes
-            End If
-        Catch ex As Exception
-        End Try
-
         ' The left ground level is taken from the last SurfaceL point, and the right level from
         ' the first SurfaceR point.
         Dim n4 As Integer = MyST.SurfaceL.GetUpperBound(0)

@@ -547,11 +547,7 @@ Partial Module ModMain
         '======================================================================================================================================
         '  Next do the springs above grade
         ' For Wall Top
-        Try
-            ' The activity and submergence flags below go to the stage slot N = MyN.
-            Dim nChanges As Integer = DS.Soil_Changes.GetUpperBound(0)
-        Catch ex As Exception
-        End Try
+        ' The activity and submergence flags below go to the stage slot N = MyN.
         ' The left grade is taken from the last SurfaceL point and the right grade from SurfaceR
         ' point 0.
         iSurfL = MyST.SurfaceL.GetUpperBound(0)

@@ -80,18 +80,16 @@ Partial Module ModMain
             ' Layers are numbered from 1. n only ever grows, by as many layers as a wall point
             ' has passed, so wall points must run from top to bottom (EL falling).
             For i = 0 To MyW.Nd
-                Do While n + 1 <= NL
+                If n + 1 <= NL Then
                     If MyW.EL(i) < MyB.EL(n) And MyW.EL(i) > MyB.EL(n + 1) Then
                         n = n
                     End If
                     ' Here a point sitting exactly on the next layer top (<=) already takes the
                     ' lower layer for its J ratio.
-                    If MyW.EL(i) <= MyB.EL(n + 1) Then
+                    Do While n + 1 <= NL AndAlso MyW.EL(i) <= MyB.EL(n + 1)
                         n = n + 1
-                    Else
-                        Exit Do
-                    End If
-                Loop
+                    Loop
+                End If
                 ' This caps n so the last layer extends down to the wall tip.
                 n = Min(n, NL)
 

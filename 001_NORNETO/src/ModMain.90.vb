@@ -24,6 +24,7 @@ Partial Module ModMain
         Else
             Go_Seismic_ShearSpacingCheck = MOD_Concrete.ConcreteCodes(ConcCodeIndex1).ExamineIfHighSeismicApplies(DS, DS.StagesR(MyN))
         End If
+        Dim UseWallAxial As Boolean = If(Windex = 0, DS.Stages(MyN).UseWallAxial, DS.StagesR(MyN).UseWallAxial)
         Select Case MyW.WallType
             Case 0  'Soldier Pile
                 If MyW.UseReinforcement = False Then
@@ -47,7 +48,7 @@ Partial Module ModMain
                 Else
                     'Reinforced concrete
                     If MyW.UsePlainConcrete = False Then
-                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), If(Windex = 0, DS.Stages(MyN).UseWallAxial, DS.StagesR(MyN).UseWallAxial))
+                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), UseWallAxial)
                         ' Reinforced piles always get the shear spacing check, whatever the
                         ' seismic result above.
                         Go_Seismic_ShearSpacingCheck = True
@@ -98,7 +99,7 @@ Partial Module ModMain
                 Else
                     If MyW.UsePlainConcrete = False Then
                         'Reinforced concrete
-                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), If(Windex = 0, DS.Stages(MyN).UseWallAxial, DS.StagesR(MyN).UseWallAxial))
+                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), UseWallAxial)
                         Go_Seismic_ShearSpacingCheck = True
                     Else
                         Vcapacity_PlainPileWall(MyN, MyW, MyU, DS.ProjectInfo)
@@ -124,7 +125,7 @@ Partial Module ModMain
                 Else
                     If MyW.UsePlainConcrete = False Then
                         'Reinforced concrete
-                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), If(Windex = 0, DS.Stages(MyN).UseWallAxial, DS.StagesR(MyN).UseWallAxial))
+                        Call VSP_CIRCOL(MyW, MyN, MyU, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), UseWallAxial)
                         Go_Seismic_ShearSpacingCheck = True
                     Else
                         Vcapacity_PlainPileWall(MyN, MyW, MyU, DS.ProjectInfo)
@@ -132,7 +133,7 @@ Partial Module ModMain
                     If UseWallFS Then Vcap_DIVIDE(MyN, MyW, FSwall)
                 End If
             Case 4  'Diaphragm Wall
-                Vcapacity_SlurryWall(MyW, MyP, MyN, FSwall, MyU, If(Windex = 0, DS.Stages(MyN).UseWallAxial, DS.StagesR(MyN).UseWallAxial), MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex))
+                Vcapacity_SlurryWall(MyW, MyP, MyN, FSwall, MyU, UseWallAxial, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex))
                 If UseWallFS Then Vcap_DIVIDE(MyN, MyW, FSwall)
                 Go_Seismic_ShearSpacingCheck = True
             Case 5  'Secant Pile Slab

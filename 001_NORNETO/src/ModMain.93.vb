@@ -384,20 +384,17 @@ Partial Module ModMain
             is_ok = Calculate_ConfidenceLevels(SL, SkippedIndex, MyConf, tmp_max, tmp_min)
             ST.STAT_ConfidenceParameters.Dmin = tmp_min
 
-            ivalF = -1 : SkippedIndex = 0
-            For K = 0 To mI
-                If ST.STAT(K).SpringHasFailed = False Then
-                    If ST.SETTL_Calc = True And ST.SETTL_Calculated = True Then
+            If ST.SETTL_Calc = True And ST.SETTL_Calculated = True Then
+                ivalF = -1 : SkippedIndex = 0
+                For K = 0 To mI
+                    If ST.STAT(K).SpringHasFailed = False Then
                         ivalF += 1
                         ReDim Preserve SL(ivalF)
                         SL(ivalF) = ST.STAT(K).Dvmax
-
+                    Else
+                        SkippedIndex += 1
                     End If
-                Else
-                    SkippedIndex += 1
-                End If
-            Next
-            If ST.SETTL_Calc = True And ST.SETTL_Calculated = True Then
+                Next
                 tmp_min = 0.0#
                 tmp_max = 0.0#
                 is_ok = Calculate_ConfidenceLevels(SL, SkippedIndex, MyConf, tmp_max, tmp_min)

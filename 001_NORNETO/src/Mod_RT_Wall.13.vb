@@ -574,6 +574,11 @@ fine:
                                         MyG(i).MajorGridX = 50
                                         MyG(i).MinorGridX = 10
                                 End Select
+                                If LangNumber <> 1 Then
+                                    MyLanguageY = "Moment " & MyLanguageY
+                                Else
+                                    MyLanguageY = "Momento " & MyLanguageY
+                                End If
                             End If
 
                             MyG(i).UseMinorGridX = True
@@ -592,13 +597,6 @@ fine:
                                 MyMinimumX = MyW(Windex).MmaxN / MyW(Windex).S 'la MINIMA deve tener conto del segno
                                 MyMaximumX = MyW(Windex).MmaxP / MyW(Windex).S
                             End If
-                            If GraphDrawn(i) = False Then
-                                If LangNumber <> 1 Then
-                                    MyLanguageY = "Moment " & MyLanguageY
-                                Else
-                                    MyLanguageY = "Momento " & MyLanguageY
-                                End If
-                            End If
 
                         Case 2 'Draw shears *************************************************************
                             If GraphDrawn(i) = False Then 'i axis never used before
@@ -616,6 +614,11 @@ fine:
                                         MyG(i).MajorGridX = 50
                                         MyG(i).MinorGridX = 10
                                 End Select
+                                If LangNumber <> 1 Then
+                                    MyLanguageY = "Shear " & MyLanguageY
+                                Else
+                                    MyLanguageY = "Taglio " & MyLanguageY
+                                End If
                             End If
                             myX = MyW(Windex).VmaxST(MyN) / MyW(Windex).S
                             MyMinimumX = Min(myX, MyMinimumX) 'la MINIMA deve tener conto del segno
@@ -640,13 +643,6 @@ fine:
                                         MyMaximumX = Max(MyMaximumX, MyW(Windex).VultR(jj, MyN) / MyW(Windex).S)
                                     End If
                                 Next jj
-                            End If
-                            If GraphDrawn(i) = False Then
-                                If LangNumber <> 1 Then
-                                    MyLanguageY = "Shear " & MyLanguageY
-                                Else
-                                    MyLanguageY = "Taglio " & MyLanguageY
-                                End If
                             End If
 
                         Case 3 'Draw Displacements**************************************************************

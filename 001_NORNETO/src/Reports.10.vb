@@ -241,8 +241,6 @@ Partial Module Reports
                         addarr = Utils.getSubArray(strutArr, 0, 0, 7, NC)
                         rep.addTable(0, colWidth, addarr, DevExpress.XtraPrinting.BorderSide.All, TABLE_FONT, 2, True)
 
-                        nColumn = 6
-                        ReDim Preserve colWidth(nColumn)
                         For j As Integer = 0 To nColumn
                             colWidth(j) = 80
                         Next

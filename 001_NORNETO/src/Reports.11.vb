@@ -121,9 +121,9 @@ Partial Module Reports
                     ' u indexes ModMain.Struts; i only counts rows, so the table lists just the
                     ' struts named in used, in that order.
                     u = used(i)
+                    DESCRIPTION(0, i + 2) = ModMain.Struts(u).Name
+                    DESCRIPTION(1, i + 2) = ModMain.Struts(u).Section
                     If (ModMain.Struts(u).IsBeam Or ModMain.Struts(u).IsCustom) Then
-                        DESCRIPTION(0, i + 2) = ModMain.Struts(u).Name
-                        DESCRIPTION(1, i + 2) = ModMain.Struts(u).Section
                         ' Math.Round defaults to rounding half to even, so 2.25 at one digit
                         ' prints as 2.2, not 2.3. ToString formats with the current culture, so
                         ' the decimal separator follows the machine's settings.
@@ -148,8 +148,6 @@ Partial Module Reports
                         DESCRIPTION(17, i + 2) = Math.Round(ModMain.Struts(u).Fy, 1).ToString
                     ElseIf (ModMain.Struts(u).IsPipe) Then
 
-                        DESCRIPTION(0, i + 2) = ModMain.Struts(u).Name
-                        DESCRIPTION(1, i + 2) = ModMain.Struts(u).Section
                         DESCRIPTION(2, i + 2) = Math.Round(ModMain.Struts(u).W, 1).ToString
                         DESCRIPTION(3, i + 2) = Math.Round(ModMain.Struts(u).A, 2).ToString
                         DESCRIPTION(4, i + 2) = Math.Round(ModMain.Struts(u).D, 1).ToString
@@ -171,8 +169,6 @@ Partial Module Reports
                     Else
                         ' A strut that is neither beam, custom nor pipe gets blank cells in
                         ' columns 2 to 17.
-                        DESCRIPTION(0, i + 2) = ModMain.Struts(u).Name
-                        DESCRIPTION(1, i + 2) = ModMain.Struts(u).Section
                         For j = 2 To 17
                             DESCRIPTION(j, i + 2) = ""
                         Next

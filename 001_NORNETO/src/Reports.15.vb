@@ -106,7 +106,8 @@ Partial Module Reports
 
                     ' The wall is moved to a fixed drawing position only for the plot call: X 0
                     ' and Y -10 × S, so S 2 gives Y -20. These are writes to the caller's wall, so
-                    ' the coordinates saved in xSh and ySh are written back right after drawing.
+                    ' the coordinates saved in xSh and ySh are written back after the Try, which
+                    ' swallows every exception.
                     wall.X = 0
                     wall.Y = -10 * wall.S
                     Dim xo As Double
@@ -115,8 +116,6 @@ Partial Module Reports
                     xo = Math.Abs(gs.Xmin + 0.5 * wall.W)
 
                     MOD_Draw2DPlan.DrawPlan_WallALL(gr, wall, gs, Scal, sf, 0, 0, Color.White, proj, 0, -xo, h, w, False, 0, 0, fn15)
-                    wall.X = xSh
-                    wall.Y = ySh
 
 
                     ' The info rectangle stamps the sketch with the title, engineer, company,
@@ -128,9 +127,9 @@ Partial Module Reports
                     End If
 
                 Catch exc As Exception
-                    wall.X = xSh
-                    wall.Y = ySh
                 End Try
+                wall.X = xSh
+                wall.Y = ySh
                 gr.Dispose()
                 myPen.Dispose()
                 fn10.Dispose()

@@ -107,8 +107,7 @@ Partial Module Reports
 
                 For stage_i As Integer = 0 To myDS.Stages.GetUpperBound(0)
 
-                    ' Reset for each stage. iGraphCount is also reset for each template entry.
-                    Dim iGraphCount As Integer = 0
+                    ' Reset for each stage, not for each template entry.
                     Dim iWGraphCount As Integer = 0
                     Dim iPileGraphCount As Integer = 0
 
@@ -133,7 +132,7 @@ Partial Module Reports
                                 ' more than one is drawn, each pressure block below replaces the
                                 ' graph title with the combined pressure title and unit. The count
                                 ' is reset per template entry.
-                                iGraphCount = 0
+                                Dim iGraphCount As Integer = 0
                                 If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(7) Then iGraphCount += 1
                                 If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(1) Then iGraphCount += 1
                                 If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(2) Then iGraphCount += 1

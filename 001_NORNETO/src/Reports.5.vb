@@ -78,20 +78,23 @@ Partial Module Reports
                     MabsHMax(I) = Math.Max(MabsHMax(I), Math.Abs(DS.RT_Wal(I).Mheel(J)))
                     VabsHMax(I) = Math.Max(VabsHMax(I), Math.Abs(DS.RT_Wal(I).Vheel(J)))
                     Try
-                        If WH_Critcap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Mheel(J) / DS.RT_Wal(I).McapHeel(J))
-
-                        If WH_Critcap(I) >= 0 AndAlso pmax > pmaxH Then
-                            WH_Critcap(I) = J
-                            pmaxH = pmax
+                        If WH_Critcap(I) >= 0 Then
+                            pmax = Math.Abs(DS.RT_Wal(I).Mheel(J) / DS.RT_Wal(I).McapHeel(J))
+                            If pmax > pmaxH Then
+                                WH_Critcap(I) = J
+                                pmaxH = pmax
+                            End If
                         End If
                     Catch ex As Exception
                         WH_Critcap(I) = -1
                     End Try
                     Try
-                        If WH_maxCap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Vheel(J) / DS.RT_Wal(I).VcapHeel(J))
-                        If WH_maxCap(I) >= 0 AndAlso pmax > pmaxT Then
-                            WH_maxCap(I) = J
-                            pmaxT = pmax
+                        If WH_maxCap(I) >= 0 Then
+                            pmax = Math.Abs(DS.RT_Wal(I).Vheel(J) / DS.RT_Wal(I).VcapHeel(J))
+                            If pmax > pmaxT Then
+                                WH_maxCap(I) = J
+                                pmaxT = pmax
+                            End If
                         End If
                     Catch ex As Exception
                         WH_maxCap(I) = -1
@@ -103,20 +106,24 @@ Partial Module Reports
                     MabsTMax(I) = Math.Max(MabsTMax(I), Math.Abs(DS.RT_Wal(I).Mtoe(J)))
                     VabsTMax(I) = Math.Max(VabsTMax(I), Math.Abs(DS.RT_Wal(I).Vtoe(J)))
                     Try 'M-Toe / M-Cap
-                        If WT_Critcap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Mtoe(J) / DS.RT_Wal(I).MCapToe(J))
-                        If WT_Critcap(I) >= 0 AndAlso pmax > pmaxP Then
-                            WT_Critcap(I) = J
-                            pmaxP = pmax
+                        If WT_Critcap(I) >= 0 Then
+                            pmax = Math.Abs(DS.RT_Wal(I).Mtoe(J) / DS.RT_Wal(I).MCapToe(J))
+                            If pmax > pmaxP Then
+                                WT_Critcap(I) = J
+                                pmaxP = pmax
+                            End If
                         End If
                     Catch ex As Exception
                         WT_Critcap(I) = -1
                     End Try
 
                     Try 'V-Toe / V-Cap
-                        If WT_maxCap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Vtoe(J) / DS.RT_Wal(I).VcapToe(J))
-                        If WT_maxCap(I) >= 0 AndAlso pmax > PmaxN Then
-                            WT_maxCap(I) = J
-                            PmaxN = pmax
+                        If WT_maxCap(I) >= 0 Then
+                            pmax = Math.Abs(DS.RT_Wal(I).Vtoe(J) / DS.RT_Wal(I).VcapToe(J))
+                            If pmax > PmaxN Then
+                                WT_maxCap(I) = J
+                                PmaxN = pmax
+                            End If
                         End If
                     Catch ex As Exception
                         WT_maxCap(I) = -1
@@ -203,20 +210,23 @@ Partial Module Reports
                         VabsHMax(I) = Math.Max(VabsHMax(I), Math.Abs(DS.RT_Wal(I).Vheel(J)))
 
                         Try
-                            If WH_Critcap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Mheel(J) / DS.RT_Wal(I).McapHeel(J))
-
-                            If WH_Critcap(I) >= 0 AndAlso pmax > pmaxH Then
-                                WH_Critcap(I) = J
-                                pmaxH = pmax
+                            If WH_Critcap(I) >= 0 Then
+                                pmax = Math.Abs(DS.RT_Wal(I).Mheel(J) / DS.RT_Wal(I).McapHeel(J))
+                                If pmax > pmaxH Then
+                                    WH_Critcap(I) = J
+                                    pmaxH = pmax
+                                End If
                             End If
                         Catch ex As Exception
                             WH_Critcap(I) = -1
                         End Try
                         Try
-                            If WH_maxCap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Vheel(J) / DS.RT_Wal(I).VcapHeel(J))
-                            If WH_maxCap(I) >= 0 AndAlso pmax > pmaxT Then
-                                WH_maxCap(I) = J
-                                pmaxT = pmax
+                            If WH_maxCap(I) >= 0 Then
+                                pmax = Math.Abs(DS.RT_Wal(I).Vheel(J) / DS.RT_Wal(I).VcapHeel(J))
+                                If pmax > pmaxT Then
+                                    WH_maxCap(I) = J
+                                    pmaxT = pmax
+                                End If
                             End If
                         Catch ex As Exception
                             WH_maxCap(I) = -1
@@ -228,20 +238,24 @@ Partial Module Reports
                         VabsTMax(I) = Math.Max(VabsTMax(I), Math.Abs(DS.RT_Wal(I).Vtoe(J)))
 
                         Try 'M-Toe / M-Cap
-                            If WT_Critcap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Mtoe(J) / DS.RT_Wal(I).MCapToe(J))
-                            If WT_Critcap(I) >= 0 AndAlso pmax > pmaxP Then
-                                WT_Critcap(I) = J
-                                pmaxP = pmax
+                            If WT_Critcap(I) >= 0 Then
+                                pmax = Math.Abs(DS.RT_Wal(I).Mtoe(J) / DS.RT_Wal(I).MCapToe(J))
+                                If pmax > pmaxP Then
+                                    WT_Critcap(I) = J
+                                    pmaxP = pmax
+                                End If
                             End If
                         Catch ex As Exception
                             WT_Critcap(I) = -1
                         End Try
 
                         Try 'V-Toe / V-Cap
-                            If WT_maxCap(I) >= 0 Then pmax = Math.Abs(DS.RT_Wal(I).Vtoe(J) / DS.RT_Wal(I).VcapToe(J))
-                            If WT_maxCap(I) >= 0 AndAlso pmax > PmaxN Then
-                                WT_maxCap(I) = J
-                                PmaxN = pmax
+                            If WT_maxCap(I) >= 0 Then
+                                pmax = Math.Abs(DS.RT_Wal(I).Vtoe(J) / DS.RT_Wal(I).VcapToe(J))
+                                If pmax > PmaxN Then
+                                    WT_maxCap(I) = J
+                                    PmaxN = pmax
+                                End If
                             End If
                         Catch ex As Exception
                             WT_maxCap(I) = -1
@@ -554,7 +568,6 @@ Partial Module Reports
                         End If
 
                     End If
-                    If ADDE > 0 Then TableS(10, 1 + ADDE * 2) = Tempstr
                     If ADDE > 0 Then TableS(10, 1 + ADDE * 2) = "N/A"
                     Select Case MyW(I).WallType
                         Case 0
@@ -589,8 +602,6 @@ Partial Module Reports
 
             End If
         End If
-        ' minfsss starts at 100 and only decreases through Math.Min.
-        Dim minfsss As Double = 100
         ADDE = 0
 
         For J = 0 To MyW.GetUpperBound(0)
@@ -658,7 +669,7 @@ Partial Module Reports
             ' In springs mode the passive row is replaced by the lowest mobilized toe factor.
             ' minfsss is reset for each wall, and wall 1 uses the right stages when the right wall is enabled.
             If DS.Stages(0).UseSprings Then
-                minfsss = 100
+                Dim minfsss As Double = 100
                 If J = 0 Or Not DS.UseRightWall Then
                     For K As Integer = 0 To DS.Stages.GetUpperBound(0)
                         minfsss = Math.Min(minfsss, DS.Stages(K).ToeFS_Mob)

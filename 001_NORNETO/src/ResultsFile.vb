@@ -10,16 +10,15 @@ Partial Module MOD_ResultsFile
             ReadFileLineAndResetN(e, nFILE, nC)
             Dim EST As String = GetTextToCharNew(e, nC, Chr(13)) 'INPUT FILE FULL NAME WITHOUT PATH
             Dim nSP As Integer
-            Dim nST As Integer
             Dim P0 As Integer = PVAL
             Try
                 ReadFileLineAndResetN(e, nFILE, nC)
                 ' Both counts are used as inclusive loop bounds, so nSP = 2 means three stages (0
                 ' to 2).
                 nSP = GetTextToCharNew(e, nC, D)
-                ' nSP and nST are declared outside the Try so the Catch can use them; if reading
-                ' fails before this point they stay 0.
-                nST = GetTextToCharNew(e, nC, Chr(13)) ' TIME PARAMETER IS NOT ACTIVE
+                ' nSP is declared outside the Try so the Catch can use it; if reading fails
+                ' before this point it stays 0.
+                Dim nST As Integer = GetTextToCharNew(e, nC, Chr(13)) ' TIME PARAMETER IS NOT ACTIVE
 
                 'this check is necessary for non-none transority results files
                 If nSP < 0 Or nST < 0 Then ' short file
