@@ -4,7 +4,7 @@ Public Class AnalysisJobsTests
         TestUi.Start()
     End Sub
 
-    ' J35: with Optimize supports and the toe auto-design ticked on the ribbon, the analysis
+    ' With Optimize supports and the toe auto-design ticked on the ribbon, the analysis
     ' redesigns the tieback for the forces of the stages, says so in the log and checks the new tieback;
     ' with Optimize wall ticked too (and thickening allowed in the redesign options), the diaphragm
     ' wall takes the required section, thicker, whose concrete check passes, and the log says so.
@@ -49,7 +49,7 @@ Public Class AnalysisJobsTests
         Return m
     End Function
 
-    ' J31: Generate refuses a section with no loads; with one line load it makes its two
+    ' Generate refuses a section with no loads; with one line load it makes its two
     ' permutations (unfavorable, favorable), Show lists them and OK keeps an edited name.
     ' Under EC7 DA-1/1 (variable load factors 1.5 and 0), the combination chosen in
     ' CBX_LoadCombs changes the moment of the 3 m cantilever stage.
@@ -111,7 +111,7 @@ Public Class AnalysisJobsTests
             End Sub)
     End Sub
 
-    ' J39: Analyze Trench shows the combinations; Add and OK create one for the section shown
+    ' Analyze Trench shows the combinations; Add and OK create one for the section shown
     ' and analyse it; FS Tables shows its safety factor table; the table button opens without
     ' a printer.
     <Fact>

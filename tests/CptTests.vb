@@ -4,7 +4,7 @@ Public Class CptTests
         TestUi.Start()
     End Sub
 
-    ' J49: the import folder holds two raw CPT files (3 and 2 one-metre samples) and one with a
+    ' The import folder holds two raw CPT files (3 and 2 one-metre samples) and one with a
     ' line that is not a number. The CPT button converts them through geologismiki.dll and keeps
     ' the two logs (the refused file gives none); "CPT to borings" adds two borings at the wall,
     ' their layers from the wall top down, and one soil per sample, all listed in the model tree;

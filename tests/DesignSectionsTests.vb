@@ -4,7 +4,7 @@ Public Class DesignSectionsTests
         TestUi.Start()
     End Sub
 
-    ' J9: with four sections (the last linked to the first), deleting the second from the ribbon
+    ' With four sections (the last linked to the first), deleting the second from the ribbon
     ' keeps the names and links of the other three.
     <Fact>
     Public Sub RibbonDeleteSection_KeepsTheOtherSections()
@@ -24,7 +24,7 @@ Public Class DesignSectionsTests
         Assert.Equal(3, W.TabControlDesignSection.TabPages.Count)
     End Sub
 
-    ' J10: Move model (ribbon) to a wall top of 10 moves the wall, the soil layers of the
+    ' Move model (ribbon) to a wall top of 10 moves the wall, the soil layers of the
     ' section's boring, the supports and the ground surfaces of every stage by 10; a wall top that
     ' is no number is refused by the dialog.
     <Fact>
@@ -55,7 +55,7 @@ Public Class DesignSectionsTests
         Assert.Equal(New Double() {8, 5}, DS.Supports.Select(Function(S) S.Z).ToArray())
     End Sub
 
-    ' J11: a new metric project's wall (concrete panel 0.5 m) survives the wall library's OK; a
+    ' A new metric project's wall (concrete panel 0.5 m) survives the wall library's OK; a
     ' wall element added from the tree opens its editor, which refuses a bottom above the top
     ' and stores the bottom entered; a second element gets its own index.
     <Fact>
@@ -86,7 +86,7 @@ Public Class DesignSectionsTests
         Assert.Equal(New Double() {8, 6}, Elements.Select(Function(E) E.L).ToArray())
     End Sub
 
-    ' J9: the ribbon's Edit Section renames the second section in the list, its tab and the
+    ' The ribbon's Edit Section renames the second section in the list, its tab and the
     ' tree; an empty name is refused.
     <Fact>
     Public Sub RibbonEditSection_RenamesListTabAndTree()
@@ -105,7 +105,7 @@ Public Class DesignSectionsTests
         Assert.Equal("North", W.TREE_ALL.Nodes(0).Nodes(1).Text)
     End Sub
 
-    ' J9: Up and Down swap two sections and each tab then shows the name of the section its view
+    ' Up and Down swap two sections and each tab then shows the name of the section its view
     ' holds, so Edit Section on the first tab after the move renames the section of that tab;
     ' MOVE DS 0 TO 2, typed in the section view's command box with three sections, likewise.
     <Fact>

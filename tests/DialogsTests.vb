@@ -30,7 +30,7 @@ Public Class DialogsTests
         End Try
     End Sub
 
-    ' Issue 37: the level dialog ended with OK leaves the shown main window enabled, and the next ribbon button opens the bench dialog, which Cancel ends with the window enabled again.
+    ' The level dialog ended with OK leaves the shown main window enabled, and the next ribbon button opens the bench dialog, which Cancel ends with the window enabled again.
     <Fact>
     Public Sub LevelOk_ThenBenchCancel_MainWindowStaysEnabled()
         TestUi.RunSta(

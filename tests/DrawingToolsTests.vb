@@ -4,7 +4,7 @@ Public Class DrawingToolsTests
         TestUi.Start()
     End Sub
 
-    ' J18: the strut tool by clicks: one on the wall, one in the excavation, make a level strut
+    ' The strut tool by clicks: one on the wall, one in the excavation, make a level strut
     ' from the wall face (X + W) to the second click, and its editor opens; a second strut too. A
     ' first click off the wall places nothing.
     <Fact>
@@ -21,7 +21,7 @@ Public Class DrawingToolsTests
         Assert.Equal({0.5, -2, 7.5, 0.5, -4, 9.5}, {S(0).X, S(0).Z, Math.Round(S(0).Lfree, 1), S(1).X, S(1).Z, Math.Round(S(1).Lfree, 1)})
     End Sub
 
-    ' J20: the strip surcharge tool makes a strip from the first click to the second, on either
+    ' The strip surcharge tool makes a strip from the first click to the second, on either
     ' side of the wall; a second click across the wall gives the side message. The surcharge
     ' table then lists both strips and its OK returns.
     <Fact>
@@ -40,7 +40,7 @@ Public Class DrawingToolsTests
         Assert.Equal({"NORNETO: Second surcharge point must be on left side of wall."}, Messages())
     End Sub
 
-    ' J21: the footing and building tools take the clicked point (the click is at plan y = 0) and
+    ' The footing and building tools take the clicked point (the click is at plan y = 0) and
     ' open their editors; two of each.
     <Fact>
     Public Sub FootingAndBuildingTools_Click_AddTheirItemsAtTheClick()
@@ -56,7 +56,7 @@ Public Class DrawingToolsTests
         Assert.Equal({-12.0, 12.0}, MOD_Buildings.Buildings.Select(Function(B) Math.Round(B.X0)))
     End Sub
 
-    ' J23: the soil reinforcement tool makes one reinforcement from the first click to the second
+    ' The soil reinforcement tool makes one reinforcement from the first click to the second
     ' (its editor opens), twice; the group tool fills the slope face between its two clicks; a
     ' click on the wall gives the wall message.
     <Fact>
@@ -76,7 +76,7 @@ Public Class DrawingToolsTests
         Assert.Equal({"Warning: Nail cannot be added on a wall"}, Messages())
     End Sub
 
-    ' J24: the soil nail tool makes one nail from the first click to the second (its editor
+    ' The soil nail tool makes one nail from the first click to the second (its editor
     ' opens), twice; the nail group tool fills the slope face between its two clicks; a click on
     ' the wall gives the wall message.
     <Fact>
@@ -96,7 +96,7 @@ Public Class DrawingToolsTests
         Assert.Equal({"Warning: Nail cannot be added on a wall"}, Messages())
     End Sub
 
-    ' J25: the prescribed condition tool puts a displacement on the wall centre line at the
+    ' The prescribed condition tool puts a displacement on the wall centre line at the
     ' clicked level (its editor opens), twice, and a click off the wall places none; the wale
     ' beam tool puts a wale on the tieback clicked, for two tiebacks drawn by clicks.
     <Fact>
@@ -219,7 +219,7 @@ Public Class DrawingToolsTests
         Application.DoEvents()
     End Sub
 
-    ' J17/J24 through the drawing tool strip: a pressed tool button stays checked and its clicks
+    ' Through the drawing tool strip: a pressed tool button stays checked and its clicks
     ' place a tieback; a strip refused across the wall holds no click for the next tools, so the
     ' wall surcharge and the point load are placed by their own clicks.
     <Fact>

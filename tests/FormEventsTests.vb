@@ -96,7 +96,7 @@ Public Class FormEventsTests
             End Sub)
     End Sub
 
-    ' J27, issue 54: the ribbon's Wizard on the shown window. A click on a wall type keeps it
+    ' The ribbon's Wizard on the shown window. A click on a wall type keeps it
     ' checked and its group's other unchecked, and enables the soldier-pile list; Finish with no
     ' section is refused; the section picked goes into the wall with its name and the wall's steel.
     <Fact>
@@ -128,7 +128,7 @@ Public Class FormEventsTests
             End Sub)
     End Sub
 
-    ' Issue 57: the ribbon's Wizard opens on the project's unit system: the Metric (N, m, mm) option
+    ' The ribbon's Wizard opens on the project's unit system: the Metric (N, m, mm) option
     ' for unit system 3 and the consistent SI option for unit system 6.
     <Fact>
     Public Sub Wizard_OpensOnTheProjectsUnitSystem()
@@ -146,7 +146,7 @@ Public Class FormEventsTests
             End Sub)
     End Sub
 
-    ' Issue 57: after a calculation, a new strut stiffness typed in the ribbon's Struts dialog asks
+    ' After a calculation, a new strut stiffness typed in the ribbon's Struts dialog asks
     ' to reset the results; OK keeps the value (it was refused without asking).
     <Fact>
     Public Sub Struts_ChangeAfterCalculation_AsksAndKeepsTheValue()

@@ -60,7 +60,7 @@ Public Class ImportTests
         Assert.Equal(0.0, ModBorings.Borings(1).EL(1), 6)
     End Sub
 
-    ' J47 from File > Import on a three-stage project: a file whose right wall stands left of its
+    ' From File > Import on a three-stage project: a file whose right wall stands left of its
     ' left wall is refused and leaves the project as it was; the engine project with two steps
     ' then replaces it with the file's two stages, in one view.
     <Fact>
@@ -94,7 +94,7 @@ Public Class ImportTests
         End Try
     End Sub
 
-    ' J48 on a three-stage section: a DXF holding only its ENTITIES section (no HEADER) gives the
+    ' On a three-stage section: a DXF holding only its ENTITIES section (no HEADER) gives the
     ' ground surface, two layer lines, the water surface and two nails, and the section cut to one
     ' stage counts one stage.
     <Fact>

@@ -10,7 +10,7 @@ Public Class MainEventsTests
         GetType(DeepMainElegant).GetMethod(Name, TestProject.AllInstance).Invoke(W, New Object() {Sender, E})
     End Sub
 
-    ' Issue 18: a result toggle switches its DrawMyResults slot (moments, 8; J42: Global, 18, the
+    ' A result toggle switches its DrawMyResults slot (moments, 8; Global, 18, the
     ' slot of the critical slip surface the section view draws), an analysis-option toggle writes
     ' its design-section flag (Auto_SoikKo_Paratie), and Enter in a number box stores the typed
     ' value (allowable long-term crack width).

@@ -9,7 +9,7 @@ Public Class MainWindowTests
         Return IO.File.ReadAllLines(FileName).Where(Function(L) Not (L.StartsWith("False~~") Or L.StartsWith("True~"))).ToArray()
     End Function
 
-    ' J2/J3: a project saved by SaveProject and opened again by OpenAFile gives back the same
+    ' A project saved by SaveProject and opened again by OpenAFile gives back the same
     ' design sections, and from then on saving and reopening changes nothing: the file written
     ' from the reopened project, opened and written again, is the same. (The first reading fills
     ' in what a new project leaves unset: StringToRT_wall builds the outline and default bars of

@@ -12,7 +12,7 @@ Public Class ModelInputTests
         Return e.Cancel
     End Function
 
-    ' J1: File > New sets up one section of one stage with the default soils and boring and the
+    ' File > New sets up one section of one stage with the default soils and boring and the
     ' wall of its unit system: US in feet and pcf, metric in metres and kN/m3.
     <Fact>
     Public Sub NewProject_InEachUnitSystem()
@@ -32,7 +32,7 @@ Public Class ModelInputTests
         Next
     End Sub
 
-    ' J13: the boring editor adds a second boring with two layers; a second layer above the
+    ' The boring editor adds a second boring with two layers; a second layer above the
     ' first is refused, and after OK the section uses the new boring.
     <Fact>
     Public Sub Borings_SecondBoringWithTwoLayers()
@@ -62,7 +62,7 @@ Public Class ModelInputTests
             End Sub)
     End Sub
 
-    ' J14: the ribbon level boxes move the left and right ground surface of the current stage;
+    ' The ribbon level boxes move the left and right ground surface of the current stage;
     ' a non-number typed in the left box leaves the surface where it was.
     <Fact>
     Public Sub GroundSurface_LevelBoxes()
@@ -79,7 +79,7 @@ Public Class ModelInputTests
         Assert.True(ST.SurfaceL.All(Function(P) P.Y = 98))
     End Sub
 
-    ' J15: the water dialog stores the level and unit weight for all stages; a negative unit
+    ' The water dialog stores the level and unit weight for all stages; a negative unit
     ' weight is refused.
     <Fact>
     Public Sub Water_LevelAndUnitWeightForAllStages()
@@ -106,7 +106,7 @@ Public Class ModelInputTests
             End Sub)
     End Sub
 
-    ' J19: a new slab section gets the depth typed (its area and inertia follow); an empty
+    ' A new slab section gets the depth typed (its area and inertia follow); an empty
     ' depth is refused.
     <Fact>
     Public Sub Slabs_NewSlabSection()
@@ -134,7 +134,7 @@ Public Class ModelInputTests
             End Sub)
     End Sub
 
-    ' J26: concretes added from the database get their modulus in the project's units (US:
+    ' Concretes added from the database get their modulus in the project's units (US:
     ' ksi from the MPa stored: 31476 and 32837 MPa); a negative strength is refused, and the
     ' strength typed is stored in the concrete added last (which the dialog shows).
     <Fact>
@@ -169,7 +169,7 @@ Public Class ModelInputTests
             End Sub)
     End Sub
 
-    ' J19: the slab dialog names the strengths fck/fyk for the Eurocode 2 bar sizes and fc'/fy for
+    ' The slab dialog names the strengths fck/fyk for the Eurocode 2 bar sizes and fc'/fy for
     ' the others.
     <Fact>
     Public Sub Slabs_StrengthLabelsFollowTheSizeStandard()

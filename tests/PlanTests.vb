@@ -30,7 +30,7 @@ Public Class PlanTests
         Application.DoEvents()
     End Sub
 
-    ' J29: an area load drawn on the 2D plan from four clicks and Enter has the four clicked
+    ' An area load drawn on the 2D plan from four clicks and Enter has the four clicked
     ' corners; a second one is added after it; a single click and Enter adds none.
     <Fact>
     Public Sub Plan_AreaLoadFromFourClicks()

@@ -3,7 +3,7 @@
 ''' </summary>
 Public Class ProjectFilesTests
 
-    ' J4: Save As Version 2007 writes the current section (three stages, its wall) in the old format that File > Open
+    ' Save As Version 2007 writes the current section (three stages, its wall) in the old format that File > Open
     ' reads back, and leaves the wall's slabs in memory.
     <Fact>
     Public Sub SaveAsVersion2007AndOpen()
@@ -35,7 +35,7 @@ Public Class ProjectFilesTests
         End Try
     End Sub
 
-    ' J5: "SAVE RESULTS" and "OPEN RESULTS" typed in the section view's command box write the calculated results and
+    ' "SAVE RESULTS" and "OPEN RESULTS" typed in the section view's command box write the calculated results and
     ' read them back (the open asks whether to take results not saved at the same time: Yes).
     <Fact>
     Public Sub SaveAndOpenResults()
@@ -82,7 +82,7 @@ Public Class ProjectFilesTests
         End Try
     End Sub
 
-    ' J7: the units list converts the project (wall, soils, borings) and its unit labels to kN-m-cm and back.
+    ' The units list converts the project (wall, soils, borings) and its unit labels to kN-m-cm and back.
     <Fact>
     Public Sub UnitSwitchConvertsAndBack()
         Dim W = TestProject.MainWindow(1)
@@ -108,7 +108,7 @@ Public Class ProjectFilesTests
         Assert.Equal(BoringZ, ModBorings.Borings(1).Z, 2)
     End Sub
 
-    ' J8: choosing Italian uses the code's Italian texts and the texts of Language\Italian.xml; English brings the own texts back.
+    ' Choosing Italian uses the code's Italian texts and the texts of Language\Italian.xml; English brings the own texts back.
     <Fact>
     Public Sub LanguageItalianAndBack()
         Dim W = TestProject.MainWindow(1)
@@ -139,7 +139,7 @@ Public Class ProjectFilesTests
         End Try
     End Sub
 
-    ' J52: Help > Check for Updates against the local update list (9.1): new edition (8.158 to 9.1 is the step of
+    ' Help > Check for Updates against the local update list (9.1): new edition (8.158 to 9.1 is the step of
     ' 9.058 to 10.0), newer version, same version, no server.
     <Fact>
     Public Sub CheckForUpdates()
@@ -192,7 +192,7 @@ Public Class ProjectFilesTests
         End Try
     End Sub
 
-    ' J3: File > Save of a section that uses a building and a footing, then File > Open, reads
+    ' File > Save of a section that uses a building and a footing, then File > Open, reads
     ' both tables and the fields after them (the wall top) back as they were.
     <Fact>
     Public Sub SaveAndOpen_KeepsBuildingAndFootingTables()

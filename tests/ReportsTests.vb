@@ -116,10 +116,10 @@ Public Class ReportsTests
         Assert.Contains("North pit", Text)
     End Sub
 
-    ' Issue 27: File > New, a second design section added (Add), both analysed; the report
+    ' File > New, a second design section added (Add), both analysed; the report
     ' dialog's Export to Word (file chosen in its save dialog) writes one document: the cover with
     ' the project's name, each section's heading and chapters with its maximum moment, page
-    ' breaks between (J45: a section the program makes is in the report). A folder that does not
+    ' breaks between (a section the program makes is in the report). A folder that does not
     ' exist gives the program's error message and no file.
     <Fact>
     Public Sub ReportDialog_ExportToWord_TwoSections()
@@ -216,7 +216,7 @@ Public Class ReportsTests
         Assert.Contains(vbLf & Reports.lstr(472) & vbLf & vbLf & Reports.lstr(475) & " | DS: 0 | " & vbLf & "M stg0 (", Text)
         Assert.Contains(vbLf & Reports.lstr(503) & vbLf & vbLf & Reports.lstr(475) & " | DS: 0 | " & vbLf & "V stg0 (", Text)
         Assert.Contains(vbLf & Reports.lstr(474) & vbLf & vbLf & Reports.lstr(475) & " | DS: 0 | " & vbLf & "Rmax Stage 0 (", Text)
-        ' The section's chapters once each (J45: its detail band laid out once): stage and slope
+        ' The section's chapters once each (its detail band laid out once): stage and slope
         ' assumptions, and the two titles of the basics-and-units chapter.
         For Each Title As String In {Reports.lstr(378), Reports.lstr(19), Reports.ReportContent.getBlock("BasicUnits", "title_1"), Reports.ReportContent.getBlock("BasicUnits", "title_2")}
             Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(Text, "^" & System.Text.RegularExpressions.Regex.Escape(Title) & "$", System.Text.RegularExpressions.RegexOptions.Multiline).Count)

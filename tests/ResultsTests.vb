@@ -34,7 +34,7 @@ Public Class ResultsTests
         Return ModMain.DesignSections(0)
     End Function
 
-    ' J33: earthquake switched on from the ribbon, Mononobe-Okabe, 0.2 g: the stage moment and
+    ' Earthquake switched on from the ribbon, Mononobe-Okabe, 0.2 g: the stage moment and
     ' the tieback force are larger than without; a non-number for the acceleration leaves it at 0.2.
     <Fact>
     Public Sub Seismic_MononobeRaisesMomentAndTiebackForce()
@@ -56,7 +56,7 @@ Public Class ResultsTests
         Assert.True(F0 > 0 And Math.Abs(DS.Supports(0).Fx(0)) > F0)
     End Sub
 
-    ' J33: the seismic dialog opened from the ribbon on a stage with a stored custom wall height
+    ' The seismic dialog opened from the ribbon on a stage with a stored custom wall height
     ' (Italian code R from factors) and ended with OK keeps that height, not the wall length.
     <Fact>
     Public Sub Seismic_DialogOkKeepsTheCustomWallHeight()
@@ -74,7 +74,7 @@ Public Class ResultsTests
             End Sub)
     End Sub
 
-    ' J34: the basal and toe factors of safety are computed for the stage with the ribbon
+    ' The basal and toe factors of safety are computed for the stage with the ribbon
     ' toggles on (as a new project has them); the basal toggle switched off, the basal factor is
     ' not computed, and the rotation toggle off stores the stage's choice.
     <Fact>
@@ -92,7 +92,7 @@ Public Class ResultsTests
         Assert.False(ST.Use_FS_ROT)
     End Sub
 
-    ' J43: the moment diagram opened from the ribbon holds the computed moments of the stage,
+    ' The moment diagram opened from the ribbon holds the computed moments of the stage,
     ' one point a wall node, against elevation.
     <Fact>
     Public Sub MomentDiagram_HoldsStageMoments()
@@ -116,7 +116,7 @@ Public Class ResultsTests
         End Try
     End Sub
 
-    ' J43: the diagram window opened from the ribbon offers its six diagram groups by name; Stability and
+    ' The diagram window opened from the ribbon offers its six diagram groups by name; Stability and
     ' its type "Toe FS: minimum" chosen by name draw the minimum toe factor of each stage (two
     ' stages), not the first type's (hydraulic heave) curve.
     <Fact>
@@ -144,7 +144,7 @@ Public Class ResultsTests
         End Try
     End Sub
 
-    ' J44: the summary page opened from the ribbon lists one row a stage with the computed
+    ' The summary page opened from the ribbon lists one row a stage with the computed
     ' maximum moment of the stage (two stages, the second cut deeper).
     <Fact>
     Public Sub SummaryPage_OneRowPerStageWithMaxMoment()
@@ -177,7 +177,7 @@ Public Class ResultsTests
             End Sub)
     End Sub
 
-    ' J46: Copy Screen of the section view's menu and the ribbon's Copy item list (Wall) put their
+    ' Copy Screen of the section view's menu and the ribbon's Copy item list (Wall) put their
     ' drawing on the clipboard in place of what was there (Mono's clipboard keeps no bitmap to
     ' read back) without an error; File > Print goes through PrintDocument and, with no printer
     ' here, reports that the view could not be printed.
@@ -249,7 +249,7 @@ Public Class ResultsTests
     End Sub
 
 
-    ' J33: Richards-Shi at 0.55 g on the new project's 30 deg soil: the acceleration angle
+    ' Richards-Shi at 0.55 g on the new project's 30 deg soil: the acceleration angle
     ' atan(0.55) = 28.8 deg is below the friction angle, so the method runs and loads the wall.
     <Fact>
     Public Sub Seismic_RichardsShiAcceptsAnAccelerationBelowTheFrictionAngle()

@@ -22,7 +22,7 @@ Public Class RibbonButtonsTests
         Return D
     End Function
 
-    ' J40: two expenses on two days (a cost "abc" refused first) give the expense time line; the
+    ' Two expenses on two days (a cost "abc" refused first) give the expense time line; the
     ' Time result toggle switches the stage time drawing (slot 22, Draw_StageTime).
     <Fact>
     Public Sub Expenses_TimeLineAndTimeToggle()
@@ -51,7 +51,7 @@ Public Class RibbonButtonsTests
             End Sub)
     End Sub
 
-    ' J6: the settings dialog refuses unit system 9, then writes Default.xml, which the settings
+    ' The settings dialog refuses unit system 9, then writes Default.xml, which the settings
     ' reader reads back, and sets the autosave timer; the project information dialog renames the project.
     <Fact>
     Public Sub Settings_WrittenAndReadBack()
@@ -92,7 +92,7 @@ Public Class RibbonButtonsTests
             End Sub)
     End Sub
 
-    ' J23: two geogrids typed in the list (an ultimate strength "x" refused first).
+    ' Two geogrids typed in the list (an ultimate strength "x" refused first).
     <Fact>
     Public Sub Geogrids_ListEdited()
         TestUi.RunSta(
@@ -116,7 +116,7 @@ Public Class RibbonButtonsTests
             End Sub)
     End Sub
 
-    ' J25/J30: the pile settings take a new factor of safety; "abc" is refused.
+    ' The pile settings take a new factor of safety; "abc" is refused.
     <Fact>
     Public Sub PileSettings_FactorOfSafety()
         TestUi.RunSta(
@@ -136,7 +136,7 @@ Public Class RibbonButtonsTests
             End Sub)
     End Sub
 
-    ' J43: two user graphs typed in the table (a value "abc" refused first), kept by File > Save
+    ' Two user graphs typed in the table (a value "abc" refused first), kept by File > Save
     ' and Open.
     <Fact>
     Public Sub UserGraphs_ListEditedAndSaved()
@@ -170,7 +170,7 @@ Public Class RibbonButtonsTests
             End Sub)
     End Sub
 
-    ' J50: Batch Test on an empty folder is refused; on a folder of two projects it writes one
+    ' Batch Test on an empty folder is refused; on a folder of two projects it writes one
     ' block per project; Compare Batch Files reads it and the file of Batch Test and Save: both OK.
     <Fact>
     Public Sub BatchTesting_WritesTheFileCompareReads()
@@ -211,7 +211,7 @@ Public Class RibbonButtonsTests
             End Sub)
     End Sub
 
-    ' J4: Save As 2011 writes a version 8.191 project file that Open reads back.
+    ' Save As 2011 writes a version 8.191 project file that Open reads back.
     <Fact>
     Public Sub SaveAs2011_ReadBackByOpen()
         Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "RibbonButtonsTests_2011.TR3D")

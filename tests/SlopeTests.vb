@@ -35,7 +35,7 @@ Public Class SlopeTests
     ' The search keeps the lowest FS of its trial surfaces (also held by the critical centre), and
     ' that FS belongs to the critical surface: Bishop's routine run again on the kept slices and
     ' moments gives the same value within its iteration tolerance. A soil with 10 degrees more
-    ' friction gives a higher critical FS. J38: after File > New, OK of the ribbon's slope options
+    ' friction gives a higher critical FS. After File > New, OK of the ribbon's slope options
     ' is accepted (Block divisions is greyed out), and the window then takes the next button.
     <Fact>
     Public Sub SimpleSlope_CriticalSurfaceFS_AndStrongerSoilIsSafer()
@@ -54,7 +54,7 @@ Public Class SlopeTests
         ' The slope module switched on in the section view's command box, Slope stability ticked on
         ' the ribbon in both stages and the ribbon's Calculate All: once the stage 0 tab is picked, the
         ' section list shows the lowest critical FS of the stages (the slope runs before the envelopes)
-        ' and, J36, the tieback's largest |R| / S of this run (the support envelopes run before the wall's).
+        ' and the tieback's largest |R| / S of this run (the support envelopes run before the wall's).
         Dim View As FormMainNew = W.tabFormHash(W.TabControlDesignSection.SelectedTab)
         TestUi.TypeCommand(View, "ENABLE SLOPE ITEMS")
         For St As Integer = 0 To 1

@@ -4,7 +4,7 @@ Public Class StagesTests
         TestUi.Start()
     End Sub
 
-    ' J16: the ribbon's Add Stage on the shown section view adds a stage and its tab (the tab
+    ' The ribbon's Add Stage on the shown section view adds a stage and its tab (the tab
     ' rebuild no longer re-enters itself through the tab control's events), a user's tab pick
     ' makes that stage current, File > New from there gives one stage again, and the section's
     ' tab carries the section's name.
@@ -27,7 +27,7 @@ Public Class StagesTests
         Assert.EndsWith("New Project", W.Text)
     End Sub
 
-    ' J16 on a section with a tieback and three stages: the ribbon's Insert Stage adds a stage
+    ' On a section with a tieback and three stages: the ribbon's Insert Stage adds a stage
     ' (and a stage to the tieback) before the stage shown, Delete Stage refused at its question
     ' keeps it and answered Yes removes it, and the saved project opens through File > Open with
     ' its three stages in the tabs and in the tree.
@@ -60,7 +60,7 @@ Public Class StagesTests
         Assert.Equal(2, ModMain.DesignSections(0).Supports(0).IsActive.GetUpperBound(0))
     End Sub
 
-    ' J16: Edit Name of the stage-tab menu renames the stage shown when its box is left with
+    ' Edit Name of the stage-tab menu renames the stage shown when its box is left with
     ' Enter (tab and tree follow), an empty name keeps the name; the ribbon's Copy Stage on stage
     ' 1 and Paste Stage on stage 2 give stage 2 the ground surface of stage 1.
     <Fact>

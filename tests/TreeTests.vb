@@ -86,7 +86,7 @@ Public Class TreeTests
         Assert.Equal({True, True, False}, ModMain.DesignSections(0).Supports(0).IsActive)
     End Sub
 
-    ' J25/J28 in the trench-only edition: after File > New the tree menu's Add on Footings and on
+    ' In the trench-only edition: after File > New the tree menu's Add on Footings and on
     ' Surcharges > Area surcharges lists the footing and the area load in those groups (Materials
     ' keeps its own entries), a double click on each opens its editor on it, and Delete removes the
     ' area load.
@@ -118,7 +118,7 @@ Public Class TreeTests
         Assert.Empty(W.TREE_ALL.Nodes(8).Nodes(0).Nodes)
     End Sub
 
-    ' J15 from the ribbon: OK of the water editor opened by the Water button on stage 2 stores
+    ' From the ribbon: OK of the water editor opened by the Water button on stage 2 stores
     ' the level with no "Water Table Error" message.
     <Fact>
     Public Sub WaterButtonOk_StoresTheLevelWithoutError()

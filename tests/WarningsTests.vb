@@ -49,7 +49,7 @@ Public Class WarningsTests
         Return Lines
     End Function
 
-    ' J41: a stage cut below the wall tip is listed with the table's toe warnings (its texts
+    ' A stage cut below the wall tip is listed with the table's toe warnings (its texts
     ' from TXTdata\Warnings\Warnings_Tab_English.txt); a shallow cut with a deep wall gives none.
     <Fact>
     Public Sub CutBelowWallTip_ListsToeWarnings()
