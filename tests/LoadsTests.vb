@@ -113,7 +113,7 @@ Public Class LoadsTests
     ' A buried inclined strip surcharge (not a surface load) from x -10 to -4, its line falling
     ' from elevation 9 to 8, 10 per unit length: a point on the line gets the load's own vertical
     ' intensity, as on a surface strip, and a point below the line within the strip's x range gets
-    ' the stress integrated over the strip, not 0 (SZ_StripLoad, modMain.51.vb).
+    ' the stress integrated over the strip, not 0 (SZ_StripLoad, ModMain.VerticalStripWallSurcharges.vb).
     <Fact>
     Public Sub BuriedInclinedStrip_VerticalStressOnAndBelowTheLine()
         Dim W As New ModMain.Wall

@@ -13,7 +13,7 @@ Public Class MathTests
         Assert.Equal(10.0, Mod_Math.Find_VALinBetweenX(3, 4, 10, 4, 20), 9)
     End Sub
 
-    ' ModMain.55 reads bf(Index), bf(Index + 1) after the call, so the interval index must come
+    ' ModMain.CompositeEnvelopesSlopeChecks reads bf(Index), bf(Index + 1) after the call, so the interval index must come
     ' back with the value; a value outside every interval must give False.
     <Fact>
     Public Sub ValueAtX_ReturnsIntervalIndex_AndFailsOutside()
@@ -63,7 +63,7 @@ Public Class MathTests
         Assert.False(Mod_Math.Solve_Quadratic(r1, r2, 1, 0, 1))
     End Sub
 
-    ' Anchor layout along a wale (MOD_Draw2DPlan.17): length 10, offset 1, spacing 3 gives
+    ' Anchor layout along a wale (MOD_Draw2DPlan.AnchorGeneration): length 10, offset 1, spacing 3 gives
     ' points at 1, 4, 7 and 10; an offset beyond the path gives none.
     <Fact>
     Public Sub PathIntervalPoints_WorkedExample_AndOffsetBeyondPath()

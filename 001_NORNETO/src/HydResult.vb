@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Slots of DrawMyResults that switch on the groundwater result shadings of a stage sketch
-''' (the flow-net results drawn in FormMainNew.3.vb: 11 total head, 12 pore pressure, 14
+''' (the flow-net results drawn in FormMainNew.DrawProject.vb: 11 total head, 12 pore pressure, 14
 ''' gradients, 15 to 17 the factors of safety). Listed in the order of the shading graphs 0 to 5
 ''' of SubReport.shadingGraphs.
 ''' </summary>

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Licence mode selection and the cloud licence service client of the start-up licence gate
-''' (DeepMainElegant__1_.xaml.vb). The mode starts as None, which the start-up turns into
+''' (DeepMainElegant.Startup.vb). The mode starts as None, which the start-up turns into
 ''' CloudBased.
 ''' </summary>
 Module MOD_DeepEXcloud

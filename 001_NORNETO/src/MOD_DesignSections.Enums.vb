@@ -10,7 +10,7 @@ Partial Module MOD_DesignSections
         Resist = 1
     End Enum
 
-    ''' <summary>Global Ka/Kp method: 0 = Rankine, the default written by the thrust options (MOD_DesignSections.29.vb).</summary>
+    ''' <summary>Global Ka/Kp method: 0 = Rankine, the default written by the thrust options (MOD_DesignSections.InputChecksThrustOptions.vb).</summary>
     Public Enum GlobalEnumMethod
         Rankine_EarthPressure = 0
     End Enum

@@ -3,7 +3,7 @@ Partial Module MOD_DesignSections
     Partial Structure DesignSection
         ''' <summary>
         ''' Values of CalculationState, in the order of the state texts of the summary table
-        ''' (MOD_DesignSections.20.vb: 0 not analyzed, 1 successful, 2 successful but unsafe,
+        ''' (MOD_DesignSections.LinkChecksSummaryTables.vb: 0 not analyzed, 1 successful, 2 successful but unsafe,
         ''' 3 not converged / collapse); 4 successful with non-critical warnings.
         ''' </summary>
         Public Enum CalculationStateEnum

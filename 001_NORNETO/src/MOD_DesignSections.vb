@@ -273,7 +273,7 @@ Partial Module MOD_DesignSections
         Return Sz_Total
     End Function
     ''' <summary>
-    ''' Vertical surcharge stress at (x, z), as above, for the groundwater grid (MODwater.13.vb):
+    ''' Vertical surcharge stress at (x, z), as above, for the groundwater grid (MODwater.SoilSurchargeStresses.vb):
     ''' xWall is passed where the form above takes y and dblXi where it takes v. The permanent part
     ''' (buildings, footings and the permanent line and strip loads) is added to
     ''' aTreatAreaAsLineLoadIfPossible, which the caller clears for every point. With

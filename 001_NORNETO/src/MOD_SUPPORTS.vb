@@ -1,6 +1,6 @@
 ''' <summary>
-''' Support kinds as named by the support-length recheck (ModMain.11.vb, bare SupportTypes) and by
-''' the tieback tests of ModMain.125.vb (MOD_SUPPORTS.SupportTypes). Values are the Support.Type
+''' Support kinds as named by the support-length recheck (ModMain.RecheckSupportsLoads.vb, bare SupportTypes) and by
+''' the tieback tests of ModMain.WizardSoilCodesTiebacks.vb (MOD_SUPPORTS.SupportTypes). Values are the Support.Type
 ''' codes: 0 tieback/anchor, 1 strut, 2 raker, 3 slab, 4 fixed support, 5 spring.
 ''' </summary>
 Module MOD_SUPPORTS

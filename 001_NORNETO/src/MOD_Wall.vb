@@ -1,5 +1,5 @@
 ''' <summary>
-''' Wall kinds of the wall dialog, assigned to Wall.WallType in this order (FRM_Wall.4.vb).
+''' Wall kinds of the wall dialog, assigned to Wall.WallType in this order (FRM_Wall.GetWall.vb).
 ''' </summary>
 Module MOD_Wall
 

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Wall kinds for wall capacity and unbraced lengths, as Wall.WallType codes (0 soldier pile,
 ''' 1 sheet pile, 2 secant, 3 tangent, 4 diaphragm, 5 SPTC, 6 custom, 7 RT wall). The twin with
-''' literals (MOD_DesignSections.27.vb) gives the unbraced subgrade length to types 0, 2, 3 and 5.
+''' literals (MOD_DesignSections.UnbracedLengthsSlabStress.vb) gives the unbraced subgrade length to types 0, 2, 3 and 5.
 ''' Serves the bare WallTypeEnum and MOD_Walls.WallTypeEnum.
 ''' </summary>
 Module MOD_Walls

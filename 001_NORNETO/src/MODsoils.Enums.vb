@@ -2,7 +2,7 @@ Partial Module MODsoils
 
     ''' <summary>
     ''' Soil parameter changed by a stage (SOIL_CHANGE.VAR), in the order of the import codes of
-    ''' MOD_ImportParatie.15.vb: 0 dry unit weight, 1 saturated, 2 water, 3 cohesion, 4 friction,
+    ''' MOD_ImportParatie.SoilChangesImport.vb: 0 dry unit weight, 1 saturated, 2 water, 3 cohesion, 4 friction,
     ''' 5 Ka, 6 Kp, 7 stiffness factor, 8 undrained cohesion, 9 Young, 10 Winkler, 11/12 behaviour,
     ''' 13 permeability.
     ''' </summary>

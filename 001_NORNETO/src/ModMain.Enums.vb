@@ -1,6 +1,6 @@
 Partial Module ModMain
 
-    ' Integer codes of Wall.WallType (MOD_DesignSections.31.vb:18, FRM_QuickWall.4.vb, FRM_Wall.4.vb):
+    ' Integer codes of Wall.WallType (MOD_DesignSections.WallTypeClass.vb:18, FRM_QuickWall.WallInputValidation.vb, FRM_Wall.GetWall.vb):
     ' 0 soldier pile, 1 sheet pile, 2 secant, 3 tangent, 4 diaphragm, 5 SPTC, 6 custom (UserBeams),
     ' 7 RT (retaining) wall. Codes 8 and up are not wall types the program writes, so the names
     ' below that carry them never match a wall.
@@ -60,7 +60,7 @@ Partial Module ModMain
         Combined_ATRIUM = 7
     End Enum
 
-    ''' <summary>Wall.WallType codes of the wall capacity routine (ModMain.87.vb Update_WallCapacity_M).</summary>
+    ''' <summary>Wall.WallType codes of the wall capacity routine (ModMain.TiebackAndMomentCapacity.vb Update_WallCapacity_M).</summary>
     Public Enum MOD_PileShapes
         HSsingle = 0
         HSsheet_pile = 1
@@ -74,7 +74,7 @@ Partial Module ModMain
         retaining_wall = 7
     End Enum
 
-    ''' <summary>Wall.WallType codes when the wall is drawn (ModMain.13.vb). 0 is tested as a literal beside btConcretePile.</summary>
+    ''' <summary>Wall.WallType codes when the wall is drawn (ModMain.DrawWall.vb). 0 is tested as a literal beside btConcretePile.</summary>
     Public Enum enum_BoundaryElementType
         btSheetPile = 1
         btSecantPile = 2
@@ -85,14 +85,14 @@ Partial Module ModMain
         btBrace = 7
     End Enum
 
-    ''' <summary>Wall.WallType codes of the design-section capacities (ModMain.39.vb).</summary>
+    ''' <summary>Wall.WallType codes of the design-section capacities (ModMain.DesignSectionWallCapacities.vb).</summary>
     Public Enum DesignWallType
         Lagging_Timber = 0
         SteelSheetPile_X = 1
         SecantPile_X = 2
     End Enum
 
-    ' Integer codes of Support.Type (FRM_ModSupport.6.vb): 0 tieback/anchor, 1 strut, 2 raker,
+    ' Integer codes of Support.Type (FRM_ModSupport.GetSupport.vb): 0 tieback/anchor, 1 strut, 2 raker,
     ' 3 slab, 4 fixed support, 5 spring. Codes 6 and up are not support types the program writes.
 
     ''' <summary>Support.Type codes under the names the callers use.</summary>
@@ -117,14 +117,14 @@ Partial Module ModMain
         DEADMAN_ANCHOR = 7
         Sheet_Pile = 8
         Sheet_Pile_Wall_at_Pt = 9
-        ' the four support kinds with capacities (Pall, PallSTR, PallGEO) in the report (Reports.14.vb)
+        ' the four support kinds with capacities (Pall, PallSTR, PallGEO) in the report (Reports.CapacitiesShadingGraphs.vb)
         Continious_Without_Weirs = 0
         Continious_With_Vertical_Weirs = 1
         Continious_With_Horizon_Weirs = 2
         Vertical_Wall = 3
     End Enum
 
-    ''' <summary>Support.Type codes when supports are printed (ModMain.106.vb) and oriented (ModMain.115.vb).</summary>
+    ''' <summary>Support.Type codes when supports are printed (ModMain.ExcavationTiebackStrutPrinting.vb) and oriented (ModMain.ReactionPrintWallString.vb).</summary>
     Public Enum enumSupportType
         Tieback = 0
         Anchor = 0
@@ -139,7 +139,7 @@ Partial Module ModMain
         RakerTop = 6
     End Enum
 
-    ''' <summary>Support.Type codes for the axial wall load (ModMain.87.vb).</summary>
+    ''' <summary>Support.Type codes for the axial wall load (ModMain.TiebackAndMomentCapacity.vb).</summary>
     Public Enum MOD_SupportTypes
         Tieback = 0
         HorizontalStrut = 1
@@ -150,7 +150,7 @@ Partial Module ModMain
         TemporaryCable = 6
     End Enum
 
-    ''' <summary>Support.Type codes for the support-force factors (ModMain.92.vb).</summary>
+    ''' <summary>Support.Type codes for the support-force factors (ModMain.ConcreteRedesignSafetyFactors.vb).</summary>
     Public Enum eSupportType
         Anchor = 0
         Strut = 1
@@ -160,24 +160,24 @@ Partial Module ModMain
         ExternalSpring = 5
     End Enum
 
-    ''' <summary>Support.Type codes of the angle dimensions (ModMain.34.vb): tiebacks and rakers.</summary>
+    ''' <summary>Support.Type codes of the angle dimensions (ModMain.RatioDiagramsStageDimensions.vb): tiebacks and rakers.</summary>
     Public Enum SUPPORT_TYPE
         HYBRID_ELEMENT_TYPE = 0
         WELL_ELEMENT_TYPE = 2
     End Enum
 
-    ''' <summary>Support.Type codes read by the support loader (ModMain.118.vb).</summary>
+    ''' <summary>Support.Type codes read by the support loader (ModMain.StringToSupport.vb).</summary>
     Public Enum enumMatSupportType
         isAnchor = 0
         isJoint = 1
     End Enum
 
-    ''' <summary>Support.MatType: index of CBX_MatType (FRM_ModSupport.3.vb), 0 = material element.</summary>
+    ''' <summary>Support.MatType: index of CBX_MatType (FRM_ModSupport.SupportFormAndResults.vb), 0 = material element.</summary>
     Public Enum enumMatType
         MaterialElement = 0
     End Enum
 
-    ''' <summary>PrescribedLoad.Type: 0 relative, 1 absolute (ModMain.127.vb).</summary>
+    ''' <summary>PrescribedLoad.Type: 0 relative, 1 absolute (ModMain.StageTreeText.vb).</summary>
     Public Enum PrescType
         Relative = 0
         Absolute = 1
@@ -190,7 +190,7 @@ Partial Module ModMain
         UndrainedBoth = 2
     End Enum
 
-    ''' <summary>DesignSection.MySteelCode indexes of SteelCodes (DeepMainElegant.9.vb).</summary>
+    ''' <summary>DesignSection.MySteelCode indexes of SteelCodes (DeepMainElegant.UpdateGuiDesignSection.vb).</summary>
     Public Enum DesignCodesHS
         AISC_WSD89 = 0
         AISC_LRFD99 = 1
@@ -200,7 +200,7 @@ Partial Module ModMain
         AS4600 = 9
     End Enum
 
-    ''' <summary>Item codes of the edit branch in MOD_DetectItems.2.vb, the same order as its 0-10 branch.</summary>
+    ''' <summary>Item codes of the edit branch in MOD_DetectItems.ItemContextCommands.vb, the same order as its 0-10 branch.</summary>
     Public Enum SoilObjects
         LINELOAD = 0
         VEHICLE = 1
@@ -237,7 +237,7 @@ Partial Module ModMain
         SI = 2
     End Enum
 
-    ''' <summary>Elastic-foundation method of a stage calculation (ModMain.53.vb declares a local of this type).</summary>
+    ''' <summary>Elastic-foundation method of a stage calculation (ModMain.ConventionalMethod.vb declares a local of this type).</summary>
     Public Enum ELASTIC_FOUNDATION_METHOD
         WINKLER = 0
     End Enum

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Wall kinds of the wall-section drawing (ModMain.14.vb), as Wall.WallType codes. The pile-offset
+''' Wall kinds of the wall-section drawing (ModMain.DrawWallSlurryCombination.vb), as Wall.WallType codes. The pile-offset
 ''' pass is drawn for types 0 and 3 (FRM_StageCoord.vb applies the offset to the same two types).
 ''' </summary>
 Module ModWall

@@ -1,7 +1,7 @@
 Partial Module Reports
 
     ''' <summary>
-    ''' Wall.WallType codes of the general summary table (Reports.5.vb): 0 soldier piles in drilled
+    ''' Wall.WallType codes of the general summary table (Reports.WallSummaryTable.vb): 0 soldier piles in drilled
     ''' shafts (beam, or reinforced / plain concrete), 1 sheet pile, 2 secant (bored piles),
     ''' 3 tangent (bored wall), 4 diaphragm, 5 SPTC (soldier beams, Sxx only), 7 RT wall (heel and
     ''' toe checks, bearing).
@@ -17,8 +17,8 @@ Partial Module Reports
     End Enum
 
     ''' <summary>
-    ''' Report section ids as createReportFromTemplate (Reports.3.vb) names them; the same ids
-    ''' as ReportTemplate.SectionsCollection.sectionToIndex and the plain numbers of Reports.2.vb.
+    ''' Report section ids as createReportFromTemplate (Reports.ReportFromTemplate.vb) names them; the same ids
+    ''' as ReportTemplate.SectionsCollection.sectionToIndex and the plain numbers of Reports.WordExportSelectedSections.vb.
     ''' SCOPE, BASICS_AND_UNITS, DIAGRAM and SLURRY_TRENCH are the empty placeholder cases: they take
     ''' ids 1 to 4, which no template offers, so they never shadow SECTION_SCOPE (61) or
     ''' SECTION_BASICS_AND_UNITS (60) that the global pass builds.

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Unit systems as ProjectInformation.UnitSystem codes (1 = US/English, 2 = metric), reached as
-''' mkSISMICAD.MAIN.UNIT_SYSTEM (MODmain.30.vb).
+''' mkSISMICAD.MAIN.UNIT_SYSTEM (ModMain.MomentEnvelopeDeflections.vb).
 ''' </summary>
 Friend NotInheritable Class mkSISMICAD
 

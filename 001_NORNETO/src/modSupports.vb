@@ -1,5 +1,5 @@
 ''' <summary>
-''' Support kinds when a support is hit-tested (FormMainNew.10.vb), as Support.Type codes: the
+''' Support kinds when a support is hit-tested (FormMainNew.DetectMouseIsOver.vb), as Support.Type codes: the
 ''' tieback reads Tiebacks/HelicalAnchors, the strut and the raker read Struts, the slab Slabs.
 ''' </summary>
 Module modSupports

@@ -15,7 +15,7 @@ Partial Public Class DeepMainElegant
         End Try
     End Sub
 
-    ' Lateral stresses (slot 0): RBTN_Results_Sht_Wall_Click is in DeepMainElegant.22.vb.
+    ' Lateral stresses (slot 0): RBTN_Results_Sht_Wall_Click is in DeepMainElegant.ProjectFilesOptionWorkers.vb.
 
     ''' <summary>Total vertical stresses, slot 1.</summary>
     Private Sub RBTN_Results_Svt_Wall_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBTN_Results_Svt_Wall.Click
@@ -28,14 +28,14 @@ Partial Public Class DeepMainElegant
     End Sub
 
     ''' <summary>
-    ''' Net line load on the wall, slot 3 (drawn as "NetLineLoadonWall" in ModMain.24).
+    ''' Net line load on the wall, slot 3 (drawn as "NetLineLoadonWall" in ModMain.DrawResults).
     ''' </summary>
     Private Sub RBTN_Results_Wlineload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBTN_Results_Wlineload.Click
         SetResultSlotFromToggle(3, RBTN_Results_Wlineload.Pressed)
     End Sub
 
     ''' <summary>
-    ''' Net water pressures, slot 4 (drawn by Draw_NetWaterStresses in ModMain.24).
+    ''' Net water pressures, slot 4 (drawn by Draw_NetWaterStresses in ModMain.DrawResults).
     ''' </summary>
     Private Sub RBTN_Results_WaterNet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBTN_Results_WaterNet.Click
         SetResultSlotFromToggle(4, RBTN_Results_WaterNet.Pressed)
@@ -82,21 +82,21 @@ Partial Public Class DeepMainElegant
     End Sub
 
     ''' <summary>
-    ''' Settlement diagram, slot 24 ("draw Settlement Diagram" in ModMain.24).
+    ''' Settlement diagram, slot 24 ("draw Settlement Diagram" in ModMain.DrawResults).
     ''' </summary>
     Private Sub RBTN_Results_Settlement_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBTN_Results_Settlement.Click
         SetResultSlotFromToggle(24, RBTN_Results_Settlement.Pressed)
     End Sub
 
     ''' <summary>
-    ''' Axial force diagram, slot 28 ("draw Axial Force Diagram" in ModMain.24).
+    ''' Axial force diagram, slot 28 ("draw Axial Force Diagram" in ModMain.DrawResults).
     ''' </summary>
     Private Sub RBTN_Results_Axial_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBTN_Results_Axial.Click
         SetResultSlotFromToggle(28, RBTN_Results_Axial.Pressed)
     End Sub
 
     ''' <summary>
-    ''' Hydraulic gradient, slot 29 ("HydraulicGradient" in ModMain.24).
+    ''' Hydraulic gradient, slot 29 ("HydraulicGradient" in ModMain.DrawResults).
     ''' </summary>
     Private Sub RBTN_Results_iHYD_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBTN_Results_iHYD.Click
         SetResultSlotFromToggle(29, RBTN_Results_iHYD.Pressed)
@@ -104,7 +104,7 @@ Partial Public Class DeepMainElegant
 
     ''' <summary>
     ''' Structural ratio diagram. Slots 30 to 32 are rewritten from Show_Ratio_Combined, _Moment
-    ''' and _Shear on every redraw (ModMain.31), so a slot set here would be lost; the button shows
+    ''' and _Shear on every redraw (ModMain.DrawResultAxes), so a slot set here would be lost; the button shows
     ''' the combined ratio (slot 30) through its flag and keeps TOG_RAT_COMB in step.
     ''' </summary>
     Private Sub RBTN_Results_STR_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBTN_Results_STR.Click

@@ -14,10 +14,10 @@ Partial Public Class DeepMainElegant
 
     ''' <summary>
     ''' Slots of DrawMyResults switched by the result buttons. The flow-net slots are those the
-    ''' drawing code reads (FormMainNew.3.vb, MODwater.2.vb): 11 total head, 12 pore pressure,
+    ''' drawing code reads (FormMainNew.DrawProject.vb, MODwater.HeadPressureShading.vb): 11 total head, 12 pore pressure,
     ''' 15 FS on total vertical stress, 16 FS on effective vertical stress, 17 uplift FS; the
-    ''' stage time (start, end, duration) is slot 22 (ModMain.24.vb, Draw_StageTime). The
-    ''' global-result and global-contour switches use the slope slots (ModMain.24.vb, ModMain.112.vb):
+    ''' stage time (start, end, duration) is slot 22 (ModMain.DrawResults.vb, Draw_StageTime). The
+    ''' global-result and global-contour switches use the slope slots (ModMain.DrawResults.vb, ModMain.ResultsVerticalStressPrinting.vb):
     ''' 18 critical slip surface and its FS, 19 FS shading and grid over all trial centres.
     ''' </summary>
     Public Enum ResultType As Integer

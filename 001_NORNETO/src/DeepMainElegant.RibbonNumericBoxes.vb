@@ -200,7 +200,7 @@ Partial Public Class DeepMainElegant
 
     '=========== Ground surface elevations ===========
 
-    ' RTXT_SURFACE_L/C/R_Validated (the surface level itself) are in DeepMainElegant.22.vb; the
+    ' RTXT_SURFACE_L/C/R_Validated (the surface level itself) are in DeepMainElegant.ProjectFilesOptionWorkers.vb; the
     ' Validated events of the boxes are routed to them here.
 
     Private Sub RTXT_SurfaceEL_EL_Validated(sender As Object, e As EventArgs) Handles RTXT_SurfaceEL_EL.Validated
@@ -426,7 +426,7 @@ Partial Public Class DeepMainElegant
         End Try
     End Sub
 
-    ' TXT_TB_FS_GEO_Validated (TXT_Tieback_FS_Geo.Validated, .LostFocus) is in DeepMainElegant.22.vb.
+    ' TXT_TB_FS_GEO_Validated (TXT_Tieback_FS_Geo.Validated, .LostFocus) is in DeepMainElegant.ProjectFilesOptionWorkers.vb.
 
     '=========== Allowable crack widths ===========
 

@@ -4,7 +4,7 @@ Partial Public Class DeepMainElegant
 
     ''' <summary>
     ''' Where the boring log is drawn: pressed, beside the model (ShowBoringOnSide, read by the
-    ''' drawing code, e.g. ModMain.16.vb, which draws it as a table in custom line mode); released,
+    ''' drawing code, e.g. ModMain.UpdateExcavationStages.vb, which draws it as a table in custom line mode); released,
     ''' at the boring's own position.
     ''' </summary>
     Private Sub TOG_BoringSide_PressedChanged(sender As Object, e As EventArgs) Handles TOG_BoringSide.PressedChanged

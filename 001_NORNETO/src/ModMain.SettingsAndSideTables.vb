@@ -2,7 +2,7 @@ Partial Module ModMain
 
     ''' <summary>
     ''' Groups of the model tree that Update_TreeALL can rebuild on its own (UpdateTreeItem
-    ''' values, see Update_GenTree in ModMain.126.vb).
+    ''' values, see Update_GenTree in ModMain.UpdateGeneralTree.vb).
     ''' </summary>
     Public Enum eTreeUpdate As Integer
         General_DesignSections = 0

@@ -2,7 +2,7 @@ Partial Public Class FormMainNew
 
     ''' <summary>
     ''' Kind of the item under the mouse (CurrentItemType). The first eleven values are the item
-    ''' codes of Handle_ItemContextCommand (MOD_DetectItems.2.vb): 0 point load/surcharge,
+    ''' codes of Handle_ItemContextCommand (MOD_DetectItems.ItemContextCommands.vb): 0 point load/surcharge,
     ''' 1 vehicle, 2 area surcharge, 3 soil nail, 4 wall element, 5 wall, 6 nail facing, 7 soil
     ''' reinforcement, 8 moment load, 9 MSE wall, 10 prescribed; the line items follow.
     ''' </summary>

@@ -338,7 +338,7 @@ Partial Public Class DeepMainElegant
     End Sub
 
     ''' <summary>
-    ''' NTC 2008 is entry 6 of the concrete code list (MOD_Concrete.6).
+    ''' NTC 2008 is entry 6 of the concrete code list (MOD_Concrete.CodeDefaultsSpacing).
     ''' </summary>
     Private Sub RBTM_CONC_NTC2008_Click(sender As Object, e As EventArgs) Handles RBTM_CONC_NTC2008.Click
         SetConcreteCodeFromRibbon(6)

@@ -1,4 +1,0 @@
-Partial Public Class FRM_BuildingWiz
-    Inherits System.Windows.Forms.Form
-
-End Class

@@ -1,4 +1,0 @@
-Partial Class FRM_Wall
-    Inherits System.Windows.Forms.Form
-
-End Class
