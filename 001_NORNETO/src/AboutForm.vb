@@ -14,11 +14,11 @@ Public Class AboutForm
     End Sub
 
     ''' <summary>
-    ''' myki is the Tag of the button that opened the box: 1 (Check for Updates) checks the update
+    ''' OpenMode is the Tag of the button that opened the box: 1 (Check for Updates) checks the update
     ''' list first (MOD_Updates) and offers the download of a newer version of this edition; the box
     ''' opens on the product page. The box is shown modally; New returns when it is closed.
     ''' </summary>
-    Public Sub New(ByRef myki As Integer)
+    Public Sub New(ByRef OpenMode As Integer)
         ' This call is required by the designer.
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
@@ -49,7 +49,7 @@ Public Class AboutForm
         End Try
 
         TAB_About.SelectedTab = TAB_Product
-        If myki = 1 Then
+        If OpenMode = 1 Then
             Try
                 Dim wwwAD As String = ""
                 Dim sameEdition As Boolean = False

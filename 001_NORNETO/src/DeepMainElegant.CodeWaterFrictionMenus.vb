@@ -137,17 +137,17 @@ Partial Public Class DeepMainElegant
         ' Both tables are sized to match UserSoilCodes. If it holds 5 entries, the upper bound is
         ' 4 and indices 0 to 4 exist. If it is empty, the bound is -1, the tables come out empty
         ' and the index write below throws.
-        Dim SpecifiedSofLUL As Integer = UserSoilCodes.GetUpperBound(0)
+        Dim LastUserCode As Integer = UserSoilCodes.GetUpperBound(0)
         Dim MyMarkStage As Integer
         Try
             ' ReDim without Preserve drops every earlier flag, so after this loop nMyScale is the
             ' only code marked True in each stage.
             For MyMarkStage = 0 To DesignSections(nDesignSection).Stages.GetUpperBound(0)
                 'redim the Stage.Mult_Codes() array
-                ReDim DesignSections(nDesignSection).Stages(MyMarkStage).Mult_Codes(SpecifiedSofLUL)
-                ' nMyScale must lie between 0 and SpecifiedSofLUL, or the next line throws and the
+                ReDim DesignSections(nDesignSection).Stages(MyMarkStage).Mult_Codes(LastUserCode)
+                ' nMyScale must lie between 0 and LastUserCode, or the next line throws and the
                 ' loop stops at that stage.
-                ReDim DesignSections(nDesignSection).Stages(MyMarkStage).Mult_CodesIsIncluded(SpecifiedSofLUL)
+                ReDim DesignSections(nDesignSection).Stages(MyMarkStage).Mult_CodesIsIncluded(LastUserCode)
                 'set the Tab codes
                 DesignSections(nDesignSection).Stages(MyMarkStage).Mult_Codes(nMyScale) = True
                 DesignSections(nDesignSection).Stages(MyMarkStage).Mult_CodesIsIncluded(nMyScale) = True
@@ -156,8 +156,8 @@ Partial Public Class DeepMainElegant
                 ' because the same index is used for both.
                 If DesignSections(nDesignSection).UseRightWall = True Then
                     'redim the StageR.Mult_Codes() array
-                    ReDim DesignSections(nDesignSection).StagesR(MyMarkStage).Mult_Codes(SpecifiedSofLUL)
-                    ReDim DesignSections(nDesignSection).StagesR(MyMarkStage).Mult_CodesIsIncluded(SpecifiedSofLUL)
+                    ReDim DesignSections(nDesignSection).StagesR(MyMarkStage).Mult_Codes(LastUserCode)
+                    ReDim DesignSections(nDesignSection).StagesR(MyMarkStage).Mult_CodesIsIncluded(LastUserCode)
                     'set the Tab codes
                     DesignSections(nDesignSection).StagesR(MyMarkStage).Mult_Codes(nMyScale) = True
                     DesignSections(nDesignSection).StagesR(MyMarkStage).Mult_CodesIsIncluded(nMyScale) = True

@@ -684,16 +684,16 @@ Partial Public Class DeepMainElegant
     End Sub
 
     Private Sub Button2_Click_1(sender As Object, e As EventArgs) Handles Button2.Click, Button3.Click
-        Dim myki As Integer
+        Dim OpenMode As Integer
         Try
-            ' The button's Tag selects what AboutForm is built with; if the conversion fails, myki
+            ' The button's Tag selects what AboutForm is built with; if the conversion fails, OpenMode
             ' stays 0.
-            myki = sender.tag
+            OpenMode = sender.tag
 
         Catch ex As Exception
 
         End Try
-        Dim abform As New AboutForm(myki)
+        Dim abform As New AboutForm(OpenMode)
         Try
             ' The form is disposed right after it is constructed.
             abform.Dispose()

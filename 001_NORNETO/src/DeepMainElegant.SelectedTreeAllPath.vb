@@ -18,7 +18,7 @@ Partial Public Class DeepMainElegant
     Private Sub SelectedTreeAllPath(ByRef Ns() As Integer, ByRef FollowActionB As Boolean)
 
         Dim N, Level, Nprev As Integer
-        Dim TeskI As String
+        Dim PathText As String
         Dim Object1Selected As Boolean = False
         Dim SkipNodes As Integer
         '-
@@ -32,7 +32,7 @@ Partial Public Class DeepMainElegant
                 Ns(Level) = Level
                 Ns(Level) = TREE_ALL.SelectedNode.Index
                 '-
-                TeskI = "LEV:  INDEX" & vbCrLf
+                PathText = "LEV:  INDEX" & vbCrLf
                 Select Case Level
                     Case 0 'SECTION
                     Case 1 'Object
@@ -67,7 +67,7 @@ Partial Public Class DeepMainElegant
                 End Select
                 '-
                 For N = 0 To Level 'N-Prevs
-                    TeskI = TeskI & N & "  " & Ns(N) & vbCrLf
+                    PathText = PathText & N & "  " & Ns(N) & vbCrLf
                 Next
             End If
         Catch ex As Exception
@@ -95,7 +95,7 @@ Partial Public Class DeepMainElegant
                                         Call SelectedTreeStageEdit(Ns(3), ModMain.DesignSections(Ns(1)), Ns(1), TREE_ALL)
                                     End If
                                 Case 1 'Walls
-                                    TeskI = TeskI
+                                    PathText = PathText
                                     ' A wall node at level 3 passes its own index with False. A
                                     ' node one level deeper passes its own index Ns(4) with True,
                                     ' and the wall index Ns(3) above it is not passed.
@@ -116,7 +116,7 @@ Partial Public Class DeepMainElegant
                                         End Try
                                     End If
                                 Case 2 'Struts
-                                    TeskI = TeskI
+                                    PathText = PathText
                                     If Ns.GetUpperBound(0) > 2 Then
                                         ' The stage handed to this and the following load editors
                                         ' is the section's StageCur, not a stage taken from the

@@ -350,15 +350,15 @@ Partial Public Class FRM_COST
         End If
 
 
-        Dim pppFN As String
+        Dim DefaultFileName As String
 
         Dim tempOW As MOD_COST.Currency
 
         ' If the options file fails to load, the error is shown and the cost table is still
         ' loaded, so Ctemp can end up partly refreshed.
         Try
-            pppFN = ModMain.ParentDirectory + "TXTdata\DEFAULT_COST_OPTIONS.txt"
-            MOD_COST.Open_Default_GeneralOPTIONS(Ctemp, pppFN, DIVchar)
+            DefaultFileName = ModMain.ParentDirectory + "TXTdata\DEFAULT_COST_OPTIONS.txt"
+            MOD_COST.Open_Default_GeneralOPTIONS(Ctemp, DefaultFileName, DIVchar)
         Catch ex As Exception
             MsgBox(ex.ToString(), , "DEEP ERROR: COULD NOT OPEN DEFAULT COST OPTIONS DATABASE")
 
@@ -367,8 +367,8 @@ Partial Public Class FRM_COST
         ' need converting.
         ukey = 1
         Try
-            pppFN = ModMain.ParentDirectory + "TXTdata\GEN_COST_TABLE_SHORT.csv"
-            MOD_COST.Open_Default_GeneralCost(Ctemp, pppFN, tempOW, ukey)
+            DefaultFileName = ModMain.ParentDirectory + "TXTdata\GEN_COST_TABLE_SHORT.csv"
+            MOD_COST.Open_Default_GeneralCost(Ctemp, DefaultFileName, tempOW, ukey)
 
         Catch ex As Exception
             MsgBox(ex.ToString(), , "DEEP ERROR: COULD NOT OPEN DEFAULT COST DATABASE")
@@ -407,18 +407,18 @@ Partial Public Class FRM_COST
         ' Ctemp held from the last load.
         Call Get_Cost_Data(Ctemp)
 
-        Dim pppFN As String
+        Dim DefaultFileName As String
         Dim optionsDiv As String = DIVchar
 
         Try
-            pppFN = ModMain.ParentDirectory + "TXTdata\DEFAULT_COST_OPTIONS.txt"
+            DefaultFileName = ModMain.ParentDirectory + "TXTdata\DEFAULT_COST_OPTIONS.txt"
 
             If ModMain.MyInputVersion <= 5.14 Then
                 optionsDiv = ","
             Else
                 optionsDiv = "~"
             End If
-            MOD_COST.Save_Default_GeneralOptions(Ctemp, pppFN, optionsDiv)
+            MOD_COST.Save_Default_GeneralOptions(Ctemp, DefaultFileName, optionsDiv)
 
         Catch ex As Exception
             MsgBox(ex.ToString(), , "DEEP ERROR: COULD NOT SAVE DEFAULT COST OPTIONS DATABASE")
@@ -428,9 +428,9 @@ Partial Public Class FRM_COST
         ' This save runs even when the options save above failed, so the two default files can
         ' disagree afterwards.
         Try
-            pppFN = ModMain.ParentDirectory + "TXTdata\GEN_COST_TABLE_SHORT.csv"
+            DefaultFileName = ModMain.ParentDirectory + "TXTdata\GEN_COST_TABLE_SHORT.csv"
             ' The cost table is always written with ukey = 1.
-            MOD_COST.Save_Default_GeneralCost(Ctemp, pppFN, Ctemp.CUR, ukey, DIVchar)
+            MOD_COST.Save_Default_GeneralCost(Ctemp, DefaultFileName, Ctemp.CUR, ukey, DIVchar)
         Catch ex As Exception
             MsgBox(ex.ToString(), , "DEEP ERROR: COULD NOT SAVE DEFAULT COST DATABASE")
         End Try
@@ -441,7 +441,7 @@ Partial Public Class FRM_COST
     Private Sub BTN_Cur_Refresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_Cur_Refresh.Click
         Dim ii As Integer, hh As Integer, rrr As Integer, response As Integer
 
-        Dim unitkey As Integer, pppFN As String, Cur_pppFN As String
+        Dim unitkey As Integer, DefaultFileName As String, CurrencyFileName As String
         Dim strMsg As String
 
 
@@ -460,12 +460,12 @@ Partial Public Class FRM_COST
             Exit Sub
         End If
 
-        pppFN = ModMain.ParentDirectory
-        pppFN = pppFN + "TXTdata\DEEP_CityCosts.txt"
-        Cur_pppFN = ModMain.ParentDirectory + "TXTdata\Currencies.txt"
+        DefaultFileName = ModMain.ParentDirectory
+        DefaultFileName = DefaultFileName + "TXTdata\DEEP_CityCosts.txt"
+        CurrencyFileName = ModMain.ParentDirectory + "TXTdata\Currencies.txt"
         Me.LST_Currencies.Items.Clear()
 
-        MOD_COST.UpdateCurrencyListFromDB(CuRRs, Cur_pppFN)
+        MOD_COST.UpdateCurrencyListFromDB(CuRRs, CurrencyFileName)
         ' For an empty array GetUpperBound(0) is -1, so the loop adds no items.
         rrr = CuRRs.GetUpperBound(0)
         For hh = 0 To rrr

@@ -97,15 +97,15 @@ Partial Class FRM_Wall
 
         TXT_Dwall.Text = MyW1(nWindex).W
 
-        Dim osbsnow As Double
+        Dim SavedS As Double
         Dim osAct As Double
-        Dim osbsPasss As Double
-        Dim oWsnow As Double
+        Dim SavedSpass As Double
+        Dim SavedW As Double
 
-        osbsnow = MyW1(nWindex).S
+        SavedS = MyW1(nWindex).S
         osAct = MyW1(nWindex).Sact
-        osbsPasss = MyW1(nWindex).Spass
-        oWsnow = MyW1(nWindex).W
+        SavedSpass = MyW1(nWindex).Spass
+        SavedW = MyW1(nWindex).W
 
         nLST = nWindex
 
@@ -164,9 +164,9 @@ Partial Class FRM_Wall
 
 
         MyW1(nWindex).Sact = osAct
-        MyW1(nWindex).Spass = osbsPasss
-        MyW1(nWindex).S = osbsnow
-        MyW1(nWindex).W = oWsnow
+        MyW1(nWindex).Spass = SavedSpass
+        MyW1(nWindex).S = SavedS
+        MyW1(nWindex).W = SavedW
 
         TXT_Sact.Text = MyW1(nWindex).Sact
         TXT_Spas.Text = MyW1(nWindex).Spass

@@ -139,12 +139,12 @@ Partial Public Class FRM_Wall
     ''' designation stays a single space and nothing is applied.
     ''' </summary>
     Private Sub CBX_SoldierPile1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBX_SteelSection.SelectedIndexChanged, CBX_SoldierPile1.SelectedIndexChanged, CBX_Pipe.SelectedIndexChanged
-        Dim mators As String = " "
+        Dim SelectedDesignation As String = " "
         Dim i, SelInd As Integer
 
         SelInd = sender.SelectedIndex
-        If SelInd >= 0 Then mators = sender.Text
-        Dim MyDES As String = mators
+        If SelInd >= 0 Then SelectedDesignation = sender.Text
+        Dim MyDES As String = SelectedDesignation
         If SelInd >= 0 And Not InitVals Then ScanAndUpdateSoldierPileDesignation(MyDES, sender)
 
         Try

@@ -19,7 +19,7 @@ LLL = S.GetUpperBound(0)
 ' Column index 1 to 18 is the field and row index is the table row. Rows 0 and 1 hold names and
 ' units, and rows 2 to LLL + 2 hold sections.
 ReDim Preserve Mynum(18, LLL + 2)
-Dim KLLL(18) As Integer
+Dim MyCLMW(18) As Integer
 Mynum(1, 0) = "Name"
 Mynum(2, 0) = "Section"
 Mynum(3, 0) = "W"
@@ -125,21 +125,21 @@ MyNum(18, 1) = "(MPa)"
 Next k
 
 
-' Column widths are in page units. KLLL(0) is set to 0 further down so the first column starts at
+' Column widths are in page units. MyCLMW(0) is set to 0 further down so the first column starts at
 ' MyHDX.
-KLLL(1) = 80
+MyCLMW(1) = 80
 For i = 2 To 16
-    KLLL(i) = 40
+    MyCLMW(i) = 40
 Next i
-KLLL(2) = 60
-KLLL(3) = 30
-KLLL(5) = 30
-KLLL(12) = 30
-KLLL(14) = 40
-KLLL(15) = 30
-KLLL(17) = 40
-KLLL(16) = 30
-KLLL(18) = 30
+MyCLMW(2) = 60
+MyCLMW(3) = 30
+MyCLMW(5) = 30
+MyCLMW(12) = 30
+MyCLMW(14) = 40
+MyCLMW(15) = 30
+MyCLMW(17) = 40
+MyCLMW(16) = 30
+MyCLMW(18) = 30
 
 
 MyFonte.Dispose()
@@ -152,14 +152,14 @@ MyHDY = MyHDY + 25
 
 MyW = MyHDX
 j = MyHDX
-KLLL(0) = 0
+MyCLMW(0) = 0
 
 For i = 1 To 18
-    MyDX = KLLL(i)
+    MyDX = MyCLMW(i)
     MyStartX = 40
     ' A column's left edge is MyHDX plus the widths of all earlier columns. Example: column 3
     ' starts at MyHDX + 80 + 60.
-    j = j + KLLL(i - 1)
+    j = j + MyCLMW(i - 1)
     MyW = j
     MyH = MyHDY
         ev.Graphics.DrawRectangle(MyPEN, MyW, MyH, MyDX, MyStartX)

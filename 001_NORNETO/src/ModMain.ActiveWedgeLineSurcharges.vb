@@ -294,7 +294,7 @@ Partial Module ModMain
         Dim XL_R As Integer, Ysur As Double, YelLoad As Double, XpL As Double, SwsurL As Double
         Dim POISSONI As Double = 0.25
         Dim PXLoad As Double, PZload As Double, ElasticPeffect As Double = 1, ElasticVeffect As Double
-        Dim Wsur As Double, SwsurR As Double, LoNp As Double, XpR As Double, YelSur As Double
+        Dim Wsur As Double, SwsurR As Double, SideSign As Double, XpR As Double, YelSur As Double
         Dim CutOffAboveElevation As Boolean
         Dim Str As String, tempSpace As String
         ' If LineLoads cannot be read, no surcharge is added.
@@ -352,8 +352,8 @@ Partial Module ModMain
                         End If
 
 
-                        ' Left of the wall face, distance is measured from MyW.X and LoNp is +1.
-                        ' Right of X+W, it is measured from that face and LoNp is −1, so
+                        ' Left of the wall face, distance is measured from MyW.X and SideSign is +1.
+                        ' Right of X+W, it is measured from that face and SideSign is −1, so
                         ' right-side loads act the other way.
                         Select Case DS.LineLoads(i).x
                             Case Is <= MyW.X
@@ -363,13 +363,13 @@ Partial Module ModMain
                                 ' are visited.
                                 Nload = MyST.SurfaceL.GetUpperBound(0)
                                 YelSur = MyST.SurfaceL(Nload).Y
-                                LoNp = 1
+                                SideSign = 1
                                 Wsur = SwsurL
                             Case Is >= MyW.X + MyW.W
                                 ElasticVeffect = DS.LineLoads(i).x - (MyW.X + MyW.W)
                                 Nload = 0
                                 YelSur = MyST.SurfaceR(0).Y
-                                LoNp = -1
+                                SideSign = -1
                                 Wsur = SwsurR
                         End Select
 
@@ -398,10 +398,10 @@ Partial Module ModMain
                                 POISSONI = MyW.nPoissonI(j)
                                 ' QI and QJ differ only in the Poisson ratio of each end. Negative
                                 ' results are clamped to 0 before the side sign and factor, so
-                                ' each load adds only in the LoNp direction.
-                                QI = LoNp * System.Math.Max(SH_LineLoad(PXLoad, PZload, POISSONI, YelLoad, ElasticVeffect, CutOffAboveElevation, XpR, Wsur, UseEquationsWithRigidity), 0.0#) * ElasticPeffect
+                                ' each load adds only in the SideSign direction.
+                                QI = SideSign * System.Math.Max(SH_LineLoad(PXLoad, PZload, POISSONI, YelLoad, ElasticVeffect, CutOffAboveElevation, XpR, Wsur, UseEquationsWithRigidity), 0.0#) * ElasticPeffect
                                 POISSONI = MyW.nPoissonJ(j)
-                                QJ = LoNp * System.Math.Max(SH_LineLoad(PXLoad, PZload, POISSONI, YelLoad, ElasticVeffect, CutOffAboveElevation, XpR, Wsur, UseEquationsWithRigidity), 0.0#) * ElasticPeffect
+                                QJ = SideSign * System.Math.Max(SH_LineLoad(PXLoad, PZload, POISSONI, YelLoad, ElasticVeffect, CutOffAboveElevation, XpR, Wsur, UseEquationsWithRigidity), 0.0#) * ElasticPeffect
 
                                 MyW.QpresI(j, MyN) = MyW.QpresI(j, MyN) + QI
                                 MyW.QpresJ(j, MyN) = MyW.QpresJ(j, MyN) + QJ

@@ -343,7 +343,7 @@ Partial Module ModMain
                                     ByRef MySpaceS As String)
 
         Dim I, II As Integer
-        Dim temp, temp1, MinShTemp, CtmpRat, Gmhh As Double
+        Dim temp, temp1, MinShTemp, CtmpRat, SpringFr As Double
         Dim OldSoilIndex As Integer = -1
         tempECHO &= MySpaceS & "" & "* Examine if at-rest earth pressures have to be readjusted for wedge solution"
 
@@ -355,11 +355,11 @@ Partial Module ModMain
 
                 If MyW.SpLI(I).IsActive(MyN) Then
 
-                    Gmhh = MyW.SpLI(I).Fr(MyN)
+                    SpringFr = MyW.SpLI(I).Fr(MyN)
 
                     ' Fr goes straight into Math.Sin, so it must be in radians. (1 - sin φ)/(1 +
                     ' sin φ) is the Rankine active coefficient; 30 degrees gives 1/3.
-                    MinShTemp = (1.0 - Math.Sin(Gmhh)) / (1.0 + Math.Sin(Gmhh))
+                    MinShTemp = (1.0 - Math.Sin(SpringFr)) / (1.0 + Math.Sin(SpringFr))
 
                     ' Example: Sv 90, c 0 and coefficient 1/3 give temp 30. With Sa 36 the factor
                     ' is 1.2, so So 50 becomes 60.
@@ -389,9 +389,9 @@ Partial Module ModMain
 
                 If MyW.SpLJ(I).IsActive(MyN) Then
 
-                    Gmhh = MyW.SpLJ(I).Fr(MyN)
+                    SpringFr = MyW.SpLJ(I).Fr(MyN)
 
-                    MinShTemp = (1.0 - Math.Sin(Gmhh)) / (1.0 + Math.Sin(Gmhh))
+                    MinShTemp = (1.0 - Math.Sin(SpringFr)) / (1.0 + Math.Sin(SpringFr))
 
                     temp = MyW.SvL(I, MyN) * MinShTemp - 2.0 * MyW.SpLJ(I).c(MyN) * Math.Sqrt(MinShTemp)
 
@@ -426,9 +426,9 @@ Partial Module ModMain
 
                 If MyW.SpRI(I).IsActive(MyN) Then
 
-                    Gmhh = MyW.SpRI(I).Fr(MyN)
+                    SpringFr = MyW.SpRI(I).Fr(MyN)
 
-                    MinShTemp = (1.0 - Math.Sin(Gmhh)) / (1.0 + Math.Sin(Gmhh))
+                    MinShTemp = (1.0 - Math.Sin(SpringFr)) / (1.0 + Math.Sin(SpringFr))
 
                     temp = MyW.SvR(I, MyN) * MinShTemp - 2.0 * MyW.SpRI(I).c(MyN) * Math.Sqrt(MinShTemp)
 
@@ -451,9 +451,9 @@ Partial Module ModMain
 
                 If MyW.SpRJ(I).IsActive(MyN) Then
 
-                    Gmhh = MyW.SpRJ(I).Fr(MyN)
+                    SpringFr = MyW.SpRJ(I).Fr(MyN)
 
-                    MinShTemp = (1.0 - Math.Sin(Gmhh)) / (1.0 + Math.Sin(Gmhh))
+                    MinShTemp = (1.0 - Math.Sin(SpringFr)) / (1.0 + Math.Sin(SpringFr))
 
                     temp = MyW.SvR(I, MyN) * MinShTemp - 2.0 * MyW.SpRJ(I).c(MyN) * Math.Sqrt(MinShTemp)
 

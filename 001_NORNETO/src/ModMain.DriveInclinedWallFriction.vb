@@ -27,9 +27,9 @@ Partial Module ModMain
         Dim i As Integer
         Dim DFR As Double
         Dim Bwall As Double
-        Dim ECIsam As Integer
+        Dim LastEchoSoilIndex As Integer
 
-        ECIsam = -1
+        LastEchoSoilIndex = -1
 
         ' DR_Side = -1 handles the left springs and 1 the right springs. Any other value
         ' changes nothing.
@@ -106,7 +106,7 @@ Partial Module ModMain
 
                         ' One log block for each soil change, holding the values of the first
                         ' spring of that soil.
-                        If ECIsam <> MyW.SpLI(i).SoilIndex Then
+                        If LastEchoSoilIndex <> MyW.SpLI(i).SoilIndex Then
                             tempECHO = tempECHO & vbNewLine
                             tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils(MyW.SpLI(i).SoilIndex).Name & vbNewLine
                             tempECHO = tempECHO & MySpaceS & vbTab & " Soil Friction: FR = " & Math.Round(FRESH * 180 / PI, 2) & vbNewLine
@@ -119,7 +119,7 @@ Partial Module ModMain
                             tempECHO = tempECHO & MySpaceS & vbTab & " Correction of cohesion: C = 2 * C * (kCoul / Sqrt(kRank) - Sqrt(kCoul))= " & Math.Round(cohdel, 3) & vbNewLine
 
                             'Remember what was the soil before
-                            ECIsam = MyW.SpLI(i).SoilIndex
+                            LastEchoSoilIndex = MyW.SpLI(i).SoilIndex
                         End If
                     End If
                 End If
@@ -166,7 +166,7 @@ Partial Module ModMain
                             MyW.SpLJ(i).R(MyN) = ForceFRESH * MyW.SpLJ(i).Sa(MyN) / s
                         End If
 
-                        If ECIsam <> MyW.SpLJ(i).SoilIndex Then
+                        If LastEchoSoilIndex <> MyW.SpLJ(i).SoilIndex Then
                             tempECHO = tempECHO & vbNewLine
                             tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils(MyW.SpLJ(i).SoilIndex).Name & vbNewLine
                             tempECHO = tempECHO & MySpaceS & vbTab & " Soil Friction: FR = " & Math.Round(FRESH * 180 / PI, 2) & vbNewLine
@@ -178,7 +178,7 @@ Partial Module ModMain
                             tempECHO = tempECHO & MySpaceS & vbTab & " Horizontal component: Ka = kCoul * Sin(B - DFR) = " & Math.Round(kx, 3) & vbNewLine
                             tempECHO = tempECHO & MySpaceS & vbTab & " Correction of cohesion: C = 2 * C * (kCoul / Sqrt(kRank) - Sqrt(kCoul))= " & Math.Round(cohdel, 3) & vbNewLine
                             'Remember what was the soil before
-                            ECIsam = MyW.SpLJ(i).SoilIndex
+                            LastEchoSoilIndex = MyW.SpLJ(i).SoilIndex
                         End If
                     End If
                 End If
@@ -234,7 +234,7 @@ Partial Module ModMain
                             MyW.SpRI(i).R(MyN) = ForceFRESH * MyW.SpRI(i).Sa(MyN) / s
                         End If
 
-                        If ECIsam <> MyW.SpRI(i).SoilIndex Then
+                        If LastEchoSoilIndex <> MyW.SpRI(i).SoilIndex Then
                             tempECHO = tempECHO & vbNewLine
                             tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils(MyW.SpRI(i).SoilIndex).Name & vbNewLine
                             tempECHO = tempECHO & MySpaceS & vbTab & " Soil Friction: FR = " & Math.Round(FRESH * 180 / PI, 2) & vbNewLine
@@ -246,7 +246,7 @@ Partial Module ModMain
                             tempECHO = tempECHO & MySpaceS & vbTab & " Horizontal component: Ka = kCoul * Sin(B - DFR) = " & Math.Round(kx, 3) & vbNewLine
                             tempECHO = tempECHO & MySpaceS & vbTab & " Correction of cohesion: C = 2 * C * (kCoul / Sqrt(kRank) - Sqrt(kCoul))= " & Math.Round(cohdel, 3) & vbNewLine
                             'Remember what was the soil before
-                            ECIsam = MyW.SpRI(i).SoilIndex
+                            LastEchoSoilIndex = MyW.SpRI(i).SoilIndex
                         End If
                     End If
                 End If
@@ -291,7 +291,7 @@ Partial Module ModMain
                             MyW.SpRJ(i).R(MyN) = ForceFRESH * MyW.SpRJ(i).Sa(MyN) / s
                         End If
 
-                        If ECIsam <> MyW.SpRJ(i).SoilIndex Then
+                        If LastEchoSoilIndex <> MyW.SpRJ(i).SoilIndex Then
                             tempECHO = tempECHO & vbNewLine
                             tempECHO = tempECHO & MySpaceS & "Soil type for left springs: " & Soils(MyW.SpRJ(i).SoilIndex).Name & vbNewLine
                             tempECHO = tempECHO & MySpaceS & vbTab & " Soil Friction: FR = " & Math.Round(FRESH * 180 / PI, 2) & vbNewLine
@@ -303,7 +303,7 @@ Partial Module ModMain
                             tempECHO = tempECHO & MySpaceS & vbTab & " Horizontal component: Ka = kCoul * Sin(B - DFR) = " & Math.Round(kx, 3) & vbNewLine
                             tempECHO = tempECHO & MySpaceS & vbTab & " Correction of cohesion: C = 2 * C * (kCoul / Sqrt(kRank) - Sqrt(kCoul))= " & Math.Round(cohdel, 3) & vbNewLine
                             'Remember what was the soil before
-                            ECIsam = MyW.SpRJ(i).SoilIndex
+                            LastEchoSoilIndex = MyW.SpRJ(i).SoilIndex
                         End If
                     End If
                 End If

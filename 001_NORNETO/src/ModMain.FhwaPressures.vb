@@ -64,7 +64,7 @@ Partial Module ModMain
         Dim FbImax, Fbimin, Scratchdepth, SH_AnchorLockOff As Double
         Dim DepthExcav_ELmin, DepthExcav_ELmax, DepthExcav_H As Double
         Dim DepstInThisZone As Integer
-        Dim ex9firstSP, ex9lastSP As Double
+        Dim FirstSupportEL, LastSupportEL As Double
         Dim sveBOTIntens As Double
 
         Dim compute As String
@@ -139,10 +139,10 @@ Partial Module ModMain
 
 
         ' DepstInThisZone ends as the number of supports strictly between the two surface levels,
-        ' minus one: -1 means none, 0 means one, and above 0 means several. ex9firstSP keeps the
-        ' highest support elevation and ex9lastSP the lowest.
-        ex9firstSP = DepthExcav_ELmin
-        ex9lastSP = DepthExcav_ELmin
+        ' minus one: -1 means none, 0 means one, and above 0 means several. FirstSupportEL keeps the
+        ' highest support elevation and LastSupportEL the lowest.
+        FirstSupportEL = DepthExcav_ELmin
+        LastSupportEL = DepthExcav_ELmin
         Try
             '           find the top and bottom support elevations
             For j = 0 To SP.GetUpperBound(0)
@@ -151,11 +151,11 @@ Partial Module ModMain
                         If SP(j).Z < DepthExcav_ELmax And SP(j).Z > DepthExcav_ELmin Then
                             DepstInThisZone += 1
                             If DepstInThisZone = 0 Then
-                                ex9firstSP = SP(j).Z
-                                ex9lastSP = SP(j).Z
+                                FirstSupportEL = SP(j).Z
+                                LastSupportEL = SP(j).Z
                             Else
-                                ex9firstSP = Math.Max(ex9firstSP, SP(j).Z)
-                                ex9lastSP = Math.Min(ex9lastSP, SP(j).Z)
+                                FirstSupportEL = Math.Max(FirstSupportEL, SP(j).Z)
+                                LastSupportEL = Math.Min(LastSupportEL, SP(j).Z)
                             End If
                         End If
                     End If
@@ -169,8 +169,8 @@ Partial Module ModMain
         UseAVEfr = True
         Try
             'H1 is length from the top to top support, Hn is distance from bottom support to excavation
-            HP1 = DepthExcav_ELmax - ex9firstSP
-            HPn = ex9lastSP - DepthExcav_ELmin
+            HP1 = DepthExcav_ELmax - FirstSupportEL
+            HPn = LastSupportEL - DepthExcav_ELmin
 
             HPH1 = HP1 / DepthExcav_H * 100
             HPHn = HPn / DepthExcav_H * 100
@@ -182,10 +182,10 @@ Partial Module ModMain
             UseAVEfr = False
             TextForStage = compute & "FHWA Trapezoidal earth pressure distribution for multiple supports is applied." & vbCrLf
 
-            TextForStage = TextForStage & compute & "Top support elevation ELsp1: " & ex9firstSP & ", bottom support elevation ELspn= " & ex9lastSP & vbCrLf
+            TextForStage = TextForStage & compute & "Top support elevation ELsp1: " & FirstSupportEL & ", bottom support elevation ELspn= " & LastSupportEL & vbCrLf
         Else
             TextForStage = compute & "FHWA Trapezoidal earth pressure distribution for one support is applied." & vbCrLf
-            TextForStage = TextForStage & compute & "Support elevation ELsp1: " & ex9firstSP & vbCrLf
+            TextForStage = TextForStage & compute & "Support elevation ELsp1: " & FirstSupportEL & vbCrLf
 
         End If
         TextForStage = TextForStage & compute & "H1= ELtop - ELsp1= " & HP1 & ", Hn= ELspn - ELexc = " & HPn & vbCrLf

@@ -39,7 +39,7 @@ Partial Module ModMain
 
 
         Dim tx1, tx2, tz1, tz2, TX3, TZ3, TX4, TZ4 As Integer
-        Dim corea1 As Double = SCLLOAD
+        Dim LoadScale As Double = SCLLOAD
         Dim Lentick As Integer = 8
         Dim MyPen As New Pen(Color.DimGray)
         Dim fillred As New SolidBrush(Color.Red)
@@ -144,7 +144,7 @@ Partial Module ModMain
         ' THETA1 = PI/2 - angle turns the load direction into screen angles. For a purely vertical
         ' load (pX 0, pz > 0) angle is 0 and THETA1 is PI/2, so the tail is drawn straight up,
         ' MyLength pixels above the load point.
-        call DrawLeaderP(target, tx1, tz1, myvalue * corea1, Math.PI / 2 - angle, Lentick, 0, myvalue, mypen, mywidth, myheight)
+        call DrawLeaderP(target, tx1, tz1, myvalue * LoadScale, Math.PI / 2 - angle, Lentick, 0, myvalue, mypen, mywidth, myheight)
 
         Call PrintMark(True, tx1, tz1, MyWidth, MyHeight, MySet, target)
         MyPen.Dispose()
@@ -164,7 +164,7 @@ Partial Module ModMain
         Dim Myg As Graphics = Target.Graphics
         Dim XO, YO, X2, Y2, XO1, Y01, X3, Y3, X4, Y4, Xt1, Yt1, Xt2, Yt2, dx, dy As Double
         Dim NewP, NewP2, NewP3, NewP4, NewP5, NewP6 As Point
-        Dim dmbM As Double
+        Dim HalfTick As Double
         Dim Ptop1, Ptop2 As PointF : Ptop1 = New PointF : Ptop2 = New PointF
 
         ' DashSize:
@@ -173,7 +173,7 @@ Partial Module ModMain
         ' New Font:
         Dim MAF As New Font("Arial", CSng(tlen))
         ' tick voor data:
-        dmbM = MyTick / 2
+        HalfTick = MyTick / 2
         ' text: ****************************
         Try
             ' soms voordeficination error skip vanbeetje data voor dat rotating prop.
@@ -183,23 +183,23 @@ Partial Module ModMain
             XO = x1 - MyOffset * Math.Cos(THETA1)
             YO = y1 - MyOffset * Math.Sin(THETA1)
             ' point2:
-            X2 = XO + dmbM * Math.Cos(Math.PI / 2 - THETA1)
+            X2 = XO + HalfTick * Math.Cos(Math.PI / 2 - THETA1)
             ' Point 2 and point 3 lie half a tick either side of the head, across the shaft. For
-            ' example, MyTick 8 gives dmbM 4.
-            Y2 = YO - dmbM * Math.Sin(Math.PI / 2 - THETA1)
+            ' example, MyTick 8 gives HalfTick 4.
+            Y2 = YO - HalfTick * Math.Sin(Math.PI / 2 - THETA1)
             ' point3:
-            X4 = XO - dmbM * Math.Cos(Math.PI / 2 - THETA1)
-            Y4 = YO + dmbM * Math.Sin(Math.PI / 2 - THETA1)
+            X4 = XO - HalfTick * Math.Cos(Math.PI / 2 - THETA1)
+            Y4 = YO + HalfTick * Math.Sin(Math.PI / 2 - THETA1)
 
             ' dwars punten: *************************************
             ' Point3':
-            Xt1 = X2 - dmbM * Math.Cos(THETA1)
+            Xt1 = X2 - HalfTick * Math.Cos(THETA1)
             ' Each barb tip steps a further half tick back toward the tail, so with equal steps
             ' the barbs meet the shaft at 45 degrees.
-            Yt1 = Y2 - dmbM * Math.Sin(THETA1)
+            Yt1 = Y2 - HalfTick * Math.Sin(THETA1)
             ' Point4':
-            Xt2 = X4 - dmbM * Math.Cos(THETA1)
-            Yt2 = Y4 - dmbM * Math.Sin(THETA1)
+            Xt2 = X4 - HalfTick * Math.Cos(THETA1)
+            Yt2 = Y4 - HalfTick * Math.Sin(THETA1)
 
             ' top anchor point: *********************************
             ' point5:
@@ -264,12 +264,12 @@ Partial Module ModMain
                 If Math.Abs(yh) >= 0.1 Then
                     If YO >= Y3 Then
                         textleft = X3 - txtlenght / 2
-                        mytop = Y3 - dmbM - mytextheight
+                        mytop = Y3 - HalfTick - mytextheight
                         bx = textleft + txtlenght
                         by = dy + mytextheight * 2
                     Else
                         textleft = X3 - txtlenght / 2
-                        mytop = Y3 - dmbM - mytextheight
+                        mytop = Y3 - HalfTick - mytextheight
                         bx = textleft + txtlenght
                         by = dy + mytextheight * 2
                     End If
@@ -281,12 +281,12 @@ Partial Module ModMain
             If Math.Round(XO, 2) = Math.Round(X3, 2) Then ' no skew
                 If YO >= Y3 Then
                     textleft = X3 - txtlenght / 2
-                    mytop = Y3 - dmbM - mytextheight
+                    mytop = Y3 - HalfTick - mytextheight
                     bx = textleft + txtlenght
                     by = dy + mytextheight * 2
                 Else
                     textleft = X3 - txtlenght / 2
-                    mytop = Y3 + dmbM
+                    mytop = Y3 + HalfTick
                     bx = textleft + txtlenght
                     by = dy + mytextheight * 2
                 End If

@@ -41,13 +41,13 @@ Partial Module ModMain
         Dim iw As Integer
         Dim NW As String
 
-        Dim divos As String
+        Dim WedgeSuffix As String
 
-        ' The "-Wedge" suffix is used only in custom line mode with layer lines. Otherwise divos
+        ' The "-Wedge" suffix is used only in custom line mode with layer lines. Otherwise WedgeSuffix
         ' stays Nothing, and & treats Nothing as an empty string, so the labels get no suffix.
         If DS.UseCustomLineMode Then
             If DS.LayerLines IsNot Nothing Then
-                divos = "-Wedge"
+                WedgeSuffix = "-Wedge"
             End If
         End If
 
@@ -354,8 +354,8 @@ Partial Module ModMain
 
             'DRIVE****
             im = im + 1
-            S(0, im) = CType("Drive Ka" & divos, String)
-            If LangNumber = 1 Then S(0, im) = CType("Agente Ka" & divos, String)
+            S(0, im) = CType("Drive Ka" & WedgeSuffix, String)
+            If LangNumber = 1 Then S(0, im) = CType("Agente Ka" & WedgeSuffix, String)
             NW = "Ka"
             If ST.Drive_Custom Then
                 NW = "User Def."
@@ -372,8 +372,8 @@ Partial Module ModMain
             'RESIST***
             im = im + 1
             iargs = "Kp"
-            S(0, im) = CType("Resist Kp" & divos, String)
-            If LangNumber = 1 Then S(0, im) = CType("Resistente Kp" & divos, String)
+            S(0, im) = CType("Resist Kp" & WedgeSuffix, String)
+            If LangNumber = 1 Then S(0, im) = CType("Resistente Kp" & WedgeSuffix, String)
             NW = "Kp"
             ' Resist does not look at Drive_Custom. With the adjustment on and wall friction off,
             ' it is always shown as Rankine.
@@ -483,8 +483,8 @@ Partial Module ModMain
             End If
             If ST.UseWallFRA Then STCD = STCD & ", + d-Coul"
             im = im + 1
-            S(0, im) = CType("Drive" & divos, String)
-            If LangNumber = 1 Then S(0, im) = CType("Agente" & divos, String)
+            S(0, im) = CType("Drive" & WedgeSuffix, String)
+            If LangNumber = 1 Then S(0, im) = CType("Agente" & WedgeSuffix, String)
             S(1, im) = CType(STCD, String)
             '***************RESIST*************************
             SMALL = ""
@@ -503,8 +503,8 @@ Partial Module ModMain
                 End If
             End If
             im = im + 1
-            S(0, im) = CType("Resist" & divos, String)
-            If LangNumber = 1 Then S(0, im) = CType("Resistente" & divos, String)
+            S(0, im) = CType("Resist" & WedgeSuffix, String)
+            If LangNumber = 1 Then S(0, im) = CType("Resistente" & WedgeSuffix, String)
             ' The passive cap is appended after the wall friction text, in UnitS.
             If ST.UseMaxPassivePressure Then
                 SMALL = SMALL & " (Max= " & CStr(Math.Round(ST.PassiveMaxPressure, 3)) & " " & MyI.UnitS & ")"

@@ -811,19 +811,19 @@ Partial Module ModMain
                                ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef UseRadians As Boolean,
                                ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef ForceNailMassParametersB As Boolean) As Soil
         'November 2021 - POSSIBLE NEW METHOD FOR MULTIPLE LAYER LINES
-        Dim Landfhole As Soil
+        Dim FoundSoil As Soil
         Dim TempB As Boring
 
         If UseCustomLineMode = False Then
-            Landfhole = SoilAt_XYZ_BASE(MyN, X, Z, DS, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
+            FoundSoil = SoilAt_XYZ_BASE(MyN, X, Z, DS, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
         Else
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, TempB, MySoils)
-            Landfhole = SoilAt_XYZ_BASE(MyN, X, Z, DS, TempB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
+            FoundSoil = SoilAt_XYZ_BASE(MyN, X, Z, DS, TempB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
 
         End If
 
 
-        Return Landfhole
+        Return FoundSoil
 
     End Function
     ''' <summary>
@@ -838,18 +838,18 @@ Partial Module ModMain
         'Generalized representation of this function
 
         Dim sr As Integer = 0 '3.3.2022
-        Dim Landfhole As Soil
+        Dim FoundSoil As Soil
         Dim TempBoring As Boring
 
         If UseCustomLineMode = False Then
-            Landfhole = SoilAt_XYZ_BASE(MyN, X, Z, MyST, MyB, MyW, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SlopeSR(sr))
+            FoundSoil = SoilAt_XYZ_BASE(MyN, X, Z, MyST, MyB, MyW, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SlopeSR(sr))
         Else
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, TempBoring, MySoils)
-            Landfhole = SoilAt_XYZ_BASE(MyN, X, Z, MyST, TempBoring, MyW, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SlopeSR(sr))
+            FoundSoil = SoilAt_XYZ_BASE(MyN, X, Z, MyST, TempBoring, MyW, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SlopeSR(sr))
 
         End If
 
-        Return Landfhole
+        Return FoundSoil
 
     End Function
 
