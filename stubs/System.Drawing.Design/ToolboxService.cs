@@ -1,5 +1,5 @@
 // Stand-in for the .NET Framework's System.Drawing.Design.dll, for the toolbox installer's example
-// (002_ElegantUiToolboxControlsInstalle/example) only. The package calls
+// (ElegantUiToolboxControlsInstaller/example) only. The package calls
 // System.Drawing.Design.ToolboxService.GetToolboxItems(Assembly, String), which Mono's System.Drawing.Design
 // implements as throw NotImplementedException, so both toolbox events stopped there. This assembly has the
 // framework's name, version (4.0.0.0) and public key (delay-signed) and is copied beside ToolboxExample.exe,
