@@ -3,7 +3,7 @@
 // System.Drawing.Design.ToolboxService.GetToolboxItems(Assembly, String), which Mono's System.Drawing.Design
 // implements as throw NotImplementedException, so both toolbox events stopped there. This assembly has the
 // framework's name, version (4.0.0.0) and public key (delay-signed) and is copied beside ToolboxExample.exe,
-// where Mono loads it ahead of its installed one; the program (001) keeps Mono's own. It holds only the member
+// where Mono loads it ahead of its installed one; the program (NORNETO) keeps Mono's own. It holds only the member
 // the package uses. ToolboxItem, IToolboxService and ToolboxItemAttribute stay the framework's (System.Drawing,
 // System).
 using System.Collections;
