@@ -610,7 +610,7 @@ Module MOD_Surcharges
     Private Sub AreaSurchargeOnWall(ByVal MyN As Integer, ByRef U As UniformAreaSurcharge, ByRef ST As Stage, ByRef MyW As Wall, ByVal THETArad As Double, ByVal LF As Double)
         Dim k As Integer = Math.Min(MyN, U.IsActive.GetUpperBound(0))
         If Not U.IsActive(k) Then Exit Sub
-        If MyW.WallType = 7 Then Exit Sub
+        If MyW.WallType = MOD_Wall.E_WallType.RT_Wall Then Exit Sub
         Dim Xc(), Yc(), dA As Double
         Dim i As Integer
         AreaCells(U, 0, NDIV_AREA, Xc, Yc, dA)
@@ -657,7 +657,7 @@ Module MOD_Surcharges
                                      ByVal UseStandardFactorB As Boolean, ByVal StandardFactor As Double)
         Dim k As Integer = Math.Min(MyN, P.IsActive.GetUpperBound(0))
         If Not P.IsActive(k) Then Exit Sub
-        If MyW.WallType = 7 Then Exit Sub
+        If MyW.WallType = MOD_Wall.E_WallType.RT_Wall Then Exit Sub
         Dim Echo As String = ""
         Dim LF As Double = MOD_LoadCombinations.LoadFactor_PointLoad(MyN, P, iP, DS, MyW.X, tempUserCode, SoilCase1, Echo, DR_Side, UseStandardFactorB, StandardFactor)
         EchoString &= Echo
@@ -675,7 +675,7 @@ Module MOD_Surcharges
                                      ByVal UseStandardFactorB As Boolean, ByVal StandardFactor As Double)
         Dim k As Integer = Math.Min(MyN, V.IsActive.GetUpperBound(0))
         If Not V.IsActive(k) Then Exit Sub
-        If MyW.WallType = 7 Then Exit Sub
+        If MyW.WallType = MOD_Wall.E_WallType.RT_Wall Then Exit Sub
         Dim Echo As String = ""
         Dim LF As Double = MOD_LoadCombinations.LoadFactor_Vehicle(MyN, V, iV, DS, MyW.X, tempUserCode, SoilCase1, Echo, DR_Side, UseStandardFactorB, StandardFactor)
         EchoString &= Echo
