@@ -67,7 +67,7 @@ Public Class FRM_Helical
             For j = 0 To DesignSections.GetUpperBound(0)
                 Try
                     For k = 0 To DesignSections(j).Supports.GetUpperBound(0)
-                        If DesignSections(j).Supports(k).Type = 0 And DesignSections(j).Supports(k).IsHelicalAnchor = True Then
+                        If DesignSections(j).Supports(k).Type = enumSupportType.Anchor And DesignSections(j).Supports(k).IsHelicalAnchor = True Then
                             DesignSections(j).Supports(k).Index = Math.Min(DesignSections(j).Supports(k).Index, n)
                         End If
                     Next
