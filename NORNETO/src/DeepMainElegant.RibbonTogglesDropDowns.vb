@@ -587,7 +587,7 @@ Partial Public Class DeepMainElegant
         Catch ex As Exception
         End Try
         Try
-            Update_TreeALL(TREE_ALL, False, 0, True)
+            Update_TreeALL(TREE_ALL, False, eTreeUpdate.General_DesignSections, True)
         Catch ex As Exception
         End Try
         refreshViews()
