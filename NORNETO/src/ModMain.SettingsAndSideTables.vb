@@ -29,8 +29,7 @@ Partial Module ModMain
         If FileName Is Nothing OrElse FileName = "" Then FileName = ParentDirectory & "TXTdata\Default.xml"
         If Not IO.File.Exists(FileName) Then Exit Sub
 
-        Dim Doc As XDocument = XDocument.Load(FileName)
-        Dim Root As XElement = Doc.Root
+        Dim Root As XElement = XDocument.Load(FileName).Root
         If Root Is Nothing Then Exit Sub
 
         DefaultCompany = SettingText(Root, "DefaultCompany", DefaultCompany)
