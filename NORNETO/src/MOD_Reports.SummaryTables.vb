@@ -212,7 +212,7 @@ Partial Module MOD_Reports
             S(col, r) = "N/A"
         Next r
         If W.UseReinforcement = False Or W.Diaphragm Is Nothing Then
-            If W.WallType = 1 Then S(col, 0) = W.Sheet.Designation Else S(col, 0) = W.Beam.DES
+            If W.WallType = MOD_Wall.E_WallType.SheetPile Then S(col, 0) = W.Sheet.Designation Else S(col, 0) = W.Beam.DES
             Exit Sub
         End If
         Dim SL As MOD_Slabs.Slab = W.Diaphragm(0)
@@ -303,7 +303,7 @@ Partial Module MOD_Reports
                     Dim STW() As Stage
                     If iw = 0 Then STW = DS(i).Stages Else STW = DS(i).StagesR
                     For k = 0 To STW.GetUpperBound(0)
-                        If DS(i).MyWall(iw).WallType = 7 Then
+                        If DS(i).MyWall(iw).WallType = MOD_Wall.E_WallType.RT_Wall Then
                             usePas = True : useRot = True : useBear = True
                             mnPas = Math.Min(STW(k).ToeFSpas, mnPas)
                             mnRot = Math.Min(STW(k).ToeFSrot, mnRot)
