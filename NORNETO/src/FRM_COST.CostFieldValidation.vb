@@ -441,7 +441,7 @@ Partial Public Class FRM_COST
     Private Sub BTN_Cur_Refresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_Cur_Refresh.Click
         Dim ii As Integer, hh As Integer, rrr As Integer, response As Integer
 
-        Dim unitkey As Integer, DefaultFileName As String, CurrencyFileName As String
+        Dim unitkey As Integer, CityCostsFileName As String, CurrencyFileName As String
         Dim strMsg As String
 
 
@@ -460,8 +460,8 @@ Partial Public Class FRM_COST
             Exit Sub
         End If
 
-        DefaultFileName = ModMain.ParentDirectory
-        DefaultFileName = DefaultFileName + "TXTdata\DEEP_CityCosts.txt"
+        CityCostsFileName = ModMain.ParentDirectory
+        CityCostsFileName = CityCostsFileName + "TXTdata\DEEP_CityCosts.txt"
         CurrencyFileName = ModMain.ParentDirectory + "TXTdata\Currencies.txt"
         Me.LST_Currencies.Items.Clear()
 
