@@ -16,7 +16,8 @@ Partial Public Class DeepMainElegant
     ''' Slots of DrawMyResults switched by the result buttons. The flow-net slots are those the
     ''' drawing code reads (FormMainNew.DrawProject.vb, MODwater.HeadPressureShading.vb): 11 total head, 12 pore pressure,
     ''' 15 FS on total vertical stress, 16 FS on effective vertical stress, 17 uplift FS; the
-    ''' stage time (start, end, duration) is slot 22 (ModMain.DrawResults.vb, Draw_StageTime). The
+    ''' stage time (start, end, duration) is slot 22 (ModMain.DrawResults.vb, Draw_StageTime) and the
+    ''' cost estimate box slot 21 (ModMain.DrawResults.vb, DRAW_COST_ESTIMATION). The
     ''' global-result and global-contour switches use the slope slots (ModMain.DrawResults.vb, ModMain.ResultsVerticalStressPrinting.vb):
     ''' 18 critical slip surface and its FS, 19 FS shading and grid over all trial centres.
     ''' </summary>
@@ -27,6 +28,7 @@ Partial Public Class DeepMainElegant
         SVsurfE = 16
         FS = 17
         ShowCostTime = 22
+        ShowCost = 21
         ShowGlobalResults = 18
         ShowGlobalContours = 19
     End Enum

@@ -114,7 +114,7 @@ Partial Public Class DeepMainElegant
         Dim nSec As Integer = nDesignSection
         Dim BisPressed As Boolean = sender.Pressed
 
-        Dim nParam As Integer = ResultType.ShowGlobalResults
+        Dim nParam As Integer = ResultType.ShowCost
         If BisPressed = True Then
             DrawMyResults(nParam) = True
         ElseIf BisPressed = False Then
