@@ -105,7 +105,7 @@ Partial Public Class FRM_Slabs
 
         MySL1(MyN).Rv.Name = CBX_Rv.Text
         MySL1(MyN).Rv.Ast = CDbl(TXT_RV_As.Text)
-        MySL1(MyN).D = Math.Sqrt(4 * MySL1(MyN).Rv.Ast / Math.PI)
+        MySL1(MyN).Rv.D = Math.Sqrt(4 * MySL1(MyN).Rv.Ast / Math.PI)
         MySL1(MyN).Sh = CDbl(TXT_RV_sH.Text)
         MySL1(MyN).Sv = CDbl(TXT_RV_sV.Text)
     End Sub
@@ -226,6 +226,7 @@ Partial Public Class FRM_Slabs
         ub = MySL1.GetUpperBound(0) 'get the size of array
         ReDim Preserve MySL1(ub + 1)  'ADD NEW  ELEMENT
         MySL1(ub + 1) = MySL1(ub)
+        CopySlab(MySL1(ub), MySL1(ub + 1))
         MySL1(ub + 1).Name = "New-slab" & (ub + 1)
         LST_Slabs.Items.Add(MySL1(ub + 1).Name)
         ' Setting the selection raises SelectedIndexChanged, which already loads the form before
