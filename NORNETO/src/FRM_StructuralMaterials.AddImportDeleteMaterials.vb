@@ -176,7 +176,7 @@ Partial Public Class FRM_StructuralMaterials
                 ReDim Preserve Mrebar(ArrSize)
                 ReDim Preserve MRindex(ArrSize)
                 MRindex(ArrSize) = -1
-                Mrebar(ArrSize) = Mrebar(ArrSize - 1)
+                Copy_Material(Mrebar(ArrSize - 1), Mrebar(ArrSize))
                 Mrebar(ArrSize).Name = "New rebar " & ArrSize
                 LST_REB.Items.Add(Mrebar(ArrSize).Name)
                 LST_REB.SelectedIndex = ArrSize
@@ -187,7 +187,7 @@ Partial Public Class FRM_StructuralMaterials
                 ReDim Preserve Msteel(ArrSize)
                 ReDim Preserve MSindex(ArrSize)
                 MSindex(ArrSize) = -1
-                Msteel(ArrSize) = Msteel(ArrSize - 1)
+                Copy_Material(Msteel(ArrSize - 1), Msteel(ArrSize))
                 Msteel(ArrSize).Name = "New steel " & ArrSize
                 LST_STL.Items.Add(Msteel(ArrSize).Name)
                 LST_STL.SelectedIndex = ArrSize
@@ -209,7 +209,7 @@ Partial Public Class FRM_StructuralMaterials
                 ReDim Preserve Mwood(ArrSize)
                 ReDim Preserve MWindex(ArrSize)
                 MWindex(ArrSize) = -1
-                Mwood(ArrSize) = Mwood(ArrSize - 1)
+                Copy_Material(Mwood(ArrSize - 1), Mwood(ArrSize))
                 Mwood(ArrSize).Name = "New timber mat" & ArrSize
                 LST_WOOD.Items.Add(Mwood(ArrSize).Name)
                 LST_WOOD.SelectedIndex = ArrSize

@@ -210,7 +210,7 @@ Partial Public Class FRM_StructuralMaterials
                 ' Header cells show the zero-based array index of the material.
                 DGR_Steel.Rows(i).HeaderCell.Value = i.ToString
                 DGR_Steel.Item(0, i).Value = M(i).Name
-                DGR_Steel.Item(1, i).Value = M(i).Ft
+                DGR_Steel.Item(1, i).Value = M(i).Ft(0)
                 DGR_Steel.Item(2, i).Value = M(i).E
                 DGR_Steel.Item(3, i).Value = M(i).g
             Next i
@@ -369,7 +369,7 @@ Partial Public Class FRM_StructuralMaterials
 
         ' MSindex of -1 below marks a material that has no original position in Steel, as opposed
         ' to the i set for loaded entries in the constructor.
-        Msteel(i) = Msteel(n)
+        Copy_Material(Msteel(n), Msteel(i))
 
 
         MSindex(i) = -1
@@ -387,7 +387,7 @@ Partial Public Class FRM_StructuralMaterials
         Try
             DGR_Steel.Rows(i).HeaderCell.Value = i.ToString
             DGR_Steel.Item(0, i).Value = M.Name
-            DGR_Steel.Item(1, i).Value = M.Ft
+            DGR_Steel.Item(1, i).Value = M.Ft(0)
             DGR_Steel.Item(2, i).Value = M.E
             DGR_Steel.Item(3, i).Value = M.g
         Catch ex As Exception
