@@ -319,7 +319,7 @@ Partial Public Class FRM_QuickWall
         Try
 
 
-            SS = CStr(sender.Value)
+            SS = CStr(DGR.Item(c, e.RowIndex).Value)
             For i = 0 To WallSections.GetUpperBound(0)
 
                 If SS = CStr(i) + ": " + WallSections(i).Name Then
@@ -333,9 +333,9 @@ Partial Public Class FRM_QuickWall
                 Try
                     WINPARA_SetDefaultWallMaterial(WallSections(X), 0, MatName, Emod, Concrete, Steel)
                     EL = PAR_GEN_WALL_TH(WallSections(X), Emod, GeneralInfo.UnitSystem, GeneralInfo, err, " ")
-                    DGR.Item(2, i).Value = System.Math.Round(EL, 3)
+                    DGR.Item(2, e.RowIndex).Value = System.Math.Round(EL, 3)
                 Catch ex As Exception
-                    DGR.Item(2, i).Value = 0
+                    DGR.Item(2, e.RowIndex).Value = 0
                 End Try
 
             End If
