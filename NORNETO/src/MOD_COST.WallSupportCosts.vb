@@ -865,7 +865,7 @@ err_jmp:
             For k = 0 To st_s
                 If f(k) > 0 Then
                     ' Weight of rebar in the slab.
-                    W_rebar_plate(k) = ModMain.Slabs(SP(k).Index).AsBot(0) + ModMain.Slabs(SP(k).Index).AsBot(0)
+                    W_rebar_plate(k) = ModMain.Slabs(SP(k).Index).AsBot(0) + ModMain.Slabs(SP(k).Index).AsTop(0)
                     V_conc(k) = W_rebar_plate(k) * SP(k).Lfree * C.C_SLB.Mties * Mfactor
                     ' Include the number of slabs
                     V_conc(k) *= f(k)
