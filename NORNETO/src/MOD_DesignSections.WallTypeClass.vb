@@ -840,7 +840,7 @@ Partial Module MOD_DesignSections
                         W.Describe = "Custom wall - user defined"
                     End If
                     W.WallType = 6
-                    ' The custom entry sets every material and section flag False.
+                    ' The custom entry sets every material and section flag False except IsCustom.
                     ' PassSettingsToWall has no branch for WallType 6, so the wall's W is left as
                     ' it was.
                     W.PileType = -1
@@ -862,7 +862,7 @@ Partial Module MOD_DesignSections
                     W.EnableFillWithConcrete = False
                     W.IsSteelChannel = False
                     W.IsDoubleSteelChannel = False
-                    W.IsCustom = False
+                    W.IsCustom = True
                     W.EnableOffsetPiles = False
 
             End Select
