@@ -598,8 +598,9 @@ Partial Module MOD_DesignSections
                             Zcut = DS.MyWall(1).Top - DS.MyWall(1).L
                             TakeIntoAccount = False
                             If DS.Stages(iST).SpringIsCalculated Then
-                                If DS.Stages(iST).Use_Zcut Then
-                                    Zcut = Math.Max(Zcut, DS.Stages(iST).Zcut)
+                                If DS.StagesR(iST).Use_Zcut Then
+                                    Zcut = Math.Max(Zcut, DS.StagesR(iST).Zcut)
+                                    TakeIntoAccount = True
                                 End If
                             End If
                         End If
