@@ -388,7 +388,7 @@ Partial Module MOD_Draw2DPlan
     ''' In this overload the angles and free length come from the second node NN2, not from the
     ''' anchor record.
     ''' </summary>
-    Function GEN3D_AnchorSingle(ByRef MyN As Integer, ByRef MyID As Integer, ByRef NN1 As NODE, ByRef ANCH3D As Anchor3D, ByRef MyU As Integer, ByRef NN2 As NODE, ByRef Lextend As Double) As String
+    Function GEN3D_AnchorSingle(ByRef MyN As Integer, ByRef MyID As String, ByRef NN1 As NODE, ByRef ANCH3D As Anchor3D, ByRef MyU As Integer, ByRef NN2 As NODE, ByRef Lextend As Double) As String
         Dim MyS As String = "AnchorSimple" & vbCrLf
         Dim MP As String = ";"
         Dim L1, L2, Xoff1, Dfix, Dfree As Double
