@@ -130,8 +130,8 @@ Partial Module MOD_Draw2DPlan
                 ' Any failed lookup leaves BETAdeg at its default of 90.
                 Try
                     iWP = WL.WP_Index
-                    If DS(WP(iWP).DS_Index).Supports(j).Type = enElementType.Eltype_BeamLine Then
-                        BETAdeg = DS(WP(iWP).DS_Index).Supports(j).Angle
+                    If DS(WP(iWP).DS_Index).Supports(WL.SP_Index).Type = enElementType.Eltype_BeamLine Then
+                        BETAdeg = DS(WP(iWP).DS_Index).Supports(WL.SP_Index).Angle
                     End If
                 Catch ex As Exception
 
