@@ -395,10 +395,9 @@ Partial Module MOD_ImportParatie
                     Dim iLC, ix As Integer
                     For iLC = 0 To MySP.GetUpperBound(0)
                         If MySP(iLC).Type = 3 And MySP(iLC).Index = WallIndex Then '3 slab
-                            ' ReDim without Preserve clears every stage, so a later load record
-                            ' for the same slab replaces an earlier one, including stages outside
-                            ' its own range.
-                            ReDim MySP(iLC).wL(nST)
+                            ' Stages outside this record's range keep the loads that earlier
+                            ' records for the same slab set.
+                            ReDim Preserve MySP(iLC).wL(nST)
                             For ix = i1 To i2
                                 MySP(iLC).wL(ix) = WR.Value
                             Next
