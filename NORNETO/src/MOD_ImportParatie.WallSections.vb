@@ -22,8 +22,8 @@ Partial Module MOD_ImportParatie
         Dim FconvF As Double = 1.0
         Dim FconvQ As Double = 1.0
         Dim FconvL As Double = 1.0
-        ' A failed conversion stops the loop. Fields set so far are kept, and no unit conversion
-        ' or rounding is applied.
+        ' A line whose value fails to convert is skipped, and the other lines are still read,
+        ' converted and rounded.
         Try
 
             N = AO.getUpperbound(0)
@@ -40,6 +40,7 @@ Partial Module MOD_ImportParatie
                 tempIN = AO(I).ToString + vbCrLf
                 propVal = WINPARA_RET_propWALLSECTION(tempIN, propname)
 
+                Try
                 Select Case propname
 
                     Case "Id"
@@ -79,6 +80,8 @@ Partial Module MOD_ImportParatie
                     Case "Description"
                         WIN_W.Description = propVal
                 End Select
+                Catch ex As Exception
+                End Try
             Next I
 
             ' A Nothing or empty description becomes "None".
