@@ -195,8 +195,8 @@ Partial Module MOD_NewDrawingFunctions
             ReDim WasSelected(MyN)
             ReDim SelectedIndex(MyN)
             For I = 0 To MyN
-                If MySP(0).DetectPath Is Nothing Then MySP(0).DetectPath = New DetectionPath(0, 0, 0, 0)
-                WasSelected(I) = MySP(0).DetectPath.IsSelected
+                If MySP(I).DetectPath Is Nothing Then MySP(I).DetectPath = New DetectionPath(0, 0, 0, 0)
+                WasSelected(I) = MySP(I).DetectPath.IsSelected
                 MySP(I).DetectPath.IsSelected = False
             Next
             ' There is no Try inside this loop, so an exception from one line ends the scan for
@@ -215,7 +215,9 @@ Partial Module MOD_NewDrawingFunctions
                     MySP(I).DetectPath.IsSelected = True
                 End If
             Next I
-            If WasSelected(0) <> MySP(0).DetectPath.IsSelected Then ChangeHasOccured = True
+            For I = 0 To MyN
+                If WasSelected(I) <> MySP(I).DetectPath.IsSelected Then ChangeHasOccured = True : Exit For
+            Next I
         Catch ex As Exception
         End Try
         DetectSurfaceLineAndPointPixel = SelectedItem
