@@ -73,8 +73,8 @@ Partial Module MOD_PARATIE
             MyKAU = Math.Round(MySoils(MyB.Layers(iLayer)).KaP, 3)
             MyKAD = MyKAU : MyKAB = MyKAU
             MyKPcvU = Math.Round(MySoils(MyB.Layers(iLayer)).KpCV, 3)    'Caquot Kp
-            MyKPcvD = MyKpPKU
-            MyKPcvB = MyKpPKU
+            MyKPcvD = MyKPcvU
+            MyKPcvB = MyKPcvU
             MyKAcvU = Math.Round(MySoils(MyB.Layers(iLayer)).KaCV, 3)    'Caquot Ka
             MyKAcvD = MyKAcvU : MyKAcvB = MyKAcvU
             MyKpPKU = Math.Round(MySoils(MyB.Layers(iLayer)).KpP, 3)
@@ -199,7 +199,7 @@ Partial Module MOD_PARATIE
                         MySUU = Math.Round(MySUU / FS_SuT, 4) : MySUD = MySUU
                         MySUU = Math.Round(MySUU / MyFSSU, 4)
                         MySUD = Math.Round(MySUD * MyFSsD, 4)
-                        tempSSu = "* SuUphill= Su_base / (FS_Su x FS_DriveEarth) = " & Math.Round(MySUB, 3) & "/(" & Math.Round(FS_SuT, 3) & " x " & Math.Round(MyFSRES, 3) & ") = " & Math.Round(MySUU, 3) & vbCrLf
+                        tempSSu = "* SuUphill= Su_base / (FS_Su x FS_DriveEarth) = " & Math.Round(MySUB, 3) & "/(" & Math.Round(FS_SuT, 3) & " x " & Math.Round(MyFSSU, 3) & ") = " & Math.Round(MySUU, 3) & vbCrLf
                         tempSSu = tempSSu & "* SuDown= Su_base   / (FS_Su x FS_RES)  = " & Math.Round(MySUB, 3) & "/(" & Math.Round(FS_SuT, 3) & " x " & Math.Round(MyFSRES, 3) & ") = " & Math.Round(MySUD, 3) & vbCrLf
 
                     End If
