@@ -287,7 +287,7 @@ Partial Module MOD_SlopeStabl
                         TempS = AS1 & "* Soil nail " & I & ", bearing capacity and other checks, nail at z= " & Math.Round(DS.SoilNails(I).Z, 3) & GeneralInfo.UnitL & ", stage " & MyN
                         MyScratch.WriteMSG(TempS)
 
-                        MyV = ReturnNailFacingRatio(ShALL(I, MyN), SvALL(I, MyN), MyIndex)
+                        MyV = ReturnNailFacingRatio(ShALL(I, MyN), SvALL(I, MyN), DS.ProjectInfo.UnitSystem)
                         Dim FheadMob As Double = DS.SoilNails(I).FxMAX(MyN)
                         TempS = AS1 & " RAT1 = Nail force at head/Max force along nail = " & Math.Round(MyV, 3)
                         ' With mobilized forces, the head force comes from SFdistributeMOB at
