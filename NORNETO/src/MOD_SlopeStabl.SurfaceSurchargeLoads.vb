@@ -246,7 +246,7 @@ FoundLimit:
 				End If
 
 				' lower boundary
-				IntersectionFound = LineSegmentsIntesect(xs1, ys1, xs2, ys1, SUR.X(0), SUR.Z(0, MyN), SUR.X(1), SUR.Z(1, MyN), yT, yLow)
+				IntersectionFound = LineSegmentsIntesect(xs1, ys1, xs2, ys2, SUR.X(0), SUR.Z(0, MyN), SUR.X(1), SUR.Z(1, MyN), yT, yLow)
 				If IntersectionFound Then
 					count += 1
 					xinter(count) = yT
@@ -256,7 +256,7 @@ FoundLimit:
 					End If
 				End If
 
-				IntersectionFound = LineSegmentsIntesect(xs2, yt2, xs2, yt2, SUR.X(0), SUR.Z(0, MyN), SUR.X(1), SUR.Z(1, MyN), yT, yLow)
+				IntersectionFound = LineSegmentsIntesect(xs1, yt1, xs2, yt2, SUR.X(0), SUR.Z(0, MyN), SUR.X(1), SUR.Z(1, MyN), yT, yLow)
 				If IntersectionFound Then
 					count += 1
 					xinter(count) = yT
@@ -367,7 +367,7 @@ LoadFound:
 			Dim xB, zb, xA1, yB As Double
 			Dim dzs, Zsearch0 As Double
 
-			' The loops run from 0 to n, so they make n+1 passes.
+			' Each loop makes n passes, one per piece, then steps on to the next piece.
 			n = 40
 			node = SF.xs.GetUpperBound(0)
 			MQx_StripLoad = 0
@@ -389,11 +389,11 @@ LoadFound:
 						YA3 = (S.qX(1, MyN) - S.qX(0, MyN)) * (S.Z(1, MyN) - S.Z(0, MyN)) / 2
 						xA2 = S.qX(0, MyN) * (S.Z(1, MyN) - S.Z(0, MyN))
 						' Gly is the height of the centroid of the trapezoidal pressure diagram,
-						' split into a rectangle (xA2) and a triangle (YA3) whose centroid sits a
-						' third of the way up from Z(0). Example: qX 10 and 20 over Z 0 to 3 gives
-						' yA1=45, xA2=30, YA3=15 and Gly=(30*1.5+15*1)/45=1.33.
-						Gly = (xA2 * (S.Z(1, MyN) + S.Z(0, MyN)) / 2 + YA3 * (S.Z(0, MyN) + (S.Z(1, MyN) - S.Z(0, MyN)) / 3)) / yA1
-						CumQx = xA2 * (SLP.Y - Gly)
+						' split into a rectangle (xA2) and a triangle (YA3) whose centroid sits
+						' two thirds of the way from Z(0). Example: qX 10 and 20 over Z 0 to 3 gives
+						' yA1=45, xA2=30, YA3=15 and Gly=(30*1.5+15*2)/45=1.67.
+						Gly = (xA2 * (S.Z(1, MyN) + S.Z(0, MyN)) / 2 + YA3 * (S.Z(0, MyN) + 2 * (S.Z(1, MyN) - S.Z(0, MyN)) / 3)) / yA1
+						CumQx = Math.Abs(yA1) * (SLP.Y - Gly)
 
 					Else
 						If S.IsSurface Then ' surcharge go over surface
@@ -407,7 +407,7 @@ LoadFound:
 							' which keeps m from dividing by zero.
 							If (S.X(1) <> S.X(0)) Then
 								m = m / (S.X(1) - S.X(0))
-								For i = 0 To n
+								For i = 1 To n
 									xA1 = xB + dys
 									yA2 = q3x + m * dys
 									yB = Y_Surface(MyN, xA1, ST, MyW)
@@ -423,6 +423,7 @@ LoadFound:
 										End If
 
 									End If
+									xB = xA1 : zb = yB : q3x = yA2
 								Next i
 							End If
 						Else
@@ -434,10 +435,10 @@ LoadFound:
 							If (S.X(1) <> S.X(0)) Then
 								m = S.qX(1, MyN) - S.qX(0, MyN)
 								m = m / (S.X(1) - S.X(0))
-								For i = 0 To n
+								For i = 1 To n
 									xA1 = xB + dys
 									yA2 = q3x + m * dys
-									yB = (zb = dzs)
+									yB = zb + dzs
 									qM = Math.Sqrt(dys ^ 2 + (yB - zb) ^ 2)
 									qY1 = (q3x + yA2) * qM / 2
 									Intersection = Find_Centroid_TrapezoidVals(xB, zb, xA1, q3x, yB, yA2, xG, Gly)
@@ -454,6 +455,7 @@ LoadFound:
 											End If
 										End If
 									End If
+									xB = xA1 : zb = yB : q3x = yA2
 								Next i
 							Else
 								'trapezoid along y-axis
@@ -463,7 +465,9 @@ LoadFound:
 								zb = S.Z(0, MyN)
 								q3x = S.qX(0, MyN)
 								qM = Math.Abs(dzs)
-								For i = 0 To n
+								For i = 1 To n
+									yA2 = q3x + (S.qX(1, MyN) - S.qX(0, MyN)) / n
+									yB = zb + dzs
 									qY1 = (q3x + yA2) * qM / 2
 									Intersection = Find_Centroid_TrapezoidVals(xB, zb, xA1, q3x, yB, yA2, xG, Gly)
 									If (xG >= SF.xs(0) And xG <= SF.xs(node)) Then
@@ -477,6 +481,7 @@ LoadFound:
 											End If
 										End If
 									End If
+									zb = yB : q3x = yA2
 								Next i
 							End If
 						End If
@@ -717,7 +722,7 @@ NextSeg:
 				Try
 					n = SP.GetUpperBound(0)
 					For i = 0 To n
-						If SP(i).IsActive(CInt(MyN)) Then
+						If SP(i).IsActive(CInt(MyN1)) Then
 							' The widest spacing among active supports and the wall sets the
 							' width.
 							SWx = Math.Max(SWx, SP(i).S)
@@ -864,7 +869,7 @@ SetYlimits:
 				Try
 					n = SP.GetUpperBound(0)
 					For i = 0 To n
-						If SP(CInt(i)).IsActive(CInt(MyN)) Then
+						If SP(CInt(i)).IsActive(CInt(MyN1)) Then
 							SWx = Math.Max(SWx, SP(i).S)
 							IsAssigned = True
 						End If
