@@ -109,8 +109,8 @@ Partial Module ModMain
                                 MyW.SpRJ(J).IsClay = True
                                 ' 0 keeps friction and reduces c by C_Reduce. 1 uses phi = 0 with
                                 ' c = Su / (Conva * Su_Reduce). 2 switches to Su only for soils
-                                ' flagged undrained; otherwise the values from the code step above
-                                ' are kept as they are. Any other value changes nothing.
+                                ' flagged undrained; other soils keep friction and reduce c by
+                                ' C_Reduce, as 0 does. Any other value changes nothing.
                                 Select Case CInt(MyST(N).UndrainedAnalysis)
                                     Case 0
                                         c_skin /= C_Reduce
@@ -121,6 +121,8 @@ Partial Module ModMain
                                         If MySoils(MyB.Layers(I)).IsUndrained = True Then
                                             c_skin = MySoils(MyB.Layers(I)).Su / (Conva * Su_Reduce)
                                             Phi_Skin = 0.0
+                                        Else
+                                            c_skin /= C_Reduce
                                         End If
                                 End Select
                             Else
@@ -261,6 +263,8 @@ Partial Module ModMain
                                     If MySoils(MyB.Layers(I)).IsUndrained = True Then
                                         c_skin = MySoils(MyB.Layers(I)).Su / (Su_Reduce * Conva)
                                         Phi_Skin = 0.0
+                                    Else
+                                        c_skin /= C_Reduce
                                     End If
                             End Select
                         Else
@@ -365,6 +369,8 @@ Partial Module ModMain
                                     If MySoils(MyB.Layers(I)).IsUndrained = True Then
                                         c_skin = MySoils(MyB.Layers(I)).Su / (Conva * Su_Reduce)
                                         Phi_Skin = 0.0
+                                    Else
+                                        c_skin /= C_Reduce
                                     End If
                             End Select
                         Else

@@ -106,7 +106,7 @@ Partial Module ModMain
                                 MyW.SpLJ(k).IsClay = True
                                 ' Case 1 switches every clay to phi = 0 with strength Su / (ConvC
                                 ' * Sus). Case 2 does so only for layers flagged IsUndrained;
-                                ' other layers keep the c and FR computed above.
+                                ' other layers keep FR and divide c by FS, as case 0 does.
                                 Select Case MyST(si).UndrainedAnalysis
                                     Case 0  'Suggested f values
                                         SLope = SLope / FS
@@ -121,6 +121,8 @@ Partial Module ModMain
                                         If MySoils(MyB.Layers(ix)).IsUndrained = True Then
                                             SLope = MySoils(MyB.Layers(ix)).Su / (ConvC * Sus)
                                             FR = 0.0
+                                        Else
+                                            SLope = SLope / FS
                                         End If
                                 End Select
                             Else
@@ -239,6 +241,8 @@ Partial Module ModMain
                                     If MySoils(MyB.Layers(ix)).IsUndrained = True Then
                                         SLope = MySoils(MyB.Layers(ix)).Su / (Sus * ConvC)
                                         FR = 0.0
+                                    Else
+                                        SLope = SLope / FS
                                     End If
                             End Select
                         Else
@@ -326,6 +330,8 @@ Partial Module ModMain
                                     If MySoils(MyB.Layers(ix)).IsUndrained = True Then
                                         SLope = MySoils(MyB.Layers(ix)).Su / (ConvC * Sus)
                                         FR = 0.0
+                                    Else
+                                        SLope = SLope / FS
                                     End If
                             End Select
                         Else
@@ -415,6 +421,8 @@ Partial Module ModMain
                                         If MySoils(MyB.Layers(ix)).IsUndrained = True Then
                                             SLope = MySoils(MyB.Layers(ix)).Su / (ConvC * Sus)
                                             FR = 0.0
+                                        Else
+                                            SLope = SLope / FS
                                         End If
                                 End Select
                             Else
@@ -521,6 +529,8 @@ Partial Module ModMain
                                     If MySoils(MyB.Layers(ix)).IsUndrained = True Then
                                         SLope = MySoils(MyB.Layers(ix)).Su / (Sus * ConvC)
                                         FR = 0.0
+                                    Else
+                                        SLope = SLope / FS
                                     End If
                             End Select
                         Else
@@ -602,6 +612,8 @@ Partial Module ModMain
                                     If MySoils(MyB.Layers(ix)).IsUndrained = True Then
                                         SLope = MySoils(MyB.Layers(ix)).Su / (ConvC * Sus)
                                         FR = 0.0
+                                    Else
+                                        SLope = SLope / FS
                                     End If
                             End Select
                         Else

@@ -131,7 +131,7 @@ Partial Module ModMain
                             MyW.SpRJ(i).IsClay = True
                             ' Case 0 keeps phi and divides c by F_c. Case 1 sets phi to 0 and uses
                             ' Su / F_su for every clay. Case 2 does that only for undrained clay
-                            ' and leaves other clays with c unfactored by F_c. Any other value
+                            ' and divides c of other clays by F_c, as case 0 does. Any other value
                             ' leaves c unfactored.
                             Select Case MyST.UndrainedAnalysis
 
@@ -146,6 +146,8 @@ Partial Module ModMain
                                     If MySoils(MyB.Layers(n)).IsUndrained = True Then
                                         Su = MySoils(MyB.Layers(n)).Su / (ConvCoh * F_su)
                                         phi = 0.0
+                                    Else
+                                        Su = Su / F_c
                                     End If
                             End Select
 
@@ -287,6 +289,8 @@ Partial Module ModMain
                                 If MySoils(MyB.Layers(n)).IsUndrained = True Then
                                     Su = MySoils(MyB.Layers(n)).Su / (F_Su * ConvCoh)
                                     phi = 0.0
+                                Else
+                                    Su = Su / F_c
                                 End If
                         End Select
                     Else
@@ -391,6 +395,8 @@ Partial Module ModMain
                                 If MySoils(MyB.Layers(n)).IsUndrained = True Then
                                     Su = MySoils(MyB.Layers(n)).Su / (ConvCoh * F_su)
                                     phi = 0.0
+                                Else
+                                    Su = Su / F_c
                                 End If
                         End Select
 

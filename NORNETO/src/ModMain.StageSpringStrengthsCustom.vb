@@ -80,7 +80,7 @@ Partial Module ModMain
                                 MyW.SpLJ(bIndex).IsClay = True
                                 ' Case 0 reduces c by F_C. Case 1 switches every clay to Su/F_Su
                                 ' with zero friction. Case 2 does that only for clays flagged
-                                ' undrained, and other clays keep c without the F_C division. Any
+                                ' undrained, and other clays get c / F_C, as in case 0. Any
                                 ' other value leaves c and friction as computed above.
                                 Select Case MyST.UndrainedAnalysis
                                     Case 0   ' Use C and phi
@@ -94,6 +94,8 @@ Partial Module ModMain
                                         If .IsUndrained Then
                                             My_C = MySoils(MyB.Layers(i)).Su / (MyConvert2 * CF_SU)
                                             My_Friction = 0.0#
+                                        Else
+                                            My_C = My_C / CF_C
                                         End If
                                 End Select
                             Else
@@ -195,6 +197,8 @@ Partial Module ModMain
                                     If .IsUndrained Then
                                         My_C = MySoils(MyB.Layers(i)).Su / (CF_SU * MyConvert2)
                                         My_Friction = 0.0#
+                                    Else
+                                        My_C = My_C / CF_C
                                     End If
                             End Select
                         Else
@@ -269,6 +273,8 @@ Partial Module ModMain
                                     If .IsUndrained Then
                                         My_C = MySoils(MyB.Layers(i)).Su / (MyConvert2 * CF_SU)
                                         My_Friction = 0.0#
+                                    Else
+                                        My_C = My_C / CF_C
                                     End If
                             End Select
                         Else
@@ -348,6 +354,8 @@ Partial Module ModMain
                                         If .IsUndrained Then
                                             My_C = MySoils(MyB.Layers(i)).Su / (MyConvert2 * CF_SU)
                                             My_Friction = 0.0#
+                                        Else
+                                            My_C = My_C / CF_C
                                         End If
                                 End Select
                             Else
@@ -447,6 +455,8 @@ Partial Module ModMain
                                     If .IsUndrained Then
                                         My_C = MySoils(MyB.Layers(i)).Su / (CF_SU * MyConvert2)
                                         My_Friction = 0.0#
+                                    Else
+                                        My_C = My_C / CF_C
                                     End If
                             End Select
                         Else
@@ -519,6 +529,8 @@ Partial Module ModMain
                                     If .IsUndrained Then
                                         My_C = MySoils(MyB.Layers(i)).Su / (MyConvert2 * CF_SU)
                                         My_Friction = 0.0#
+                                    Else
+                                        My_C = My_C / CF_C
                                     End If
                             End Select
                         Else
