@@ -115,10 +115,10 @@ Partial Module Reports
                     ' Nothing throws, and the method returns Nothing.
                     If myDS.Stages(stage_i).IncludeInReport = True Then
 
-                        ' Each entry of the default template with print set yields one page, or
+                        ' Each entry of the passed template with print set yields one page, or
                         ' two when the right wall is used.
-                        For graph_i As Integer = 0 To FRM_Reports.defaultTemplate.stageGraphs.GetUpperBound(0)
-                            If FRM_Reports.defaultTemplate.stageGraphs(graph_i).print = True Then
+                        For graph_i As Integer = 0 To templ.stageGraphs.GetUpperBound(0)
+                            If templ.stageGraphs(graph_i).print = True Then
 
                                 ' A new diagram for each template entry, so series from the
                                 ' previous page or stage never accumulate.
@@ -133,14 +133,14 @@ Partial Module Reports
                                 ' graph title with the combined pressure title and unit. The count
                                 ' is reset per template entry.
                                 Dim iGraphCount As Integer = 0
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(7) Then iGraphCount += 1
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(1) Then iGraphCount += 1
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(2) Then iGraphCount += 1
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(0) Then iGraphCount += 1
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(3) Then iGraphCount += 1
+                                If templ.stageGraphs(graph_i).getGraph(7) Then iGraphCount += 1
+                                If templ.stageGraphs(graph_i).getGraph(1) Then iGraphCount += 1
+                                If templ.stageGraphs(graph_i).getGraph(2) Then iGraphCount += 1
+                                If templ.stageGraphs(graph_i).getGraph(0) Then iGraphCount += 1
+                                If templ.stageGraphs(graph_i).getGraph(3) Then iGraphCount += 1
 
 
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(8) Then
+                                If templ.stageGraphs(graph_i).getGraph(8) Then
                                     ' The last argument selects the wall, 0 being the left one.
                                     ' The order of the addGraphs calls is the order the series are
                                     ' added.
@@ -148,25 +148,25 @@ Partial Module Reports
                                 End If
 
 
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(4) Then
+                                If templ.stageGraphs(graph_i).getGraph(4) Then
                                     'Extremalwert der Verschiebung (2305) rechter wandteil
                                     diagram.addGraphs(diagram.graph, lstr(2300), lstr(2305), 1.0, dsIndex, stage_i, 0)
                                 End If
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(9) Then
+                                If templ.stageGraphs(graph_i).getGraph(9) Then
                                     diagram.addGraphs(diagram.graph, lstr(2300), lstr(2353), 1.0, dsIndex, stage_i, 0)
                                 End If
 
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(5) Then
+                                If templ.stageGraphs(graph_i).getGraph(5) Then
                                     'rødialement Verschiebung (2306) rechter Wandteil
                                     diagram.addGraphs(diagram.graph, lstr(2300), lstr(2306), 1.0, dsIndex, stage_i, 0)
                                 End If
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(6) Then
+                                If templ.stageGraphs(graph_i).getGraph(6) Then
                                     'Momente rechter Wandteil
                                     diagram.addGraphs(diagram.graph, lstr(2300), lstr(2320), 1.0, dsIndex, stage_i, 0)
                                 End If
 
 
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(7) Then
+                                If templ.stageGraphs(graph_i).getGraph(7) Then
                                     'Wasserdruck
                                     diagram.addGraphs(diagram.graph, lstr(2300), lstr(2314), 1.0, dsIndex, stage_i, 0)
                                     ' Set after the series is added. Each pressure block writes
@@ -174,22 +174,22 @@ Partial Module Reports
                                     ' flags are set.
                                     If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
                                 End If
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(1) Then
+                                If templ.stageGraphs(graph_i).getGraph(1) Then
                                     'Erddruck
                                     diagram.addGraphs(diagram.graph, lstr(2300), lstr(2311), 1.0, dsIndex, stage_i, 0)
                                     If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
                                 End If
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(2) Then
+                                If templ.stageGraphs(graph_i).getGraph(2) Then
                                     'Effektiv Druck
                                     diagram.addGraphs(diagram.graph, lstr(2300), lstr(2313), 1.0, dsIndex, stage_i, 0)
                                     If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
                                 End If
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(0) Then
+                                If templ.stageGraphs(graph_i).getGraph(0) Then
                                     'Totral Druck
                                     diagram.addGraphs(diagram.graph, lstr(2300), lstr(2318), 1.0, dsIndex, stage_i, 0)
                                     If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
                                 End If
-                                If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(3) Then
+                                If templ.stageGraphs(graph_i).getGraph(3) Then
                                     'Passive Druck
                                     diagram.addGraphs(diagram.graph, lstr(2300), lstr(2312), 1.0, dsIndex, stage_i, 0)
                                     If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
@@ -204,11 +204,11 @@ Partial Module Reports
                                     'pile (single graphs)
                                     For pile As Integer = 0 To myDS.WallElements.GetUpperBound(0)
                                         If myDS.WallElements(pile).IsActive(stage_i) Then
-                                            If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(4) Then
+                                            If templ.stageGraphs(graph_i).getGraph(4) Then
                                                 'Extremalwert der Verschiebung (2305) rechter wandteil
                                                 diagram.addGraphs(diagram.graph, lstr(2350), lstr(2305), 1.0, dsIndex, stage_i, pile)
                                             End If
-                                            If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(5) Then
+                                            If templ.stageGraphs(graph_i).getGraph(5) Then
                                                 'rødialement Verschiebung (2306) rechter Wandteil
                                                 diagram.addGraphs(diagram.graph, lstr(2350), lstr(2306), 1.0, dsIndex, stage_i, pile)
                                             End If
@@ -286,48 +286,48 @@ Partial Module Reports
                                     diagram.initialized = True
                                     diagram.ShowMyMarks = True
 
-                                    If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(8) Then
+                                    If templ.stageGraphs(graph_i).getGraph(8) Then
                                         diagram.addGraphs(diagram.graph, lstr(2300), lstr(2352), 1.0, dsIndex, stage_i, 1)
                                     End If
 
-                                    If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(4) Then
+                                    If templ.stageGraphs(graph_i).getGraph(4) Then
                                         'Extremalwert der Verschiebung (2305) rechter wandteil
                                         diagram.addGraphs(diagram.graph, lstr(2300), lstr(2305), 1.0, dsIndex, stage_i, 1)
                                     End If
-                                    If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(9) Then
+                                    If templ.stageGraphs(graph_i).getGraph(9) Then
                                         diagram.addGraphs(diagram.graph, lstr(2300), lstr(2353), 1.0, dsIndex, stage_i, 1)
                                     End If
 
-                                    If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(5) Then
+                                    If templ.stageGraphs(graph_i).getGraph(5) Then
                                         'rødialement Verschiebung (2306) rechter Wandteil
                                         diagram.addGraphs(diagram.graph, lstr(2300), lstr(2306), 1.0, dsIndex, stage_i, 1)
                                     End If
-                                    If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(6) Then
+                                    If templ.stageGraphs(graph_i).getGraph(6) Then
                                         'Momente rechter Wandteil
                                         diagram.addGraphs(diagram.graph, lstr(2300), lstr(2320), 1.0, dsIndex, stage_i, 1)
                                     End If
 
-                                    If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(7) Then
+                                    If templ.stageGraphs(graph_i).getGraph(7) Then
                                         'Wasserdruck
                                         diagram.addGraphs(diagram.graph, lstr(2300), lstr(2314), 1.0, dsIndex, stage_i, 1)
                                         If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
                                     End If
-                                    If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(1) Then
+                                    If templ.stageGraphs(graph_i).getGraph(1) Then
                                         'Erddruck
                                         diagram.addGraphs(diagram.graph, lstr(2300), lstr(2311), 1.0, dsIndex, stage_i, 1)
                                         If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
                                     End If
-                                    If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(2) Then
+                                    If templ.stageGraphs(graph_i).getGraph(2) Then
                                         'Effektiv Druck
                                         diagram.addGraphs(diagram.graph, lstr(2300), lstr(2313), 1.0, dsIndex, stage_i, 1)
                                         If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
                                     End If
-                                    If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(0) Then
+                                    If templ.stageGraphs(graph_i).getGraph(0) Then
                                         'Totral Druck
                                         diagram.addGraphs(diagram.graph, lstr(2300), lstr(2318), 1.0, dsIndex, stage_i, 1)
                                         If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
                                     End If
-                                    If FRM_Reports.defaultTemplate.stageGraphs(graph_i).getGraph(3) Then
+                                    If templ.stageGraphs(graph_i).getGraph(3) Then
                                         'Passive Druck
                                         diagram.addGraphs(diagram.graph, lstr(2300), lstr(2312), 1.0, dsIndex, stage_i, 1)
                                         If iGraphCount > 1 Then diagram.graph.GraphTitle = lstr(2060) & " (" & GeneralInfo.UnitS & ")"
