@@ -124,4 +124,90 @@ Public Class AnalysisTests
         Assert.Equal(2.4, Lu, 6)
     End Sub
 
+    ' A slab support active from the first stage, with 5 of top and 3 of bottom steel (metric,
+    ' free length 10, ties factor 1.5): the stage's slab rebar weight is both faces' steel times
+    ' the length, the factor and 0.000785 t per cm2 and m, and its material cost follows.
+    <Fact>
+    Public Sub SlabCost_RebarWeightCountsTopAndBottomSteel()
+        TestProject.MainWindow(2)
+        Dim Kept As Slab
+        CopySlab(ModMain.Slabs(0), Kept)
+        Try
+            ModMain.Slabs(0).AsTop(0) = 5.0
+            ModMain.Slabs(0).AsBot(0) = 3.0
+            Dim SP(0) As ModMain.Support
+            SP(0).Type = 3
+            SP(0).IsActive = New Boolean() {True}
+            SP(0).Index = 0
+            SP(0).Lfree = 10
+            Dim C As New MOD_COST.COST
+            C.C_SLB.Mties = 1.5
+            C.C_SLB.R_MAT = 1000
+            C.C_SLB.Conventional = True
+            Dim STC As New MOD_COST.StageCost
+            Dim MyI As MODprojectInfo.ProjectInformation = ModMain.DesignSections(0).ProjectInfo
+            MyI.UnitSystem = 2
+            MOD_COST.CostCalc_Slabs(1, 1, SP, STC, C, 0, MyI)
+            Assert.Equal((5.0 + 3.0) * 10 * 1.5 * 0.000785, STC.Qslab_Wrebar, 9)
+            Assert.Equal(STC.Qslab_Wrebar * 1000, STC.Cslab_MAT_Rebar, 9)
+        Finally
+            ModMain.Slabs(0) = Kept
+        End Try
+    End Sub
+
+    ' The springs' soil strengths of a stage in undrained mode 2 (initial short term - long term)
+    ' under a code (XP P 94, case 0: F_C 1.25): the clay, not flagged undrained, is drained there,
+    ' so its c is divided by F_C as in mode 0, on the four springs of a node, from the boring of
+    ' one layer and of two, for all stages and for one stage, and from custom layer lines.
+    <Fact>
+    Public Sub SpringStrengths_ClayNotUndrainedInMode2_CohesionFactoredAsInMode0()
+        CantileverSection(15)
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim Fc As Double = MOD_SoilCodes.SoilCodes(5).S(0).F_C
+        Assert.True(Fc > 1)
+        DS.Stages(0).SoilCode_Use = True
+        DS.Stages(0).SoilCode_Index = 5
+        DS.Stages(0).SoilCode_Case = 0
+        DS.Stages(0).UseMultipleCodes = False
+        Dim B As Boring = ModBorings.Borings(DS.BoringIndex)
+        For Each sL As Integer In {B.Layers(1), 2}
+            MODsoils.Soils(sL).IsClay = True
+            MODsoils.Soils(sL).IsUndrained = False
+            MODsoils.Soils(sL).UseInVariation = True
+            MODsoils.Soils(sL).c = 0.2
+        Next
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        Dim Expected As Double = 0.2 * DS.ProjectInfo.ConvC / Fc
+        For nL As Integer = 1 To 2
+            Dim Bn As Boring = B
+            If nL = 2 Then
+                ReDim Preserve Bn.EL(2), Bn.Layers(2), Bn.OCR(2), Bn.Ko(2), Bn.LayerName(2)
+                Bn.EL(2) = DS.MyWall(0).Top - 5
+                Bn.Layers(2) = 2
+                Bn.OCR(2) = 1
+                Bn.Nlayers = 2
+            End If
+            Dim LL As New ModBorings.SurfaceLine
+            LL.GenerateFromDSAndBorings(Bn, DS, 0, 0.0, True)
+            For Job As Integer = 0 To 3
+                For Each Mode As Integer In {0, 2}
+                    DS.Stages(0).UndrainedAnalysis = Mode
+                    Dim W As Wall = DS.MyWall(0)
+                    Select Case Job
+                        Case 0 : ModMain.SetUp_SoilSpringStrengths_BASE(Bn, W, DS.Stages, DS.Water(0), MODsoils.Soils, Code, DS, False, 0)
+                        Case 1 : ModMain.SetUp_SoilSpringStrengthsOneStage_BASE(0, Bn, W, DS.Stages(0), DS.Water(0), MODsoils.Soils, Code, DS, 0)
+                        Case 2 : ModMain.SetUp_SoilSpringStrengthsCustomLayerLines(Bn, W, DS.Stages, DS.Water(0), MODsoils.Soils, Code, DS, False, 0)
+                        Case 3 : ModMain.SetUp_SoilSpringStrengthsOneStage_CustomLine(0, Bn, W, DS.Stages(0), DS.Water(0), MODsoils.Soils, Code, DS, 0)
+                    End Select
+                    For Each c As Double In {W.SpLI(1).c(0), W.SpLJ(1).c(0), W.SpRI(1).c(0), W.SpRJ(1).c(0)}
+                        Assert.True(Math.Abs(c - Expected) < 0.000000001, "layers " & nL & ", job " & Job & ", mode " & Mode & ": c " & c & " <> " & Expected)
+                    Next
+                Next
+            Next
+        Next
+    End Sub
+
 End Class

@@ -86,6 +86,30 @@ Public Class DesignSectionsTests
         Assert.Equal(New Double() {8, 6}, Elements.Select(Function(E) E.L).ToArray())
     End Sub
 
+    ' In the wall element editor's stage grid, choosing another wall section for a stage shows
+    ' that section's thickness in the row of that stage.
+    <Fact>
+    Public Sub WallElementGrid_ShowsTheThicknessOfTheSectionChosen()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        TestUi.Press(W.BTN_Stage_Add)
+        ReDim Preserve ModMain.WallSections(1)
+        ModMain.WallSections(1) = ModMain.WallSections(0)
+        ModMain.WallSections(1).Name = "Thick"
+        ModMain.WallSections(1).Diaphragm = CType(ModMain.WallSections(0).Diaphragm.Clone(), Slab())
+        ModMain.WallSections(1).Diaphragm(0).Ixx *= 8
+        Dim Shown As New List(Of Object)
+        W.TREE_ALL.SelectedNode = W.TREE_ALL.Nodes(0).Nodes(0).Nodes(1).Nodes(0)
+        Answering(Sub() W.CNTM_R_Add.PerformClick(), "OK",
+                  Sub(F)
+                      Dim Q As FRM_QuickWall = CType(F, FRM_QuickWall)
+                      Q.DGR.Item(1, 0).Value = "1: Thick"
+                      Shown.Add(Q.DGR.Item(2, 0).Value)
+                      Shown.Add(Q.DGR.Item(2, 1).Value)
+                      TestUi.Press(Q.BTNcancel)
+                  End Sub)
+        Assert.Equal(New Object() {1.0, 0.5}, Shown.ToArray())
+    End Sub
+
     ' The ribbon's Edit Section renames the second section in the list, its tab and the
     ' tree; an empty name is refused.
     <Fact>
@@ -127,6 +151,25 @@ Public Class DesignSectionsTests
         TestUi.Press(W.btnDesignSectionAdd)
         TestUi.TypeCommand(W.tabFormHash(W.TabControlDesignSection.SelectedTab), "MOVE DS 0 TO 2")
         Assert.Equal(New String() {"New Section 2", "North", "Base model"}, W.TabControlDesignSection.TabPages.Cast(Of TabPage)().Select(Function(T) T.Text).ToArray())
+    End Sub
+
+    ' In the wall library, the custom (user defined) wall chosen from the wall type gallery hides
+    ' the structural materials group, which it does not use, and OK stores a wall of type 6.
+    <Fact>
+    Public Sub WallLibrary_CustomWallHidesTheMaterialsGroup()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        Dim Before As Boolean, After As Boolean = True
+        TestUi.PressWithDialog(Of FRM_Wall)(W.btnWalls,
+            Sub(D)
+                Before = D.EfgGroupBox6.Visible
+                D.GAL_SoldierPiles.SelectedItem = D.GAL_SoldierPiles.Items(25)
+                Application.DoEvents()
+                After = D.EfgGroupBox6.Visible
+                TestUi.Press(D.BTNOk)
+            End Sub)
+        Assert.True(Before)
+        Assert.False(After)
+        Assert.Equal(6, ModMain.DesignSections(0).MyWall(0).WallType)
     End Sub
 
     ' Runs Body (a press that opens the program's dialogs) answering its message boxes with the

@@ -119,6 +119,33 @@ Public Class DrawingToolsTests
         Assert.Equal({-3.0, -6.0}, DS.WaleBeams.Select(Function(B) B.z))
     End Sub
 
+    ' The pointer over custom lines: on the first of two lines whose second has no detection
+    ' path yet, the first is found and the second gets a path; moving off two lines of which the
+    ' second was highlighted reports the change.
+    <Fact>
+    Public Sub SurfaceLineDetection_SeveralLines_EachLineOwnState()
+        Dim L(1) As ModBorings.SurfaceLine
+        For n As Integer = 0 To 1
+            L(n) = New ModBorings.SurfaceLine
+            L(n).PT = {New ModMain.Dpoint, New ModMain.Dpoint}
+        Next
+        L(0).DetectPath = New MOD_NewDrawingFunctions.DetectionPath(0)
+        L(0).DetectPath.GRP.AddRectangle(New Rectangle(0, 0, 10, 10))
+        Dim Changed As Boolean = False
+        Dim Lc() As Integer = Nothing, Ls() As Integer = Nothing
+        Assert.True(MOD_NewDrawingFunctions.DetectSurfaceLineAndPointPixel(L, 5, 5, Changed, Lc, Ls))
+        Assert.Equal({0}, Lc)
+        Assert.NotNull(L(1).DetectPath)
+
+        L(0).DetectPath.IsSelected = False
+        L(1).DetectPath.GRP.AddRectangle(New Rectangle(20, 0, 10, 10))
+        L(1).DetectPath.IsSelected = True
+        Changed = False
+        Assert.False(MOD_NewDrawingFunctions.DetectSurfaceLineAndPointPixel(L, 50, 50, Changed, Lc, Ls))
+        Assert.False(L(1).DetectPath.IsSelected)
+        Assert.True(Changed)
+    End Sub
+
     ' The left ground of stage 0 made a slope face from (-16.67, 0) down to (-8.33, -6), level
     ' to the wall, for the nail and reinforcement groups (their heads go on the face).
     Private Shared Sub Slope()

@@ -161,4 +161,65 @@ Public Class EnginesTests
         Dim M20 As Double = MOD_SteelBeams.Mall_SteelBeam(BM, ModMain.SteelCodes(1), cK, 0, 1, 0, 0)
         Assert.True(M60 > 0 And M60 < M20, M60 & " / " & M20)
     End Sub
+
+    ' The spring model's Kp/Ka setup of one layer in one stage, its seismic form, on the clay layer
+    ' of a new project analysed undrained (stage mode 1): the constant-volume (Caquot) Kp downhill
+    ' and at the boring is the layer's KpCV, as uphill. With multiple codes, the uphill Su note
+    ' shows the FS_DriveEarth that divides Su, not FS_RES.
+    <Fact>
+    Public Sub SpringModelLayerKpKa_SeismicForm_ClayLayerUndrained()
+        TestProject.MainWindow(2)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim B As Boring = ModBorings.Borings(DS.BoringIndex)
+        Dim sL As Integer = B.Layers(1)
+        MODsoils.Soils(sL).IsClay = True
+        MODsoils.Soils(sL).Su = 60
+        MODsoils.Soils(sL).KpP = 3.0
+        MODsoils.Soils(sL).KpCV = 4.5
+        Dim ST As Stage = DS.Stages(0)
+        ST.UndrainedAnalysis = 1
+        ST.SoilCode_Use = False
+        ST.UseMultipleCodes = False
+        Dim I As MODprojectInfo.ProjectInformation = DS.ProjectInfo
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        Dim GWT As MODwater.GroundWater = DS.Water(0)
+        Dim N As Integer = 0, iL As Integer = 1, W As Wall = DS.MyWall(0)
+        Dim IsClay, IsUnd, StdM, ActEq, Conv, WarnU, WarnD, CLM, AlphaDR, AlphaR, FrA, FrP, EQ As Boolean
+        Dim FRB, FRU, FRD, CEB, CEU, CED, SUBase, SUU, SUD, KPU, KPD, KAU, KAD, KPB, KAB, DFRD, DFRU As Double
+        Dim KPcvU, KPcvD, KAcvU, KAcvD, KPcvB, KAcvB, KpPKU, KpPKD, KaPKU, KaPKD, KpPKB, KaPKB As Double
+        Dim BetaU, BetaD, Ax, Ay As Double
+        Dim sKpU, sKpD, sKaU, sKaD, sSu, sC, sCode As String
+        MOD_PARATIE.PARATIE_SetLayerKpKaForStage(N, B, iL, MODsoils.Soils, ST, W, 0, I, Code, DS, GWT, IsClay, IsUnd,
+            FRB, FRU, FRD, CEB, CEU, CED, SUBase, SUU, SUD, KPU, KPD, KAU, KAD, KPB, KAB, sKpU, sKpD, sKaU, sKaD, sSu, sC,
+            sCode, StdM, DFRD, DFRU, ActEq, Conv, WarnU, WarnD, CLM, KPcvU, KPcvD, KAcvU, KAcvD, KPcvB, KAcvB,
+            KpPKU, KpPKD, KaPKU, KaPKD, KpPKB, KaPKB, BetaU, BetaD, AlphaDR, AlphaR, FrA, FrP, EQ, Ax, Ay)
+        Assert.True(IsClay And IsUnd)
+        Assert.Equal(4.5, KPcvU)
+        Assert.Equal(4.5, KPcvD)
+        Assert.Equal(4.5, KPcvB)
+
+        ' One user code in the multiple-codes mode: F_Su 1.2, F_DriveEarth 1.25, F_RES 1.5.
+        Dim Kept() As MOD_SoilCodes.General_SoilCode = MOD_SoilCodes.UserSoilCodes
+        Try
+            Dim U As New MOD_SoilCodes.General_SoilCode
+            ReDim U.S(0)
+            MOD_SoilCodes.Reset_SoilCode(U)
+            U.S(0).F_Su = 1.2 : U.S(0).F_DriveEarth = 1.25 : U.S(0).F_RES = 1.5
+            MOD_SoilCodes.UserSoilCodes = {U}
+            MODsoils.Soils(sL).UseInVariation = True
+            ST.UseMultipleCodes = True
+            ReDim ST.Mult_Codes(0)
+            ST.Mult_Codes(0) = True
+            MOD_PARATIE.PARATIE_SetLayerKpKaForStage(N, B, iL, MODsoils.Soils, ST, W, 0, I, Code, DS, GWT, IsClay, IsUnd,
+                FRB, FRU, FRD, CEB, CEU, CED, SUBase, SUU, SUD, KPU, KPD, KAU, KAD, KPB, KAB, sKpU, sKpD, sKaU, sKaD, sSu, sC,
+                sCode, StdM, DFRD, DFRU, ActEq, Conv, WarnU, WarnD, CLM, KPcvU, KPcvD, KAcvU, KAcvD, KPcvB, KAcvB,
+                KpPKU, KpPKD, KaPKU, KaPKD, KpPKB, KaPKB, BetaU, BetaD, AlphaDR, AlphaR, FrA, FrP, EQ, Ax, Ay)
+            Assert.Equal(40.0, SUU, 6)
+            Assert.Contains("SuUphill= Su_base / (FS_Su x FS_DriveEarth) = 60/(1.2 x 1.25) = 40", sSu)
+        Finally
+            MOD_SoilCodes.UserSoilCodes = Kept
+        End Try
+    End Sub
 End Class

@@ -153,6 +153,40 @@ Public Class ImportTests
         Assert.Equal(10.0, DS.Surcharges(k).qZ(0, 1), 6)
     End Sub
 
+    ' Two slab loads on the same slab, 5 in step 0 and 7 in steps 1 to 2: the slab carries
+    ' both, each in its own steps.
+    <Fact>
+    Public Sub ImportProject_TwoSlabLoadsOnOneSlab_KeepBothStepRanges()
+        Dim T As String = String.Join(vbCrLf, {"Project", "MeasUnit 3 1 0 1", "bLW_Active 1", "LW_Horiz_Coordinate 0",
+            "LW_Bottom_Elevation -15", "LW_Top_Elevation 0", "bRW_Active 0", "ProblemType 0", "End",
+            "Layer", "Id ""Clay""", "End", "Soil", "Idx 1", "TopElevation 0", "Id ""L1""", "LayerId ""Clay""", "End",
+            "Step", "IdxLC 0", "Note ""Initial""", "LeftZField 0", "LeftZEscav 0", "End",
+            "Step", "IdxLC 1", "Note ""Dig""", "LeftZField 0", "LeftZEscav -5", "End",
+            "Step", "IdxLC 2", "Note ""Dig more""", "LeftZField 0", "LeftZEscav -8", "End",
+            "Slab", "Id ""S1""", "Elevation -1 1 0 2", "LCActiveFromStep 0", "LCActiveToStep 2", "End",
+            "SlabLoad", "SlabID ""S1""", "Value 5", "LCActiveFromStep 0", "LCActiveToStep 0", "End",
+            "SlabLoad", "SlabID ""S1""", "Value 7", "LCActiveFromStep 1", "LCActiveToStep 2", "End"})
+        TestProject.MainWindow(2)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Assert.True(MOD_ImportParatie.WINPARA_ImportProject(T, DS))
+        Assert.Equal(3, DS.Supports(0).Type)
+        Assert.Equal(5.0, DS.Supports(0).wL(0), 6)
+        Assert.Equal(7.0, DS.Supports(0).wL(1), 6)
+        Assert.Equal(7.0, DS.Supports(0).wL(2), 6)
+    End Sub
+
+    ' A wall section in millimetres with an unreadable Inertia line: the other values are still
+    ' read and converted, thickness 600 mm giving 0.6 m and pile step 1200 mm giving 1.2 m.
+    <Fact>
+    Public Sub WallSection_UnreadableLine_OtherValuesStillConverted()
+        TestProject.MainWindow(2)
+        Dim AO As Object = New String() {"Id ""D1""", "Thickness 600", "LengthUnit 1", "Inertia n/a", "PileStep 1200"}
+        Dim WW As MOD_ImportParatie.WINPARA_WallProp = Nothing
+        MOD_ImportParatie.WINPARA_RET_WALLSECTION(AO, "D1", WW, 2)
+        Assert.Equal(0.6, WW.Thickness, 6)
+        Assert.Equal(1.2, WW.PileStep, 6)
+    End Sub
+
     ' An engine project in kips and inches (MeasUnit 5 1 3 1) goes into english units, where
     ' lengths are in feet: the wall from -180 to 0 in is 15 ft long, and a layer in inches
     ' (LengthUnit 3) with permeability 0.12 in/s gets 0.01 ft/s, horizontal and vertical.

@@ -107,13 +107,16 @@ Public Class ModelInputTests
     End Sub
 
     ' A new slab section gets the depth typed (its area and inertia follow); an empty
-    ' depth is refused.
+    ' depth is refused. The bottom cover typed for it leaves the slab it was copied from as
+    ' it was, and the form read back keeps the depth and gives the shear bar the diameter of
+    ' its area.
     <Fact>
     Public Sub Slabs_NewSlabSection()
         TestUi.RunSta(
             Sub()
                 Dim W As DeepMainElegant = TestProject.MainWindow(1)
                 Dim nS As Integer = ModMain.Slabs.GetUpperBound(0)
+                Dim Cover As Double = ModMain.Slabs(nS).Cbot(0)
                 Dim EmptyRefused As Boolean = False
                 TestUi.PressWithDialog(Of FRM_Slabs)(W.btnSlabs,
                     Sub(F)
@@ -123,6 +126,11 @@ Public Class ModelInputTests
                         EmptyRefused = Refused(F.TXT_D)
                         F.TXT_D.Text = "1.5"
                         Assert.False(Refused(F.TXT_D))
+                        F.TXT_Cbot.Text = CStr(Cover + 1)
+                        Assert.False(Refused(F.TXT_Cbot))
+                        F.TXT_RV_As.Text = "0.31"
+                        Assert.False(Refused(F.TXT_RV_As))
+                        GetType(FRM_Slabs).GetMethod("GetSlabFromForm", TestProject.AllInstance).Invoke(F, New Object() {nS + 1})
                         TestUi.Press(F.BTNOk)
                     End Sub)
                 Assert.True(EmptyRefused)
@@ -131,6 +139,9 @@ Public Class ModelInputTests
                 Assert.Equal(1.5, S.D)
                 Assert.Equal(Math.Round(S.Bf * 1.5, 2), S.A)
                 Assert.Equal(Math.Round(S.Bf * 1.5 ^ 3 / 12, 2), S.Ixx)
+                Assert.Equal(Cover + 1, S.Cbot(0))
+                Assert.Equal(Cover, ModMain.Slabs(nS).Cbot(0))
+                Assert.Equal(Math.Sqrt(4 * 0.31 / Math.PI), S.Rv.D, 6)
             End Sub)
     End Sub
 
@@ -166,6 +177,64 @@ Public Class ModelInputTests
                 Assert.Equal(4759.0, ModMain.Concrete(nC + 2).E, 1)
                 ' the strength typed goes to the concrete shown, the one added last
                 Assert.Equal(5.0, ModMain.Concrete(nC + 2).Fc)
+            End Sub)
+    End Sub
+
+    ' The steel grid shows each steel's yield strength. A steel added as a grid row, or with
+    ' New the next time, starts as a copy of the last one, and the strength typed for it leaves
+    ' that one as it was; so do a rebar steel and a timber added with New.
+    <Fact>
+    Public Sub Materials_NewMaterialKeepsTheOneItCopies()
+        TestUi.RunSta(
+            Sub()
+                Dim W As DeepMainElegant = TestProject.MainWindow(1)
+                Dim nS As Integer = ModMain.Steel.GetUpperBound(0)
+                Dim Fy As Double = ModMain.Steel(nS).Ft(0)
+                Dim Shown As Object = Nothing
+                TestUi.PressWithDialog(Of FRM_StructuralMaterials)(W.btnSteel,
+                    Sub(F)
+                        Shown = F.DGR_Steel.Item(1, nS).Value
+                        F.DGR_Steel.Rows.Add()
+                        GetType(FRM_StructuralMaterials).GetMethod("DGR_Steel_AddRow", TestProject.AllInstance).Invoke(F, New Object() {F.DGR_Steel, New DataGridViewRowEventArgs(F.DGR_Steel.Rows(nS + 1))})
+                        F.DGR_Steel.Item(1, nS + 1).Value = "300"
+                        GetType(FRM_StructuralMaterials).GetMethod("DGR_Steel_CellValidated", TestProject.AllInstance).Invoke(F, New Object() {F.DGR_Steel, New DataGridViewCellEventArgs(1, nS + 1)})
+                        TestUi.Press(F.BTNOk)
+                    End Sub)
+                TestUi.PressWithDialog(Of FRM_StructuralMaterials)(W.btnSteel,
+                    Sub(F)
+                        TestUi.Press(F.BTNNew)
+                        F.TXT_S_fy.Text = "350"
+                        Assert.False(Refused(F.TXT_S_fy))
+                        TestUi.Press(F.BTNOk)
+                    End Sub)
+                Assert.Equal(CObj(Fy), Shown)
+                Assert.Equal(nS + 2, ModMain.Steel.GetUpperBound(0))
+                Assert.Equal(Fy, ModMain.Steel(nS).Ft(0))
+                Assert.Equal(300.0, ModMain.Steel(nS + 1).Ft(0))
+                Assert.Equal(350.0, ModMain.Steel(nS + 2).Ft(0))
+
+                Dim nR As Integer = ModMain.RebarSteel.GetUpperBound(0)
+                Dim FyR As Double = ModMain.RebarSteel(nR).Ft(0)
+                Dim nT As Integer = ModMain.Timber.GetUpperBound(0)
+                Dim FtT As Double = ModMain.Timber(nT).Ft(0)
+                TestUi.PressWithDialog(Of FRM_StructuralMaterials)(W.btnReinforcementSteel,
+                    Sub(F)
+                        TestUi.Press(F.BTNNew)
+                        F.TXT_R_Fy.Text = CStr(FyR + 10)
+                        Assert.False(Refused(F.TXT_R_Fy))
+                        TestUi.Press(F.BTNOk)
+                    End Sub)
+                TestUi.PressWithDialog(Of FRM_StructuralMaterials)(W.btnMaterialTimber,
+                    Sub(F)
+                        TestUi.Press(F.BTNNew)
+                        F.TXT_W_Ftu.Text = CStr(FtT + 1)
+                        Assert.False(Refused(F.TXT_W_Ftu))
+                        TestUi.Press(F.BTNOk)
+                    End Sub)
+                Assert.Equal(FyR, ModMain.RebarSteel(nR).Ft(0))
+                Assert.Equal(FyR + 10, ModMain.RebarSteel(nR + 1).Ft(0))
+                Assert.Equal(FtT, ModMain.Timber(nT).Ft(0))
+                Assert.Equal(FtT + 1, ModMain.Timber(nT + 1).Ft(0))
             End Sub)
     End Sub
 

@@ -64,4 +64,48 @@ Public Class PlanTests
         End Try
     End Sub
 
+    ' 3D text of an anchor row along a 10 m wale (offset 1, spacing 1) aimed at a second node:
+    ' ten AnchorSimple records, numbered ID_0 to ID_9.
+    <Fact>
+    Public Sub Gen3D_AnchorsAlongWaleToNode_OneRecordEach()
+        TestProject.MainWindow(2)
+        Dim NN(2) As MOD_Draw2DPlan.NODE
+        NN(1).X = 10
+        NN(2).X = 5 : NN(2).Y = -20 : NN(2).Z = -10
+        Dim WL(0) As MOD_Wales.WaleSegment
+        WL(0).N1 = 0 : WL(0).N2 = 1 : WL(0).Z = -2 : WL(0).SP_Index = -1
+        Dim WP(0) As MOD_Draw2DPlan.WallPerimeter
+        Dim S As MOD_Draw2DPlan.Anchor3D
+        S.UseWale1 = True : S.UseNode2 = True : S.N2 = 2 : S.Xoff1 = 1 : S.Lfix = 5
+        S.UserActive = True : S.IsActive = {True}
+        Dim DS() As DesignSection = {ModMain.DesignSections(0)}
+        Dim T As String = MOD_Draw2DPlan.GEN3D_Anchor3D(0, "7", S, NN, DS, WP, WL, 2, Nothing, Nothing)
+        Assert.NotNull(T)
+        Assert.Equal(10, T.Split({"AnchorSimple"}, StringSplitOptions.None).Length - 1)
+        Assert.Contains("ID: 7_0" & vbCrLf, T)
+        Assert.Contains("ID: 7_9" & vbCrLf, T)
+    End Sub
+
+    ' A beam wale with the automatic angle on the second support of a section (inclinations 10
+    ' and 30) takes that support's 30.
+    <Fact>
+    Public Sub Gen3D_WaleAutoAngle_FromItsOwnSupport()
+        TestProject.MainWindow(2)
+        Dim WS() As MOD_Wales.WaleSection = Nothing
+        MOD_Wales.SetDefaultWales(WS)
+        WS(0).Auto_Angle = True
+        Dim D As DesignSection = ModMain.DesignSections(0)
+        ReDim D.Supports(1)
+        D.Supports(0).Angle = 10
+        D.Supports(1).Angle = 30
+        Dim NN(1) As MOD_Draw2DPlan.NODE
+        NN(1).X = 10
+        Dim WL As MOD_Wales.WaleSegment
+        WL.N1 = 0 : WL.N2 = 1 : WL.Z = -2 : WL.SP_Index = 1
+        WL.UserActive = True : WL.IsActive = {True}
+        Dim WP(0) As MOD_Draw2DPlan.WallPerimeter
+        Dim T As String = MOD_Draw2DPlan.GEN3D_Wale3D(0, "1", WL, WS, NN, Nothing, WP, {D}, 2, Nothing)
+        Assert.Contains("angles: 30" & vbCrLf, T)
+    End Sub
+
 End Class

@@ -349,4 +349,76 @@ Public Class ReportsTests
         Rep.ExportToRtf(FileName)
         Assert.Contains(Math.Round(1.234, 3).ToString(), IO.File.ReadAllText(FileName))
     End Sub
+
+    ' The extended summary of one wall, springs mode with a cut on each wall's own stage: the
+    ' Zcut row of the left wall shows the cut of Stages and that of the right wall the cut of
+    ' StagesR (each below the wall top, above the toe), not "N/A".
+    <Fact>
+    Public Sub ExtendedSummaryOneWall_ZcutRowPerWall()
+        TestProject.MainWindow(1)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        DS.DoNotPerformStructuralDesign = True
+        DS.Supports = Nothing
+        DS.Stages(0).UseConventional = True
+        DS.Stages(0).UseSprings = False
+        For i As Integer = 0 To DS.Stages(0).SurfaceR.GetUpperBound(0)
+            DS.Stages(0).SurfaceR(i).Y = DS.MyWall(0).Top - 15
+        Next
+        DS.Water(0).Z(0) = DS.MyWall(0).Top - 1000
+        DS.Water(0).Zexc(0) = DS.MyWall(0).Top - 1000
+        ModMain.DesignSections(0) = DS
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        DS = ModMain.DesignSections(0)
+        ' the right wall a copy of the analysed left wall, with stages of its own
+        ReDim Preserve DS.MyWall(1)
+        DS.MyWall(1) = DS.MyWall(0)
+        DS.UseRightWall = True
+        DS.StagesR = CType(DS.Stages.Clone(), Stage())
+        DS.Stages(0).UseSprings = True
+        DS.Stages(0).SpringIsCalculated = True
+        DS.StagesR(0).SpringIsCalculated = True
+        DS.Stages(0).Use_Zcut = True
+        DS.Stages(0).Zcut = DS.MyWall(0).Top - 20
+        DS.StagesR(0).Use_Zcut = True
+        DS.StagesR(0).Zcut = DS.MyWall(1).Top - 25
+        Dim Zcut() As Double = {DS.MyWall(0).Top - 20, DS.MyWall(1).Top - 25}
+        For iW As Integer = 0 To 1
+            Dim S(,) As String = Nothing
+            MOD_DesignSections.CreateSummaryTableAllDesignSectionsExtendedViewOneDS(DS, S, False, iW)
+            Assert.Equal(Math.Round(Zcut(iW), 3).ToString(), S(22, 0))
+        Next
+    End Sub
+
+    ' The stage charts chapter prints the pages of the template it is given, not those of the
+    ' default template (which prints three pages): one chart for the one page the template
+    ' prints, none when it prints no page.
+    <Fact>
+    Public Sub StageGraphs_PrintsThePassedTemplatesPages()
+        TestProject.MainWindow(1)
+        Reports.ReportContent.fileDir = ModMain.ParentDirectory & "Report\"
+        Reports.ReportContent.imageDir = Reports.ReportContent.fileDir & "Images\"
+        MOD_Localization.Lang.initialize()
+        FRM_Reports.defaultTemplate = New ReportTemplate
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        DS.DoNotPerformStructuralDesign = True
+        DS.Stages(0).UseConventional = True
+        DS.Stages(0).UseSprings = False
+        DS.Water(0).Z(0) = DS.MyWall(0).Top - 1000
+        DS.Water(0).Zexc(0) = DS.MyWall(0).Top - 1000
+        For i As Integer = 0 To DS.Stages(0).SurfaceR.GetUpperBound(0)
+            DS.Stages(0).SurfaceR(i).Y = DS.MyWall(0).Top - 10
+        Next
+        ModMain.DesignSections(0) = DS
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Assert.Equal(1, ModMain.DesignSections(0).Stages.Length)
+        Dim T As New ReportTemplate
+        For i As Integer = 0 To T.stageGraphs.GetUpperBound(0)
+            T.stageGraphs(i).print = False
+        Next
+        Dim Charts As Func(Of Integer) = Function() Reports.SubReport.stageGraphs(T, 0).Bands.Cast(Of DevExpress.XtraReports.UI.Band)().Sum(Function(b) b.Controls.OfType(Of DevExpress.XtraReports.UI.XRPictureBox)().Count())
+        Assert.Equal(0, Charts())
+        T.stageGraphs(3).print = True
+        T.stageGraphs(3).setGraph(6, True)
+        Assert.Equal(1, Charts())
+    End Sub
 End Class

@@ -150,4 +150,112 @@ Public Class SlopeTests
         Assert.True(Tc4max < 62.4)
         Assert.Equal(Tc4max, NL.CriterionC4(100.0, 0.0, 10.0, 0.1, 0.5, 0.0, 100.0, I), 9)
     End Sub
+
+    ' Facing checks (FHWA): RAT1, the nail head to maximum force ratio, is 0.6 up to a spacing of
+    ' 1 m, 1 from 3 m and 0.5 + (s - 0.5) / 5 between, the spacing taken in metres. One nail of
+    ' maximum force 100 on a facing 2 m tall, 2 m apart: on the second facing (index 1) of a metric
+    ' project RAT1 is 0.8 and the head force 80; 7 ft apart on a 7 ft facing of a US project (2.13
+    ' m), 0.827 and 82.7.
+    <Fact>
+    Public Sub SoilNailFacing_HeadForceRatio_FromTheSpacingInMetres()
+        For Each U As Integer In {2, 1}
+            TestProject.MainWindow(U)
+            Dim DS As DesignSection = ModMain.DesignSections(0)
+            Dim s As Double = If(U = 2, 2.0, 7.0)
+            Dim Fi As Integer = If(U = 2, 1, 0)
+            ReDim DS.SoilNails(0)
+            DS.SoilNails(0) = New MOD_SlopeStabl.SoilNail(0, 0, 0.0, -s / 2, 8.0, -s / 2 - 2, 0)
+            DS.SoilNails(0).ResetStageResults(0)
+            DS.SoilNails(0).ConnectToFacing = True
+            DS.SoilNails(0).FacingIndex = Fi
+            DS.SoilNails(0).S = s
+            DS.SoilNails(0).FxMAX(0) = 100
+            ReDim DS.SoilNailFacings(1)
+            For k As Integer = 0 To 1
+                DS.SoilNailFacings(k) = New MOD_SlopeStabl.SoilNailFacing(0)
+                DS.SoilNailFacings(k).GenerateFromLine({0.0, 0.0}, {0.0, -s}, 0)
+                DS.SoilNailFacings(k).ResetResults(DS)
+            Next
+            Dim Code As New MOD_SoilCodes.General_SoilCode
+            ReDim Code.S(0)
+            MOD_SoilCodes.Reset_SoilCode(Code)
+            DS.SoilNailFacings(Fi).CalculateBendingMomentsEtc(0, DS, Fi, Code, False, New MOD_SlopeStabl.SlidingSurface, New MOD_SlopeStabl.SlopeSearch, 0, False)
+            Dim sM As Double = If(U = 2, s, s * 0.3048)
+            Assert.Equal(100 * (0.5 + (sM - 0.5) / 5), DS.SoilNailFacings(Fi).FnailInt(0, 0), 6)
+        Next
+    End Sub
+
+    ' Moment of a strip surcharge about a slip centre 5 m above the level ground of a new metric
+    ' project, the slip line 10 m down, left of the wall: 0 rising to 20 on 4 m of the ground, 40 x
+    ' 5, and 2 m down, 40 x 7; a vertical strip 0 at 2 m down rising to 30 at 4 m down, 30 x 8.33;
+    ' on the back of the wall, 10 from the top to 3 m down, 30 x 6.5, and 10 at the top rising to
+    ' 40 at 3 m down, 75 at 1.8 m down, 75 x 6.8. The vertical load on a slice (X 0 to 4, level
+    ' ground, base falling from 4 to 8 m down) of a strip 10 whose line leaves the slice through
+    ' its base or its top is that of its part in the slice: 5 m down from X -2 to 6, 3 m long;
+    ' from 1 m down at X 1 up to 1 m above the ground at X 3, 1.41 m long.
+    <Fact>
+    Public Sub StripSurcharge_MomentAndSliceLoad_FollowTheStrip()
+        TestProject.MainWindow(2)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim Wl As ModMain.Wall = DS.MyWall(0)
+        Dim ST As Stage = DS.Stages(0)
+        Dim Top As Double = Wl.Top
+        Dim SF As MOD_SlopeStabl.SlopeSurface
+        SF.xs = {Wl.X - 20, Wl.X - 1}
+        SF.ys = {Top - 10, Top - 10}
+        Dim SLP As MOD_SlopeStabl.SlopePoint
+        SLP.X = Wl.X - 10 : SLP.Y = Top + 5
+        Dim Strip = Function(ByVal X0 As Double, ByVal X1 As Double, ByVal Z0 As Double, ByVal Z1 As Double, ByVal q0 As Double, ByVal q1 As Double, ByVal Surface As Boolean, ByVal OnWall As Boolean) As ModMain.Surcharge
+                        Dim S As ModMain.Surcharge
+                        S.IsSurface = Surface : S.IsOnWall = OnWall
+                        S.IsActive = {True}
+                        S.X = {X0, X1}
+                        ReDim S.Z(1, 0), S.qX(1, 0), S.qZ(1, 0)
+                        S.Z(0, 0) = Z0 : S.Z(1, 0) = Z1
+                        S.qX(0, 0) = q0 : S.qX(1, 0) = q1
+                        S.qZ(0, 0) = q0 : S.qZ(1, 0) = q1
+                        Return S
+                    End Function
+        Dim LF As Double = 1.0
+        Dim Cases As New List(Of Tuple(Of ModMain.Surcharge, Double)) From {
+            Tuple.Create(Strip(Wl.X - 15, Wl.X - 11, Top, Top, 0, 20, True, False), 40.0 * 5),
+            Tuple.Create(Strip(Wl.X - 15, Wl.X - 11, Top - 2, Top - 2, 0, 20, False, False), 40.0 * 7),
+            Tuple.Create(Strip(Wl.X - 10, Wl.X - 10, Top - 2, Top - 4, 0, 30, False, False), 30.0 * (5 + 2 + 4 / 3)),
+            Tuple.Create(Strip(Wl.X, Wl.X, Top, Top - 3, 10, 10, False, True), 30.0 * 6.5),
+            Tuple.Create(Strip(Wl.X, Wl.X, Top, Top - 3, 10, 40, False, True), 75.0 * 6.8)}
+        For Each C In Cases
+            Assert.Equal(C.Item2, MOD_SlopeStabl.MQx_StripLoad(0, C.Item1, SF, ST, SLP, Wl, LF), 6)
+        Next
+
+        Dim qA, qB As Double
+        Assert.Equal(30.0, MOD_SlopeStabl.Qy_StripLoad(0, Strip(-2, 6, Top - 5, Top - 5, 10, 10, False, False), 0.0, Top - 4, 4.0, Top - 8, Top, Top, ST, Wl, qA, qB, LF), 6)
+        Assert.Equal(10 * Math.Sqrt(2), MOD_SlopeStabl.Qy_StripLoad(0, Strip(1, 3, Top - 1, Top + 1, 10, 10, False, False), 0.0, Top - 4, 4.0, Top - 8, Top, Top, ST, Wl, qA, qB, LF), 6)
+    End Sub
+
+    ' The out-of-plane width of the slope's point loads and area surcharges set by the supports
+    ' (3D option 2): the widest spacing of the supports active in the stage, a tieback 6 m apart
+    ' added in stage 1 widens it there to 6 m, from the wall's 2 m.
+    <Fact>
+    Public Sub SlopeLoadWidth_FromTheSupportsOfTheStage()
+        TestProject.MainWindow(2)
+        Dim Wl As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
+        Wl.S = 2 : Wl.Y = 0
+        Dim SP(0) As ModMain.Support
+        SP(0).IsActive = {False, True}
+        SP(0).S = 6
+        Dim SL As MOD_SlopeStabl.SlopeSearch
+        SL.L3D_Type = 2
+        Dim y1, y2 As Double
+        MOD_SlopeStabl.Find_Ylimits_PointLoads(1, Wl, SP, Nothing, y1, y2, SL)
+        Assert.Equal(-3.0, y1, 9)
+        Assert.Equal(3.0, y2, 9)
+        y1 = 0 : y2 = 0
+        MOD_SlopeStabl.Find_Ylimits_UniformAreaSurcharges(1, Wl, SP, Nothing, y1, y2, SL)
+        Assert.Equal(-3.0, y1, 9)
+        Assert.Equal(3.0, y2, 9)
+        y1 = 0 : y2 = 0
+        MOD_SlopeStabl.Find_Ylimits_PointLoads(0, Wl, SP, Nothing, y1, y2, SL)
+        Assert.Equal(-1.0, y1, 9)
+        Assert.Equal(1.0, y2, 9)
+    End Sub
 End Class
