@@ -231,18 +231,18 @@ Partial Module MOD_DesignSections
                         DS.Supports(MyKList(0)).FxST(MyN) = DS.Supports(MyKList(0)).FxEND(MyN)
                         DS.Supports(MyKList(0)).Fx(MyN) = DS.Supports(MyKList(0)).FxEND(MyN)
                     End If
-                    DS.Stages(MyN).ToeFSrot = 100
-                    DS.Stages(MyN).Use_FS_PAS = True
+                    DS.StagesR(MyN).ToeFSrot = 100
+                    DS.StagesR(MyN).Use_FS_PAS = True
 
-                    ReDim MyAnchoreQs(DS.MyWall(0).EL.GetUpperBound(0))
-                    Call Place_LineLoadQ(MyN, MyAnchoreQs, DS.MyWall(0), DS.Stages(MyN), DS.Water(0), MyB, SLl, -1, 0, DS, TempUserCode, SoilCase1, UseStandardFactorB, StandardFactor, EchoString, MySpaceS)
-                    EQ = FS_Toe_MULTI_PAS_TOTAL(MyN, DS.MyWall(0), DS.Stages(MyN), -1, MyKList(MyKCount), MyAnchoreQs, SLl, 0, VresidualRight, TempUserCode.S(SoilCase1).F_WaterDR, TempUserCode.S(SoilCase1).F_WaterRES, DS.Stages(MyN).UseNetWaterForceMethod, DS.Stages(MyN).ToeFSpas_Fdr, DS.Stages(MyN).ToeFSpas_Fres, EchoString, MySpaceS)
+                    ReDim MyAnchoreQs(DS.MyWall(1).EL.GetUpperBound(0))
+                    Call Place_LineLoadQ(MyN, MyAnchoreQs, DS.MyWall(1), DS.StagesR(MyN), DS.Water(1), MyB, SLl, -1, 1, DS, TempUserCode, SoilCase1, UseStandardFactorB, StandardFactor, EchoString, MySpaceS)
+                    EQ = FS_Toe_MULTI_PAS_TOTAL(MyN, DS.MyWall(1), DS.StagesR(MyN), -1, MyKList(MyKCount), MyAnchoreQs, SLl, 0, VresidualRight, TempUserCode.S(SoilCase1).F_WaterDR, TempUserCode.S(SoilCase1).F_WaterRES, DS.StagesR(MyN).UseNetWaterForceMethod, DS.StagesR(MyN).ToeFSpas_Fdr, DS.StagesR(MyN).ToeFSpas_Fres, EchoString, MySpaceS)
 
                     FikL = DS.StagesR(MyN).ToeFSpas_Fdr + ((DS.MyWall(1).S * DS.Supports(MyKList(0)).Fx(MyN)) / DS.Supports(MyKList(0)).S)
                     FikR = DS.StagesR(MyN).ToeFSpas_Fres
                 Else
-                    FikL = DS.Stages(MyN).FS_Active_Theory + ((DS.MyWall(0).S * DS.Supports(MyKList(0)).Fx(MyN)) / DS.Supports(MyKList(0)).S)
-                    FikR = DS.Stages(MyN).ToeFSmob_Fres
+                    FikL = DS.StagesR(MyN).FS_Active_Theory + ((DS.MyWall(1).S * DS.Supports(MyKList(0)).Fx(MyN)) / DS.Supports(MyKList(0)).S)
+                    FikR = DS.StagesR(MyN).ToeFSmob_Fres
                 End If
                 Try
                     EQ = FikR / FikL
