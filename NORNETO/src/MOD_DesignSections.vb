@@ -328,9 +328,8 @@ Partial Module MOD_DesignSections
         Dim qUserOverLoadPERM As Double = ST.mElasticLoads
 
         Try
-            ' The building term comes from the same routine as in Calculate_SZ3D_AtPoint, with no
-            ' side or angle input.
-            Sx_Buildings = Calculate_SZ_BuildingFootings_AtPoint(MyN, BL, x, y, z, v, ST, MyW, DS, tempUserCode)
+            ' The building footings give their horizontal stress, with the side and angle input.
+            Sx_Buildings = Calculate_SX_BuildingFootings_AtPoint(MyN, BL, x, y, z, v, ST, MyW, DS, IgnoreSide, THETArad, 1, tempWarningMindlin)
         Catch ex As Exception
             Sx_Buildings = 0
         End Try
