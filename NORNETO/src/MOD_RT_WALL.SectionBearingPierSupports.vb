@@ -635,9 +635,8 @@ DoExit:
         '
         GroupKx = Mod_Math.MomentInertia_Agroup(Kx, Length, GroupXep)
         IeffDirect = DR_Side
-        ' IeffDirect keeps the original DR_Side. Only DR_Side is changed, for the lateral call
-        ' below.
-        If IeffDirect = 0 Then DR_Side = -1
+        ' A balanced side (0) is taken as -1 for both the moment share below and the lateral call.
+        If IeffDirect = 0 Then DR_Side = -1 : IeffDirect = -1
         ' Find horizontal FH load for a pier, at its angle...
         For ns = 0 To MN
             ' The moment is shared in proportion to stiffness times the distance from the
