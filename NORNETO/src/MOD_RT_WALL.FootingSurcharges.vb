@@ -151,7 +151,7 @@ Partial Module MOD_RT_WALL
                     For i = 0 To M1 'Reinforcement Layers Loop
 
                         'RT_WALL----------------------------------------------------------------------------
-                        If R.RL(i).IsAtBot(MyN) = False And R.RL(i).IsKey(MyN) = False Then
+                        If R.RL(i).IsAtBot(0) = False And R.RL(i).IsKey(0) = False Then
                             K1 = R.RL(i).xp.GetUpperBound(0)
                             ' First and last vertex share an x, so the layer has no horizontal
                             ' extent for qy.
@@ -218,7 +218,7 @@ Continue1:
                         'FOOTING SURCHARGES BELOW AND DUE TO EXTERNAL DEEP CUT
 
 
-                        If R.RL(i).IsAtBot(MyN) = False And R.RL(i).IsKey(MyN) = False Then
+                        If R.RL(i).IsAtBot(0) = False And R.RL(i).IsKey(0) = False Then
                             K1 = R.RL(i).xp.GetUpperBound(0)
                             'dummy case no depth or vertical line
                             If R.RL(i).yp(0) = R.RL(i).yp(K1) Then

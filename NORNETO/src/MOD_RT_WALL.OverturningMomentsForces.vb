@@ -253,7 +253,7 @@ Partial Module MOD_RT_WALL
             For j = 0 To nseg
                 ' Lines that are neither at the bottom nor in the key carry soil, water and load
                 ' terms. Key and bottom lines contribute water only.
-                If R.RL(j).IsAtBot(MyN) = False And R.RL(j).IsKey(MyN) = False Then
+                If R.RL(j).IsAtBot(0) = False And R.RL(j).IsKey(0) = False Then
                     'NOT in the key
                     Jcalc = R.RL(j).xp.GetUpperBound(0)
                     ' DL is the chord from the first to the last point; when those two points

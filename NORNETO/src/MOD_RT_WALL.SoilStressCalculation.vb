@@ -680,7 +680,7 @@ Repeat2:
                     Try
                         For ii = 0 To NumGi
 
-                            If R.RL(ii).IsAtBot(MyN) = False And R.RL(ii).IsKey(MyN) = False Then
+                            If R.RL(ii).IsAtBot(0) = False And R.RL(ii).IsKey(0) = False Then
 
                                 NumP = R.RL(ii).xp.GetUpperBound(0)
 
