@@ -462,10 +462,11 @@ Partial Module MOD_WallElements
                     ' as they were.
                     Try
                         If OptionAdjustMoments Then
-                            For j = i1 To i1 + i15
+                            For j = i1 To Math.Min(i1 + i15, iel)
                                 ' Element results are indexed by element node number j - i1. The
                                 ' wall nodes start at the wall node at the element top and span as
-                                ' many nodes as the element has elevations.
+                                ' many nodes as the element has elevations, down to the wall's last
+                                ' node.
                                 WEL(iw).MI(j - i1, MyN) = MyW.M(j, MyN) * MultM(j, iw)
                                 ' The element moment is one value per node, so both ends get the
                                 ' same share of the wall moment M.
@@ -475,7 +476,7 @@ Partial Module MOD_WallElements
                             Next
                         End If
                         If OptionAdjustAxial Then
-                            For j = i1 To i1 + i15
+                            For j = i1 To Math.Min(i1 + i15, iel)
                                 WEL(iw).P(j - i1, MyN) = MyW.P(j, MyN) * MultP(j, iw)
                             Next
                         End If
