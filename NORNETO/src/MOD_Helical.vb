@@ -216,6 +216,7 @@ Module MOD_Helical
             If TB.UserGeoCap = True Then
                 Qult = TB.FmaxGEO
                 Qshaft_TB = TB.FmaxGEO
+                QultGEO = Qult
                 MyMessage = " User geotech capacity"
             Else
                 Dim UF_LbfFt3, UF_Ft As Double
@@ -233,6 +234,7 @@ Module MOD_Helical
                         Next
                     End If
                     Qult = Math.Min(Qult, SumQs)
+                    QultGEO = Qult
                     QDES = Qult / GammaBearing
                 Else
                     mLprojLength = Math.Tan(SP.Angle * Math.PI / 180.0) 'slope of the axis of support
@@ -636,7 +638,7 @@ Module MOD_Helical
             Dim k As Integer
             Dp *= U.Dx
             Tp *= U.Dx
-            A *= U.Dx
+            A *= U.A
             I *= U.I
             Sxx *= U.Sx
             Zxx *= U.Sx
@@ -662,7 +664,7 @@ Module MOD_Helical
             If DoRound = True Then
                 Dp = Math.Round(Dp, U.rDx)
                 Tp = Math.Round(Tp, U.rDx)
-                A = Math.Round(A, U.rDx)
+                A = Math.Round(A, U.rA)
                 I = Math.Round(I, U.rI)
                 Sxx = Math.Round(Sxx, U.rSx)
                 Zxx = Math.Round(Zxx, U.rSx)
@@ -676,7 +678,7 @@ Module MOD_Helical
                 QuT = Math.Round(QuT, U.rF)
                 Qshaft = Math.Round(Qshaft, U.rF)
 
-                kT *= 1 / U.L
+                kT = Math.Round(kT, U.rL)
                 TorqueRating = Math.Round(TorqueRating, U.rF)
             End If
 
