@@ -543,6 +543,8 @@ L1:
                             TK = PA1 + PaX1 + PaY1
                         End If
                         ReadFileLineAndResetN(TLine, nFile, Rindex2, 2)
+                        ' Axial capacity in this column is divided by 1000.
+                        PMIN1 = CDbl(TLine.Substring(16, 12)) / 1000
                         MyString = TLine.Substring(28, 20)  'RT1
                         RT1 = CDbl(MyString)
                         ' Moment values in these columns are divided by 10^6.
@@ -570,6 +572,8 @@ L1:
                         MyString = TLine.Substring(28, 20)
                         Mti1 = CDbl(MyString)
                         Mti1 /= 10 ^ 6
+                        PMAX1 = CDbl(TLine.Substring(16, 12)) / 1000
+                        pwa1 = CDbl(TLine.Substring(48, 16)) / 10 ^ 6
                         MyBM(k).Pa = Math.Min(PMIN1, PMAX1) * UnitConv.F
                         MyBM(k).MaX = Math.Min(RT1, Mti1) * UnitConv.M
                         MyBM(k).MaY = System.Math.Min(RT1a, pwa1) * UnitConv.M
