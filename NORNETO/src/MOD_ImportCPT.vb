@@ -532,9 +532,10 @@ ExitImportFile:
                     MyS(jj).Use_Percentages = True
                     MyS(jj).UseParatieResistance = False
                     ' TempM moves E down by TempM standard deviations and scales STD_Su and STD_Fr
-                    ' by (1 - TempM). Example: E 10000, STD_E 2000, TempM 1 give 8000; STD_Su 5
+                    ' by (1 - TempM). STD_E holds the log's StdDevEs, converted here as E is.
+                    ' Example: E 10000, STD_E 2, Units.S 1, kf 1000, TempM 1 give 8000; STD_Su 5
                     ' with TempM 0.5 gives 2.5. TempM 0 leaves all three unchanged.
-                    MyS(jj).E = MyS(jj).E - TempM * MyS(jj).STD_E
+                    MyS(jj).E = MyS(jj).E - TempM * MyS(jj).STD_E * Units.S * kf
                     MyS(jj).STD_Su = MyS(jj).STD_Su - TempM * MyS(jj).STD_Su
                     MyS(jj).STD_Fr = MyS(jj).STD_Fr - TempM * MyS(jj).STD_Fr
                     ' OCR is floored at 1, so an imported 0.8 becomes 1.
