@@ -597,11 +597,11 @@ Partial Module MOD_ProjectManagement
         Dim S As String = e.Substring(n, nm - n)
         Dim nj As Integer = CInt(S)
         If nj >= 0 Then
-            ' An upper bound of -1 means no expenses. GEE then gets one default element, and n is
-            ' advanced past the count line.
+            ' An upper bound of -1 means no expenses, as written for a Nothing list. GEE is then
+            ' Nothing again, and n is advanced past the count line.
             ReDim GEE(nj)
         Else
-            ReDim GEE(0)
+            GEE = Nothing
             n = n + S.Length + 2
             Exit Sub
         End If
