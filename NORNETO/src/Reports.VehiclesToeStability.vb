@@ -59,7 +59,7 @@ Partial Module Reports
 				y += SECTION_TEXT_HEIGHT
 
 				ctl = New XRLabel
-				ctl.Text = strings.SelectSingleNode("Str282").InnerText & load.Width & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str283").InnerText & load.Height & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str284").InnerText & load.Lend & " " & GeneralInfo.UnitL
+				ctl.Text = strings.SelectSingleNode("Str282").InnerText & load.Lstart & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str283").InnerText & load.Lfront & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str284").InnerText & load.Ltract & " " & GeneralInfo.UnitL
 				ctl.Top = y
 				ctl.Left = 0
 				ctl.Height = SECTION_TEXT_HEIGHT
