@@ -21,8 +21,8 @@ Partial Module MOD_ImportParatie
         ResetSoilTestParameters(S)
 
 
-        ' Any exception ends parsing and is swallowed. S then keeps only the values read so far,
-        ' and none of the unit conversions below are applied.
+        ' A line whose value fails to convert is skipped, and the other lines are still read and
+        ' converted.
         Try
 
             Dim i1 As Integer = AO.getUpperbound(0)
@@ -40,6 +40,7 @@ Partial Module MOD_ImportParatie
                 sComment = AO(i).ToString & Chr(13) & Chr(10)
                 VV = WINPARA_RET_layerPARAM(sComment, sParam)
 
+                Try
                 Select Case sParam
 
 
@@ -404,6 +405,8 @@ Partial Module MOD_ImportParatie
                         S.PIindex = CDbl(VV)
 
                 End Select
+                Catch ex As Exception
+                End Try
 
                 ' Set on every line, so these fixed values hold whatever the file contains.
                 S.UseInVariation = True
