@@ -267,11 +267,10 @@ Partial Public Class FormMainNew
                   BotWall = ReturnActiveWallBottom(DesignSections(iparent).MyWall(1), iStage, DesignSections(iparent), 1, True)
               End Select
               ' An on-wall surcharge is bounded by the active range of its own wall for this
-              ' stage. Only the current stage's depth of point SEL_j is
-              ' written.
+              ' stage. The depth of point SEL_j is written for every stage.
               If Zcur <= TopWall And Zcur >= BotWall Then
                 For i = 0 To DesignSections(iparent).Stages.GetUpperBound(0)
-                  DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, iStage) = Zcur
+                  DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, i) = Zcur
                 Next i
               End If
 
@@ -282,46 +281,47 @@ Partial Public Class FormMainNew
                 If Object_X < DesignSections(iparent).MyWall(0).X Then
                   If Xcur < DesignSections(iparent).MyWall(0).X Then
                     DesignSections(iparent).Surcharges(SEL_i).X(SEL_j) = Xcur
-                    ' The two points are swapped when needed so that X(0) <= X(1).
-                    If DesignSections(iparent).Surcharges(SEL_i).X(1) < DesignSections(iparent).Surcharges(SEL_i).X(0) Then Swap_Surcharge_Points(DesignSections(iparent).Surcharges(SEL_i))
                     For i = 0 To DesignSections(iparent).Stages.GetUpperBound(0)
-                      DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, iStage) = Zcur
+                      DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, i) = Zcur
                     Next i
+                    ' The two points are swapped when needed so that X(0) <= X(1), after the depth is
+                    ' written, so the dragged point keeps it.
+                    If DesignSections(iparent).Surcharges(SEL_i).X(1) < DesignSections(iparent).Surcharges(SEL_i).X(0) Then Swap_Surcharge_Points(DesignSections(iparent).Surcharges(SEL_i))
                   End If
                 ElseIf Object_X > (DesignSections(iparent).MyWall(0).X + DesignSections(iparent).MyWall(0).W) Then
                   If Xcur > (DesignSections(iparent).MyWall(0).X + DesignSections(iparent).MyWall(0).W) Then
                     DesignSections(iparent).Surcharges(SEL_i).X(SEL_j) = Xcur
-                    If DesignSections(iparent).Surcharges(SEL_i).X(1) < DesignSections(iparent).Surcharges(SEL_i).X(0) Then Swap_Surcharge_Points(DesignSections(iparent).Surcharges(SEL_i))
                     For i = 0 To DesignSections(iparent).Stages.GetUpperBound(0)
-                      DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, iStage) = Zcur
+                      DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, i) = Zcur
                     Next i
+                    If DesignSections(iparent).Surcharges(SEL_i).X(1) < DesignSections(iparent).Surcharges(SEL_i).X(0) Then Swap_Surcharge_Points(DesignSections(iparent).Surcharges(SEL_i))
                   End If
                 End If
               Else
                 If Object_X < DesignSections(iparent).MyWall(0).X Then
                   If Xcur < DesignSections(iparent).MyWall(0).X Then
                     DesignSections(iparent).Surcharges(SEL_i).X(SEL_j) = Xcur
-                    If DesignSections(iparent).Surcharges(SEL_i).X(1) < DesignSections(iparent).Surcharges(SEL_i).X(0) Then Swap_Surcharge_Points(DesignSections(iparent).Surcharges(SEL_i))
                     For i = 0 To DesignSections(iparent).Stages.GetUpperBound(0)
-                      DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, iStage) = Zcur
+                      DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, i) = Zcur
                     Next i
+                    If DesignSections(iparent).Surcharges(SEL_i).X(1) < DesignSections(iparent).Surcharges(SEL_i).X(0) Then Swap_Surcharge_Points(DesignSections(iparent).Surcharges(SEL_i))
                   End If
                 ElseIf DesignSections(iparent).Stages(iStage).SurfaceR(0).X < Object_X And Object_X < DesignSections(iparent).Stages(iStage).SurfaceR(DesignSections(iparent).Stages(iStage).SurfaceR.GetUpperBound(0)).X Then
                   If Xcur > DesignSections(iparent).Stages(iStage).SurfaceR(DesignSections(iparent).Stages(iStage).SurfaceR.GetUpperBound(0)).X Or Xcur < DesignSections(iparent).Stages(iStage).SurfaceR(0).X Then Exit Select
                   DesignSections(iparent).Surcharges(SEL_i).X(SEL_j) = Xcur
-                  If DesignSections(iparent).Surcharges(SEL_i).X(1) < DesignSections(iparent).Surcharges(SEL_i).X(0) Then Swap_Surcharge_Points(DesignSections(iparent).Surcharges(SEL_i))
                   For i = 0 To DesignSections(iparent).Stages.GetUpperBound(0)
-                    DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, iStage) = Zcur
+                    DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, i) = Zcur
                   Next i
+                  If DesignSections(iparent).Surcharges(SEL_i).X(1) < DesignSections(iparent).Surcharges(SEL_i).X(0) Then Swap_Surcharge_Points(DesignSections(iparent).Surcharges(SEL_i))
                 Else
                   ' Anywhere else it must stay at or right of the first point of the StagesR
                   ' right surface.
                   If Xcur < DesignSections(iparent).StagesR(iStage).SurfaceR(0).X Then Exit Select
                   DesignSections(iparent).Surcharges(SEL_i).X(SEL_j) = Xcur
-                  If DesignSections(iparent).Surcharges(SEL_i).X(1) < DesignSections(iparent).Surcharges(SEL_i).X(0) Then Swap_Surcharge_Points(DesignSections(iparent).Surcharges(SEL_i))
                   For i = 0 To DesignSections(iparent).Stages.GetUpperBound(0)
-                    DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, iStage) = Zcur
+                    DesignSections(iparent).Surcharges(SEL_i).Z(SEL_j, i) = Zcur
                   Next i
+                  If DesignSections(iparent).Surcharges(SEL_i).X(1) < DesignSections(iparent).Surcharges(SEL_i).X(0) Then Swap_Surcharge_Points(DesignSections(iparent).Surcharges(SEL_i))
                 End If
               End If
             End If
