@@ -236,7 +236,7 @@ Partial Module MOD_Draw2DPlan
                                             nd1 = WS(MySP(i).WS_Index2).N1
                                             nd2 = WS(MySP(i).WS_Index2).N2
 
-                                            If WP(iWP).SEGS(idx).IsVar1 = False Then
+                                            If WS(MySP(i).WS_Index2).IsVar1 = False Then
                                                 N3 = NN(nd1)
                                             Else
                                                 N3.X = NV(nd1).X
@@ -244,7 +244,7 @@ Partial Module MOD_Draw2DPlan
                                                 N3.Z = WS(MySP(i).WS_Index2).Z
                                             End If
 
-                                            If WP(iWP).SEGS(idx).IsVar2 = False Then
+                                            If WS(MySP(i).WS_Index2).IsVar2 = False Then
                                                 N4 = NN(nd2)
                                             Else
                                                 N4.X = NV(nd2).X
