@@ -319,15 +319,15 @@ Partial Module MOD_NewDrawingFunctions
                 DrawLineLoad_SPRITE(Gr, DS.LineLoads(0), DS.StageCur, DS.GlobalXY, DS.ProjectInfo, Mys, SelectionBox, StartPixelX, StartPixelY)
             Case 3
                 If DS.MyWall(0).WallType <> 7 Then
-                    DrawLayers_SPRITE(Gr, DS.Stages(DS.StageCur), DS.MyWall(0), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelX, DS.BoringIndex, SelectionBox)
+                    DrawLayers_SPRITE(Gr, DS.Stages(DS.StageCur), DS.MyWall(0), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelY, DS.BoringIndex, SelectionBox)
                 Else
-                    DrawLayers_SPRITE(Gr, DS.Stages(DS.StageCur), DS.MyWall(0), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelX, DS.BoringIndex, DS.RT_Wal(0), SelectionBox)
+                    DrawLayers_SPRITE(Gr, DS.Stages(DS.StageCur), DS.MyWall(0), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelY, DS.BoringIndex, DS.RT_Wal(0), SelectionBox)
                 End If
                 If DS.UseRightWall Then
                     If DS.MyWall(1).WallType <> 7 Then
-                        DrawLayers_SPRITE(Gr, DS.StagesR(DS.StageCur), DS.MyWall(1), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelX, DS.BoringIndex, SelectionBox)
+                        DrawLayers_SPRITE(Gr, DS.StagesR(DS.StageCur), DS.MyWall(1), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelY, DS.BoringIndex, SelectionBox)
                     Else
-                        DrawLayers_SPRITE(Gr, DS.StagesR(DS.StageCur), DS.MyWall(1), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelX, DS.BoringIndex, DS.RT_Wal(1), SelectionBox)
+                        DrawLayers_SPRITE(Gr, DS.StagesR(DS.StageCur), DS.MyWall(1), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelY, DS.BoringIndex, DS.RT_Wal(1), SelectionBox)
 
                     End If
                 End If
@@ -390,15 +390,15 @@ Partial Module MOD_NewDrawingFunctions
                     DrawLineLoad_SPRITE(Gr2, DS.LineLoads(0), DS.StageCur, DS.GlobalXY, DS.ProjectInfo, Mys, SelectionBox, StartPixelX, StartPixelY)
                 Case 3
                     If DS.MyWall(0).WallType <> 7 Then
-                        DrawLayers_SPRITE(Gr2, DS.Stages(DS.StageCur), DS.MyWall(0), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelX, DS.BoringIndex, SelectionBox)
+                        DrawLayers_SPRITE(Gr2, DS.Stages(DS.StageCur), DS.MyWall(0), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelY, DS.BoringIndex, SelectionBox)
                     Else
-                        DrawLayers_SPRITE(Gr2, DS.Stages(DS.StageCur), DS.MyWall(0), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelX, DS.BoringIndex, DS.RT_Wal(0), SelectionBox)
+                        DrawLayers_SPRITE(Gr2, DS.Stages(DS.StageCur), DS.MyWall(0), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelY, DS.BoringIndex, DS.RT_Wal(0), SelectionBox)
                     End If
                     If DS.UseRightWall Then
                         If DS.MyWall(1).WallType <> 7 Then
-                            DrawLayers_SPRITE(Gr2, DS.StagesR(DS.StageCur), DS.MyWall(1), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelX, DS.BoringIndex, SelectionBox)
+                            DrawLayers_SPRITE(Gr2, DS.StagesR(DS.StageCur), DS.MyWall(1), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelY, DS.BoringIndex, SelectionBox)
                         Else
-                            DrawLayers_SPRITE(Gr2, DS.StagesR(DS.StageCur), DS.MyWall(1), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelX, DS.BoringIndex, DS.RT_Wal(1), SelectionBox)
+                            DrawLayers_SPRITE(Gr2, DS.StagesR(DS.StageCur), DS.MyWall(1), DS.GlobalXY, DS.MyInfo, StartPixelX, StartPixelY, DS.BoringIndex, DS.RT_Wal(1), SelectionBox)
 
                         End If
                     End If
