@@ -304,7 +304,7 @@ Partial Public Class FRM_ModSupport
                             Me.TXT_VRdesign.Text = Math.Round(MySPT.VRfactored(CurStage), 2)
                             Me.TXT_MuC.Text = Math.Round(MySPT.MCFactored(CurStage), 2)
                             Me.TXT_VcapL.Text = Math.Round(MySPT.VultL(CurStage), 2)
-                            Me.TXT_VCapR.Text = Math.Round(MySPT.VultL(CurStage), 2)
+                            Me.TXT_VCapR.Text = Math.Round(MySPT.VultR(CurStage), 2)
                             Me.Label19.Text = Math.Round(MySPT.MxULTtop(CurStage), 2)
                             Me.TXT_Ubotton.Text = Math.Round(MySPT.uBottom(CurStage), MODprojectInfo.GeneralInfo.RoundA)
                         Catch ex As Exception
