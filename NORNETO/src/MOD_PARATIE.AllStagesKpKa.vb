@@ -7,7 +7,7 @@ Partial Module MOD_PARATIE
     ''' per layer IsCL (clay) and the base values (...B, as written with the layers);
     ''' per layer and stage (layer first) IsUND (undrained), the uphill (...U) and downhill (...D)
     ''' friction, cohesion, Su, Kp, Ka, the Caquot (cv) and peak coefficients and friction angles,
-    ''' the wall friction used (MyDFRD passive downhill, MyDFRU active uphill), the slope warnings
+    ''' the wall friction used (MyDFRD passive downhill, MyDFRU passive uphill), the slope warnings
     ''' and the report notes. NoteSu and NoteC are indexed stage first, then layer.
     ''' The stage's design code (Return_TempUserCode) gives the code factors; the left stages
     ''' (DS.Stages) carry the code settings for both walls. TextOut receives the description line and

@@ -647,7 +647,7 @@ Partial Module MOD_PARATIE
                 ' This block runs only when DrivingSide returned a nonzero value. It then
                 ' overwrites MyKPU with an uphill passive value and MyKAD with a downhill active
                 ' value. MyKPD and MyKAU keep what was set above.
-                If Not UseWallFRA Then
+                If Not UseWallFRP Then
                     WallDFR = 0
                 Else
                     Select Case MyW.DFrictionType

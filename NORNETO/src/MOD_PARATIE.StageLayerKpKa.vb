@@ -779,7 +779,7 @@ Partial Module MOD_PARATIE
             '......DOWNHILL
             '................................................................
             If DriveSide <> 0 Then
-                If STcodes.UseWallFRA = False Then
+                If STcodes.UseWallFRP = False Then
                     tempFRa = 0
                 Else
                     Select Case MyW.DFrictionType
@@ -792,7 +792,7 @@ Partial Module MOD_PARATIE
                     End Select
                 End If
                 If ModMain.EnableWallFrictionAdjust = False Then tempFRa = 0
-                ' MyDFRU returns the active wall friction used on the uphill side.
+                ' MyDFRU returns the passive wall friction used on the uphill side.
                 MyDFRU = tempFRa
                 If Not ModMain.Auto_SoilKP_Caquot Then
                     KP00 = (1 + Sin(TempBackUp * PI / 180)) / (1 - Sin(TempBackUp * PI / 180))
