@@ -127,7 +127,7 @@ Partial Module MOD_COST
                 Mystring = Mystring + "Sheet pile material cost MAT= " + CStr(Math.Round(C.C_WALL.SHP_MAT(C.C_WALL.SHP_Type), 3)) + Unit_cost_mass_ton
 
 
-                Mystring = Mystring + " , Install= " + CStr(Math.Round(C.C_WALL.SP_INST(C.C_WALL.SHP_Type), 3)) + Unit_cost_mass_ton
+                Mystring = Mystring + " , Install= " + CStr(Math.Round(C.C_WALL.SHP_INST(C.C_WALL.SHP_Type), 3)) + Unit_cost_mass_ton
 
             Case 2
 

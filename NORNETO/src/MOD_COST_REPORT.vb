@@ -130,7 +130,7 @@ Partial Module MOD_COST
                         MyChar = "Sheet pile wall extracted and salvaged. " & ControlChars.NewLine
                 End Select
                 MyChar = MyChar & "Sheet pile material cost MAT= " & Math.Round(C.C_WALL.SHP_MAT(C.C_WALL.SHP_Type), 3) & UT
-                MyChar = MyChar & " , Install= " & Math.Round(C.C_WALL.SP_INST(C.C_WALL.SHP_Type), 3) & UT
+                MyChar = MyChar & " , Install= " & Math.Round(C.C_WALL.SHP_INST(C.C_WALL.SHP_Type), 3) & UT
             Case WALLTYPES.Secant_Piles
                 ' Secant and tangent walls share SCP_INST. Secant reads the Drilled slot and
                 ' tangent the Driven slot.
