@@ -210,4 +210,97 @@ Public Class AnalysisTests
         Next
     End Sub
 
+    ' Pier supports of a retaining wall, two alike at X 0 and 2 under a net moment of 100 and no
+    ' axial load: with the driving side balanced (0) the moment is shared between them as with
+    ' the left side (-1), -50 and +50, not lost.
+    <Fact>
+    Public Sub PierReactions_BalancedSide_ShareTheMoment()
+        TestProject.MainWindow(1)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim Kept() As MOD_Struts.Strut = ModMain.Struts
+        Try
+            Dim P As MOD_Struts.Strut = Kept(0)
+            P.A = 10 : P.E = 29000
+            ModMain.Struts = {P}
+            For Each Side As Integer In {-1, 0}
+                Dim R As MOD_RT_WALL.RT_Wall
+                R.y = {0.0} : R.Th = 2
+                Dim SP(1) As ModMain.Support
+                For k As Integer = 0 To 1
+                    SP(k).Type = 2 : SP(k).Angle = 90 : SP(k).Index = 0 : SP(k).WallIndex = 0
+                    SP(k).X = 2 * k : SP(k).Z = -5 : SP(k).S = 1 : SP(k).Lfree = 20
+                    SP(k).IsActive = {True} : SP(k).IsPrestressed = {False}
+                    SP(k).Fx = {0.0} : SP(k).FxST = {0.0} : SP(k).ResultsExist = {False}
+                Next
+                Dim Code As New MOD_SoilCodes.General_SoilCode
+                Dim Cap, FXg, DXg As Double
+                Dim D As Integer = Side
+                Try
+                    ' (the pier lateral loads that follow need a whole retaining wall)
+                    MOD_RT_WALL.Calculate_PierType_SupportReactions(0, R, DS.MyWall(0), DS, DS.Stages(0), ModBorings.Borings(DS.BoringIndex), MODsoils.Soils, Code, SP, 100.0, 0.0, FXg, DXg, D, 0, 1, DS.Water(0), Cap, False)
+                Catch ex As Exception
+                End Try
+                Assert.Equal(-50.0, SP(0).Fx(0), 6)
+                Assert.Equal(50.0, SP(1).Fx(0), 6)
+            Next
+        Finally
+            ModMain.Struts = Kept
+        End Try
+    End Sub
+
+    ' A strip surcharge of 10 over a retaining wall's top line (not at the base) reaches the
+    ' line's points in a stage numbered beyond the line's point count (stage 7, six points).
+    <Fact>
+    Public Sub RetainingWallSurcharge_LateStage_ReachesTheTopLine()
+        TestProject.MainWindow(2)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim W As ModMain.Wall = DS.MyWall(0)
+        Dim Ground As Double = ModMain.Y_Surface(0, W.X - 3, DS.Stages(0), W)
+        Dim R As MOD_RT_WALL.RT_Wall
+        ReDim R.RL(0)
+        R.RL(0).np = 5
+        ReDim R.RL(0).xp(5), R.RL(0).yp(5), R.RL(0).IsAtBot(5), R.RL(0).IsKey(5)
+        For i As Integer = 0 To 5
+            R.RL(0).xp(i) = W.X - 5 + 0.8 * i
+            R.RL(0).yp(i) = Ground
+        Next
+        MOD_RT_WALL.Redim_RT_Line(R.RL(0), 7)
+        Dim S As New ModMain.Surcharge
+        S.IsSurface = True
+        S.IsActive = Enumerable.Repeat(True, 8).ToArray()
+        S.X = {W.X - 6, W.X - 0.5}
+        ReDim S.Z(1, 7), S.qZ(1, 7), S.qX(1, 7)
+        For k As Integer = 0 To 7
+            S.Z(0, k) = Ground : S.Z(1, k) = Ground
+            S.qZ(0, k) = 10 : S.qZ(1, k) = 10
+        Next
+        DS.Surcharges = {S}
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        MOD_RT_WALL.Calc_RT_Wall_Sur(7, R, W, W.X, W.Top, DS.Stages(0), DS.Water(0), ModBorings.Borings(DS.BoringIndex), 2, MODsoils.Soils, DS, Code)
+        Assert.Equal(10.0, R.RL(0).qy(0, 7), 6)
+    End Sub
+
+    ' A wall element reaching below the wall bottom (five elevations from the third node above
+    ' the bottom, where the wall has three): the element still takes its share of the wall's
+    ' axial load (10 at every node), not left out by an error on the moments.
+    <Fact>
+    Public Sub WallElementBelowWallBottom_TakesItsAxialShare()
+        CantileverSection(15)
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim W As ModMain.Wall = DS.MyWall(0)
+        Dim iel As Integer = W.EL.GetUpperBound(0)
+        For j As Integer = 0 To iel
+            W.P(j, 0) = 10
+        Next
+        Dim E As New MOD_WallElements.WallElement
+        E.IsActive = {True} : E.WallProperty = {0} : E.WallIndex = 0
+        E.Top = W.EL(iel - 2) : E.Bottom = W.EL(iel) - 1
+        E.ResetResultElements(4, 0)
+        E.DistributeBaseWallMomentsToElements(W, 0, {E}, ModMain.WallSections, 0, DS.ProjectInfo, True, True)
+        Assert.True(E.P(0, 0) > 0 And E.P(0, 0) <= 10)
+    End Sub
+
 End Class

@@ -53,4 +53,22 @@ Public Class CptTests
         End Try
     End Sub
 
+    ' One SI log sample with Es 10 and standard deviation 2: a soil made one standard deviation
+    ' down (TempM 1) gets E lowered to 8/10 of the mean soil's E, both converted alike.
+    <Fact>
+    Public Sub GenerateSoils_OneStandardDeviationDown_LowersEByTheConvertedDeviation()
+        TestProject.MainWindow(2)
+        Dim Log As New MOD_ImportCPT.CPTlog(1)
+        Log.Samples = {New MOD_ImportCPT.CPTlogPoint With {.EndDepth = 1, .MeanEs = 10, .StdDevEs = 2, .MeanGamma = 18, .MeanPhi = 30, .SBTnDescription = "Sand"}}
+        Dim Logs() As MOD_ImportCPT.CPTlog = {Log}
+        Dim E(1) As Double
+        For k As Integer = 0 To 1
+            Dim B(0) As ModBorings.Boring, S(0) As MODsoils.Soil
+            Dim I0 As Integer = 0, I1 As Integer = 0, H As Double = 0, DoRound As Boolean = False, TempM As Double = k
+            Call New MOD_ImportCPT.ImportCPT().GenerateSoilsFromCPT(B, S, Logs, I0, I1, H, DoRound, TempM)
+            E(k) = S(1).E
+        Next
+        Assert.Equal(0.8 * E(0), E(1), 6)
+    End Sub
+
 End Class

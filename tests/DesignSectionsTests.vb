@@ -172,6 +172,76 @@ Public Class DesignSectionsTests
         Assert.Equal(6, ModMain.DesignSections(0).MyWall(0).WallType)
     End Sub
 
+    ' Two walls tied by one support (wall 0 to wall 1) with the left wall the lower one (left
+    ' and right ground of the left wall 5 below the top, the right wall's right ground at the
+    ' top): the dead man check works on the right wall's stage and leaves the left wall's
+    ' toe factor and driving force as they were.
+    <Fact>
+    Public Sub DeadManCheck_LeftWallLower_WorksOnTheRightWallsStage()
+        Dim Window As DeepMainElegant = TestProject.MainWindow(1)
+        Window.MNU_UseRightWall.Pressed = False
+        TestUi.Press(Window.MNU_UseRightWall)
+        Window.MNU_UseRightWall.Pressed = False
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim Top As Double = DS.MyWall(0).Top
+        For i As Integer = 0 To DS.Stages(0).SurfaceL.GetUpperBound(0)
+            DS.Stages(0).SurfaceL(i).Y = Top - 5
+        Next
+        For i As Integer = 0 To DS.Stages(0).SurfaceR.GetUpperBound(0)
+            DS.Stages(0).SurfaceR(i).Y = Top - 5
+        Next
+        For i As Integer = 0 To DS.StagesR(0).SurfaceL.GetUpperBound(0)
+            DS.StagesR(0).SurfaceL(i).Y = Top - 5
+        Next
+        For i As Integer = 0 To DS.StagesR(0).SurfaceR.GetUpperBound(0)
+            DS.StagesR(0).SurfaceR(i).Y = Top
+        Next
+        DS.Stages(0).WallIsActive = True
+        DS.StagesR(0).WallIsActive = True
+        DS.Stages(0).ToeFSrot = 2.5
+        DS.Stages(0).ToeFSpas_Fdr = 40
+        ReDim DS.Supports(0)
+        With DS.Supports(0)
+            .WallIndex = 0 : .WallIndexEnd = 1 : .Z = Top - 6 : .S = 1
+            .IsActive = {True} : .Fx = {0.0} : .FxST = {0.0} : .FxEND = {0.0}
+        End With
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        MOD_DesignSections.DeadManWallAdjust(0, DS, False, ModBorings.Borings(DS.BoringIndex), Code, 0, False, 1.0, "", False, "")
+        Assert.Equal(2.5, DS.Stages(0).ToeFSrot)
+        Assert.Equal(40.0, DS.Stages(0).ToeFSpas_Fdr)
+        Assert.True(DS.StagesR(0).Use_FS_PAS)
+    End Sub
+
+    ' The horizontal stress at a point 8 left of the wall, 3 below the ground, from a building
+    ' footing 5 left of the wall (a surface point load of 100): counted when the side left of the
+    ' footing is asked for, nothing when only the side right of it is.
+    <Fact>
+    Public Sub HorizontalStressFromBuildings_FollowsTheSide()
+        TestProject.MainWindow(2)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim W As ModMain.Wall = DS.MyWall(0)
+        Dim Ground As Double = ModMain.Y_Surface(0, W.X - 5, DS.Stages(0), W)
+        Dim F As MOD_Footings.Footing
+        MOD_Footings.Default_Footing(W.X - 5, Ground, F, 0, 0, DS.Stages, 2, W, 0)
+        F.y = W.Y : F.IsSurface = True : F.TreatAsPointLoad(0) = True : F.P(0) = 100
+        Dim B As MOD_Buildings.Building
+        ReDim B.Foot(0, 0)
+        B.Foot(0, 0) = F
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        Dim Sx(1) As Double
+        For Each Side As Integer In {-1, 1}
+            Dim x As Double = W.X - 8, y As Double = W.Y, z As Double = Ground - 3, v As Double = 0.3, Theta As Double = 0
+            Dim DR As Integer = -1, Warn As Boolean
+            Sx((Side + 1) \ 2) = MOD_DesignSections.Calculate_SX3D_AtPoint(0, {B}, Nothing, Nothing, Nothing, x, y, z, v, DS.Stages(0), W, DS, Side, Theta, Code, DR, 0, False, 1.0, False, Warn)
+        Next
+        Assert.True(Sx(0) > 0)
+        Assert.Equal(0.0, Sx(1))
+    End Sub
+
     ' Runs Body (a press that opens the program's dialogs) answering its message boxes with the
     ' button named and filling each other dialog with Dialog. The message-box closer of TestUi
     ' waits on its lock meanwhile.

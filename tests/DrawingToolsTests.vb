@@ -246,6 +246,45 @@ Public Class DrawingToolsTests
         Application.DoEvents()
     End Sub
 
+    ' Dragging a surcharge point with the select tool at stage 1 of three: a point of a wall
+    ' surcharge dropped 3 below the top takes that depth in every stage; the first point of an
+    ' off-wall strip (-8 to -2, not on the surface) dropped at x -1, 2 below the top, becomes the
+    ' second point once the two are swapped, and that point has the new depth, the other its old.
+    <Fact>
+    Public Sub SelectTool_DragSurchargePoint_SetsItsDepthInEveryStage()
+        Dim Top As Double, Old() As Double = Nothing
+        Draw(Sub(W As DeepMainElegant, V As FormMainNew)
+                 TestUi.Press(W.BTN_Stage_Add) : TestUi.Press(W.BTN_Stage_Add)
+                 ModMain.DesignSections(0).StageCur = 1
+                 Top = ModMain.DesignSections(0).MyWall(0).Top
+                 ModMain.AddNewWallSurcharge(ModMain.DesignSections(0).Surcharges, True, 0, Top - 1, 0, Top - 4, 10, 0, 0)
+                 ModMain.AddNewSurfaceSurcharge(ModMain.DesignSections(0).Surcharges, -8, Top, -2, Top, 10, 0, 0)
+                 ModMain.DesignSections(0).Surcharges(1).IsSurface = False
+                 Old = {0, 1, 2}.Select(Function(k) ModMain.DesignSections(0).Surcharges(1).Z(1, k)).ToArray()
+                 Register("PushSelect", Nothing, W.Tool_select)
+                 DeepCommandManager.PushButton("PushSelect", True)
+                 DragSurchargePoint(V, 0, 1, 0, 0, Top - 3)
+                 DragSurchargePoint(V, 1, 0, -8, -1, Top - 2)
+             End Sub)
+        Dim S() As ModMain.Surcharge = ModMain.DesignSections(0).Surcharges
+        For k As Integer = 0 To 2
+            Assert.Equal({Top - 1, Top - 3}, {S(0).Z(0, k), Math.Round(S(0).Z(1, k), 1)})
+            Assert.Equal({Old(k), Top - 2}, {S(1).Z(0, k), Math.Round(S(1).Z(1, k), 1)})
+        Next
+        Assert.Equal({-2.0, -1.0}, {S(1).X(0), Math.Round(S(1).X(1), 1)})
+    End Sub
+
+    ' Point J of surcharge I, picked at x X0 (the view's selection: SEL_T 6 is a surcharge
+    ' point), dragged to the model point (X, Z) and let go.
+    Private Shared Sub DragSurchargePoint(ByVal View As FormMainNew, ByVal I As Integer, ByVal J As Integer, ByVal X0 As Double, ByVal X As Double, ByVal Z As Double)
+        Dim T As Type = GetType(FormMainNew)
+        T.GetField("SEL_T", TestProject.AllInstance).SetValue(View, 6)
+        T.GetField("SEL_i", TestProject.AllInstance).SetValue(View, I)
+        T.GetField("SEL_j", TestProject.AllInstance).SetValue(View, J)
+        T.GetField("Object_X", TestProject.AllInstance).SetValue(View, X0)
+        ClickAt(View, X, Z)
+    End Sub
+
     ' Through the drawing tool strip: a pressed tool button stays checked and its clicks
     ' place a tieback; a strip refused across the wall holds no click for the next tools, so the
     ' wall surcharge and the point load are placed by their own clicks.

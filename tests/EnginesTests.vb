@@ -222,4 +222,90 @@ Public Class EnginesTests
             MOD_SoilCodes.UserSoilCodes = Kept
         End Try
     End Sub
+
+    ' The steel checker's extra ratio file (.ERT) of sheet piles, read by
+    ' ReadExtraRatioResults_MultipleSheetPiles: the pile's axial capacity is the smaller one of
+    ' its two capacity rows (columns 17-28, / 1000) and its minor axis moment capacity the smaller
+    ' one of columns 49-64 (/ 10^6), as ReadExtraRatioResults_OneBeam reads the same rows. A VB
+    ' file number belongs to the assembly that opens it, so the file is opened (and closed) under
+    ' the program's numbers by the runtime's own open.
+    <Fact>
+    Public Sub SheetPileRatioFile_GivesAxialAndMinorMomentCapacities()
+        Dim Caps As Func(Of Integer, Integer, Integer, String) = Function(P, Mx, My) Space(16) & CStr(P).PadLeft(12) & CStr(Mx).PadLeft(20) & CStr(My).PadLeft(16)
+        Dim Ratios As String = Space(16) & "       1" & Space(8) & "       0       0       0       0       0       0"
+        Dim L As New List(Of String)
+        For i As Integer = 1 To 7 : L.Add("*") : Next
+        L.Add("HEAD")
+        For i As Integer = 1 To 5 : L.Add("*") : Next
+        L.AddRange({Ratios, "*", "*", Caps(500000, 80000000, 30000000), "*", Ratios, "*", "*", Caps(400000, 90000000, 20000000), "*"})
+        L.AddRange({"RATIO2".PadRight(24) & "       0", "*", "*"})
+        Dim F As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllLines(F, L)
+        Dim BM(0) As MOD_SteelBeams.Beam_Check
+        Dim Program As Reflection.Assembly = GetType(MOD_SteelWorld.SteelWorld).Assembly
+        Dim Hidden As Reflection.BindingFlags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic
+        GetType(FileSystem).GetMethod("vbIOOpenFile", Hidden).Invoke(Nothing, New Object() {Program, 217, F, OpenMode.Input, OpenAccess.Default, OpenShare.Default, -1})
+        Try
+            Dim SW As New MOD_SteelWorld.SteelWorld
+            SW.ReadExtraRatioResults_MultipleSheetPiles(217, 2, BM)
+        Finally
+            GetType(FileSystem).GetMethod("CloseAllFiles", Hidden, Nothing, {GetType(Reflection.Assembly)}, Nothing).Invoke(Nothing, New Object() {Program})
+        End Try
+        Assert.Equal(400.0, BM(0).Pa, 6)
+        Assert.Equal(80.0, BM(0).MaX, 6)
+        Assert.Equal(20.0, BM(0).MaY, 6)
+    End Sub
+
+    ' A sand layer (30 deg, Kp 3) of stage 0 with a driving side (the right grade 3 m below the
+    ' top), 10 deg of wall friction (type 2), the passive switch on and the active switch off, by
+    ' the actual equations: the uphill passive Kp takes the passive switch, so it has the same
+    ' 10 deg and the same Kp as the downhill passive Kp, in the seismic form and the stage form.
+    <Fact>
+    Public Sub LayerKpKa_UphillPassive_TakesThePassiveWallFrictionSwitch()
+        TestProject.MainWindow(2)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim B As Boring = ModBorings.Borings(DS.BoringIndex)
+        Dim sL As Integer = B.Layers(1)
+        MODsoils.Soils(sL).IsClay = False
+        MODsoils.Soils(sL).FR = 30
+        MODsoils.Soils(sL).KpP = 3.0
+        Dim ST As Stage = DS.Stages(0)
+        ST.SoilCode_Use = False
+        ST.UseMultipleCodes = False
+        ST.UseWallFRA = False
+        ST.UseWallFRP = True
+        For k As Integer = 0 To ST.SurfaceR.GetUpperBound(0)
+            ST.SurfaceR(k).Y = DS.MyWall(0).Top - 3
+        Next
+        Dim I As MODprojectInfo.ProjectInformation = DS.ProjectInfo
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        Dim GWT As MODwater.GroundWater = DS.Water(0)
+        Dim N As Integer = 0, iL As Integer = 1, W As Wall = DS.MyWall(0)
+        W.DFrictionType = 2 : W.DFR = 10
+        Dim IsClay, IsUnd, StdM, Conv, WarnU, WarnD, CLM, AlphaDR, AlphaR, EQ As Boolean
+        Dim ActEq As Boolean = True, FrA As Boolean = False, FrP As Boolean = True
+        Dim FRB, FRU, FRD, CEB, CEU, CED, SUBase, SUU, SUD, KPU, KPD, KAU, KAD, KPB, KAB, DFRD, DFRU As Double
+        Dim KPcvU, KPcvD, KAcvU, KAcvD, KPcvB, KAcvB, KpPKU, KpPKD, KaPKU, KaPKD, KpPKB, KaPKB As Double
+        Dim BetaU, BetaD, Ax, Ay, FRcvB, FRcvU, FRcvD, FRpkB, FRpkU, FRpkD As Double
+        Dim sKpU, sKpD, sKaU, sKaD, sSu, sC, sCode As String
+        MOD_PARATIE.PARATIE_SetLayerKpKaForStage(N, B, iL, MODsoils.Soils, ST, W, 0, I, Code, DS, GWT, IsClay, IsUnd,
+            FRB, FRU, FRD, CEB, CEU, CED, SUBase, SUU, SUD, KPU, KPD, KAU, KAD, KPB, KAB, sKpU, sKpD, sKaU, sKaD, sSu, sC,
+            sCode, StdM, DFRD, DFRU, ActEq, Conv, WarnU, WarnD, CLM, KPcvU, KPcvD, KAcvU, KAcvD, KPcvB, KAcvB,
+            KpPKU, KpPKD, KaPKU, KaPKD, KpPKB, KaPKB, BetaU, BetaD, AlphaDR, AlphaR, FrA, FrP, EQ, Ax, Ay)
+        Assert.Equal(10.0, DFRD)
+        Assert.Equal(10.0, DFRU)
+        Assert.True(KPD > 3.5)
+        Assert.Equal(KPD, KPU, 6)
+
+        MOD_PARATIE.PARATIE_SetLayerKpKaForStage(N, B, iL, MODsoils.Soils, ST, W, 0, I, Code, DS, GWT, IsClay, IsUnd,
+            FRB, FRU, FRD, CEB, CEU, CED, SUBase, SUU, SUD, KPU, KPD, KAU, KAD, KPB, KAB, sKpU, sKpD, sKaU, sKaD, sSu, sC,
+            sCode, StdM, DFRD, DFRU, ActEq, Conv, WarnU, WarnD, CLM, KPcvU, KPcvD, KAcvU, KAcvD, KPcvB, KAcvB,
+            KpPKU, KpPKD, KaPKU, KaPKD, KpPKB, KaPKB, FRcvB, FRcvU, FRcvD, FRpkB, FRpkU, FRpkD, "", ST, 0)
+        Assert.Equal(10.0, DFRD)
+        Assert.Equal(10.0, DFRU)
+        Assert.True(KPD > 3.5)
+        Assert.Equal(KPD, KPU, 6)
+    End Sub
 End Class

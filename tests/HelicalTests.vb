@@ -27,4 +27,33 @@ Public Class HelicalTests
         Assert.Equal(H(1).MyPlates(0).Dh, R(1).MyPlates(0).Dh)
     End Sub
 
+    ' An anchor sized by the torque rating method: Helical_GEOCAP returns kT x TorqueRating,
+    ' capped by the plates' Qs, as the ultimate capacity (10 x 4 = 40), and 40 / GammaBearing as
+    ' the design capacity.
+    <Fact>
+    Public Sub TorqueRatingMethod_ReturnsTheUltimateCapacity()
+        TestProject.MainWindow(1)
+        Dim H As MOD_Helical.Helical_Anchor = ModMain.HelicalAnchors(0)
+        H.UseTorqueRatingMethod = True
+        H.kT = 10 : H.TorqueRating = 4 : H.Nhelix = 1 : H.MyPlates(0).Qs = 87
+        Dim SP As Support
+        ReDim SP.CapGEOcalc(0)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim QDES As Double
+        Dim Qult As Double = H.Helical_GEOCAP(0, DS.Stages(0), DS.Stages(0), H, DS.MyWall(0), H.MyTB, SP, Nothing, DS.Water(0), 1, MODsoils.Soils, Nothing, DS, 2.0, 2.0, QDES, False, False)
+        Assert.Equal(40.0, Qult, 6)
+        Assert.Equal(20.0, QDES, 6)
+    End Sub
+
+    ' File > New in metric units converts the helical anchor catalog from its inch-foot values:
+    ' the shaft area (1.304 in2) by the area factor into cm2, as its caption says, and the torque
+    ' factor (10 /ft) once by 1 / length into 1/m.
+    <Fact>
+    Public Sub MetricCatalog_ConvertsShaftAreaAndTorqueFactorOnce()
+        TestProject.MainWindow(2)
+        Dim H As MOD_Helical.Helical_Anchor = ModMain.HelicalAnchors(0)
+        Assert.Equal(1.304 * 2.54 ^ 2, H.A, 2)
+        Assert.Equal(10 / 0.3048, H.kT, 3)
+    End Sub
+
 End Class

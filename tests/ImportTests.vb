@@ -258,4 +258,16 @@ Public Class ImportTests
             Try : IO.File.Delete(F) : Catch : End Try
         End Try
     End Sub
+
+    ' A layer in millimetres with an unreadable Nspt line: the lines after it are still read and
+    ' converted, permeability 100 mm/s giving 0.1 m/s.
+    <Fact>
+    Public Sub LayerToSoil_UnreadableLine_LaterValuesStillReadAndConverted()
+        TestProject.MainWindow(2)
+        Dim AO As Object = New String() {"Id ""C1""", "LengthUnit 1", "Nspt n/a", "Permeability 100"}
+        Dim S As MODsoils.Soil = MODsoils.Soils(1)
+        Dim K0 As Double, OCR As Double = 1, gW As Double
+        MOD_ImportParatie.WINPARA_Layer_ToSoil(AO, S, "C1", 2, K0, OCR, gW)
+        Assert.Equal(0.1, S.Kx, 9)
+    End Sub
 End Class

@@ -108,4 +108,44 @@ Public Class PlanTests
         Assert.Contains("angles: 30" & vbCrLf, T)
     End Sub
 
+    ' A row of anchors (spacing 1, offset 0.5) along a wall perimeter segment of variable nodes
+    ' from (0,0) to (10,0), aimed at a second wale of fixed nodes 3 long: only the three anchors
+    ' that fit the second wale are drawn, at x 0.5, 1.5 and 2.5.
+    <Fact>
+    Public Sub Plan_AnchorRowOnSegment_CappedBySecondWaleOfFixedNodes()
+        TestProject.MainWindow(2)
+        Dim Wl As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
+        ModMain.AddNewTieback(ModMain.DesignSections(0).Supports, Wl.X, Wl.Top - 2, Wl.X + 10, Wl.Top - 6, 5, ModMain.Tiebacks(0), 0, 0, -1, 0)
+        ModMain.DesignSections(0).Supports(0).S = 1
+        Dim NN(3) As MOD_Draw2DPlan.NODE, NV(1) As MOD_Draw2DPlan.NODE_VAR
+        NV(1).X = 10
+        NN(2).Y = -20 : NN(3).X = 3 : NN(3).Y = -20
+        Dim WP(0) As MOD_Draw2DPlan.WallPerimeter
+        WP(0).SEGS = {New MOD_Draw2DPlan.WallSegment With {.N1 = 0, .N2 = 1, .IsVar1 = True, .IsVar2 = True}}
+        Dim WS(1) As MOD_Wales.WaleSegment
+        WS(0).UseWallSegment = True : WS(0).Z = -2 : WS(0).SP_Index = 0
+        WS(1).N1 = 2 : WS(1).N2 = 3 : WS(1).Z = -2 : WS(1).SP_Index = -1
+        Dim S As MOD_Draw2DPlan.Anchor3D
+        S.UseWale1 = True : S.WS_Index1 = 0 : S.UseWale2 = True : S.WS_Index2 = 1 : S.UseNode2 = True
+        S.AutoGEN = True : S.Xoff1 = 0.5 : S.Lfree = 5 : S.Lfix = 5 : S.UserActive = True : S.IsActive = {True}
+        Dim TB() As MOD_Tiebacks.Tieback = {ModMain.Tiebacks(0)}
+        TB(0).StrandColor = Color.Red
+        Dim G As New MODgraphs.GraphSetting
+        G.Xmin = -5 : G.Ymin = -5 : G.ScaleX = 10 : G.ScaleY = 10
+        ' The single-anchor drawing reads the plan's own wales and perimeters; they are put back after.
+        Dim KeptWS() As MOD_Wales.WaleSegment = MOD_Draw2DPlan.WaleSegments, KeptWP() As MOD_Draw2DPlan.WallPerimeter = MOD_Draw2DPlan.WallPerimeters
+        MOD_Draw2DPlan.WaleSegments = WS : MOD_Draw2DPlan.WallPerimeters = WP
+        Dim Bmp As New Bitmap(200, 200)
+        Using Gr As Graphics = Graphics.FromImage(Bmp)
+            Gr.Clear(Color.White)
+            MOD_Draw2DPlan.DrawPlan_3DAnchors(Gr, 0, {S}, TB, ModMain.DesignSections, WP, WS, NN, 0, 0, 0, G, ModMain.DesignSections(0).MyInfo, NV)
+        End Using
+        MOD_Draw2DPlan.WaleSegments = KeptWS : MOD_Draw2DPlan.WallPerimeters = KeptWP
+        ' Anchor j's head is at pixel (55 + 10 j, 50); the tieback's inclination (158 deg) turns its
+        ' strand up from there.
+        Dim Drawn() As Boolean = {0, 1, 2, 3, 4}.Select(Function(j) Bmp.GetPixel(55 + 10 * j, 40).ToArgb() <> Color.White.ToArgb()).ToArray()
+        Bmp.Dispose()
+        Assert.Equal({True, True, True, False, False}, Drawn)
+    End Sub
+
 End Class

@@ -309,4 +309,23 @@ Public Class ProjectFilesTests
         End Try
     End Sub
 
+    ' A project saved with no expense list (its count line is -1) opens with no expense list again,
+    ' not one blank expense group.
+    <Fact>
+    Public Sub SaveAndOpen_NoExpenseListStaysNone()
+        Dim W = TestProject.MainWindow(1)
+        MOD_ProjectManagement.Expenses = Nothing
+        Dim F As String = IO.Path.GetTempPath().TrimEnd("/"c, "\"c) & "\ProjectFilesNoExpenses.TR3D"
+        Try
+            ModMain.MyProjectFilename = F
+            W.SaveProject()
+            TestProject.NewProject(1)
+            Assert.NotNull(MOD_ProjectManagement.Expenses)
+            W.OpenAFile(F)
+            Assert.Null(MOD_ProjectManagement.Expenses)
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
 End Class

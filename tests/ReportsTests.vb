@@ -421,4 +421,68 @@ Public Class ReportsTests
         T.stageGraphs(3).setGraph(6, True)
         Assert.Equal(1, Charts())
     End Sub
+
+    ' A vehicle's second dimension line gives its rear overhang, cab length and tractor length.
+    <Fact>
+    Public Sub VehiclesReport_SecondLineGivesOverhangCabAndTractorLengths()
+        TestProject.MainWindow(1)
+        Reports.ReportContent.fileDir = ModMain.ParentDirectory & "Report\"
+        MOD_Localization.Lang.initialize()
+        Dim V As New MOD_Surcharges.Vehicle(0, 0, 0, 0, {0.0}, "T1")
+        V.Lstart = 7 : V.Lfront = 11 : V.Ltract = 13
+        MOD_Surcharges.Vehicles = {V}
+        Dim Rep As DevExpress.XtraReports.UI.XtraReport = Reports.SubReport.vehicles()
+        Dim FileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "ReportsTests_vehicles.rtf")
+        Rep.CreateDocument()
+        Rep.ExportToRtf(FileName)
+        Dim Text As String = IO.File.ReadAllText(FileName)
+        Assert.Contains("Rear overhang: 7 ", Text)
+        Assert.Contains("Cab length: 11 ", Text)
+        Assert.Contains("Tractor length: 13 ", Text)
+    End Sub
+
+    ' A sheet pile wall (type 1) left in place: the basic cost data, on the screen
+    ' (Draw_BasicCostData) and on the printed page (Draw_BasicCostDataP), shows the sheet pile
+    ' install rate SHP_INST(0), so a new soldier pile rate SP_INST(0) leaves the drawing as it
+    ' was and a new sheet pile rate changes it.
+    <Fact>
+    Public Sub BasicCostData_SheetPileWall_ShowsTheSheetPileInstallRate()
+        Dim W As New ModMain.Wall
+        W.WallType = 1
+        Dim C As New MOD_COST.COST
+        ReDim C.C_WALL.SP_INST(1), C.C_WALL.SHP_MAT(1), C.C_WALL.SHP_INST(1), C.C_TB.SC(2), C.C_TB.Strand_MAT(3)
+        C.C_WALL.SHP_INST(0) = 7
+        C.C_WALL.SP_INST(0) = 1
+        Dim Base() As Byte = DrawBasicCostData(W, C)
+        C.C_WALL.SP_INST(0) = 2
+        Assert.Equal(Base, DrawBasicCostData(W, C))
+        C.C_WALL.SHP_INST(0) = 8
+        Assert.NotEqual(Base, DrawBasicCostData(W, C))
+    End Sub
+
+    ' Whatever Draw_BasicCostData creates graphics on: here a bitmap.
+    Public Class Canvas
+        Public Bmp As New Bitmap(900, 800)
+        Public Function CreateGraphics() As Graphics
+            Return Graphics.FromImage(Bmp)
+        End Function
+    End Class
+
+    ' The screen drawing and the printed page, as PNG bytes one after the other.
+    Private Shared Function DrawBasicCostData(ByVal W As ModMain.Wall, ByVal C As MOD_COST.COST) As Byte()
+        Dim I As New MODprojectInfo.ProjectInformation
+        I.UnitSystem = 2
+        Dim Screen As New Canvas
+        Dim Page As New Bitmap(900, 800)
+        Dim g As Graphics = Graphics.FromImage(Page)
+        Dim Args As New Printing.PrintPageEventArgs(g, New Rectangle(0, 0, 900, 800), New Rectangle(0, 0, 900, 800), Nothing)
+        MOD_COST.Draw_BasicCostData(Screen, W, C, 10, 10, I)
+        MOD_COST.Draw_BasicCostDataP(Args, 8, W, C, 10, 10, I)
+        g.Dispose()
+        Using M As New IO.MemoryStream
+            Screen.Bmp.Save(M, Imaging.ImageFormat.Png)
+            Page.Save(M, Imaging.ImageFormat.Png)
+            Return M.ToArray
+        End Using
+    End Function
 End Class

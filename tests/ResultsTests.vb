@@ -249,6 +249,37 @@ Public Class ResultsTests
     End Sub
 
 
+    ' The support dialog of a floor slab with results at stage 0 shows its left and right shear
+    ' capacities (VultL 11, VultR 22) each in its own box.
+    <Fact>
+    Public Sub SlabSupportDialog_ShowsLeftAndRightShearCapacity()
+        TestUi.RunSta(
+            Sub()
+                TestProject.MainWindow(1)
+                Dim Wl As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
+                ModMain.AddNewFloorSlab(ModMain.DesignSections(0).Supports, True, Wl.X + Wl.W, Wl.Top - 2, Wl.X + 20, Wl.Top - 2, 0, ModMain.Slabs(0), 0, 0)
+                Dim N As Integer = ModMain.DesignSections(0).Supports.GetUpperBound(0)
+                ModMain.DesignSections(0).Supports(N).ResultsExist(0) = True
+                ModMain.DesignSections(0).Supports(N).VultL(0) = 11
+                ModMain.DesignSections(0).Supports(N).VultR(0) = 22
+                Dim Shown() As String = Nothing
+                Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler Tm.Tick,
+                    Sub()
+                        Dim F As FRM_ModSupport = Application.OpenForms.OfType(Of FRM_ModSupport)().FirstOrDefault()
+                        If F Is Nothing OrElse Not F.Visible Then Exit Sub
+                        Tm.Stop()
+                        Shown = {F.TXT_VcapL.Text, F.TXT_VCapR.Text}
+                        F.Close()
+                    End Sub
+                Tm.Start()
+                Dim Changed As Boolean
+                Dim Frm As New FRM_ModSupport(N, 0, 0, Changed)
+                Tm.Dispose()
+                Assert.Equal({"11", "22"}, Shown)
+            End Sub)
+    End Sub
+
     ' Richards-Shi at 0.55 g on the new project's 30 deg soil: the acceleration angle
     ' atan(0.55) = 28.8 deg is below the friction angle, so the method runs and loads the wall.
     <Fact>
