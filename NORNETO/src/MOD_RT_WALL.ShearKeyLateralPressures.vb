@@ -89,7 +89,7 @@ Partial Module MOD_RT_WALL
                                         ' 334.6.
                                         max_kp_val = System.Math.Max((PHEAD * kp + 2.0 * MySoil.c * Math.Sqrt(kp)), 0.0)
                                         If ST.Resist_KpMult = True Then
-                                            max_kp_val *= 1.0 / ST.Resist_KpMult
+                                            max_kp_val *= 1.0 / ST.Resist_KpDIV
                                         End If
                                     End If
                                     ' This runs after the Kp block, so Resist_Ko replaces any
@@ -97,8 +97,8 @@ Partial Module MOD_RT_WALL
                                     If ST.Resist_Ko = True Then
                                         max_kp_val = PHEAD * kp
                                     End If
-                                    If ST.Resist_Ko_M = -1 Then
-                                        max_kp_val = PHEAD * kp / ST.Resist_Ko_M
+                                    If ST.Resist_Ko_Custom = True Then
+                                        max_kp_val = PHEAD * kp * ST.Resist_Ko_M
                                     End If
                                     ' Both stress arrays get the same value at each node.
                                     R.RL(i).sxi(k, MyN) = max_kp_val
@@ -164,7 +164,7 @@ Partial Module MOD_RT_WALL
                                     PHEAD = SVE(MyN, p1, R.RL(i).yp(k), GWT.Z(MyN), SVEP, ST, MyB, MyW, True, MyU, MySoils, DS, R, False, tempusercode, False)
                                     MySoil = SoilAt_XYZ(MyN, p1, R.RL(i).yp(k), ST, MyB, MyW, MySoils, tempusercode, False, DS, False, False, False)
                                     kp = 1.0 - System.Math.Sin(MySoil.FR * Math.PI / 180.0)
-                                    MySoil.c *= 1 / CVT
+                                    MySoil.c *= CVT
 
                                     If ST.Resist_Kp = True Or ST.Resist_KpMult = True Then
                                         PKEY = 0.0
@@ -193,14 +193,14 @@ Partial Module MOD_RT_WALL
 
                                         max_kp_val = System.Math.Max((PHEAD * kp + 2.0 * MySoil.c * Math.Sqrt(kp)), 0.0)
                                         If ST.Resist_KpMult = True Then
-                                            max_kp_val *= 1.0 / ST.Resist_KpMult
+                                            max_kp_val *= 1.0 / ST.Resist_KpDIV
                                         End If
                                     End If
                                     If ST.Resist_Ko = True Then
                                         max_kp_val = PHEAD * kp
                                     End If
-                                    If ST.Resist_Ko_M = -1 Then
-                                        max_kp_val = PHEAD * kp / ST.Resist_Ko_M
+                                    If ST.Resist_Ko_Custom = True Then
+                                        max_kp_val = PHEAD * kp * ST.Resist_Ko_M
                                     End If
                                     R.RL(i).sxi(k, MyN) = max_kp_val
                                     R.RL(i).sxj(k, MyN) = max_kp_val
@@ -223,7 +223,7 @@ Partial Module MOD_RT_WALL
                                     PHEAD = SVE(MyN, CASE_10, R.RL(i).yp(k), GWT.Zexc(MyN), SVEP, ST, MyB, MyW, True, MyU, MySoils, DS, R, False, tempusercode, False)
                                     PHEAD -= CASE_3
                                     MySoil = SoilAt_XYZ(MyN, CASE_10, R.RL(i).yp(k), ST, MyB, MyW, MySoils, tempusercode, False, DS, False, False, False)
-                                    MySoil.c *= 1 / CVT
+                                    MySoil.c *= CVT
                                     If ST.Drive_Ko = True Then
                                         CASE_1 = 1.0 - System.Math.Sin(MySoil.FR * Math.PI / 180.0)
                                         max_kp_val = PHEAD * CASE_1
