@@ -186,12 +186,13 @@ ExitPoint:
 		Next i
 
 		'add ibo to the list of spaces
-		If A(iSP_Count) = iBOT Then
+		If iSP_Count >= 0 AndAlso A(iSP_Count) = iBOT Then
 			'the last support is the bottom entry, so the span count drops by one
             iTopSupport = iSP_Count
             iSP_Count = iSP_Count - 1
-		ElseIf A(iSP_Count) < iBOT And Not RunPAS Then
-			' The bottom becomes an extra reaction point, with B = -1 as it has no support record.
+		ElseIf (iSP_Count < 0 OrElse A(iSP_Count) < iBOT) And Not RunPAS Then
+			' The bottom becomes an extra reaction point, with B = -1 as it has no support record;
+			' with every support below the bottom it is the only one, and the stem a cantilever.
 			' The reaction loop skips it by its B of -1. When the bottom falls on
 			' the last support, that support takes the bottom reaction.
 			iTopSupport = iSP_Count + 1
@@ -440,7 +441,7 @@ ExitPoint:
             ' Reactions enter the nodal array with the opposite sign to RTOP.
             R(A(i)) = -RTOP(i)
         Next i
-        If B(iTopSupport) >= 0 Then iSP_Count = iTopSupport
+        If B(iTopSupport) >= 0 Or iSP_Count < 0 Then iSP_Count = iTopSupport
 
         For i = 0 To iTopSupport
             If B(i) >= 0 Then Place_SupportReaction(MyN, MySP(B(i)), MyW.S, RTOP(i), DR_Side, Windex)
