@@ -81,9 +81,9 @@ Partial Module Reports
                 rb.addLine(0, strings.SelectSingleNode("Str309").InnerText & load.ColDENS & " " & GeneralInfo.UnitDS & ", " & strings.SelectSingleNode("Str310").InnerText & IIf(load.ColSec.IsCircular, strings.SelectSingleNode("Str311").InnerText & load.ColSec.r & " " & GeneralInfo.UnitL, strings.SelectSingleNode("Str312").InnerText & load.ColSec.bx & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str313").InnerText & load.ColSec.by & " " & GeneralInfo.UnitL), SECTION_TEXT_FONT)
 
                 If load.HasBeams Then
-                    rb.addLine(0, strings.SelectSingleNode("Str305").InnerText & load.FootBx & " " & GeneralInfo.UnitL & ", " & _
-                        strings.SelectSingleNode("Str36").InnerText & load.FootBy & " " & GeneralInfo.UnitL & ", " & _
-                        strings.SelectSingleNode("Str307").InnerText & load.FootT & " " & GeneralInfo.UnitL & ", ", SECTION_TEXT_FONT)
+                    rb.addLine(0, strings.SelectSingleNode("Str306").InnerText & load.BeamDENS & " " & GeneralInfo.UnitDS & ", " & _
+                        strings.SelectSingleNode("Str308").InnerText & IIf(load.BeamSec.IsCircular, strings.SelectSingleNode("Str311").InnerText & load.BeamSec.r & " " & GeneralInfo.UnitL, _
+                        strings.SelectSingleNode("Str312").InnerText & load.BeamSec.bx & " " & GeneralInfo.UnitL & ", " & strings.SelectSingleNode("Str313").InnerText & load.BeamSec.by & " " & GeneralInfo.UnitL), SECTION_TEXT_FONT)
                 End If
 
                 If showGeneralWallDetails Then
