@@ -362,7 +362,7 @@ Partial Public Class FRM_QuickWall
             c = DGR.CurrentCell.ColumnIndex
             i = DGR.CurrentCell.RowIndex
 
-            SS = CStr(sender.Value)
+            SS = CStr(DGR.CurrentCell.Value)
             For i = 0 To WallSections.GetUpperBound(0)
 
                 If SS = CStr(i) + ": " + WallSections(i).Name Then
@@ -379,9 +379,9 @@ Partial Public Class FRM_QuickWall
                     ' For wall type 6 the shown thickness is the first user beam's t, not the
                     ' computed value. With no user beams the lookup throws and 0 is shown.
                     If WallSections(X).WallType = 6 Then EL = WallSections(X).UserBeams(0).t
-                    DGR.Item(2, i).Value = System.Math.Round(EL, 3)
+                    DGR.Item(2, DGR.CurrentCell.RowIndex).Value = System.Math.Round(EL, 3)
                 Catch ex As Exception
-                    DGR.Item(2, i).Value = 0
+                    DGR.Item(2, DGR.CurrentCell.RowIndex).Value = 0
                 End Try
 
             End If
