@@ -435,6 +435,9 @@ ErrorHandler:
 
             MextWalls = MexternalWalls
             MresVerticalEnds = MexternalVerticalEndsRES
+            ' Vertical end forces set on the end slices, mobilized by the factor at convergence.
+            Mw = S.Slices(0).TL
+            Mww = S.Slices(L).TR
 
             If (SL.UseWallShear = True) Then
                 Try
