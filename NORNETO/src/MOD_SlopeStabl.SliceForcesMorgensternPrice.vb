@@ -203,11 +203,11 @@ Partial Module MOD_SlopeStabl
         Public Sub MP_SetRiTi()
             'calculates slice-slice shear components
             If DR_Side <= 0 Then
-                MP_Ri = ((FsupY + QsurY + Wn * (1 - Az)) * Cos(anDIR) - (-FsupX + QsurX + ULF - URF + Wn * Ax) * Sin(anDIR) + UtF * Cos(aTdir - anDIR) - UbF) * Tan(FR) + c * L + tBwall * 0 'net normal force to slice base
+                MP_Ri = ((FsupY + QsurY + Wn * (1 - Az)) * Cos(anDIR) - (-FsupX + QsurX + ULF - URF + Wn * Ax) * Sin(anDIR) + UtF * Cos(aTdir - anDIR) - UbF) * Tan(FR) + c * L + tBtiebacks + tBwall * 0 'net normal force to slice base
                 MP_Ti = (FsupY + QsurY + Wn * (1 - Az)) * Sin(anDIR) + (ULF - URF - FsupX + QsurX + Ax * Wn) * Cos(anDIR) - UtF * Sin(aTdir - anDIR) 'net shear force to slice base
             Else
                 ' In this branch Abs(Ax) makes the seismic term push in the sliding direction
-                ' whatever the sign of Ax. Tieback shear is added only here.
+                ' whatever the sign of Ax.
                 MP_Ri = ((FsupY + QsurY + Wn * (1 - Az)) * Cos(anDIR) - (FsupX - QsurX - ULF + URF + Wn * Abs(Ax)) * Sin(anDIR) + UtF * Cos(aTdir - anDIR) - UbF) * Tan(FR) + c * L + tBtiebacks + tBwall * 0 'net normal force to slice base
                 MP_Ti = (FsupY + QsurY + Wn * (1 - Az)) * Sin(anDIR) + (-ULF + URF + FsupX - QsurX + Abs(Ax) * Wn) * Cos(anDIR) - UtF * Sin(aTdir - anDIR) 'net shear force to slice base
 
