@@ -33,7 +33,7 @@ Partial Module MOD_SlopeStabl
                 Try
                     Dim UB As Integer = DS.LineLoads.GetUpperBound(0)
                     For i = 0 To UB
-                        If DS.LineLoads(i).IsActive(MyN) = True Then
+                        If DS.LineLoads(i).IsActive(Math.Min(MyN, DS.LineLoads(i).IsActive.GetUpperBound(0))) = True Then
 
                             LF = LoadFactorSlope_LineLoad(MyN, DS.LineLoads(i), i, DS, UseSoilCode, tempUserCode, SoilCase1, SoilCase,
                                                           DR_Side, UseStandardFactor, StandardFactor, SLP.X, SLP.Y)
@@ -78,16 +78,18 @@ Partial Module MOD_SlopeStabl
             Dim Ytemp As Double
 
             MQx_LineLoad = 0.0
+            ' Stages beyond the last IsActive entry use that entry.
+            Dim k As Integer = Math.Min(MyN, L.IsActive.GetUpperBound(0))
 
-            If L.IsActive(MyN) = True Then
+            If L.IsActive(k) = True Then
                 If L.IsOnWall = False Then
                     Dim JJ As Integer = S.Slices.GetUpperBound(0)
                     If L.X >= S.Slices(0).Xs1 And L.X <= S.Slices(JJ).Xs2 Then
                         If L.IsSurface = True Then
-                            DX3 = SLP.Y - L.Z(MyN)
+                            DX3 = SLP.Y - L.Z(k)
                         Else
                             ySup = Y_SurfaceGeneral(MyN, L.X, DS)
-                            If L.Z(MyN) <= ySup Then
+                            If L.Z(k) <= ySup Then
                                 For i = 0 To JJ
                                     If L.X >= S.Slices(i).Xs1 And L.X <= S.Slices(i).Xs2 Then
                                         ' Slip base elevation at L.X, interpolated along the slice
@@ -95,7 +97,7 @@ Partial Module MOD_SlopeStabl
                                         ' 11 gives 5. Exit For takes the first matching slice, so
                                         ' a shared edge belongs to the left slice.
                                         Ytemp = S.Slices(i).Zs1 + (L.X - S.Slices(i).Xs1) * (S.Slices(i).Zs2 - S.Slices(i).Zs1) / (S.Slices(i).DX)
-                                        If L.Z(MyN) > Ytemp Then DX3 = SLP.Y - L.Z(MyN)
+                                        If L.Z(k) > Ytemp Then DX3 = SLP.Y - L.Z(k)
                                         Exit For
                                     End If
                                 Next i
@@ -105,11 +107,11 @@ Partial Module MOD_SlopeStabl
                         End If
                     End If
                 Else
-                    DX3 = SLP.Y - L.Z(MyN)
+                    DX3 = SLP.Y - L.Z(k)
                 End If
             End If
 
-            MQx_LineLoad = L.Px(MyN) * DX3 * LF
+            MQx_LineLoad = L.Px(k) * DX3 * LF
 
         End Function
         Function MQx_StripLoad(ByRef MyN As Integer, ByRef S As Surcharge, ByRef SF As SlidingSurface, ByRef SLP As SlopePoint, ByRef DS As DesignSection,

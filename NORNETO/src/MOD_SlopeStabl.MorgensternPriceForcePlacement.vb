@@ -289,13 +289,15 @@ Partial Module MOD_SlopeStabl
 
                 j = MyL.GetUpperBound(0)
                 For i = 0 To j
-                    If MyL(i).IsActive(MyN) = True Then
+                    ' As for footings below, later stages use the last IsActive entry.
+                    i1 = Math.Min(MyL(i).IsActive.GetUpperBound(0), MyN)
+                    If MyL(i).IsActive(i1) = True Then
 
                         ' MyL(i) and DS.LineLoads(i) must describe the same load, since the factor
                         ' comes from one and the force from the other.
                         FF = LoadFactorSlope_LineLoad(MyN, DS.LineLoads(i), i, DS, UseSoilCode, tempUserCode, SoilCase1, WARENING_LOADFACTORSLOPE, DR_Side, , , SLP.X, SLP.Y)
 
-                        MP_LineLoadAddQx_MFX(MyL(i), S, MyN, DR_Side, tempUserCode, False, FF)
+                        MP_LineLoadAddQx_MFX(MyL(i), S, i1, DR_Side, tempUserCode, False, FF)
                     End If
                 Next i
             Catch ex As Exception

@@ -88,9 +88,10 @@ Partial Module MOD_SlopeStabl
                 iMax = DS.LineLoads.GetUpperBound(0)
                 Dim LoadFactor2 As Double = tempUserCode.S(0).F_LV
                 For MyLL = 0 To iMax
-                    ' MyN is not clamped here. An index past IsActive throws, and the catch then
-                    ' ends the loop for all remaining line loads.
-                    If DS.LineLoads(MyLL).IsActive(MyN) Then
+                    ' Stages beyond the last IsActive entry use that entry, as in
+                    ' LoadFactorSlope_LineLoad and Qy_LineLoad.
+                    MyJ = Math.Min(MyN, DS.LineLoads(MyLL).IsActive.GetUpperBound(0))
+                    If DS.LineLoads(MyLL).IsActive(MyJ) Then
                         LoadCase1 = ""
 
                         ' Each active load gets its own factor, which replaces the F_LV start
@@ -109,12 +110,13 @@ Partial Module MOD_SlopeStabl
             Dim iMax As Integer = S.Slices.GetUpperBound(0)
             Dim xc1 As Double, xc2 As Double, yc1 As Double, yc2 As Double
             Dim zMinTemp As Double
+            Dim k As Integer = Math.Min(MyN, L.IsActive.GetUpperBound(0))
             If L.IsSurface = True Then
                 For MyJ = 0 To iMax
                     ' The test is half-open, so a load on a shared edge goes only to the slice
                     ' starting at that x. A load at the last slice's Xs2 goes to no slice.
                     If L.X >= S.Slices(MyJ).Xs1 And L.X < S.Slices(MyJ).Xs2 Then
-                        S.Slices(MyJ).QsurY += L.Pz(MyN) * LF
+                        S.Slices(MyJ).QsurY += L.Pz(k) * LF
                         Exit Sub
                     End If
                 Next MyJ
@@ -129,8 +131,8 @@ Partial Module MOD_SlopeStabl
                         ' Zs1 = 2, Zs2 = 4 and DX = 2, taken 0.5 right of Xs1, gives 2.5.
                         Dim zMax As Double = (S.Slices(MyJ).Zs2 - S.Slices(MyJ).Zs1) / S.Slices(MyJ).DX * (L.X - S.Slices(MyJ).Xs1) + S.Slices(MyJ).Zs1
                         ' A load above the ground surface or below the sliding line adds nothing.
-                        If zMinTemp >= L.Z(MyN) And L.Z(MyN) >= zMax Then
-                            S.Slices(MyJ).QsurY += L.Pz(MyN) * LF
+                        If zMinTemp >= L.Z(k) And L.Z(k) >= zMax Then
+                            S.Slices(MyJ).QsurY += L.Pz(k) * LF
                             Exit For
                         End If
                     End If
