@@ -343,7 +343,9 @@ Partial Module MOD_SteelBeams
             Dim value1, value2, value3 As Double
             Dim r123 As Double
             value1 = MyS.bf / (MyS.tf)
-            ' Flange limits for Fy 50: compact up to bf/tf 9.19 and noncompact up to 13.43.
+            ' An I-shape flange is half its width, bf/2tf; a channel flange is its full width, bf/tf.
+            If Not MyS.IsChannel Then value1 = value1 / 2.0#
+            ' Flange limits for Fy 50: compact up to b/t 9.19 and noncompact up to 13.43.
             value2 = 65.0# / (MyS.Fy ^ 0.5)
             value3 = 95.0# / (MyS.Fy ^ 0.5)
             If value1 <= value2 Then

@@ -106,14 +106,11 @@ Partial Module MOD_SteelBeams
                             AddThisOne = True
                         End If
 
-                        ' IncludeAllB ignores the shape letter. With IncludeOnlyChannelsB the
-                        ' letter alone decides, so the Standard test above has no effect in that
-                        ' case.
+                        ' IncludeAllB ignores the shape letter. With IncludeOnlyChannelsB only
+                        ' channels of the Standard tested above are kept.
                         If (IncludeAllB) Then
                         ElseIf (IncludeOnlyChannelsB) Then
-                            If (D_S = "C" Or D_S = "U") Then
-                                AddThisOne = True
-                            Else
+                            If Not (D_S = "C" Or D_S = "U") Then
                                 AddThisOne = False
                             End If
 
