@@ -84,7 +84,7 @@ Module MOD_Struts
         'MODULAR OBJECT FOR CALCULATIONS REFERENCED FROM WORD V. SIMPLIFIED 7.6.2
         Dim MyO As Double
         Try
-            MyO = (Math.PI * (MyOD ^ 4 - (MyOD - 2 * MyT) ^ 4)) / 2
+            MyO = (Math.PI * (MyOD ^ 4 - (MyOD - 2 * MyT) ^ 4)) / 32
         Catch ex As Exception : MyO = 0
         End Try
 
@@ -120,8 +120,8 @@ Module MOD_Struts
         Try
             'TOTAL DISTANCE THAT STRUT HAS TO TRAVEL TO BREAK
             'WE ARE ASSUMING ALL OF IT ELASTIC FOR NOW
-            L_PLC = CL * CE * MyST.E * L * (FmaxC - Fo) / (MyST.A * CAE)
-            L_PLT = CL * CE * MyST.E * L * (FmaxT - Fo) / (MyST.A * CAE)
+            L_PLC = CL * L * (FmaxC - Fo) / (CE * MyST.E * MyST.A * CAE)
+            L_PLT = CL * L * (FmaxT - Fo) / (CE * MyST.E * MyST.A * CAE)
 
             'COMPUTE CURRENT LEVEL OF STRAIN.
             L_DEF = dx - dx0 - dPlastic
@@ -132,13 +132,13 @@ Module MOD_Struts
             'CHECK FOR BREAK
             If MyV > FmaxC Then
                 'ALSO NEED TO ADJUST DPLASTIC SO IT DOES NOT DECREASE WHEN IN COMPRESSION
-                dPlastic = L_DEF - L_PLC
+                dPlastic = dPlastic + L_DEF - L_PLC
                 MyV = FmaxC
             Else
                 ' FmaxT is a floor, not a magnitude: any force below it is raised to it. It must
                 ' therefore be given below FmaxC.
                 If MyV < FmaxT Then
-                    dPlastic = L_DEF - L_PLT
+                    dPlastic = dPlastic + L_DEF - L_PLT
                     MyV = FmaxT
                 End If
             End If
@@ -170,10 +170,10 @@ Module MOD_Struts
         Try
             'TOTAL DISTANCE THAT STRUT HAS TO TRAVEL TO BREAK
             'WE ARE ASSUMING ALL OF IT ELASTIC FOR NOW
-            L_PLC = dPlastic + CL * CE * MyST.E * L * (FmaxC - Fo) / (MyST.A * CAE)
-            L_PLT = dPlastic + CL * CE * MyST.E * L * (FmaxT - Fo) / (MyST.A * CAE)
+            L_PLC = dPlastic + dx0 + CL * L * (FmaxC - Fo) / (CE * MyST.E * MyST.A * CAE)
+            L_PLT = dPlastic + dx0 + CL * L * (FmaxT - Fo) / (CE * MyST.E * MyST.A * CAE)
 
-            MyV = dPlastic + dx0 + Fo + CE * MyST.E * L * CL / (MyST.A * CAE)
+            MyV = dPlastic + dx0 + CL * L * (MyR - Fo) / (CE * MyST.E * MyST.A * CAE)
 
             'CHECK FOR BREAK
             If MyV > L_PLC Then
@@ -188,7 +188,7 @@ Module MOD_Struts
         End Try
 
 
-        'FORCE
+        'DISPLACEMENT
         Return MyV
     End Function
     ''' <summary>
@@ -1999,8 +1999,8 @@ Module MOD_Struts
                 'offset is in feet
                 'scale needs to be in pixels per foot
                 Dim scX As Double = CDbl(MyAxisScale * ds1)
-                Pass_Strut_To_Beam(Struts(iST), MySr)
-                MyS = Struts(iST).Rotation
+                Pass_Strut_To_Beam(MyStrut, MySr)
+                MyS = MyStrut.Rotation
 
                 'ADD END NODE FOR STRUT
                 'GET NEW LOCATION, CALC NEW BEAM COORDS, AND HAND IT OVER TO GBE MEMBERS
