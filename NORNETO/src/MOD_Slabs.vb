@@ -75,7 +75,7 @@ Module MOD_Slabs
 
         ' A displacement smaller than dShrink gives zero, never a negative value.
         temp = Math.Max(dx - dShrink, 0.0)
-        myC = (MySL.A - MySL.AsBot(0) - MySL.AsTop(0)) * Math.E + (MySL.AsBot(0) + MySL.AsTop(0)) * 29000 / MySL.E
+        myC = (MySL.A - MySL.AsBot(0) - MySL.AsTop(0)) + (MySL.AsBot(0) + MySL.AsTop(0)) * 29000 / MySL.E
 
         Try
             Ieff = temp * myC * MySL.E / (L * 12.0)
@@ -105,7 +105,7 @@ Module MOD_Slabs
         If MyR >= 0 Then
             MyR = Math.Min(MyR, MySL.Fmax)
             '--- Cracked section
-            MyC = (MySL.A - MySL.AsBot(0) - MySL.AsTop(0)) * Math.E + (MySL.AsBot(0) + MySL.AsTop(0)) * 29000 / MySL.E
+            MyC = (MySL.A - MySL.AsBot(0) - MySL.AsTop(0)) + (MySL.AsBot(0) + MySL.AsTop(0)) * 29000 / MySL.E
         Else
             MyC = (MySL.AsBot(0) + MySL.AsTop(0)) * 29000 / MySL.E
 
@@ -897,7 +897,9 @@ RvLines:
                 PtA.Y = Ycoord
                 Dim RscaleX As Double = MyG.ScaleX
                 Dim RscaleY As Double = RscaleX * De '-------- Slab direction offset
-                myAngleY = Struts(i).Rotation
+                ' A slab section has no rotation of its own: like every concrete member in plan it
+                ' is drawn at 0.
+                myAngleY = 0
                 ' Lfree is projected onto the plan by the cosine of MySP.Angle in degrees, so
                 ' Lfree 20 at 60° spans 10 in plan.
                 PtB.X = Xcoord + MySP.Lfree * Cos(THETArad) * Cos(MySP.Angle * PI / 180)
