@@ -105,14 +105,14 @@ Partial Module MOD_PARATIE
 
             ' Rankine's slopes , sgn is taken at slope intersection(s)
 
-            XbremP = (Ybnd_APO - MyZ) * minSlope * Math.Tan(Math.PI / 4 - MyC.FR / 2)
-            XbremM = (Ybnd_APO - MyZ) * maxSlope * Math.Tan(Math.PI / 4 - MyC.FR / 2)
+            XbremP = H_STR * minSlope * Math.Tan(Math.PI / 4 - MyC.FR / 2)
+            XbremM = H_STR * maxSlope * Math.Tan(Math.PI / 4 - MyC.FR / 2)
 
             ' For clay with UseClayPB the range is set from the peak friction angle; on the
             ' passive side below, clay always uses it.
             If MyC.IsClay And UseClayPB Then
-                XbremP = (Ybnd_APO - MyZ) * minSlope * Math.Tan(Math.PI / 4 - MyC.FRpeak / 2)
-                XbremM = (Ybnd_APO - MyZ) * maxSlope * Math.Tan(Math.PI / 4 - MyC.FRpeak / 2)
+                XbremP = H_STR * minSlope * Math.Tan(Math.PI / 4 - MyC.FRpeak / 2)
+                XbremM = H_STR * maxSlope * Math.Tan(Math.PI / 4 - MyC.FRpeak / 2)
             End If
 
             ' When negatives are allowed, the best force starts from a negative floor so that
@@ -190,14 +190,14 @@ Partial Module MOD_PARATIE
             If DoNotAllowNegative = False Then
                 aaa = -MyC.gt * (Ybnd_APO - MyZ) ^ 2 * DS.ProjectInfo.ConvG - MyC.c * (H_STR)
             End If
-            Dx_Calc = Math.Min(0.25, 0.02 * (Ybnd_APO - MyZ))
+            Dx_Calc = Math.Min(0.25, 0.02 * H_STR)
 
-            XbremP = (Ybnd_APO - MyZ) * minSlope * Math.Tan(Math.PI / 4 - MyC.FR / 2)
-            XbremM = (Ybnd_APO - MyZ) * maxSlope * Math.Tan(Math.PI / 4 - MyC.FR / 2)
+            XbremP = H_STR * minSlope * Math.Tan(Math.PI / 4 - MyC.FR / 2)
+            XbremM = H_STR * maxSlope * Math.Tan(Math.PI / 4 - MyC.FR / 2)
 
             If MyC.IsClay Then
-                XbremP = (Ybnd_APO - MyZ) * minSlope * Math.Tan(Math.PI / 4 - MyC.FRpeak / 2)
-                XbremM = (Ybnd_APO - MyZ) * maxSlope * Math.Tan(Math.PI / 4 - MyC.FRpeak / 2)
+                XbremP = H_STR * minSlope * Math.Tan(Math.PI / 4 - MyC.FRpeak / 2)
+                XbremM = H_STR * maxSlope * Math.Tan(Math.PI / 4 - MyC.FRpeak / 2)
             End If
 
             ' Zero step guard for the passive loops, here scaled on the wall length.
@@ -249,10 +249,9 @@ Partial Module MOD_PARATIE
 
         ' A DR_Side other than 1 or -1 ends here with 0 and leaves the output arrays untouched.
         Exit Function
-' Any runtime error returns the best force found so far. The output arrays may then be only partly
-' filled.
+' Any runtime error goes on to the caller; no partial force is returned.
 EhErrH:
-        Return aaa
+        Throw Err.GetException()
     End Function
 
     Public Function Rx_Active_NEW(ByVal MyN As Integer, ByRef MyW As Wall, ByRef GWT As GroundWater, ByRef DR_Side As Integer, _
