@@ -32,8 +32,8 @@ Partial Module MOD_PARATIE
         Select Case SP.Type
             Case 0 'tieback
                 ' A tieback modelled as a wire produces no VARIABLE line here, because
-                ' AddThisrecord stays False.
-                If Tiebacks(SP_index).UseWire = True Then
+                ' AddThisrecord stays False. A helical anchor's wire flag is in its own section.
+                If If(SP.IsHelicalAnchor, HelicalAnchors(SP_index).MyTB.UseWire, Tiebacks(SP_index).UseWire) = True Then
                 Else
                     '-------------- CALCOLO DELLA MAX TENSILE FORCE SUL TIPO DI ANCORAGGIO SELEZIONATO -------------------
                     SP_NEW_Pmult = 0
@@ -629,7 +629,11 @@ DXsurR:
 
                             Case 0 'TIEBACK-------------------------------
                                 'GENERATES GEOMETRIC INPUT WITH DEFAULT VALUES
-                                If Tiebacks(I_SupportGeo).UseWire = True Then
+                                ' A helical anchor takes its own section, as in S_TYPE 0.
+                                If SP(J_supp).IsHelicalAnchor Then
+                                    EI = Math.Abs(SP(J_supp).Angle)
+                                    GEN_CAL = PAR_GEN_WIRE_FromHelical(SP_NAME(i), wname, SP(J_supp), HelicalAnchors(I_SupportGeo), MRS(HelicalAnchors(I_SupportGeo).MyTB.RebarMatIndex), SP_ADD(i), EI, MyU, MyI, retCOMMANDS, tempSpace1)
+                                ElseIf Tiebacks(I_SupportGeo).UseWire = True Then
                                     EI = Math.Abs(SP(J_supp).Angle)
                                     GEN_CAL = PAR_GEN_WIRE_FromTieback(SP_NAME(i), wname, SP(J_supp), Tiebacks(I_SupportGeo), MRS(Tiebacks(I_SupportGeo).RebarMatIndex), SP_ADD(i), EI, MyU, MyI, retCOMMANDS, tempSpace1)
                                 Else
@@ -718,7 +722,8 @@ DXsurR:
 
             End Select
         Catch ex As Exception
-
+            ' The caller shows the error; no partial support list is returned.
+            Throw
         End Try
         Return Cycle_SP_NAME
     End Function
