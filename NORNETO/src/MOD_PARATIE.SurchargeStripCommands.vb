@@ -30,7 +30,7 @@ Partial Module MOD_PARATIE
         Dim nStage As Integer
         nStage = ST.GetUpperBound(0)
         Dim bf() As Double
-        Dim xf() As Double      'distance of strip to wall
+        Dim xf(,) As Double     'distance of strip to wall (surcharge , stage)
         Try
             '-----------------------------------------------------------------------------------------
             'Save strip surcharges
@@ -42,7 +42,7 @@ Partial Module MOD_PARATIE
             ReDim F(gID, nStage)
             ReDim Z(gID, nStage)
             ReDim bf(gID)
-            ReDim xf(gID)
+            ReDim xf(gID, nStage)
 
             For i = 0 To gID                                   '02-02-2017 .. include the splitting of multiple strips in array
                 '-----------------------------------------------------------------------------------------
@@ -103,26 +103,25 @@ Partial Module MOD_PARATIE
 
                     'Calculate length of strip to wall..
                     If DR_side(cycle) = -1 Then                 'Paratie on left side
-                        xf(i) = -1
+                        xf(i, cycle) = -1
                         ' On the left side the strip must lie wholly at or left of the wall, and
                         ' xf is the gap to its nearer edge. A value of -1 marks a strip not on the
                         ' wall's side.
-                        If S(i).X(0) <= MyW.X And S(i).X(1) <= MyW.X Then xf(i) = MyW.X - Math.Max(S(i).X(0), S(i).X(1))
+                        If S(i).X(0) <= MyW.X And S(i).X(1) <= MyW.X Then xf(i, cycle) = MyW.X - Math.Max(S(i).X(0), S(i).X(1))
                     Else
-                        xf(i) = -1
+                        xf(i, cycle) = -1
                         ' On the right side the gap is measured from the wall's far face X + W.
                         ' Example: X = 20, W = 0.5 and a strip from 22 to 25 give xf 1.5.
-                        If S(i).X(0) >= Math.Round(MyW.X + MyW.W, 3) And S(i).X(1) >= MyW.X Then xf(i) = Math.Min(S(i).X(0), S(i).X(1)) - MyW.X - MyW.W
+                        If S(i).X(0) >= Math.Round(MyW.X + MyW.W, 3) And S(i).X(1) >= MyW.X Then xf(i, cycle) = Math.Min(S(i).X(0), S(i).X(1)) - MyW.X - MyW.W
                     End If
-                    xf(i) = Math.Round(xf(i), 3)
+                    xf(i, cycle) = Math.Round(xf(i, cycle), 3)
                 Next
                 '----------------------------------
                 S1 = ""
 
-                ' xf(i) is overwritten in every pass of the stage loop above, so only the last
-                ' stage's side and distance reach this call. A negative value suppresses the strip
-                ' on all stages.
-                S1 = PAR_GenStripsFromAllStages(S(i), Wname, i, nStage, xf(i), bf(i), F, Z, BETA, MySpaceS)
+                ' xf holds each stage's side and distance. A negative value suppresses the strip
+                ' on that stage.
+                S1 = PAR_GenStripsFromAllStages(S(i), Wname, i, nStage, xf, bf(i), F, Z, BETA, MySpaceS)
 
                 '----------------------------------
                 LABEL = LABEL & S1
@@ -137,15 +136,21 @@ Partial Module MOD_PARATIE
 
     ''' <summary>
     ''' Turns one surcharge's per-stage pressure and elevation into STRIP commands, one per run of
-    ''' consecutive active stages with unchanged values. Returns Nothing when no stage is active.
+    ''' consecutive active stages with unchanged values, on stages where xf(i, stage) is not
+    ''' negative. Returns Nothing when no such stage is active.
     ''' </summary>
-    Function PAR_GenStripsFromAllStages(ByRef S As Surcharge, ByRef Wname As String, ByRef i As Integer, ByRef nS As Integer, ByRef xf As Double, ByRef bf As Double, ByRef qF(,) As Double, ByRef zF(,) As Double, ByRef BETA As Double, ByRef tempSpace As String) As String
+    Function PAR_GenStripsFromAllStages(ByRef S As Surcharge, ByRef Wname As String, ByRef i As Integer, ByRef nS As Integer, ByRef xf(,) As Double, ByRef bf As Double, ByRef qF(,) As Double, ByRef zF(,) As Double, ByRef BETA As Double, ByRef tempSpace As String) As String
 
         Dim AllStages = False
         Dim S1 As String = ""
 
-        ' This comment line is written regardless of OptionIgnoreParatieCommentsB.
-        If xf < 0 Then          'strip surcharge not applied to wall
+        ' This comment line is written regardless of OptionIgnoreParatieCommentsB, when xf is
+        ' negative on every stage.
+        Dim xfMax As Double = -1
+        For c As Integer = 0 To nS
+            xfMax = Math.Max(xfMax, xf(i, c))
+        Next
+        If xfMax < 0 Then          'strip surcharge not applied to wall
             PAR_GenStripsFromAllStages = PAR_GenStripsFromAllStages & "* Strip surcharge not active on any stage " & vbCrLf
             Exit Function
         End If
@@ -161,7 +166,7 @@ Partial Module MOD_PARATIE
         '----------------------------------
         For cycleEx = 0 To nS
             'Create array of strips over all load and excavation stages
-            If S.IsActive(cycleEx) Then
+            If S.IsActive(cycleEx) And xf(i, cycleEx) >= 0 Then
 
                 qOld = qF(i, cycleEx)
                 zOld = zF(i, cycleEx)
@@ -170,10 +175,11 @@ Partial Module MOD_PARATIE
 
                 'Search for change in pressure and elevation
                 For cycle = cycleEx + 1 To nS
-                    ' A run ends at the first inactive stage or at the first change in pressure or
-                    ' elevation. Values are compared exactly, so any difference in the averaged
-                    ' numbers starts a new strip.
+                    ' A run ends at the first inactive stage or at the first change in distance
+                    ' (a negative one included), pressure or elevation. Values are compared
+                    ' exactly, so any difference in the averaged numbers starts a new strip.
                     If Not S.IsActive(cycle) Then Exit For
+                    If xf(i, cycle) <> xf(i, cycleEx) Then Exit For
                     If qF(i, cycle) <> qOld Then Exit For
                     If zF(i, cycle) <> zOld Then Exit For
                 Next
@@ -182,14 +188,14 @@ Partial Module MOD_PARATIE
                 ' cycleEx is already the last stage.
                 If cycle > nS Then
                     'no change up to the last stage
-                    cycleSTR = PAR_ADD_STRIP(Wname, START_STAGE + 1, END_STAGE + 1, xf, bf, qOld, zOld, BETA)
+                    cycleSTR = PAR_ADD_STRIP(Wname, START_STAGE + 1, END_STAGE + 1, xf(i, START_STAGE), bf, qOld, zOld, BETA)
                     S1 = S1 & tempSpace & cycleSTR
                     Exit For
                 End If
 
                 '----------------------------------
                 END_STAGE = cycle - 1
-                cycleSTR = PAR_ADD_STRIP(Wname, START_STAGE + 1, END_STAGE + 1, xf, bf, qOld, zOld, BETA)
+                cycleSTR = PAR_ADD_STRIP(Wname, START_STAGE + 1, END_STAGE + 1, xf(i, START_STAGE), bf, qOld, zOld, BETA)
                 S1 = S1 & tempSpace & cycleSTR
 
                 '----------------------------------
