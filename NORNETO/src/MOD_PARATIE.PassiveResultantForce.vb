@@ -376,7 +376,7 @@ Partial Module MOD_PARATIE
             Else
 
                 ' The main pass is repeated here. A negative divisor sets MyDIR = -1 and the
-                ' result to 0, but the loop continues.
+                ' result to 0 and stops the pass, as above; the cv and peak passes do the same.
                 FattF = 1
 
                 For I = 0 To N - 1
@@ -385,6 +385,7 @@ Partial Module MOD_PARATIE
                     If SUBalfa < 0 Then
                         MyDIR = -1
                         Rx_Pass_NEW = 0
+                        Exit For
                     End If
 
                     SXmbAS = PESO_aux(I) + W_aux(I) + PESO_TERRENO_aux(I) - UW_sub_aux(I) * Math.Abs(Math.Cos(Alfa_aux(I))) + UW_lat_aux(I) * Math.Abs(Math.Cos(alfa0_aux(I))) + FattF * COHm_aux(I) * DL_sub_aux(I) * Math.Sin(Alfa_aux(I))
@@ -430,6 +431,7 @@ Partial Module MOD_PARATIE
                     If SUBalfa < 0 Then
                         MyDIRcv = -1
                         RXC_CV_store = 0
+                        Exit For
                     End If
 
                     SXmbAS = PESO_aux(I) + W_aux(I) + PESO_TERRENO_aux(I) - UW_sub_aux(I) * Math.Abs(Math.Cos(Alfa_aux(I))) + UW_lat_aux(I) * Math.Abs(Math.Cos(alfa0_aux(I))) + FattF * FR_RITBm_aux(I) * DL_sub_aux(I) * Math.Sin(Alfa_aux(I))
@@ -471,6 +473,7 @@ Partial Module MOD_PARATIE
                     If SUBalfa < 0 Then
                         MyDIRpk = -1
                         RXC_PK_store = 0
+                        Exit For
                     End If
 
                     SXmbAS = PESO_aux(I) + W_aux(I) + PESO_TERRENO_aux(I) - UW_sub_aux(I) * Math.Abs(Math.Cos(Alfa_aux(I))) + UW_lat_aux(I) * Math.Abs(Math.Cos(alfa0_aux(I))) + FattF * FR_RITBm_aux(I) * DL_sub_aux(I) * Math.Sin(Alfa_aux(I))
