@@ -183,7 +183,7 @@ ExitImportFile:
             ' MyCPT1.
             Dim MyCPT2 As New CPTlog(MODprojectInfo.GeneralInfo.UnitSystem)
 
-            Dim reader As New System.Xml.XmlTextReader(FileToOpen1)
+            Using reader As New System.Xml.XmlTextReader(FileToOpen1)
             reader.XmlResolver = Nothing
             Do While (reader.Read())
                 Select Case reader.NodeType
@@ -327,6 +327,7 @@ ExitImportFile:
 
                 End Select
             Loop
+            End Using
 
             ' When no complete log was found, MyCPTs is left untouched, even if reset was
             ' requested.
