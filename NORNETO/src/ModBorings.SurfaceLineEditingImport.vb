@@ -688,6 +688,8 @@ L0:
         Dim dxfo As New sgXCVlib.dxfImport
 
         Dim sString As String = dxfo.importDxfFile(sFileName)
+        ' A file that could not be read leaves the section as it was.
+        If sString <> "OK" Then Exit Sub
         Dim str As String() = dxfo.getLayers()
         ' The section is reduced to one stage and one wall, with loads, supports and the right
         ' wall removed, before the DXF data is read into it. Clearing IsCalculated forces results

@@ -119,11 +119,13 @@ skip2:      ReDim Preserve lay(0 To n)
         End Function
 
         Friend Function importDxfFile(ByVal fname As String) As String
-            On Error GoTo nastavi
+            ' A file that cannot be opened goes to nastavi2, which returns "Not OK".
+            On Error GoTo nastavi2
 
-            ' Any error from here on, a missing file included, goes to nastavi, which stores what
-            ' was read and returns "OK".
             Dim inStream As New System.IO.StreamReader(fname)
+            ' Any error from here on, such as a value line missing at the end of the file, goes to
+            ' nastavi, which stores what was read and returns "OK".
+            On Error GoTo nastavi
 
             'polines
             Dim nlines As Long = 1
@@ -131,8 +133,8 @@ skip2:      ReDim Preserve lay(0 To n)
             ' polylines still reports 1 with an empty slot.
             Dim nplines As Long = 1
 
-            ' This local shadows the field, which is replaced only at nastavi. A 101st line
-            ' overflows slots 1 to 100 and ends the import there.
+            ' This local shadows the field, which is replaced only at nastavi. Slots 1 to 100 are
+            ' made first; a 101st line or polyline grows its array by one.
             Dim lineArray(100) As lineType
             Dim npline As Long = 1
 
@@ -194,6 +196,7 @@ skip2:      ReDim Preserve lay(0 To n)
                                 End Select
                                 t = getTag(inStream)
                             End While
+                            If nlines > lineArray.GetUpperBound(0) Then ReDim Preserve lineArray(nlines)
                             lineArray(nlines) = ln
                             nplines = nlines
                             nlines += 1
@@ -236,6 +239,7 @@ skip2:      ReDim Preserve lay(0 To n)
                             End While
 
                             'store read polyline
+                            If npolyline > polylArray.GetUpperBound(0) Then ReDim Preserve polylArray(npolyline)
                             polylArray(npolyline) = pl
                             npline = npolyline
                             npolyline += 1
@@ -257,7 +261,7 @@ nastavi:
 
             Return "OK"
 
-nastavi2:    'error while reading the tags of a polyline
+nastavi2:    'file not opened, or error while reading the tags of a polyline
             If inStream IsNot Nothing Then inStream.Close()
             Return "Not OK"
 
