@@ -319,7 +319,7 @@ Public Class FRM_MultipleSelect
             ' below.
             Try
                 J = PL.GetUpperBound(0)
-                If PL(I) = 0 Or PL(I) = J Then
+                If PL(I) = 0 Or PL(I) = DesignSections(nSectionCur).Stages(nST).SurfaceL.GetUpperBound(0) Then
                     BWy = False
                 Else
                     BWy = True
@@ -339,7 +339,7 @@ Public Class FRM_MultipleSelect
 
             Try
                 J = PR.GetUpperBound(0)
-                If PR(I) = 0 Or PR(I) = J Then
+                If PR(I) = 0 Or PR(I) = DesignSections(nSectionCur).Stages(nST).SurfaceR.GetUpperBound(0) Then
                     BWy = False
                 Else
                     BWy = True
