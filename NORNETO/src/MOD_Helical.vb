@@ -308,7 +308,7 @@ Module MOD_Helical
 
                         Qbearing = ModMain.SVE(MyN, Xhelical2, Zhelical2, Z_water, Ub, ST, MyB, MyW, False, MyU, MySoils, DS1, True, UseCustomLineMode, MOD_SoilCodes.SoilCodes(0), False)
                         If H.UseLimitingEffectiveStress = True Then
-                            Qbearing = Math.Max(Qbearing, H.LimitSVE)
+                            Qbearing = Math.Min(Qbearing, H.LimitSVE)
                         End If
 
                         ' Plate bearing is (9·Cu + bR·Kp·σv)·A. Example: Cu = 0, Kp = 13.2, σv =
