@@ -303,4 +303,108 @@ Public Class AnalysisTests
         Assert.True(E.P(0, 0) > 0 And E.P(0, 0) <= 10)
     End Sub
 
+    ' The resisting face's stress on a retaining wall's shear key (faces at the wall X and X + 1,
+    ' 2 ft deep, below a 6 ft base 10 ft under the wall top) in stage 0 with the driving side Side.
+    Private Shared Function ShearKeyResisting(ByVal Side As Integer, ByVal ST As Stage, ByVal Soils() As MODsoils.Soil) As Double
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim W As ModMain.Wall = DS.MyWall(0)
+        Dim Y0 As Double = W.Top - 10
+        Dim R As MOD_RT_WALL.RT_Wall
+        R.B = 6
+        R.x = {W.X - 2, W.X + 4, W.X + 4, W.X + 1, W.X + 1, W.X, W.X, W.X - 2}
+        R.y = {Y0, Y0, Y0 - 2, Y0 - 2, Y0 - 4, Y0 - 4, Y0 - 2, Y0 - 2}
+        ReDim R.RL(1)
+        For f As Integer = 0 To 1
+            R.RL(f).np = 2
+            R.RL(f).xp = {W.X + f, W.X + f, W.X + f}
+            R.RL(f).yp = {Y0 - 2, Y0 - 3, Y0 - 4}
+            R.RL(f).IsKey = {True, True, True}
+            R.RL(f).IsAtBot = {False, False, False}
+            MOD_RT_WALL.Redim_RT_Line(R.RL(f), 0)
+        Next
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        MOD_RT_WALL.Calculate_ShearKeyStresses(0, R, ST, Soils, DS.Water(0), W, Code, Side, ModBorings.Borings(DS.BoringIndex), DS, 1, False)
+        ' the right face resists when the left side drives, the left face otherwise
+        Return R.RL(If(Side < 0, 1, 0)).sxi(2, 0)
+    End Function
+
+    ' US units, a soil of 30 degrees: its cohesion (200) raises the passive stress on the key's
+    ' resisting face by the same amount whichever side drives; Ko x M (1.5) gives 1.5 times plain
+    ' Ko and Kp / FS (2) half of plain Kp there, not nothing or a negative stress.
+    <Fact>
+    Public Sub ShearKey_ResistingFace_CohesionUnitsAndResistanceOptions()
+        CantileverSection(5)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim Soils() As MODsoils.Soil = CType(MODsoils.Soils.Clone(), MODsoils.Soil())
+        Dim L As Integer = ModBorings.Borings(DS.BoringIndex).Layers(1)
+        Soils(L).FR = 30
+        Dim ST As Stage = DS.Stages(0)
+        ST.EQ_Use = False : ST.UseWallFRP = False : ST.Resist_UseCaquot = False : ST.Resist_UseLancellotta = False
+        ST.Resist_Kp = False : ST.Resist_Ko = False : ST.Resist_Ko_Custom = False : ST.Resist_KpMult = False
+        Dim Rise(1) As Double
+        For Each Side As Integer In {-1, 1}
+            ST.Resist_Kp = True
+            Soils(L).c = 0
+            Dim Kp As Double = ShearKeyResisting(Side, ST, Soils)
+            Soils(L).c = 200
+            Rise((Side + 1) \ 2) = ShearKeyResisting(Side, ST, Soils) - Kp
+            Soils(L).c = 0
+            ST.Resist_Kp = False
+            ST.Resist_KpMult = True : ST.Resist_KpDIV = 2
+            Assert.True(Kp > 0)
+            Assert.Equal(Kp / 2, ShearKeyResisting(Side, ST, Soils), 9)
+            ST.Resist_KpMult = False
+            ST.Resist_Ko = True
+            Dim Ko As Double = ShearKeyResisting(Side, ST, Soils)
+            ST.Resist_Ko = False
+            ST.Resist_Ko_Custom = True : ST.Resist_Ko_M = 1.5
+            Assert.True(Ko > 0)
+            Assert.Equal(1.5 * Ko, ShearKeyResisting(Side, ST, Soils), 9)
+            ST.Resist_Ko_Custom = False
+        Next
+        Assert.True(Rise(0) > 0)
+        Assert.Equal(Rise(0), Rise(1), 9)
+    End Sub
+
+    ' The beam solution of a retaining wall's stem in the cantilever section (cut 15 ft, analysed
+    ' first), its base at the cut, with one tieback 5 ft below that base: the stem stands as a
+    ' cantilever fixed at its base, with the moments, shears and deflections it has when the
+    ' tieback sits at the base itself, and the tieback takes no force (no index error).
+    <Fact>
+    Public Sub RetainingWallBeam_SupportBelowTheStemBase_StemIsACantilever()
+        CantileverSection(15)
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        DS.RT_Wal = New MOD_RT_WALL.RT_Wall(0) {}
+        Dim W As ModMain.Wall = DS.MyWall(0)
+        Dim iStem As Integer = W.iExc(0)
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        Dim Results As New List(Of Double())
+        Dim Fx As New List(Of Double)
+        For Each Z As Double In {W.EL(iStem), W.EL(iStem) - 5}
+            Dim SP(0) As ModMain.Support
+            SP(0).Type = 1 : SP(0).Angle = 15 : SP(0).WallIndex = 0 : SP(0).Z = Z : SP(0).S = 1
+            SP(0).WallIndexEnd = -1 : SP(0).IsActive = {True} : SP(0).Fx = {0.0} : SP(0).FxST = {0.0} : SP(0).FxEND = {0.0}
+            Dim ST As Stage = DS.Stages(0)
+            Dim Echo As String = "", Space As String = ""
+            ModMain.FEM_Solution_Fixed_RT_wall(0, W, ST, SP, DS.Water(0), ModBorings.Borings(DS.BoringIndex), -1, 1, iStem, 1, 0, DS, Code, 0, False, 1.0, Echo, Space)
+            Dim Res As New List(Of Double)
+            For i As Integer = 0 To W.Nd
+                Res.AddRange({W.M(i, 0), W.VI(i, 0), W.dx(i, 0)})
+            Next
+            Results.Add(Res.ToArray())
+            Fx.Add(SP(0).Fx(0))
+        Next
+        Assert.True(Math.Abs(Fx(0)) > 0)
+        Assert.Equal(0.0, Fx(1))
+        Assert.True(MaxAbs(W.M, 0) > 0)
+        For k As Integer = 0 To Results(0).GetUpperBound(0)
+            Assert.Equal(Results(0)(k), Results(1)(k), 9)
+        Next
+    End Sub
+
 End Class

@@ -71,4 +71,33 @@ Public Class CptTests
         Assert.Equal(0.8 * E(0), E(1), 6)
     End Sub
 
+    ' The CPT XML file is closed once ReadXMLcpt has read it (one log of one sample) and once it
+    ' failed on a sample count that is not a number: the file can then be opened alone, as the
+    ' next import's export does.
+    <Fact>
+    Public Sub ReadXmlCpt_ReadOrFailed_FileIsClosed()
+        TestProject.MainWindow(2)
+        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "CptTestsRead.xml")
+        Dim Imp As New MOD_ImportCPT.ImportCPT()
+        Try
+            For Each N As String In {"1", "one"}
+                IO.File.WriteAllText(F, "<?xml version=""1.0"" encoding=""utf-8""?>" & vbLf & "<CPT_Logs><CPT_Log File=""a"">" &
+                    "<Number_of_Samples>" & N & "</Number_of_Samples><Test_Depth>1</Test_Depth><GWT>0</GWT><Units>SI</Units>" &
+                    "<Sample><StartDepth>0</StartDepth><EndDepth>1</EndDepth><MeanGamma>18</MeanGamma><StdDevGamma>0</StdDevGamma></Sample>" &
+                    "</CPT_Log></CPT_Logs>" & vbLf)
+                Dim Logs() As MOD_ImportCPT.CPTlog = Nothing
+                If N = "1" Then
+                    Imp.ReadXMLcpt(F, Logs, True)
+                    Assert.Single(Logs)
+                Else
+                    Assert.ThrowsAny(Of Exception)(Sub() Imp.ReadXMLcpt(F, Logs, True))
+                End If
+                Using S As New IO.FileStream(F, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
+                End Using
+            Next
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
 End Class

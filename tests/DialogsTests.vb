@@ -55,4 +55,52 @@ Public Class DialogsTests
                 Assert.True(W.Enabled)
             End Sub)
     End Sub
+
+    ' A left ground surface of four points. With points 0 and 1 picked, editing the second row
+    ' (point 1, inside the line) opens the coordinates with X editable; with points 1 and 3
+    ' picked, editing point 3 (the end of the line) keeps its X.
+    <Fact>
+    Public Sub MultipleSelect_EditSurfacePoint_XEditableOnlyInsideTheLine()
+        TestUi.RunSta(
+            Sub()
+                TestProject.MainWindow()
+                Dim P() As Dpoint = ModMain.DesignSections(0).Stages(0).SurfaceL
+                Dim Xl As Double = P(0).X, Xr As Double = P(P.GetUpperBound(0)).X, Y As Double = P(0).Y
+                ReDim P(3)
+                For k As Integer = 0 To 3
+                    P(k).X = Xl + (Xr - Xl) * k / 3
+                    P(k).Y = Y
+                Next
+                ModMain.DesignSections(0).Stages(0).SurfaceL = P
+                Dim XEnabled As New List(Of Boolean)
+                For Each Pick As Integer() In {New Integer() {0, 1}, New Integer() {1, 3}}
+                    Dim Picked As Boolean = False
+                    Dim Ticks As Integer = 0
+                    Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+                    AddHandler Tm.Tick,
+                        Sub()
+                            Ticks += 1
+                            If Ticks > 200 Then Tm.Stop()
+                            Dim C As FRM_Coordinates = Application.OpenForms.OfType(Of FRM_Coordinates)().FirstOrDefault()
+                            If C IsNot Nothing AndAlso C.Visible Then
+                                Tm.Stop()
+                                XEnabled.Add(C.TXT_X.Enabled)
+                                C.BTNCancel.PerformClick()
+                                If C.Visible Then C.Hide()
+                                Exit Sub
+                            End If
+                            Dim M As FRM_MultipleSelect = Application.OpenForms.OfType(Of FRM_MultipleSelect)().FirstOrDefault()
+                            If Not Picked AndAlso M IsNot Nothing AndAlso M.Visible Then
+                                Picked = True
+                                M.LST_Items.SelectedIndex = 1
+                                TestUi.Press(M.BTNOk)
+                            End If
+                        End Sub
+                    Tm.Start()
+                    Dim F As New FRM_MultipleSelect(Pick, Nothing, Nothing, Nothing, Nothing, Nothing, 0, 0, 0)
+                    Tm.Dispose()
+                Next
+                Assert.Equal({True, False}, XEnabled.ToArray())
+            End Sub)
+    End Sub
 End Class

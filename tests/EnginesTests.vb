@@ -308,4 +308,245 @@ Public Class EnginesTests
         Assert.True(KPD > 3.5)
         Assert.Equal(KPD, KPU, 6)
     End Sub
+
+    ' In-house ASD 1989 check of a W10X49 of Fy 50 braced every 5 ft (within Lc): its flange,
+    ' bf/2tf = 10/(2 x 0.56) = 8.9, is within 65/sqrt(50) = 9.19, so compact, and the allowable
+    ' bending is F1-1, 0.66 Fy = 33 ksi (bf/tf 17.9 would make it slender, at 0.6 Fy).
+    <Fact>
+    Public Sub InHouseAsdCheck_RolledBeamFlange_IsCompact()
+        TestProject.MainWindow(1)
+        Dim BM As MOD_SteelBeams.SteelBeam
+        Assert.True(GetSteelBeamFromDataBaseNew("W10X49", BM, False, 1, True))
+        BM.Fy = 50
+        BM.E = 29000
+        Dim cK As MOD_SteelBeams.Beam_Check
+        cK.Kx = 1 : cK.Ky = 1 : cK.CmX = 1 : cK.CmY = 1 : cK.Cb = 1
+        cK.Lx = 5 : cK.Ly = 5 : cK.Lb = 5
+        Dim L As MOD_Loads.BeamLoad
+        L.Mx = 50
+        Dim Result As String = ""
+        MOD_SteelBeams.ASD_BeamCheck(BM, ModMain.SteelCodes(0), L, cK, Result)
+        Assert.Contains("Section has compact flange", Result)
+        Assert.Equal(33.0, cK.Fbx, 6)
+    End Sub
+
+    ' A strut of E 29000 and A 10, in a project of unit factors 1.
+    Private Shared Function StrutForTest(ByRef I As MODprojectInfo.ProjectInformation) As MOD_Struts.Strut
+        I.ConvLD = 1 : I.ConvE = 1 : I.ConvAE = 1
+        Dim S As MOD_Struts.Strut
+        S.E = 29000 : S.A = 10
+        Return S
+    End Function
+
+    ' The strut (L 240, Fo 50, FmaxC 150) pushed to dx 0.12 holds FmaxC; its plastic offset is
+    ' what lies beyond the yield elongation 100 x 240 / 290000 = 0.0828, so back at dx 0.10 it
+    ' carries 50 + 290000 x (0.10 - 0.0372) / 240 = 125.9.
+    <Fact>
+    Public Sub StrutResistance_PastFmaxC_PlasticOffsetBeyondTheYieldElongation()
+        Dim I As MODprojectInfo.ProjectInformation
+        Dim S As MOD_Struts.Strut = StrutForTest(I)
+        Dim dP As Double = 0
+        Assert.Equal(150.0, MOD_Struts.Strut_R(0, S, 0.12, 0, 50, 240, 150, -150, dP, I), 6)
+        Assert.Equal(0.12 - 24000.0 / 290000.0, dP, 9)
+        Assert.Equal(50 + 290000.0 * (0.1 - dP) / 240, MOD_Struts.Strut_R(0, S, 0.1, 0, 50, 240, 150, -150, dP, I), 6)
+    End Sub
+
+    ' Pushed on from 0.12 to 0.15 it yields again, and the offset grows to 0.15 - 0.0828.
+    <Fact>
+    Public Sub StrutResistance_SecondYield_PlasticOffsetAddsUp()
+        Dim I As MODprojectInfo.ProjectInformation
+        Dim S As MOD_Struts.Strut = StrutForTest(I)
+        Dim dP As Double = 0
+        MOD_Struts.Strut_R(0, S, 0.12, 0, 50, 240, 150, -150, dP, I)
+        Assert.Equal(150.0, MOD_Struts.Strut_R(0, S, 0.15, 0, 50, 240, 150, -150, dP, I), 6)
+        Assert.Equal(0.15 - 24000.0 / 290000.0, dP, 9)
+    End Sub
+
+    ' The displacement for a strut resistance is the inverse of Strut_R: from dx0 1 and plastic
+    ' offset 0.01, 125 needs 75 x 240 / 290000 more, and does not yield; 200 (over FmaxC 150)
+    ' does, in compression only.
+    <Fact>
+    Public Sub StrutDisplacement_ForAResistance_InvertsTheResistance()
+        Dim I As MODprojectInfo.ProjectInformation
+        Dim S As MOD_Struts.Strut = StrutForTest(I)
+        Dim C, T As Boolean
+        Dim dx As Double = MOD_Struts.Strut_Dx(0, S, 125, 1, 50, 240, 150, -150, 0.01, C, T, I)
+        Assert.Equal(1.01 + 75 * 240 / 290000.0, dx, 9)
+        Assert.False(C Or T)
+        Dim dP As Double = 0.01
+        Assert.Equal(125.0, MOD_Struts.Strut_R(0, S, dx, 1, 50, 240, 150, -150, dP, I), 6)
+        MOD_Struts.Strut_Dx(0, S, 200, 1, 50, 240, 150, -150, 0.01, C, T, I)
+        Assert.True(C)
+        Assert.False(T)
+    End Sub
+
+    ' The torsion constant of a pipe is its polar moment, twice I: OD 10 and wall 0.5 give
+    ' pi/32 x (10^4 - 9^4) = 337.6.
+    <Fact>
+    Public Sub PipeTorsionConstant_IsThePolarMoment()
+        Assert.Equal(2 * MOD_Struts.PipeI(10, 0.5, 4), MOD_Struts.PipeJ(10, 0.5, 3), 3)
+    End Sub
+
+    ' Slab stiffness of a plain concrete strip (A 100, no bars, E 3000, L 10 ft): 0.12 in of
+    ' shortening carries 0.12 x 100 x 3000 / 120 = 300, and 300 takes it back to 0.12.
+    <Fact>
+    Public Sub SlabResistanceAndDisplacement_PlainConcreteArea()
+        Dim SL As MOD_Slabs.Slab
+        SL.A = 100 : SL.E = 3000 : SL.Fmax = 1000
+        SL.AsTop = {0.0} : SL.AsBot = {0.0}
+        Assert.Equal(300.0, MOD_Slabs.Slab_R(0, 0.12, SL, 10, 10, 0), 6)
+        Assert.Equal(0.12, MOD_Slabs.Slab_Dx(0, 300, SL, 10, 10, 0), 9)
+    End Sub
+
+    ' The active wedge search of the wedge Ka (ActiveWedgeForce_AtXZ, behind the GEN WEDGES
+    ' command) on the layer lines of a new project (ground 0, water 5 down, 30 deg soil), on the
+    ' right of the wall.
+    Private Shared Function WedgeSearch(ByVal Depth As Double) As Func(Of MODsoils.Soil(), Tuple(Of Double, Double(), Double))
+        TestProject.MainWindow(2)
+        Dim LL As New ModBorings.SurfaceLine
+        LL.GenerateFromDSAndBorings(ModBorings.Borings(ModMain.DesignSections(0).BoringIndex), ModMain.DesignSections(0), 0, 0.0, True)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        Dim N As Integer = 0, Side As Integer = 1
+        Dim W As Wall = DS.MyWall(0)
+        Dim GWT As MODwater.GroundWater = DS.Water(0)
+        Dim X As Double = DS.Stages(0).SurfaceR(0).X, Z As Double = W.Top - Depth
+        Return Function(Soils)
+                   Dim Xw(), Zw(), F(), Fcv(), Fpk() As Double
+                   Dim Xc, Zc, FcvMax, FpkMax As Double
+                   Dim R As Double = MOD_PARATIE.ActiveWedgeForce_AtXZ(N, W, Side, GWT, X, Z, DS.Stages(0), DS.Stages(0), DS, Soils, Code,
+                       Xw, Zw, F, Xc, Zc, True, False, Fcv, Fpk, FcvMax, FpkMax)
+                   Return Tuple.Create(R, Xw, X)
+               End Function
+    End Function
+
+    ' 8 down, with the project's soils it gives a wedge force; given a soil list without them,
+    ' the failing soil lookup reaches the caller, which shows it, instead of coming back as a
+    ' wedge force of 0.
+    <Fact>
+    Public Sub ActiveWedgeForce_SoilLookupFails_ErrorReachesTheCaller()
+        Dim Wedge As Func(Of MODsoils.Soil(), Tuple(Of Double, Double(), Double)) = WedgeSearch(8)
+        Assert.True(Wedge(MODsoils.Soils).Item1 > 0)
+        Assert.ThrowsAny(Of Exception)(Function() Wedge(New MODsoils.Soil() {}))
+    End Sub
+
+    ' 3 down, above the water: the trial wedges reach the ground from 1.25 x 3 x tan(45 - 30/2)
+    ' out, in steps of 2% of the depth, to 0.75 x 3 x tan(30) (the Rankine range on the depth
+    ' below the ground), and the largest force is positive.
+    <Fact>
+    Public Sub ActiveWedgeForce_AboveTheWater_RangeFollowsTheDepthBelowTheGround()
+        Dim R As Tuple(Of Double, Double(), Double) = WedgeSearch(3)(MODsoils.Soils)
+        Dim T As Double = 3 * Math.Tan(Math.PI / 6)
+        Assert.True(R.Item1 > 0)
+        Assert.Equal(1.25 * T, R.Item2.First() - R.Item3, 6)
+        Assert.InRange(R.Item2.Last() - R.Item3, 0.75 * T - 0.000001, 0.75 * T + 0.06)
+    End Sub
+
+    ' A passive slip line (Rx_Pass_NEW) steeper than 90 deg - phi: 5 down over 1 across (79 deg)
+    ' in soils of phi 35 deg and some cohesion. The mechanism fails on its first slice, so the
+    ' result is 0 with MyDIR -1, with the clay passes on (and their cv and peak results) as
+    ' without them.
+    <Fact>
+    Public Sub PassiveResultant_SlipLineTooSteep_ClayPassesStopAsTheMainPass()
+        TestProject.MainWindow(2)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        For k As Integer = 0 To MODsoils.Soils.GetUpperBound(0)
+            MODsoils.Soils(k).IsClay = False
+            MODsoils.Soils(k).FR = 35
+            MODsoils.Soils(k).c = 10
+        Next
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        Dim B As Boring = ModBorings.Borings(DS.BoringIndex)
+        Dim W As Wall = DS.MyWall(0)
+        Dim GWT As MODwater.GroundWater = DS.Water(0)
+        Dim X As Double = DS.Stages(0).SurfaceR(0).X
+        Dim Y As Double = DS.Stages(0).SurfaceR(0).Y - 5
+        Dim U As Integer = DS.ProjectInfo.UnitSystem
+        For Each Clay As Boolean In {False, True}
+            Dim Dir, DirCv, DirPk As Integer
+            Dim Cv, Pk As Double
+            Dim R As Double = MOD_PARATIE.Rx_Pass_NEW(0, W, GWT, 1, Y, X, X + 1, DS.Stages(0), DS.Stages(0), B, 0, 0.1, 0, Dir, U, MODsoils.Soils, Code, DS,
+                False, Clay, Cv, Pk, DirCv, DirPk)
+            Assert.Equal(0.0, R)
+            Assert.Equal(-1, Dir)
+            If Clay Then
+                Assert.Equal(0.0, Cv)
+                Assert.Equal(-1, DirCv)
+                Assert.Equal(0.0, Pk)
+                Assert.Equal(-1, DirPk)
+            End If
+        Next
+    End Sub
+
+    ' Paratie strip surcharges (PAR_SURCHARGES_TO_STRIP) of a surface surcharge 2 to 8 left of
+    ' the wall on all three stages, when the driving side changes between stages: the strip is
+    ' written, 2 from the wall and 6 wide, for the stages driven from the left only, whichever
+    ' side the last stage has.
+    <Fact>
+    Public Sub StripSurcharges_DrivingSideChangesByStage_StripOnTheLeftDrivenStages()
+        Dim Window As DeepMainElegant = TestProject.MainWindow(2)
+        TestUi.Press(Window.BTN_Stage_Add)
+        TestUi.Press(Window.BTN_Stage_Add)
+        ModMain.DesignSections(0).StageCur = 0
+        ModMain.DesignSections(0).Surcharges = Nothing
+        Dim X0 As Double = ModMain.DesignSections(0).MyWall(0).X
+        Dim Top As Double = ModMain.DesignSections(0).MyWall(0).Top
+        ModMain.AddNewSurfaceSurcharge(ModMain.DesignSections(0).Surcharges, X0 - 8, Top, X0 - 2, Top, 10, 0, 0)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim B As Boring = ModBorings.Borings(DS.BoringIndex)
+        ' The STRIP lines only; the load factor notes come before them.
+        Dim Strips As Func(Of Integer(), String()) = Function(Sides) CStr(MOD_PARATIE.PAR_SURCHARGES_TO_STRIP(DS.Surcharges, DS.Stages, DS.MyWall(0), 0, "W1", -1, -1, DS, 0, B,
+            MODsoils.Soils, Sides, "")).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(L) Not L.StartsWith("*")).ToArray()
+        Dim S() As String = Strips({-1, -1, 1})
+        Assert.Single(S)
+        Assert.StartsWith("STRIP W1 1 2 2 6 ", S(0))
+        S = Strips({1, -1, -1})
+        Assert.Single(S)
+        Assert.StartsWith("STRIP W1 2 3 2 6 ", S(0))
+    End Sub
+
+    ' The spring model's support definitions (PAR_GEN_SUPPORTS) of a tieback whose rebar material
+    ' is not in the material list: the error reaches the caller (which shows "Error generating .d
+    ' file") instead of a list without the tieback. As a helical anchor, the support is written
+    ' from its own section in either orientation, and its VARIABLE line follows its own wire flag.
+    <Fact>
+    Public Sub SupportDefinitions_MissingMaterialFails_HelicalAnchorFromItsOwnSection()
+        Dim Window As DeepMainElegant = TestProject.MainWindow(2)
+        TestUi.Press(Window.BTN_Stage_Add)
+        ModMain.DesignSections(0).StageCur = 0
+        Dim X0 As Double = ModMain.DesignSections(0).MyWall(0).X
+        Dim Top As Double = ModMain.DesignSections(0).MyWall(0).Top
+        AddNewTieback(ModMain.DesignSections(0).Supports, X0, Top - 1.5, X0 + 10, Top - 5, 5, ModMain.Tiebacks(0), 0, 0, -1, 1)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim SP() As Support = DS.Supports
+        Dim k As Integer = SP.GetUpperBound(0)
+        SP(k).Index = 0
+        Dim Mats() As String = Enumerable.Range(0, 100).Select(Function(j) "M" & j).ToArray()
+        Dim NoMats() As String = {}
+        Dim Gen As Func(Of Integer, String(), String) = Function(T, MRS) MOD_PARATIE.PAR_GEN_SUPPORTS(SP, T, "W1", {"A1"}, {k}, {0}, "MAT", 2, DS.ProjectInfo,
+            Mats, Mats, MRS, "E", Mats, "", DS)
+        Assert.Contains("WIRE A1 W1 ", Gen(0, Mats))
+        Assert.ThrowsAny(Of Exception)(Function() Gen(0, NoMats))
+
+        SP(k).IsHelicalAnchor = True
+        ' A new project keeps the tieback sections' wire flag, so both flags are put back.
+        Dim KeptH As Boolean = ModMain.HelicalAnchors(0).MyTB.UseWire, KeptT As Boolean = ModMain.Tiebacks(0).UseWire
+        Try
+            ModMain.HelicalAnchors(0).MyTB.UseWire = True
+            ModMain.Tiebacks(0).UseWire = False
+            Assert.Contains("*Helical anchor support", Gen(0, Mats))
+            Assert.Contains("*Helical anchor support", Gen(1, Mats))
+            Assert.Equal("", MOD_PARATIE.PAR_GenerateVariableFor_SingleSupport(1, "A1", 0, 1, SP(k), ""))
+            ModMain.HelicalAnchors(0).MyTB.UseWire = False
+            ModMain.Tiebacks(0).UseWire = True
+            Assert.StartsWith("VARIABLE A1 ", MOD_PARATIE.PAR_GenerateVariableFor_SingleSupport(1, "A1", 0, 1, SP(k), ""))
+        Finally
+            ModMain.HelicalAnchors(0).MyTB.UseWire = KeptH
+            ModMain.Tiebacks(0).UseWire = KeptT
+        End Try
+    End Sub
 End Class

@@ -45,6 +45,32 @@ Public Class HelicalTests
         Assert.Equal(20.0, QDES, 6)
     End Sub
 
+    ' An anchor sized by the bearing plate method, its one plate 10 deep: a limiting effective
+    ' stress far above the stress at the plate leaves the capacity as without the limit, and a
+    ' limit near zero lowers it.
+    <Fact>
+    Public Sub BearingPlateMethod_LimitingStress_CapsTheStress()
+        TestProject.MainWindow(1)
+        Dim H As MOD_Helical.Helical_Anchor = ModMain.HelicalAnchors(0)
+        H.UseTorqueRatingMethod = False
+        H.UseDifferentPlates = False
+        H.Nhelix = 1 : H.InitialOffset = 0 : H.MyPlates(0).Qs = 1.0E+30
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim SP As Support
+        ReDim SP.CapGEOcalc(0)
+        SP.X = DS.MyWall(0).X : SP.Z = DS.MyWall(0).Top - 10 : SP.Angle = 0 : SP.Lfree = 10 : SP.Lfix = 5
+        Dim Q(2) As Double
+        For k As Integer = 0 To 2
+            H.UseLimitingEffectiveStress = (k > 0)
+            H.LimitSVE = If(k = 1, 1.0E+30, 0.000001)
+            Dim QDES As Double
+            Q(k) = H.Helical_GEOCAP(0, DS.Stages(0), DS.Stages(0), H, DS.MyWall(0), H.MyTB, SP, ModBorings.Borings(DS.BoringIndex), DS.Water(0), 1, MODsoils.Soils, New MOD_SoilCodes.General_SoilCode, DS, 2.0, 2.0, QDES, False, False)
+        Next
+        Assert.True(Q(0) > 0)
+        Assert.Equal(Q(0), Q(1), 6)
+        Assert.True(Q(2) < Q(0))
+    End Sub
+
     ' File > New in metric units converts the helical anchor catalog from its inch-foot values:
     ' the shaft area (1.304 in2) by the area factor into cm2, as its caption says, and the torque
     ' factor (10 /ft) once by 1 / length into 1/m.

@@ -259,6 +259,57 @@ Public Class ImportTests
         End Try
     End Sub
 
+    ' A DXF file that is not there cannot be read: the import says "Not OK".
+    <Fact>
+    Public Sub ImportDxf_MissingFile_NotOK()
+        Dim D As New sgXCVlib.dxfImport
+        Assert.Equal("Not OK", D.importDxfFile(IO.Path.Combine(IO.Path.GetTempPath(), "ImportTestsNoSuchFile.dxf")))
+    End Sub
+
+    ' A DXF of 120 lines and 120 polylines keeps them all, the last ones included.
+    <Fact>
+    Public Sub ImportDxf_120LinesAndPolylines_AllKept()
+        Dim E As New List(Of String) From {"0", "SECTION", "2", "ENTITIES"}
+        For k As Integer = 1 To 120
+            E.AddRange({"0", "LINE", "8", "L" & k, "10", "0", "20", CStr(-k), "11", "10", "21", CStr(-k)})
+            E.AddRange({"0", "LWPOLYLINE", "8", "P" & k, "90", "2", "70", "0", "10", "0", "20", CStr(-k), "10", "10", "20", CStr(-k)})
+        Next
+        E.AddRange({"0", "ENDSEC", "0", "EOF"})
+        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ImportTestsMany.dxf")
+        Try
+            IO.File.WriteAllLines(F, E)
+            Dim D As New sgXCVlib.dxfImport
+            Assert.Equal("OK", D.importDxfFile(F))
+            Assert.Equal(120, D.maxLine)
+            Assert.Equal(120, D.maxPolyLine)
+            Assert.Equal("L120", D.lineArray(120).layer)
+            Assert.Equal(-120.0, D.polylineArray(120).vertex(1).y, 6)
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
+    ' A DXF file that cannot be read (held open alone by another program) leaves the section
+    ' as it was: its line load stays.
+    <Fact>
+    Public Sub ImportDxf_UnreadableFile_SectionKept()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        Dim Wall As ModMain.Wall = ModMain.DesignSections(0).MyWall(0)
+        ModMain.AddNewSurfaceLineLoad(ModMain.DesignSections(0).LineLoads, True, Wall.X - 10, Wall.Top, 2, 0, 0)
+        Dim F As String = IO.Path.Combine(IO.Path.GetTempPath(), "ImportTestsLocked.dxf")
+        Try
+            IO.File.WriteAllLines(F, {"0", "SECTION", "2", "ENTITIES", "0", "LWPOLYLINE", "8", "SURFACE", "10", "-20", "20", "0", "10", "20", "20", "-4", "0", "ENDSEC", "0", "EOF"})
+            Using Held As New IO.FileStream(F, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
+                TestUi.AnswerDialogs(F)
+                TestUi.PressWithDialog(Of FRM_ImportDXF)(W.BTN_ImportDXF, Sub(D) D.BTNCancel.PerformClick())
+            End Using
+            Assert.NotNull(ModMain.DesignSections(0).LineLoads)
+            Assert.Single(ModMain.DesignSections(0).LineLoads)
+        Finally
+            Try : IO.File.Delete(F) : Catch : End Try
+        End Try
+    End Sub
+
     ' A layer in millimetres with an unreadable Nspt line: the lines after it are still read and
     ' converted, permeability 100 mm/s giving 0.1 m/s.
     <Fact>

@@ -272,4 +272,15 @@ Public Class ModelInputTests
                 Assert.Equal(35.0, ModMain.DEEP_COST(0).C_WTR.Wells_ST_D)
             End Sub)
     End Sub
+
+    ' The steel section list of channels only, for the US standard (1): the C channels of the
+    ' database, not the U channels of the European standard (2).
+    <Fact>
+    Public Sub SteelSectionList_ChannelsOnly_OfTheStandardAsked()
+        TestProject.MainWindow(1)
+        Dim Box As New ComboBox
+        MOD_SteelBeams.UpdateBeamListFromDataBase(Box, 1, False, True, False)
+        Assert.Equal({"C10X30", "C12X30", "C15X40"}, Box.Items.Cast(Of String)().ToArray())
+        Box.Dispose()
+    End Sub
 End Class

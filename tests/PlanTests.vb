@@ -148,4 +148,60 @@ Public Class PlanTests
         Assert.Equal({True, True, True, False, False}, Drawn)
     End Sub
 
+    ' A plan at 10 pixels a foot from X 0 and Y 20, in a US project, with one member drawn
+    ' along plan north from (10, 2), 10 long: its axis runs down pixel column 100 from row 180
+    ' to row 80. True when the pixel 12 to its left at mid length is drawn.
+    Private Shared Function DrawnTwelveLeftOfAxis(ByVal Draw As Action(Of Graphics, MODgraphs.GraphSetting, MODprojectInfo.ProjectInformation, ModMain.Support)) As Boolean
+        Dim G As New MODgraphs.GraphSetting
+        G.Xmin = 0 : G.Xmax = 20 : G.Ymin = 0 : G.Ymax = 20 : G.ScaleX = 10 : G.ScaleY = 10
+        Dim I As MODprojectInfo.ProjectInformation = ModMain.DesignSections(0).MyInfo
+        I.UnitSystem = 1
+        Dim SP As ModMain.Support
+        SP.Lfree = 10 : SP.S = 10 : SP.IsActive = {True} : SP.IsPrestressed = {False}
+        Using Bmp As New Bitmap(200, 200)
+            Using Gr As Graphics = Graphics.FromImage(Bmp)
+                Gr.Clear(Color.White)
+                Draw(Gr, G, I, SP)
+            End Using
+            Return Bmp.GetPixel(88, 130).ToArgb() <> Color.White.ToArgb()
+        End Using
+    End Function
+
+    ' An inclined floor slab in plan is as wide as its section's Bf (48 in, 20 pixels each side),
+    ' whatever the rotation of the first strut of the project (90, which would show its 12 in D).
+    <Fact>
+    Public Sub Plan_InclinedFloorSlab_WidthOfItsSection()
+        TestProject.MainWindow(1)
+        Dim Kept() As MOD_Struts.Strut = ModMain.Struts
+        Try
+            Dim P As MOD_Struts.Strut = Kept(0)
+            P.Rotation = 90
+            ModMain.Struts = {P}
+            Dim SL As MOD_Slabs.Slab
+            SL.Bf = 48 : SL.D = 12 : SL.MyColor = Color.Gray
+            Assert.True(DrawnTwelveLeftOfAxis(Sub(Gr, G, I, SP) MOD_Slabs.DrawPlan_FloorSlab(Gr, SP, SL, 0, 0, 0, 2.0, G, I, 0.0, 10.0, Math.PI / 2)))
+        Finally
+            ModMain.Struts = Kept
+        End Try
+    End Sub
+
+    ' An inclined strut in plan is drawn with its own section, a 48 in pipe (20 pixels each
+    ' side), not the project's first strut, a 6 in pipe.
+    <Fact>
+    Public Sub Plan_InclinedStrut_WidthOfItsOwnSection()
+        TestProject.MainWindow(1)
+        Dim Kept() As MOD_Struts.Strut = ModMain.Struts
+        Try
+            Dim Narrow As MOD_Struts.Strut = Kept(0)
+            Narrow.IsBeam = False : Narrow.IsCustom = False : Narrow.IsPipe = True : Narrow.D = 6 : Narrow.tP = 0.5 : Narrow.Rotation = 0
+            Dim Wide As MOD_Struts.Strut = Narrow
+            Wide.D = 48
+            ModMain.Struts = {Narrow, Wide}
+            Dim DS As DesignSection = ModMain.DesignSections(0)
+            Assert.True(DrawnTwelveLeftOfAxis(Sub(Gr, G, I, SP) MOD_Struts.DrawPlan_Strut(Gr, SP, ModMain.Struts(1), 0, 0, 0, 2.0, G, I, DS, 10.0, Math.PI / 2)))
+        Finally
+            ModMain.Struts = Kept
+        End Try
+    End Sub
+
 End Class

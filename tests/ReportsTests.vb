@@ -441,6 +441,37 @@ Public Class ReportsTests
         Assert.Contains("Tractor length: 13 ", Text)
     End Sub
 
+    ' A building with floor beams and no grade beams: its block in the buildings chapter describes
+    ' the beams (their density and section), not the footings' size a second time.
+    <Fact>
+    Public Sub BuildingsReport_BeamsLineDescribesTheBeams()
+        TestProject.MainWindow(1)
+        Reports.ReportContent.fileDir = ModMain.ParentDirectory & "Report\"
+        MOD_Localization.Lang.initialize()
+        Dim B As New MOD_Buildings.Building
+        B.Name = "B1"
+        B.HasBeams = True : B.HasGradeBeams = False
+        B.BeamDENS = 150 : B.BeamSec.bx = 12 : B.BeamSec.by = 24
+        B.FootBx = 7 : B.FootBy = 8 : B.FootT = 3
+        Dim T As New ReportTemplate
+        T.showBldGeneralWallDetails = False : T.showBldFloorDetails = False : T.showBldColumnDetails = False
+        T.showBldFootingDetails = False : T.showBldWallDetails = False
+        Dim Kept() As MOD_Buildings.Building = MOD_Buildings.Buildings
+        Try
+            MOD_Buildings.Buildings = {B}
+            Dim Rep As DevExpress.XtraReports.UI.XtraReport = Reports.SubReport.buildings(T)
+            Dim FileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "ReportsTests_buildings.rtf")
+            Rep.CreateDocument()
+            Rep.ExportToRtf(FileName)
+            Dim Text As String = IO.File.ReadAllText(FileName)
+            Assert.Contains("Beam density: 150 ", Text)
+            Assert.Contains("Beam section: rectangular, Bx = 12 ", Text)
+            Assert.DoesNotContain("Footing width Bx: 7 ", Text)
+        Finally
+            MOD_Buildings.Buildings = Kept
+        End Try
+    End Sub
+
     ' A sheet pile wall (type 1) left in place: the basic cost data, on the screen
     ' (Draw_BasicCostData) and on the printed page (Draw_BasicCostDataP), shows the sheet pile
     ' install rate SHP_INST(0), so a new soldier pile rate SP_INST(0) leaves the drawing as it

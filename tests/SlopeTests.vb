@@ -258,4 +258,83 @@ Public Class SlopeTests
         Assert.Equal(-1.0, y1, 9)
         Assert.Equal(1.0, y2, 9)
     End Sub
+
+    ' Bishop's routine leaves on the end slices the vertical end forces set there before it
+    ' (MomentForces_VerticalEndSoilForces), mobilized by the factor it converges to as their
+    ' moment is: 30 on the left and 12 on the right of the critical surface give about 30 / FS and
+    ' 12 / FS, not 0.
+    <Fact>
+    Public Sub Bishop_EndSliceForces_AreMobilizedByTheFactor()
+        Dim DS As DesignSection = SimpleSlope()
+        CriticalFS(DS)
+        Dim SF As MOD_SlopeStabl.SlidingSurface = DS.Stages(0).SlopeSur
+        Dim L As Integer = SF.Slices.GetUpperBound(0)
+        Assert.True(L > 0)
+        SF.Slices(0).TL = 30
+        SF.Slices(L).TR = 12
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        SF.Slope_Bishop(0, DS, SF, DS.SlopeSR(0), ModBorings.Borings(1), SF.DR_Side, DS.Stages(0).SLPcrit, SF.YlimMIN, SF.YlimMax,
+                        DS.ProjectInfo.UnitSystem, MODsoils.Soils, Code)
+        Assert.True(SF.FSrotExists)
+        Assert.InRange(SF.Slices(0).TL * SF.FSrot, 30 * 0.98, 30 * 1.02)
+        Assert.InRange(SF.Slices(L).TR * SF.FSrot, 12 * 0.98, 12 * 1.02)
+    End Sub
+
+    ' Morgenstern-Price: the tieback shear put on a slice base adds to the slice's resisting
+    ' force whichever side the surface slides toward.
+    <Fact>
+    Public Sub MorgensternPrice_TiebackBaseShear_ResistsOnBothSides()
+        For Each Side As Integer In {-1, 0, 1}
+            Dim Sl As New MOD_SlopeStabl.SlopeSlice(0)
+            Sl.Wn = 100 : Sl.FR = 0.5 : Sl.c = 5 : Sl.L = 2 : Sl.anDIR = 0.3 : Sl.DR_Side = Side
+            Sl.MP_SetRiTi()
+            Dim R0 As Double = Sl.MP_Ri
+            Sl.tBtiebacks = 25
+            Sl.MP_SetRiTi()
+            Assert.Equal(R0 + 25, Sl.MP_Ri, 9)
+        Next
+    End Sub
+
+    ' A line load holding fewer stage entries than the stage analysed takes its last entry, as
+    ' its load factor does, and the line loads after it still count. At stage 1, a surface load
+    ' of Pz 20, Px 4 kept from stage 0 and one of Pz 30, Px 6 set for stage 1, each over its own
+    ' slice: both go on their slices vertically, into Bishop's moment of the horizontal forces
+    ' about a centre 5 above the ground (4 x 5 + 6 x 5) and onto the Morgenstern-Price slices.
+    <Fact>
+    Public Sub LineLoads_WithFewerStageEntries_UseTheirLastStage()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        TestUi.Press(W.BTN_Stage_Add)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Assert.Equal(1, DS.Stages.GetUpperBound(0))
+        Dim X As Double = DS.MyWall(0).X, Top As Double = DS.MyWall(0).Top
+        Dim Load = Function(ByVal XL As Double, ByVal Pz As Double, ByVal Px As Double, ByVal nSt As Integer) As ModMain.LineLoad
+                       Dim LL As ModMain.LineLoad
+                       LL.IsSurface = True
+                       LL.X = XL
+                       ReDim LL.IsActive(nSt), LL.Z(nSt), LL.Px(nSt), LL.Pz(nSt)
+                       For i As Integer = 0 To nSt
+                           LL.IsActive(i) = True : LL.Z(i) = Top : LL.Px(i) = Px : LL.Pz(i) = Pz
+                       Next
+                       Return LL
+                   End Function
+        DS.LineLoads = {Load(X - 15, 20, 4, 0), Load(X - 5, 30, 6, 1)}
+        Dim SLP As MOD_SlopeStabl.SlopePoint
+        SLP.X = X - 10 : SLP.Y = Top + 5
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        Dim S As New MOD_SlopeStabl.SlidingSurface
+        S.DR_Side = -1
+        S.Slices = {New MOD_SlopeStabl.SlopeSlice(0, X - 20, X - 10, Top - 5, Top - 5, DS, 1),
+                    New MOD_SlopeStabl.SlopeSlice(1, X - 10, X - 2, Top - 5, Top - 5, DS, 1)}
+        S.Qy_LineLoads(1, S, DS, Code, 0, -1, False, 1.0, False, SLP)
+        Assert.Equal(20.0, S.Slices(0).QsurY, 9)
+        Assert.Equal(30.0, S.Slices(1).QsurY, 9)
+        Assert.Equal(4.0 * 5 + 6.0 * 5, S.MQX_Loads(DS, 1, Code, S, SLP, False, 0, False, 1.0, 0.0, 0.0), 9)
+        S.MP_LoadsAddQX_MFX(1, -1, DS.LineLoads, DS.Surcharges, S.Slices, DS, Code, False, 0, SLP, 0.0, 0.0)
+        Assert.Equal(4.0, S.Slices(0).QsurX, 9)
+        Assert.Equal(6.0, S.Slices(1).QsurX, 9)
+    End Sub
 End Class
