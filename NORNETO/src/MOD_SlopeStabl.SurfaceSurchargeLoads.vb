@@ -393,7 +393,7 @@ LoadFound:
 						' two thirds of the way from Z(0). Example: qX 10 and 20 over Z 0 to 3 gives
 						' yA1=45, xA2=30, YA3=15 and Gly=(30*1.5+15*2)/45=1.67.
 						Gly = (xA2 * (S.Z(1, MyN) + S.Z(0, MyN)) / 2 + YA3 * (S.Z(0, MyN) + 2 * (S.Z(1, MyN) - S.Z(0, MyN)) / 3)) / yA1
-						CumQx = Math.Abs(yA1) * (SLP.Y - Gly)
+						CumQx = yA1 * Math.Sign(S.Z(1, MyN) - S.Z(0, MyN)) * (SLP.Y - Gly)
 
 					Else
 						If S.IsSurface Then ' surcharge go over surface
