@@ -358,7 +358,7 @@ Module MOD_Helical
 
                     ' The flag is kept as a Double. -1 is the numeric form of True in Visual
                     ' Basic, and 0 means off.
-                    If Me.IncludeShaftFriction = -1.0 Then
+                    If H.IncludeShaftFriction = -1.0 Then
                         MyMessage &= ", includes shaft friction."
                         ' L is the distance from the tip to the last plate. Shaft friction is
                         ' added only when this is shorter than the fixed length. Friction is then
@@ -391,7 +391,7 @@ Module MOD_Helical
                             ' not GammaBearing.
                             Qult += Qshaft_TB
                             QultShaft += Qshaft_TB
-                            SQS += Qshaft_TB
+                            SQS += Qshaft_TB / GammaShaft
                             QDES = QDES + Qshaft_TB / GammaShaft
                         End If
                     End If
