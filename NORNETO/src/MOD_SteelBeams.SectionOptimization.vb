@@ -537,6 +537,10 @@ NextBEAM:
         If MyU >= 2 Then
             UV2 = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyU - 1))
         End If
+        ' A zero step would keep the loops below from advancing: the steps then take the
+        ' defaults of the SteelWorld pipe optimization.
+        If DR = 0 Then DR = 2.0# * If(MyU > 2, UV2.Dx, 1.0#)
+        If DT = 0 Then DT = If(MyU = 1, 0.125#, 0.25# * If(MyU > 2, UV2.Dx, 1.0#))
         Dim DMaxP, DMinP As Double
         Dim TMINP, TMAXP, TVAR As Double
         If KeepSameRadius = False Then

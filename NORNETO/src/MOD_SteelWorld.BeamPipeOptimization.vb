@@ -59,8 +59,9 @@ Partial Module MOD_SteelWorld
 			End If
 			If MyU >= 2 Then TheUnit = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyU - 1))
 			Dim qcount As Integer = -1
-			' A zero step would keep the thickness loops from advancing. The default is 0.125 for
-			' MyU = 1, and 0.25 otherwise, scaled by TheUnit.Dx when MyU > 2.
+			' A zero step would keep the thickness or diameter loops from advancing. The thickness
+			' default is 0.125 for MyU = 1, and 0.25 otherwise, the diameter default 2, both scaled
+			' by TheUnit.Dx when MyU > 2.
 			If DT = 0 Then
 				If MyU = 1 Then
 					DT = 0.125
@@ -68,6 +69,10 @@ Partial Module MOD_SteelWorld
 					DT = 0.25
 					If MyU > 2 Then DT *= TheUnit.Dx
 				End If
+			End If
+			If DR = 0 Then
+				DR = 2.0
+				If MyU > 2 Then DR *= TheUnit.Dx
 			End If
 			Dim SteelPipes As SteelBeam()
 			Dim BeamChecks As Beam_Check()
