@@ -925,7 +925,8 @@ Module MOD_Struts
             Dmax2 = Dmax / 2.54
             Tmin2 = Tmin / 2.54
             Tmax2 = Tmax / 2.54
-            DT2 = DT2 / 2.54
+            DR2 = DR / 2.54
+            DT2 = DT / 2.54
 
         End If
 
