@@ -52,6 +52,8 @@ Partial Module MOD_PARATIE
         ' The two trailing spaces give the last value on the line a terminating space, so
         ' IndexOf(" ") finds an end for every value. Without them the last column would throw.
         buffer = EL1 & "  " & vbNewLine
+        ' The engine writes decimal points; CDbl below reads the machine's separator.
+        If Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator = "," Then buffer = buffer.Replace(".", ",")
 
 
         J = J + 1
@@ -244,6 +246,8 @@ Partial Module MOD_PARATIE
             'STOP AT THE \END LINE
             If EL1 = "\END" Then GoTo 22
             buffer = EL1 & "  " & vbNewLine
+            ' The engine writes decimal points; CDbl below reads the machine's separator.
+            If Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator = "," Then buffer = buffer.Replace(".", ",")
         Else
             'BEGINS AND SKIP THE FIRST SkipLines after skipEnds of \END-%START   
             If EL1 = "\END" Then
@@ -268,6 +272,8 @@ Partial Module MOD_PARATIE
             End If
             ' Same trailing-space padding as in the branch that stops at the first \END.
             buffer = EL1 & "  " & vbNewLine
+            ' The engine writes decimal points; CDbl below reads the machine's separator.
+            If Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator = "," Then buffer = buffer.Replace(".", ",")
         End If
 
 

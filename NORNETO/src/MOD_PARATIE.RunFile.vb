@@ -14,7 +14,7 @@ Partial Module MOD_PARATIE
         ' effects and safety factors for the left wall and, when used, the right wall. Finally it
         ' can archive the run files beside the project.
         Dim EQ_Message As String
-        Dim DecimalChar As String
+        Dim DecimalChar As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         Dim m_Pex As Double
         Dim TempSc As MOD_SoilCodes.General_SoilCode
         Dim TempPath As String
