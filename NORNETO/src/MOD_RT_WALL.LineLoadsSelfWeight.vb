@@ -6,6 +6,10 @@ Partial Module MOD_RT_WALL
         Try
             ' The factor from the first soil-code set applies to every load.
             Dim tempLF As Double = tempUserCode.S(0).F_LV
+            ' The loads of this stage are summed below, so the stage's earlier values are cleared.
+            For k = 0 To R.RL.GetUpperBound(0)
+                For Nq = 0 To R.RL(k).QLy.GetUpperBound(0) : R.RL(k).QLy(Nq, MyN) = 0 : Next
+            Next
             For Nq = 0 To L.GetUpperBound(0)
                 Try
                     ' Each load has its own Try, so one failing load does not stop the others.
@@ -76,11 +80,10 @@ VerticalInterface:
                                 If Math.Round(DX, 3) = Math.Round(tempXBotCoord, 3) Then
                                     For k = 0 To i - 1
                                         If R.RL(j).xp(k) <= L.X And R.RL(j).xp(k + 1) >= L.X Then
-                                            R.RL(j).QLy(k, MyN) = L.Pz(MyN) * LF
+                                            R.RL(j).QLy(k, MyN) += L.Pz(MyN) * LF
                                             ' Only the first matching segment over all restraint
-                                            ' lines takes the load; QLy is overwritten, not
-                                            ' summed, so a later load on the same segment replaces
-                                            ' an earlier one.
+                                            ' lines takes the load; loads on the same segment add
+                                            ' up.
                                             GoTo NextStep
                                         End If
                                     Next
@@ -105,7 +108,7 @@ NextStep:
                             If Math.Round(DX, 3) = Math.Round(L.Z(MyN), 3) Then
                                 For k = 0 To i - 1
                                     If R.RL(j).xp(k) <= L.X And R.RL(j).xp(k + 1) >= L.X Then
-                                        R.RL(j).QLy(k, MyN) = L.Pz(MyN) * LF
+                                        R.RL(j).QLy(k, MyN) += L.Pz(MyN) * LF
                                         GoTo NextStep1
                                     End If
                                 Next
