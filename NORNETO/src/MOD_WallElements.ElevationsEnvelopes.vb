@@ -204,9 +204,9 @@ Partial Module MOD_WallElements
                     MyW.SpLI(i).IsActive(MyN) = False
                     MyW.SpRI(i).IsActive(MyN) = False
                 End If
-                ' This exit depends on that descending order: once a node is below the wall top,
-                ' no later node can be above it.
-                If MyW.EL(i) < MyW.Top Then Exit Sub
+                ' This exit depends on that descending order: once a node is below the element
+                ' top, no later node can be above it.
+                If MyW.EL(i) < CurrentWallElementTop Then Exit Sub
             Next
         End Sub
 
