@@ -73,9 +73,9 @@ Partial Module ModMain
         Next i
         ' Transfer surfaces with new increased Nvalue
         If (MyW.WallType = WallTypes.Retaining_wall_P) Then
-            ' The extension runs only when points 1 and 2 of R share one y and that y exceeds
-            ' MyW.X. Otherwise only the joining point below is added.
-            If R.y(1) = R.y(2) And R.y(2) > MyW.X Then
+            ' The extension runs only when points 1 and 2 of R share one y and point 2 lies right
+            ' of MyW.X. Otherwise only the joining point below is added.
+            If R.y(1) = R.y(2) And R.x(2) > MyW.X Then
                 ' Xvalues is filled by this call and is read only when it returns True. The
                 ' crossing is taken at the elevation of the last left surface point.
                 ExtendWall = Inter_ClosedPath_MultiYatX(R.y, R.x, Xvalues, SurfaceL(SurfaceLN).Y, False)

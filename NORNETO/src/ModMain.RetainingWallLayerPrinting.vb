@@ -80,9 +80,9 @@ Partial Module ModMain
         ' For wall type 7 the left profile is carried on through R points 3 and 2 and then the
         ' first right surface point, so the left pass fills across to the right side. Point 3 is
         ' added only when it is not higher than the last left point. Point 2 is added only when
-        ' R.y(1) equals R.y(2) and R.y(2) is greater than MyW.X.
+        ' R.y(1) equals R.y(2) and R.x(2) is greater than MyW.X.
         If MyW.WallType = 7 Then
-            If R.y(1) = R.y(2) And R.y(2) > MyW.X Then
+            If R.y(1) = R.y(2) And R.x(2) > MyW.X Then
                 If R.y(3) <= PL([iS]).Y Then
                     [iS] += 1
                     ReDim Preserve PL([iS])
