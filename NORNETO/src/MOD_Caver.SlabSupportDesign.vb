@@ -47,7 +47,7 @@ Partial Module MOD_Caver
             '                    write *.ACT  output for the load combos
             actfile = "* LOAD ACTION FILE FOR SUPPORT " & iSP & ", at Elevation: " & Math.Round(DS.Supports(iSP).Z, 3) & " OF DESIGN SECTION " & DS.Name & vbCrLf
             ' Only Type 3 supports get loads, a .CIN file and a solver run. For other types the
-            ' .ACT holds a note line, but the result reads below still run.
+            ' .ACT holds a note line and nothing is read back.
             If DS.Supports(iSP).Type = 3 Then CRES = True
 
             If CRES = True Then
@@ -64,6 +64,8 @@ Partial Module MOD_Caver
             FileOpen(25, tempFile & Jobname & ".ACT", OpenMode.Output)
             PrintLine(25, actfile)
             FileClose(25)
+            ' Files left under this job name belong to another support: none is read for this one.
+            If CRES = False Then Exit Sub
 
             ' OK NOW WRITE THE CIN FILE
             If CRES = True Then
