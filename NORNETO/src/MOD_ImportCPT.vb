@@ -108,8 +108,10 @@ Module MOD_ImportCPT
                     End If
                 End If
                 Dim ex As Exception
-                ' Failures of the native call are ignored here. If no file was written, loading it
-                ' in ReadXMLcpt throws and the outer Catch shows the exception.
+                ' Failures of the native call are ignored here. The output of an earlier import is
+                ' deleted first, so if no file was written, loading it in ReadXMLcpt throws and the
+                ' outer Catch shows the exception.
+                IO.File.Delete(OutputFile)
                 Try
                     ExportCPTLog(OutputFile, InFile, True)
                 Catch ex
