@@ -210,7 +210,7 @@ Partial Module MOD_ImportParatie
     ''' <summary>
     ''' Reads the project parameter lines of the import and fills DS with unit labels, walls and
     ''' default chart styles. Unit codes and conversion factors are returned ByRef. Any exception
-    ''' ends processing silently and returns True with DS only partly filled.
+    ''' ends processing silently and returns False with DS only partly filled.
     ''' </summary>
     Public Function WINPARA_Get_DS_ProjParam(ByRef AO As Object, ByRef DS As DesignSection, ByRef Winp() As String, ByRef ProbType As Integer,
                                              ByRef UnitF As Integer, ByRef UnitL As Integer, ByRef ConvF As Double, ByRef ConvL As Double,
@@ -516,7 +516,7 @@ Partial Module MOD_ImportParatie
 
 
         Catch ex As Exception
-
+            OKB = False
         End Try
         Return OKB
     End Function
