@@ -615,17 +615,21 @@ a222:
         Dim Width As Integer = Me.Width
         Dim Height As Integer = Me.Height
 
-        ' Renders at the full control size into a separate bitmap, so the copy does not depend on
-        ' what is on screen.
+        ' Renders the stage shown, with the screen's plot area, into a separate bitmap of the full
+        ' control size, so the copy does not depend on what is on screen.
         Dim image As New Bitmap(Width, Height)
         Dim Gx As Graphics = Graphics.FromImage(image)
 
         Try
             Gx.Clear(Color.White)
-            DrawPlan(Gx, myG, DesignSections(nSectionCur).StageCur, DesignSections(nSectionCur).MyWall(0), _
-                Buildings, Footings, DesignSections(nSectionCur).Stages(DesignSections(nSectionCur).StageCur), DesignSections(nSectionCur).Water(0), _
-                DesignSections(nSectionCur).Supports, _
-                MyXc, MyYc, SCLP, SCL, DesignSections(nSectionCur).ProjectInfo, MyXo, MyYo, Width, Height, ShowLetters, ShowLetters, DesignSections(nSectionCur))
+            If Not IsProjectPlan Then
+                DrawPlan(Gx, myG, iStage, DesignSections(nSectionCur).MyWall(0), _
+                    Buildings, Footings, DesignSections(nSectionCur).Stages(iStage), DesignSections(nSectionCur).Water(0), _
+                    DesignSections(nSectionCur).Supports, _
+                    MyXc, MyYc, SCLP, SCL, DesignSections(nSectionCur).ProjectInfo, MyXo, MyYo, MyWidth, MyHeight, ShowLetters, ShowLetters, DesignSections(nSectionCur))
+            Else
+                Draw_ProjectPlan(Gx, iStage, WallPerimeters, DesignSections, Footings, Buildings, GeneralInfo, myG, MyHeight, MyWidth, MyXo, MyYo, MyXc, MyYc, SCLP, ShowLetters, ShowLetters)
+            End If
 
             ' Passing True keeps the image on the clipboard after the application exits.
             Clipboard.SetDataObject(image, True)
@@ -660,10 +664,14 @@ a222:
         Dim g1 As Graphics = ev.Graphics
         Try
             PrintHeader(DesignSections(nSectionCur).ProjectInfo, 60, 60, ev, 1)
-            DrawPlan(g1, myG, DesignSections(nSectionCur).StageCur, DesignSections(nSectionCur).MyWall(0), _
-             Buildings, Footings, DesignSections(nSectionCur).Stages(DesignSections(nSectionCur).StageCur), DesignSections(nSectionCur).Water(0), _
-                 DesignSections(nSectionCur).Supports, _
-            MyXc, MyYc, SCLP, SCL, DesignSections(nSectionCur).ProjectInfo, 60, 220, 600, 800, ShowLetters, ShowLetters, DesignSections(nSectionCur))
+            If Not IsProjectPlan Then
+                DrawPlan(g1, myG, iStage, DesignSections(nSectionCur).MyWall(0), _
+                 Buildings, Footings, DesignSections(nSectionCur).Stages(iStage), DesignSections(nSectionCur).Water(0), _
+                     DesignSections(nSectionCur).Supports, _
+                MyXc, MyYc, SCLP, SCL, DesignSections(nSectionCur).ProjectInfo, 60, 220, 600, 800, ShowLetters, ShowLetters, DesignSections(nSectionCur))
+            Else
+                Draw_ProjectPlan(g1, iStage, WallPerimeters, DesignSections, Footings, Buildings, GeneralInfo, myG, 800, 600, 60, 220, MyXc, MyYc, SCLP, ShowLetters, ShowLetters)
+            End If
 
         Catch ex As Exception
 
