@@ -138,7 +138,7 @@ Public Class FRM_ResultDiagram_new
                 If DesignSections(nSectionCur).Stages(0).IsCalculated And DesignSections(nSectionCur).Stages(0).CostIsCalculated Then
                     ' The drawing width is WMAX - XO - 60. With WMAX = 560 that is 560 - 40 - 60 =
                     ' 460.
-                    Draw_TotalCostGraph_vs_STage(graph1, DesignSections(nSectionCur).Stages, DEEP_COST(0), WMAX - XO - 60, HMAX - YO, YU, XR, XO, YO)
+                    Draw_TotalCostGraph_vs_STage_new(graph, DesignSections(nSectionCur).Stages, DEEP_COST(0), WMAX - XO - 60, HMAX - YO, YU, XR, XO, YO)
                 End If
             Catch ex As Exception
 
@@ -202,9 +202,9 @@ Public Class FRM_ResultDiagram_new
             Try
                 Dim graph2 As Graphics
                 graph2 = Me.CreateGraphics
-                Draw_Clough(graph2, 60, 40, Me.Width, Me.Height, DesignSections(nSectionCur).Stages, DesignSections(nSectionCur).ProjectInfo, False, x, True, Color.Red, DesignSections(nSectionCur).myInfo, MyFontTitle, MyFontCells)
+                Draw_Clough_new(graph, 60, 40, Me.Width, Me.Height, DesignSections(nSectionCur).Stages, DesignSections(nSectionCur).ProjectInfo, False, x, True, Color.Red, DesignSections(nSectionCur).myInfo)
                 If DesignSections(nSectionCur).UseRightWall Then
-                    Draw_Clough(graph2, 60, 40, Me.Width, Me.Height, DesignSections(nSectionCur).StagesR, DesignSections(nSectionCur).ProjectInfo, False, x, False, Color.Blue, DesignSections(nSectionCur).myInfo, MyFontTitle, MyFontCells)
+                    Draw_Clough_new(graph, 60, 40, Me.Width, Me.Height, DesignSections(nSectionCur).StagesR, DesignSections(nSectionCur).ProjectInfo, False, x, False, Color.Blue, DesignSections(nSectionCur).myInfo)
                 End If
                 graph2.Dispose()
             Catch ex As Exception
