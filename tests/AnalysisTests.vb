@@ -282,6 +282,37 @@ Public Class AnalysisTests
         Assert.Equal(10.0, R.RL(0).qy(0, 7), 6)
     End Sub
 
+    ' Two line loads of 10 on the ground at the same X over the heel of the default retaining
+    ' wall, both active in the stage: the wall's restraint lines take 20 in all, and still 20
+    ' when the stage's line loads are placed a second time.
+    <Fact>
+    Public Sub RetainingWallLineLoads_SameSegment_Add()
+        TestProject.MainWindow(2)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim W As ModMain.Wall = DS.MyWall(0)
+        Dim R As MOD_RT_WALL.RT_Wall
+        MOD_RT_WALL.Set_Default_RTwall(R, W, DS.ProjectInfo)
+        MOD_RT_WALL.Redim_RT_Wall_Param(R, 0)
+        Dim L(1) As ModMain.LineLoad
+        For k As Integer = 0 To 1
+            L(k).IsActive = {True} : L(k).X = R.x(1) + 5
+            L(k).Z = {ModMain.Y_Surface(0, L(k).X, DS.Stages(0), W)} : L(k).Pz = {10.0}
+        Next
+        Dim Code As New MOD_SoilCodes.General_SoilCode
+        ReDim Code.S(0)
+        MOD_SoilCodes.Reset_SoilCode(Code)
+        For Pass As Integer = 1 To 2
+            MOD_RT_WALL.Calc_RT_Wall_QyLineLoads(0, R, DS.Stages(0), W, L, Code)
+            Dim Total As Double = 0
+            For j As Integer = 0 To R.RL.GetUpperBound(0)
+                For i As Integer = 0 To R.RL(j).np
+                    Total += R.RL(j).QLy(i, 0)
+                Next
+            Next
+            Assert.Equal(20.0, Total, 6)
+        Next
+    End Sub
+
     ' A wall element reaching below the wall bottom (five elevations from the third node above
     ' the bottom, where the wall has three): the element still takes its share of the wall's
     ' axial load (10 at every node), not left out by an error on the moments.
@@ -301,6 +332,30 @@ Public Class AnalysisTests
         E.ResetResultElements(4, 0)
         E.DistributeBaseWallMomentsToElements(W, 0, {E}, ModMain.WallSections, 0, DS.ProjectInfo, True, True)
         Assert.True(E.P(0, 0) > 0 And E.P(0, 0) <= 10)
+    End Sub
+
+    ' A stage where the wall itself is off and its one active element starts 4 below the wall
+    ' top (nodes every 1 from the top at 10): the springs of every node above the element top
+    ' are switched off, and the node at that top keeps only its J springs.
+    <Fact>
+    Public Sub WallElementTopBelowWallTop_SpringsAboveItAllOff()
+        Dim W As ModMain.Wall
+        W.Top = 10 : W.IsActive = {False}
+        W.EL = {10.0, 9, 8, 7, 6, 5}
+        ReDim W.SpLI(5), W.SpLJ(5), W.SpRI(5), W.SpRJ(5)
+        For i As Integer = 0 To 5
+            W.SpLI(i).IsActive = {True} : W.SpLJ(i).IsActive = {True}
+            W.SpRI(i).IsActive = {True} : W.SpRJ(i).IsActive = {True}
+        Next
+        Dim E As New MOD_WallElements.WallElement
+        E.IsActive = {True} : E.WallIndex = 0 : E.Top = 6
+        E.DeactivateWallSpringsAboveCurrentWallTop(0, W, {E}, 0)
+        For i As Integer = 0 To 5
+            Assert.Equal(i > 4, W.SpLI(i).IsActive(0))
+            Assert.Equal(i > 4, W.SpRI(i).IsActive(0))
+            Assert.Equal(i > 3, W.SpLJ(i).IsActive(0))
+            Assert.Equal(i > 3, W.SpRJ(i).IsActive(0))
+        Next
     End Sub
 
     ' The resisting face's stress on a retaining wall's shear key (faces at the wall X and X + 1,

@@ -53,6 +53,33 @@ Public Class CptTests
         End Try
     End Sub
 
+    ' The output file of an earlier import (one log of one sample) is left where the next import
+    ' writes it and cannot be written (immutable): the export fails and that earlier file is not
+    ' imported as the new logs.
+    <Fact>
+    Public Sub ImportCpt_ExportFails_EarlierOutputNotImported()
+        Dim W As DeepMainElegant = TestProject.MainWindow(2)
+        Dim Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "CptTestsStale")
+        Dim Out As String = IO.Path.Combine(Folder, "temporary")
+        If IO.Directory.Exists(Folder) Then IO.Directory.Delete(Folder, True)
+        IO.Directory.CreateDirectory(Folder)
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "a.cpt"), "0.5 1.2 20" & vbLf & "1.5 0.8 40" & vbLf & "2.5 0.6 35" & vbLf)
+        IO.File.WriteAllText(Out, "<?xml version=""1.0"" encoding=""utf-8""?>" & vbLf & "<CPT_Logs><CPT_Log File=""old"">" &
+            "<Number_of_Samples>1</Number_of_Samples><Test_Depth>1</Test_Depth><GWT>0</GWT><Units>SI</Units>" &
+            "<Sample><StartDepth>0</StartDepth><EndDepth>1</EndDepth><MeanGamma>18</MeanGamma><StdDevGamma>0</StdDevGamma></Sample>" &
+            "</CPT_Log></CPT_Logs>" & vbLf)
+        MOD_ImportCPT.ImportCPTdirectory = Folder
+        MOD_ImportCPT.CPTlogs = Nothing
+        Try
+            Process.Start("chattr", "+i " & Out).WaitForExit()
+            TestUi.Press(W.BTN_CPT)
+            Assert.True(MOD_ImportCPT.CPTlogs Is Nothing OrElse MOD_ImportCPT.CPTlogs(0).Number_of_Samples = 3)
+        Finally
+            Process.Start("chattr", "-i " & Out).WaitForExit()
+            Try : IO.Directory.Delete(Folder, True) : Catch : End Try
+        End Try
+    End Sub
+
     ' One SI log sample with Es 10 and standard deviation 2: a soil made one standard deviation
     ' down (TempM 1) gets E lowered to 8/10 of the mean soil's E, both converted alike.
     <Fact>

@@ -91,6 +91,40 @@ Public Class EnginesTests
         Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).StressCheck, 2) < R1 * 0.5)
     End Sub
 
+    ' Slab support check by the concrete checker (GenerateFiles_SlabSupportOneStage, as the
+    ' support design calls it): a floor slab checked under job "SP" gets its moment and shear
+    ' capacities from the .COU and .RAT; a tieback checked next under the same job name has no
+    ' concrete member, so it keeps its own capacities and the slab section keeps its envelope
+    ' (nothing is read from the slab's files).
+    <Fact>
+    Public Sub SlabSupportCheck_TiebackAfterSlabUnderTheSameJob_ReadsNoSlabFiles()
+        TiebackModel(6)
+        Dim Wl As Wall = ModMain.DesignSections(0).MyWall(0)
+        ModMain.AddNewFloorSlab(ModMain.DesignSections(0).Supports, False, Wl.X + Wl.W, Wl.Top - 3, Wl.X - 20, Wl.Top - 3, 0, ModMain.Slabs(0), 0, 0)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim iSL As Integer = DS.Supports.GetUpperBound(0)
+        Assert.Equal(3, DS.Supports(iSL).Type)
+        Assert.NotEqual(3, DS.Supports(0).Type)
+        For Each i As Integer In {0, iSL}
+            DS.Supports(i).IsActive(2) = True
+            DS.Supports(i).Fx(2) = 100
+            DS.Supports(i).M(2) = 10
+            ReDim DS.Supports(i).StressCheckSTR(2)
+        Next
+        Dim C As New MOD_Caver.CaverConcrete
+        Dim Code As MOD_Concrete.ConcreteCode = MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex)
+        C.GenerateFiles_SlabSupportOneStage(DS, iSL, ModMain.Concrete, ModMain.RebarSteel, Code, MOD_Caver.CaverTempFilesDirectory, 0, "SP", 2, True, 1.0)
+        Assert.True(DS.Supports(iSL).MxULT(2) > 0 And DS.Supports(iSL).VultL(2) > 0)
+        Assert.True(ModMain.Slabs(0).Menv.Length > 1)
+        ModMain.Slabs(0).Menv = {0.0}
+        DS.Supports(0).MxULT(2) = 3
+        DS.Supports(0).VultL(2) = 5
+        C.GenerateFiles_SlabSupportOneStage(DS, 0, ModMain.Concrete, ModMain.RebarSteel, Code, MOD_Caver.CaverTempFilesDirectory, 0, "SP", 2, True, 1.0)
+        Assert.Equal(3.0, DS.Supports(0).MxULT(2))
+        Assert.Equal(5.0, DS.Supports(0).VultL(2))
+        Assert.Equal({0.0}, ModMain.Slabs(0).Menv)
+    End Sub
+
     ' Steel checker (stlw\steelw.exe stand-in): CalculateALL writes the soldier pile wall's .STW
     ' and .ACT under a steel code, runs the checker and reads every stage's ratios and moment
     ' capacities back from its .ERT; the larger HEB400 gives a smaller ratio and a larger capacity,
@@ -140,6 +174,33 @@ Public Class EnginesTests
             Assert.True(DS.Stages(iST).SpringIsCalculated)
             Assert.True(AnalysisTests.MaxAbs(DS.MyWall(0).M, iST) > 0)
         Next
+    End Sub
+
+    ' Spring model on a machine whose number format has a decimal comma (Italian), the last
+    ' stage seismic (ax 0.15, Wood): the .d handed to the engine writes every number with a decimal
+    ' point, the eqk line too, as the engine reads them, and the engine's results read back are
+    ' those of a machine with a decimal point.
+    <Fact>
+    Public Sub SpringModel_DecimalCommaLocale_EngineInputUsesPoints()
+        TiebackModel(6, 1)
+        ModMain.Tiebacks(0).UseWire = False
+        ModMain.DesignSections(0).Stages(2).EQ_Use = True
+        ModMain.DesignSections(0).Stages(2).EQ_ax = 0.15
+        ModMain.DesignSections(0).Stages(2).EQ_Method = 4
+        ModMain.DesignSections(0).Stages(2).EQ_WallIsRigid = False
+        ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Dim M2 As Double = AnalysisTests.MaxAbs(ModMain.DesignSections(0).MyWall(0).M, 2)
+        Dim Kept As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
+        Try
+            ModMain.CalculateALL(ModMain.DesignSections(0), New TextBox, New TextBox, 0, New ProgressBar, 0)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Kept
+        End Try
+        Dim D As String = IO.File.ReadAllText(MOD_PARATIE.PARATIE_TemporaryDirectory & "DS0.d")
+        Assert.Contains("eqk 0.15 ", D)
+        Assert.DoesNotMatch("\d,\d", D)
+        Assert.Equal(M2, AnalysisTests.MaxAbs(ModMain.DesignSections(0).MyWall(0).M, 2), 6)
     End Sub
 
     ' In-house steel check, LRFD 2nd (steel code 1), as SteelWall_Mcapacity asks it
@@ -328,6 +389,60 @@ Public Class EnginesTests
         MOD_SteelBeams.ASD_BeamCheck(BM, ModMain.SteelCodes(0), L, cK, Result)
         Assert.Contains("Section has compact flange", Result)
         Assert.Equal(33.0, cK.Fbx, 6)
+    End Sub
+
+    ' In-house ASD 1989 combined check with a small axial load (fa/Fa below 0.15): H1-3, the plain
+    ' sum fa/Fa + fbx/Fbx + fby/Fby without Cm or amplification. P 10 on A 10 (fa 1, Fa 20: 0.05)
+    ' and Mx 10 kip ft on Sxx 24 (fbx 5, Fbx 20: 0.25) give 0.30 also with CmX 0.6.
+    <Fact>
+    Public Sub InHouseAsdCheck_SmallAxialLoad_H1_3IsThePlainSum()
+        Dim BM As MOD_SteelBeams.SteelBeam
+        BM.A = 10 : BM.Sxx = 24 : BM.Syy = 8 : BM.E = 29000 : BM.Fy = 50 : BM.rX = 4 : BM.rY = 2
+        Dim cK As MOD_SteelBeams.Beam_Check
+        cK.Kx = 1 : cK.Ky = 1 : cK.Lx = 20 : cK.Ly = 20 : cK.CmX = 0.6 : cK.CmY = 0.6
+        cK.Fa = 20 : cK.Fbx = 20 : cK.Fby = 20
+        Dim C As MOD_SteelCodes.Steel_Code
+        Dim EQ As String = ""
+        Assert.Equal(0.3, MOD_SteelBeams.Check_SteelBeam_ASD(BM, cK, C, EQ, 10, 10, 0), 6)
+        Assert.Equal("fa/Fa<=0.15 ASD H1-3", EQ)
+    End Sub
+
+    ' Pipe strut optimization (SteelWorld, the in-house ASD check) with the redesign options'
+    ' pipe diameter step at 0: the diameters 6 to 12 in take the default step of 2 in, the
+    ' passing pipes are listed and the one picked (the first) comes back, in place of a loop that
+    ' never leaves 6 in.
+    <Fact>
+    Public Sub PipeOptimization_ZeroDiameterStep_TakesTheDefaultStep()
+        TestProject.MainWindow(1)
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim BM As MOD_SteelBeams.SteelBeam
+        BM.IsPipe = True : BM.D = 6 : BM.tP = 0.25
+        Dim L As MOD_Loads.BeamLoad
+        L.P = 20
+        Dim cK As MOD_SteelBeams.Beam_Check
+        cK.Kx = 1 : cK.Ky = 1 : cK.CmX = 1 : cK.CmY = 1 : cK.Cb = 1
+        cK.Lx = 10 : cK.Ly = 10 : cK.Lb = 10
+        Dim Listed As Integer = -1
+        Dim Tm As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler Tm.Tick,
+            Sub()
+                Dim F As FRM_OptimizeSlabsSelect = Application.OpenForms.OfType(Of FRM_OptimizeSlabsSelect)().FirstOrDefault()
+                If F Is Nothing OrElse Not F.Visible Then Exit Sub
+                Tm.Stop()
+                Listed = F.LST.Items.Count
+                TestUi.Press(F.BTNOk)
+            End Sub
+        Tm.Start()
+        Dim Found As Boolean = New MOD_SteelWorld.SteelWorld().Optimize_Steel_Pipe(BM, L, cK, "", ModMain.SteelCodes(0), False, False, 12, 6, 0, 0.25, 0.5, 0.125, 1, DS.ProjectInfo, 0, 1.0, MOD_SteelWorld.SteelWorldTempFiles, "OPT_SP0")
+        Tm.Dispose()
+        Assert.True(Found)
+        Assert.True(Listed > 3, CStr(Listed))
+        Assert.Equal(0.0, BM.D Mod 2, 6)
+
+        ' The in-house twin (steel codes without SteelWorld), with both steps at 0, as well.
+        BM.D = 6 : BM.tP = 0.25
+        Assert.True(MOD_SteelBeams.Optimize_Steel_Pipe(BM, L, cK, "", ModMain.SteelCodes(0), False, False, 12, 6, 0, 0.25, 0.5, 0, 1, DS.ProjectInfo, 0))
+        Assert.Equal("PP6x0.25", BM.DES)
     End Sub
 
     ' A strut of E 29000 and A 10, in a project of unit factors 1.

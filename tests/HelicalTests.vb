@@ -82,4 +82,30 @@ Public Class HelicalTests
         Assert.Equal(10 / 0.3048, H.kT, 3)
     End Sub
 
+    ' Anchor 1 of two plates 3 apart, 10 deep, by the bearing plate method, asked as the design
+    ' does it (on anchor 0, shaft friction off): with its own shaft friction on over the 4 from
+    ' the tip to the last plate (within Lfix 8), the friction adds to both failure modes, so the
+    ' ultimate capacity grows by the friction and the design one, where the cylinder governs, by
+    ' the friction / GammaShaft (4).
+    <Fact>
+    Public Sub BearingPlateMethod_ShaftFriction_DesignTakesItOverGammaShaft()
+        TestProject.MainWindow(1)
+        ModMain.HelicalAnchors(0).IncludeShaftFriction = 0
+        Dim H As MOD_Helical.Helical_Anchor = ModMain.HelicalAnchors(1)
+        H.UseTorqueRatingMethod = False
+        H.UseDifferentPlates = False
+        H.Nhelix = 2 : H.InitialOffset = 1 : H.MyPlates(0).S = 3 : H.MyPlates(0).Qs = 1.0E+30
+        Dim DS As DesignSection = ModMain.DesignSections(0)
+        Dim SP As Support
+        ReDim SP.CapGEOcalc(0)
+        SP.X = DS.MyWall(0).X : SP.Z = DS.MyWall(0).Top - 10 : SP.Angle = 0 : SP.Lfree = 10 : SP.Lfix = 8
+        Dim Q(1), QDES(1) As Double
+        For k As Integer = 0 To 1
+            H.IncludeShaftFriction = If(k = 1, -1, 0)
+            Q(k) = ModMain.HelicalAnchors(0).Helical_GEOCAP(0, DS.Stages(0), DS.Stages(0), H, DS.MyWall(0), H.MyTB, SP, ModBorings.Borings(DS.BoringIndex), DS.Water(0), 1, MODsoils.Soils, New MOD_SoilCodes.General_SoilCode, DS, 2.0, 4.0, QDES(k), False, False)
+        Next
+        Assert.True(Q(1) > Q(0))
+        Assert.Equal((Q(1) - Q(0)) / 4.0, QDES(1) - QDES(0), 6)
+    End Sub
+
 End Class

@@ -310,6 +310,20 @@ Public Class ImportTests
         End Try
     End Sub
 
+    ' A project object with a wall bottom that is not a number, or a unit line without its length
+    ' code, is refused.
+    <Fact>
+    Public Sub ProjectObject_UnreadableValue_Refused()
+        TestProject.MainWindow(2)
+        For Each Bad As String() In {New String() {"MeasUnit 3 1 0 1", "LW_Bottom_Elevation -15 m"}, New String() {"MeasUnit 3 1"}}
+            Dim AO As Object = Bad
+            Dim DS As DesignSection = ModMain.DesignSections(0)
+            Dim Winp() As String = Nothing
+            Dim PT, UF, UL As Integer, CF, CL, CDX, LT, LB, RT, RB As Double
+            Assert.False(MOD_ImportParatie.WINPARA_Get_DS_ProjParam(AO, DS, Winp, PT, UF, UL, CF, CL, CDX, LT, LB, RT, RB))
+        Next
+    End Sub
+
     ' A layer in millimetres with an unreadable Nspt line: the lines after it are still read and
     ' converted, permeability 100 mm/s giving 0.1 m/s.
     <Fact>

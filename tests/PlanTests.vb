@@ -64,6 +64,30 @@ Public Class PlanTests
         End Try
     End Sub
 
+    ' Copy Image of the top view, with the second of two stages' tab shown, draws over the
+    ' screen's plot area: the view keeps the bounds its screen drawing gave it.
+    <Fact>
+    Public Sub Plan_CopyImage_KeepsTheScreenPlotArea()
+        Dim W As DeepMainElegant = TestProject.MainWindow(1)
+        TestUi.Press(W.BTN_Stage_Add)
+        Try
+            TestUi.Press(W.TLSTR_TopView)
+            Dim Plan As FRM_DrawPlanNew = W.TabControlDesignSection.SelectedTab.Controls.OfType(Of FRM_DrawPlanNew)().First()
+            Plan.TBC_Stages.SelectedIndex = 1
+            Plan.Refresh()
+            Dim F As Reflection.FieldInfo = GetType(FRM_DrawPlanNew).GetField("myG", TestProject.AllInstance)
+            Dim G0 As MODgraphs.GraphSetting = CType(F.GetValue(Plan), MODgraphs.GraphSetting)
+            Plan.CTNM_Copy.PerformClick()
+            Dim G1 As MODgraphs.GraphSetting = CType(F.GetValue(Plan), MODgraphs.GraphSetting)
+            Assert.Equal({G0.Xmin, G0.Xmax, G0.Ymin, G0.Ymax}, {G1.Xmin, G1.Xmax, G1.Ymin, G1.Ymax})
+        Finally
+            For Each P As TabPage In W.TabControlDesignSection.TabPages.Cast(Of TabPage)().Where(Function(T) T.Controls.OfType(Of FRM_DrawPlanNew)().Any()).ToList()
+                W.TabControlDesignSection.TabPages.Remove(P)
+                P.Dispose()
+            Next
+        End Try
+    End Sub
+
     ' 3D text of an anchor row along a 10 m wale (offset 1, spacing 1) aimed at a second node:
     ' ten AnchorSimple records, numbered ID_0 to ID_9.
     <Fact>

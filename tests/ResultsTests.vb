@@ -116,6 +116,29 @@ Public Class ResultsTests
         End Try
     End Sub
 
+    ' The Clough displacement diagram and the cost by stage diagram opened from the ribbon are
+    ' drawn on the window's graph, which keeps them once shown: the stage point and the three FS
+    ' curves, and the five cost curves.
+    <Fact>
+    Public Sub CloughAndCostDiagrams_DrawnOnTheGraph()
+        TestUi.RunSta(
+            Sub()
+                Analyse(15, Sub(W) ModMain.DesignSections(0).Stages(0).UseCost = True)
+                Dim Main As DeepMainElegant = ModMain.MyMainForm
+                Dim Counts As New List(Of Integer)
+                For Each B As Control In {Main.RibbonButtonCloughDx, Main.RibbonButtonCostVsStage}
+                    TestUi.Press(B)
+                    Dim F As FRM_ResultDiagram_new = Application.OpenForms.OfType(Of FRM_ResultDiagram_new)().Single()
+                    Counts.Add(F.Graph.GraphControl.GraphPane.CurveList.Count)
+                    F.Close()
+                Next
+                For Each F As FRM_ResultDiagram In Application.OpenForms.OfType(Of FRM_ResultDiagram)().ToList()
+                    F.Close()
+                Next
+                Assert.Equal({4, 5}, Counts.ToArray())
+            End Sub)
+    End Sub
+
     ' The diagram window opened from the ribbon offers its six diagram groups by name; Stability and
     ' its type "Toe FS: minimum" chosen by name draw the minimum toe factor of each stage (two
     ' stages), not the first type's (hydraulic heave) curve.

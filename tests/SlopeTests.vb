@@ -189,10 +189,11 @@ Public Class SlopeTests
     ' project, the slip line 10 m down, left of the wall: 0 rising to 20 on 4 m of the ground, 40 x
     ' 5, and 2 m down, 40 x 7; a vertical strip 0 at 2 m down rising to 30 at 4 m down, 30 x 8.33;
     ' on the back of the wall, 10 from the top to 3 m down, 30 x 6.5, and 10 at the top rising to
-    ' 40 at 3 m down, 75 at 1.8 m down, 75 x 6.8. The vertical load on a slice (X 0 to 4, level
-    ' ground, base falling from 4 to 8 m down) of a strip 10 whose line leaves the slice through
-    ' its base or its top is that of its part in the slice: 5 m down from X -2 to 6, 3 m long;
-    ' from 1 m down at X 1 up to 1 m above the ground at X 3, 1.41 m long.
+    ' 40 at 3 m down, 75 at 1.8 m down, 75 x 6.8 (-75 x 6.8 with -10 and -40). The vertical load
+    ' on a slice (X 0 to 4, level ground, base falling from 4 to 8 m down) of a strip 10 whose
+    ' line leaves the slice through its base or its top is that of its part in the slice: 5 m
+    ' down from X -2 to 6, 3 m long; from 1 m down at X 1 up to 1 m above the ground at X 3, 1.41
+    ' m long.
     <Fact>
     Public Sub StripSurcharge_MomentAndSliceLoad_FollowTheStrip()
         TestProject.MainWindow(2)
@@ -222,7 +223,8 @@ Public Class SlopeTests
             Tuple.Create(Strip(Wl.X - 15, Wl.X - 11, Top - 2, Top - 2, 0, 20, False, False), 40.0 * 7),
             Tuple.Create(Strip(Wl.X - 10, Wl.X - 10, Top - 2, Top - 4, 0, 30, False, False), 30.0 * (5 + 2 + 4 / 3)),
             Tuple.Create(Strip(Wl.X, Wl.X, Top, Top - 3, 10, 10, False, True), 30.0 * 6.5),
-            Tuple.Create(Strip(Wl.X, Wl.X, Top, Top - 3, 10, 40, False, True), 75.0 * 6.8)}
+            Tuple.Create(Strip(Wl.X, Wl.X, Top, Top - 3, 10, 40, False, True), 75.0 * 6.8),
+            Tuple.Create(Strip(Wl.X, Wl.X, Top, Top - 3, -10, -40, False, True), -75.0 * 6.8)}
         For Each C In Cases
             Assert.Equal(C.Item2, MOD_SlopeStabl.MQx_StripLoad(0, C.Item1, SF, ST, SLP, Wl, LF), 6)
         Next
