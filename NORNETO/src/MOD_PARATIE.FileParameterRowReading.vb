@@ -241,13 +241,13 @@ Partial Module MOD_PARATIE
         s = buffer.IndexOf(vbNewLine, Op1)
 
         EL1 = buffer.Substring(Op1, s - Op1)
+        ' The engine writes decimal points; CDbl below reads the machine's separator.
+        If Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator = "," Then EL1 = EL1.Replace(".", ",")
 
         If OptionSkipEndsB = False Then
             'STOP AT THE \END LINE
             If EL1 = "\END" Then GoTo 22
             buffer = EL1 & "  " & vbNewLine
-            ' The engine writes decimal points; CDbl below reads the machine's separator.
-            If Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator = "," Then buffer = buffer.Replace(".", ",")
         Else
             'BEGINS AND SKIP THE FIRST SkipLines after skipEnds of \END-%START   
             If EL1 = "\END" Then
@@ -272,8 +272,6 @@ Partial Module MOD_PARATIE
             End If
             ' Same trailing-space padding as in the branch that stops at the first \END.
             buffer = EL1 & "  " & vbNewLine
-            ' The engine writes decimal points; CDbl below reads the machine's separator.
-            If Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator = "," Then buffer = buffer.Replace(".", ",")
         End If
 
 

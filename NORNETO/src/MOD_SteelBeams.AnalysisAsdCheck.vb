@@ -612,9 +612,7 @@ Partial Module MOD_SteelBeams
                     MyEQ = "fa/Fa>=0.15 ASD H1-2"
                 End If
             ElseIf ratio1 < 0.15 Then
-                ratio4 = 118.4352528130723 * MyS.E / ((23.0# * ((MyB.Kx * MyB.Lx * 12.0#) / (MyS.rX)) ^ 2.0#))
                 ratio2 = fbx / MyB.Fbx 'ASD H1-3, without Cm or amplification
-                KL_r2y = 118.4352528130723 * MyS.E / ((23.0# * ((MyB.Ky * MyB.Ly * 12.0#) / (MyS.rY)) ^ 2.0#))
                 ratio3 = fby / MyB.Fby 'ASD H1-3
                 ratio = ratio1 + ratio2 + ratio3
                 MyEQ = "fa/Fa<=0.15 ASD H1-3"
